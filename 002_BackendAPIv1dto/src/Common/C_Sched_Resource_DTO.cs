@@ -1,0 +1,22 @@
+using System;
+using System.Net.Http;
+using System.Security.Claims;
+
+namespace Backend.API.v1.dto.Common
+{
+    /// <summary>
+    /// Scheduler resource, with an optional link to an employee.
+    /// </summary>
+    public class C_Sched_Resource_DTO : DTOBase
+    {
+        public long resourceno { get; set; }
+        public int server_idno { get; set; }
+        public long server_pk { get; set; }
+        public string name { get; set; }
+        public long? employeeno { get; set; }
+        public DateTime? c_modified { get; set; }
+        public DateTime? c_created { get; set; }
+        public long? c_version { get; set; }
+        public string c_hash { get; set; }
+    }
+}

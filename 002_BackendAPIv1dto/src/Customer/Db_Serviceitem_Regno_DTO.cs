@@ -1,0 +1,22 @@
+using System;
+
+namespace Backend.API.v1.dto.Customer
+{
+    /// <summary>
+    /// Lookup record for registration numbers. It is keyed by an "id" field, not a "no" field like
+    /// its sibling tables.
+    /// </summary>
+    public class Db_Serviceitem_Regno_DTO : DTOBase
+    {
+        public Int64 db_serviceitem_regnoid { get; set; }
+        public Int32 server_idno { get; set; }
+        public Int64 server_pk { get; set; }
+
+        public String description { get; set; }
+
+        public DateTime? c_modified { get; set; }
+        public DateTime? c_created { get; set; }
+        public Int64? c_version { get; set; }
+        public String c_hash { get; set; }
+    }
+}

@@ -1,0 +1,20 @@
+using System;
+namespace Backend.API.v1.dto.Customer
+{
+    /// <summary>
+    /// Lookup record for group sizes.
+    /// </summary>
+    public class Dbgroupsize_DTO : DTOBase
+    {
+        public long groupsizeno { get; set; }
+        public int server_idno { get; set; }
+        public long server_pk { get; set; }
+
+        public string description { get; set; }
+
+        public DateTime? c_modified { get; set; }
+        public DateTime? c_created { get; set; }
+        public long? c_version { get; set; }
+        public string c_hash { get; set; }
+    }
+}

@@ -1,0 +1,20 @@
+using System;
+
+namespace Backend.API.v1.dto.Employee
+{
+    /// <summary>
+    /// Deduction code lookup with a code string and a note.
+    /// </summary>
+    public class Emp_Deductioncodes_DTO : DTOBase
+    {
+        public long deductioncodeno { get; set; }
+        public int server_idno { get; set; }
+        public long server_pk { get; set; }
+        public string? deductioncode { get; set; }
+        public string? nota { get; set; }
+        public DateTime? c_modified { get; set; }
+        public DateTime? c_created { get; set; }
+        public long? c_version { get; set; }
+        public string? c_hash { get; set; }
+    }
+}

@@ -1,0 +1,29 @@
+using System;
+using Backend.API.v1.dto;
+using Backend.API.v1;
+using Backend.ORM;
+namespace Backend.API.v1.dto.Employee
+{
+    /// <summary>
+    /// Earnings line on a payslip. It has the same shape as the deductions line.
+    /// </summary>
+    public class Emp_Payslip_Earnings_DTO : DTOBase
+    {
+        public long pkno { get; set; }
+        public int server_idno { get; set; }
+        public long server_pk { get; set; }
+
+        public long? payslipno { get; set; }
+        public long? taxcodeno { get; set; }
+        public long? glaccno { get; set; }
+        public string description { get; set; }
+        public decimal amount { get; set; }
+        public string tag { get; set; }
+        public string nota { get; set; }
+
+        public DateTime? c_modified { get; set; }
+        public DateTime? c_created { get; set; }
+        public long? c_version { get; set; }
+        public string c_hash { get; set; }
+    }
+}

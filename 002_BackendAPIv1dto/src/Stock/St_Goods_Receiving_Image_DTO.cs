@@ -1,0 +1,20 @@
+using System;
+
+namespace Backend.API.v1.dto.Stock
+{
+    /// <summary>
+    /// Links one stored document image to a goods receipt by its docimgno.
+    /// </summary>
+    public class St_Goods_Receiving_Image_DTO : DTOBase
+    {
+        public long grvimageno { get; set; }
+        public int server_idno { get; set; }
+        public long server_pk { get; set; }
+        public long? grvno { get; set; }
+        public long? docimgno { get; set; }
+        public DateTime? c_modified { get; set; }
+        public DateTime? c_created { get; set; }
+        public long? c_version { get; set; }
+        public string c_hash { get; set; }
+    }
+}

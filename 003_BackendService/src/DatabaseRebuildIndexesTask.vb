@@ -1,0 +1,29 @@
+Imports BackendServiceClient
+
+Public Class DatabaseRebuildIndexesTask
+    Inherits DatabaseTaskBase
+    Public Sub New(db As ServerDatabase)
+        MyBase.New(db)
+    End Sub
+
+    Public Overrides Sub Run()
+        Dim db = _db
+        Dim dbn = db.Description
+
+        Dim message = db.Description
+        ReportStatus(message, 0)
+
+        Dim x As New DataSchema.ddSync(db.DatabaseName, _bc.Settings.connectionStringBuilderForDatabase(db))
+        AddHandler x.Progress, Sub(perc As Integer, msg As String)
+                                   ReportStatus(msg, perc)
+                               End Sub
+        x.RebuildIndexes()
+        ' Progress stays at 99 during cleanup and reaches 100 only after cleanup and collection
+        ' finish.
+        ReportStatus("Cleanup", 99)
+        x.Cleanup()
+        x = Nothing
+        GC.Collect()
+        ReportStatus("Complete", 100)
+    End Sub
+End Class

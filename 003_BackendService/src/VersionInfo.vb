@@ -1,0 +1,11 @@
+Module VersionInfo
+	Public ReadOnly BuildDate As DateTime
+	Public ReadOnly BuildVersion As System.Version
+
+	Public ReadOnly Property BuildString As String
+    Get
+			' Day, abbreviated month, year and 24-hour time, then the version in parentheses.
+			Return String.Format("{0:dd MMM yyyy HH:mm} ({1})", BuildDate, BuildVersion)
+		End Get
+	End Property
+End Module

@@ -1,0 +1,21 @@
+Public Class ArchiverBase
+    Public Property Master As ArchiveData
+    Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' Returns True after reporting "Cancelled" once cancellation is requested; otherwise it
+    ''' returns the default False.
+    ''' </summary>
+    Protected Function DoCancel() As Boolean
+        If Master.CancellationRequested Then
+            Prg("Cancelled")
+            Return True
+        End If
+    End Function
+
+    Sub Prg(ByVal endpoint As String, ByVal ParamArray args() As Object)
+        Dim s = String.Format(endpoint, args)
+        Master.Prg(s)
+    End Sub
+End Class

@@ -1,0 +1,49 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class ExceptionForm
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.fStackTrace = New System.Windows.Forms.TextBox()
+        Me.SuspendLayout()
+        '
+        'fStackTrace
+        '
+        Me.fStackTrace.Location = New System.Drawing.Point(12, 12)
+        Me.fStackTrace.Multiline = True
+        Me.fStackTrace.Name = "fStackTrace"
+        Me.fStackTrace.Size = New System.Drawing.Size(719, 362)
+        Me.fStackTrace.TabIndex = 0
+        '
+        'ExceptionForm
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(743, 386)
+        Me.Controls.Add(Me.fStackTrace)
+        Me.Name = "ExceptionForm"
+        Me.Text = "Error"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents fStackTrace As System.Windows.Forms.TextBox
+End Class

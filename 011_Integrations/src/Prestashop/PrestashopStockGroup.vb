@@ -1,0 +1,90 @@
+Imports System.Collections.Concurrent
+Imports melredor
+Imports melredor.App
+Imports melredor.MelreDor
+Imports melredor.BizClass
+Imports melredor.Common
+Imports System.Xml.Linq
+Imports melredor.Stock
+Imports melredor.Sales
+Imports melredor.Accounts.old
+
+Namespace Prestashop
+    ''' <summary>
+    ''' Exports stock groups as shop categories and deletes remote categories that are no longer
+    ''' linked.
+    ''' </summary>
+    Public Class PrestashopStockGroup
+        Inherits WSItemBase
+
+        Public Mapping As New Core_Prestashop_LinkMapper(Of Stgroups)("STGROUPS", "categories", ImporterMain.siteno)
+
+        Private Class PrestashopCat
+            Public ID, ParentID As Integer
+            Public Name, Path As String
+            Public Parent As PrestashopCat
+
+            ''' <summary>
+            ''' Builds a path such as "A&gt;B&gt;C". The recursion stops at ParentID 0, so Parent
+            ''' must be set whenever ParentID is non-zero.
+            ''' </summary>
+            Public Shared Function _display(ByVal l As PrestashopCat) As String
+                If l.ParentID = 0 Then Return l.Name
+                Return _display(l.Parent) + ">" + l.Name
+            End Function
+        End Class
+
+        Public Sub New(ByVal main As Prestashop)
+            MyBase.New(main)
+            Title = "Stock Groups"
+        End Sub
+
+        Public Overrides Sub Setup(ByVal ddx As MelreDorContext)
+            Mapping.retrieve(ddx)
+        End Sub
+
+
+        Public Overrides Sub Cleanup(ByVal ddx As MelreDorContext)
+            ' The set makes sure each category is deleted only once.
+            Dim delIDs As New HashSet(Of String)
+            Dim PSConfig = ImporterMain.Resolve(Of PrestashopConfig).Mapping
+
+            ' The server-side check deletes every remote category that has no mapping. Otherwise
+            ' only links removed locally are deleted.
+            If ImporterMain.VerifyServerSide Then
+                RaiseItemProgress(100, 0, "Deleting unused...Getting list")
+                Dim xd = ImporterMain.WebGet(ImporterMain.buildAPIUrl("/categories?display=[id]"), 0, 5)
+                For Each xl In xd.Descendants("category")
+                    Dim xid As String = xl.Element("id").Value
+                    ' The shop's home and root categories are never deleted in either branch.
+                    If Not Mapping.ContainsValue(xid) And xid <> PSConfig("PS_HOME_CATEGORY") And xid <> PSConfig("PS_ROOT_CATEGORY") Then
+                        delIDs.Add(xid)
+                    End If
+                Next
+            Else
+                For Each l In Mapping.LinksDeleted
+                    Dim xid As String = l.prestashop_id
+                    If xid = PSConfig("PS_HOME_CATEGORY") Or xid = PSConfig("PS_ROOT_CATEGORY") Then
+                    Else
+                        delIDs.Add(xid)
+                    End If
+                Next
+                ' Clearing the list stops the same deletions from being repeated on the next
+                ' cleanup.
+                Mapping.LinksDeleted.Clear()
+            End If
+
+            For Each cid In delIDs
+                RaiseItemProgress(100, 0, String.Format("Deleting unused...Deleting remote {0}", cid))
+                Try
+                    ImporterMain.WebDelete(ImporterMain.buildAPIUrl("/categories/{0}", cid))
+                Catch rx As RestWebException
+                    If rx.statuscode = Net.HttpStatusCode.NotFound Then
+                    Else
+                    End If
+                End Try
+            Next
+        End Sub
+
+    End Class
+End Namespace
