@@ -41,7 +41,7 @@ Public Class TelemetryWebLogger
         ' The converter writes both build dates as ISO 8601 strings.
         Dim json As String = Newtonsoft.Json.JsonConvert.SerializeObject(data, New Newtonsoft.Json.Converters.IsoDateTimeConverter())
 
-        POSTrequestAsync("http://telemetry.example/telemetry_version", json)
+        POSTrequestAsync(TelemetryBaseUrl & "/telemetry_version", json)
     End Sub
 
     Public Shared Sub LogUsage(ByVal db As ISmartConfigDataProvider, dbname As String, serverid As String, serveruid As String)
@@ -73,7 +73,7 @@ Public Class TelemetryWebLogger
         data("serveruid") = serveruid
 
         Dim json As String = Newtonsoft.Json.JsonConvert.SerializeObject(data, New Newtonsoft.Json.Converters.IsoDateTimeConverter())
-        POSTrequestAsync("http://telemetry.example/telemetry_usage", json)
+        POSTrequestAsync(TelemetryBaseUrl & "/telemetry_usage", json)
     End Sub
 
 End Class
@@ -103,6 +103,15 @@ Public Class WebExceptionLogger
 End Class
 
 Public Class WebLoggerBase
+
+    ''' <summary>
+    ''' Telemetry host: TelemetryUrl in install.ini, else the vendor's.
+    ''' </summary>
+    Protected Friend Shared ReadOnly Property TelemetryBaseUrl As String
+        Get
+            Return If(InstallSettings.GetValue("TelemetryUrl"), "http://telemetry.example")
+        End Get
+    End Property
 
     Protected Friend Shared Sub POSTrequestAsync(url As String, content As String)
         Utils.WebPostAsync(url, content)

@@ -448,7 +448,7 @@ Public Class License
     Public Function string3groups(s As String) As String
         Dim ss As New System.Text.StringBuilder
         Dim dashcount As Integer = 0
-        For Each chr In s
+        For Each chr As Char In s
             ss.Append(chr)
             If (ss.Length - dashcount) Mod 3 = 0 Then
                 ss.Append("-")
@@ -558,7 +558,7 @@ Public Class License
         Return LicenseFileV1.FromLicenseFileString(licensefile)
     End Function
 
-    Public Shared Function ForLicenseKey(ByVal licensekey As String, ByVal requestCode As String) As License
+    Public Shared Function ForLicenseKey(ByVal licensekey As String, Optional ByVal requestCode As String = Nothing) As License
         If String.IsNullOrEmpty(requestCode) Then
             requestCode = LicenseV1.RequestCode
         End If

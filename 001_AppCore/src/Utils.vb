@@ -1195,7 +1195,7 @@ Public Module Utils
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function date2string_excel(td As Date) As String
-        Dim cultureInfo = CultureInfo.InvariantCulture
+        Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         ' The invariant culture matters: "/" in a custom format stands for the culture's date
         ' separator, which other cultures would print differently.
         Dim s1 = td.ToString("yyyy/MM/dd", cultureInfo)
@@ -1214,7 +1214,7 @@ Public Module Utils
             'facepalm
         End Try
 
-        Dim cultureInfo = CultureInfo.InvariantCulture
+        Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         Dim d As DateTime
 
         If Date.TryParseExact(s, "yyyy/MM/dd", cultureInfo, DateTimeStyles.None, d) Then Return d
@@ -1227,13 +1227,13 @@ Public Module Utils
     End Function
 
     Public Function date2string(td As Date) As String
-        Dim cultureInfo = CultureInfo.InvariantCulture
+        Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         Dim s1 = td.ToString("dd-MM-yyyy", cultureInfo)
         Return s1
     End Function
 
     Public Function string2date(s As String) As Date
-        Dim cultureInfo = CultureInfo.InvariantCulture
+        Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         ' The format is exact: day and month need two digits, and a missing zero throws
         ' FormatException.
         Return DateTime.ParseExact(s, "dd-MM-yyyy", cultureInfo)
@@ -1246,7 +1246,7 @@ Public Module Utils
     End Function
 
     Function string2decimal(s As String) As Decimal
-        Dim cultureInfo = CultureInfo.InvariantCulture
+        Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         ' Uses the invariant culture, so '.' is the decimal separator whatever the user's
         ' settings.
         Dim d As Decimal = Decimal.Parse(s, cultureInfo)
@@ -1255,21 +1255,21 @@ Public Module Utils
 
 
     Public Function datetime2string(td As Date) As String
-        Dim cultureInfo = CultureInfo.InvariantCulture
+        Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         Dim s1 = td.ToString("dd-MM-yyyy HH:mm", cultureInfo)
         Return s1
     End Function
 
 
     Public Function datetime2humanestring(td As Date) As String
-        Dim cultureInfo = CultureInfo.InvariantCulture
+        Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         Dim s1 = td.ToString("dd MMM yyyy hh:mm ttt", cultureInfo)
         Return s1
     End Function
 
 
     Public Function datetime2dbdatestring(td As Date) As String
-        Dim cultureInfo = CultureInfo.InvariantCulture
+        Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         ' Seconds are dropped, so a compared time is cut down to the minute.
         Dim s1 = td.ToString("yyyy-MM-dd HH:mm", cultureInfo)
         'http://www.firebirdfaq.org/faq132/
@@ -1293,7 +1293,7 @@ Public Module Utils
     End Function
 
     Public Function string2datetime(s As String) As Date
-        Dim cultureInfo = CultureInfo.InvariantCulture
+        Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         Return DateTime.ParseExact(s, "dd-MM-yyyy HH:mm", cultureInfo)
     End Function
 
@@ -1319,7 +1319,7 @@ Public Module Utils
     End Property
     Public Function date2mediumstring(td As Date?) As String
         If Not td.HasValue Then Return String.Empty
-        Dim cultureInfo = CultureInfo.InvariantCulture
+        Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         Dim s1 = td.Value.ToString("dd MMM yyyy", cultureInfo)
         Return s1
     End Function
@@ -1910,7 +1910,7 @@ Public Module Utils
 
 
     Public Function Date2Int(d As Date) As Integer
-        Dim cultureInfo = CultureInfo.InvariantCulture
+        Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         ' yyyyMMdd as a number keeps date order, so later dates give larger integers.
         Dim s1 = d.ToString("yyyyMMdd", cultureInfo)
         Dim int = Integer.Parse(s1)
@@ -1919,7 +1919,7 @@ Public Module Utils
 
     Public Function Int2Date(intdate As Integer) As Date
         'up too end of centiry 
-        Dim cultureInfo = CultureInfo.InvariantCulture
+        Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         ' The integer must have exactly eight digits, so years before 1000 cannot be read back.
         Return DateTime.ParseExact(intdate, "yyyyMMdd", cultureInfo)
     End Function

@@ -121,7 +121,8 @@ namespace ValvaNix
             Created,
             Running,
             Aborted,
-            Complete
+            Complete,
+            Failed = Aborted
         }
         public class Status
         {
@@ -972,5 +973,11 @@ namespace ValvaNix
             return System.Text.RegularExpressions.Regex.Replace(escaped, "(\\\\+)$", "$1$1");
         }
 
+    }
+
+    // 003 (VB) reads the status message as Status, a name C# cannot give a member of class Status.
+    public static class StatusExtensions
+    {
+        public static string Status(this ValvaNixBackupClient.Status s) { return s.i; }
     }
 }

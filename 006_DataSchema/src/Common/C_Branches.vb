@@ -1,0 +1,57 @@
+Namespace Common
+Public Class C_Branches
+    Implements IDataDictionary
+    Public Function schema() As ddTable Implements IDataDictionary.schema
+        Dim tbl As New ddTable("c_branches")
+        With tbl
+            .PrimaryKey("branchno", ddTypes.aInteger)
+            .Column("add1", ddTypes.aString).Length(150)
+            .Column("add2", ddTypes.aString).Length(150)
+            .Column("add3", ddTypes.aString).Length(150)
+            .Column("boxno", ddTypes.aString).Length(20)
+            .Column("branch_name", ddTypes.aString).Length(200)
+            .Column("building", ddTypes.aString).Length(100)
+            .Column("cityno", ddTypes.aInteger).ForeignKey("c_town")
+            .Column("companyreg", ddTypes.aString).Length(15)
+            .Column("countryno", ddTypes.aInteger).ForeignKey("c_country")
+            .Column("custom1", ddTypes.aString).Length(80)
+            .Column("custom2", ddTypes.aString).Length(80)
+            .Column("custom3", ddTypes.aString).Length(80)
+            .Column("editdate", ddTypes.aDateTime)
+            .Column("emailaccounts", ddTypes.aString).Length(200)
+            .Column("emailgeneral", ddTypes.aString).Length(200)
+            .Column("emailsales", ddTypes.aString).Length(200)
+            .Column("emailsupport", ddTypes.aString).Length(200)
+            .Column("fax", ddTypes.aString).Length(100)
+            .Column("fiscalend", ddTypes.aDate)
+            .Column("fiscalstart", ddTypes.aDate)
+            .Column("gpslat", ddTypes.aString).Length(16)
+            .Column("gpslong", ddTypes.aString).Length(16)
+            .Column("logo", ddTypes.aByte)
+            .Column("report_header_image", ddTypes.aByte)
+            .Column("report_header_slip_image", ddTypes.aByte)
+            .Column("provinceno", ddTypes.aInteger).ForeignKey("c_province")
+            .Column("registeredname", ddTypes.aString).Length(255)
+            .Column("sdl", ddTypes.aString).Length(15)
+            .Column("serverno", ddTypes.aInteger)
+            .Column("suburbno", ddTypes.aInteger).ForeignKey("c_suburb")
+            .Column("tel1", ddTypes.aString).Length(100)
+            .Column("tel2", ddTypes.aString).Length(100)
+            .Column("tradingname", ddTypes.aString).Length(255)
+            .Column("uif", ddTypes.aString).Length(15)
+            .Column("useredit", ddTypes.aInteger).ForeignKey("employees")
+            .Column("vat", ddTypes.aString).Length(15)
+            .Column("webaddress", ddTypes.aString).Length(200)
+            .Column("zipboxes", ddTypes.aString).Length(12)
+            .Column("zipstreet", ddTypes.aString).Length(12)
+            .Column("report_footer_image", ddTypes.aByte)
+            .Column("warehouseno", ddTypes.aInteger).ForeignKey("stock_warehouse")
+            .Column("pricelevel", ddTypes.aInteger)
+            .Column("custom_report_header", ddTypes.aInteger).ForeignKey("c_report_custom_layout")
+            .Column("custom_report_footer", ddTypes.aInteger).ForeignKey("c_report_custom_layout")
+            .Column("regional_warehouseno", ddTypes.aInteger).ForeignKey("stock_warehouse")
+        End With
+        Return tbl
+    End Function
+End Class
+End Namespace

@@ -1,0 +1,14 @@
+Namespace Customer
+Public Class Db_Image
+    Implements IDataDictionary
+    Public Function schema() As ddTable Implements IDataDictionary.schema
+        Dim tbl As New ddTable("db_image")
+        With tbl
+            .PrimaryKey("dbimageno", ddTypes.aInteger)
+            .Column("custno", ddTypes.aInteger).ForeignKey("dbmaster")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+        End With
+        Return tbl
+    End Function
+End Class
+End Namespace

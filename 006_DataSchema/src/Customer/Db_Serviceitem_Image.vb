@@ -1,0 +1,14 @@
+Namespace Customer
+Public Class Db_Serviceitem_Image
+    Implements IDataDictionary
+    Public Function schema() As ddTable Implements IDataDictionary.schema
+        Dim tbl As New ddTable("db_serviceitem_image")
+        With tbl
+            .PrimaryKey("serviceitemimageno", ddTypes.aInteger)
+            .Column("serviceitemno", ddTypes.aInteger).ForeignKey("db_serviceitems")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+        End With
+        Return tbl
+    End Function
+End Class
+End Namespace

@@ -1,0 +1,13 @@
+Namespace Customer
+Public Class Db_Serviceitem_Regno
+    Implements IDataDictionary
+    Public Function schema() As ddTable Implements IDataDictionary.schema
+        Dim tbl As New ddTable("db_serviceitem_regno")
+        With tbl
+            .PrimaryKey("db_serviceitem_regnoid", ddTypes.aInteger)
+            .Column("description", ddTypes.aString).Length(255)
+        End With
+        Return tbl
+    End Function
+End Class
+End Namespace

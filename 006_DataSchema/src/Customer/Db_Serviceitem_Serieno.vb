@@ -1,0 +1,13 @@
+Namespace Customer
+Public Class Db_Serviceitem_Serieno
+    Implements IDataDictionary
+    Public Function schema() As ddTable Implements IDataDictionary.schema
+        Dim tbl As New ddTable("db_serviceitem_serieno")
+        With tbl
+            .PrimaryKey("db_serviceitem_serienoid", ddTypes.aInteger)
+            .Column("description", ddTypes.aString).Length(255)
+        End With
+        Return tbl
+    End Function
+End Class
+End Namespace

@@ -1,0 +1,13 @@
+Namespace Customer
+Public Class Dbstatus2
+    Implements IDataDictionary
+    Public Function schema() As ddTable Implements IDataDictionary.schema
+        Dim tbl As New ddTable("dbstatus2")
+        With tbl
+            .PrimaryKey("statusno", ddTypes.aInteger)
+            .Column("description", ddTypes.aString).Length(255)
+        End With
+        Return tbl
+    End Function
+End Class
+End Namespace

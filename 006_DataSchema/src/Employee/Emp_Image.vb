@@ -1,0 +1,14 @@
+Namespace Employee
+Public Class Emp_Image
+    Implements IDataDictionary
+    Public Function schema() As ddTable Implements IDataDictionary.schema
+        Dim tbl As New ddTable("emp_image")
+        With tbl
+            .PrimaryKey("empimageno", ddTypes.aInteger)
+            .Column("employeeno", ddTypes.aInteger).ForeignKey("employees")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+        End With
+        Return tbl
+    End Function
+End Class
+End Namespace

@@ -1,0 +1,14 @@
+Namespace Employee
+Public Class Emp_Leave_Unpaid_Image
+    Implements IDataDictionary
+    Public Function schema() As ddTable Implements IDataDictionary.schema
+        Dim tbl As New ddTable("emp_leave_unpaid_image")
+        With tbl
+            .PrimaryKey("unpaidleaveimageno", ddTypes.aInteger)
+            .Column("unpaidleaveno", ddTypes.aInteger).ForeignKey("emp_leave_unpaid", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+        End With
+        Return tbl
+    End Function
+End Class
+End Namespace

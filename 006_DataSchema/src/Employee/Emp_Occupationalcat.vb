@@ -1,0 +1,19 @@
+Namespace Employee
+Public Class Emp_Occupationalcat
+    Implements IDataDictionary
+    Public Function schema() As ddTable Implements IDataDictionary.schema
+        Dim tbl As New ddTable("emp_occupationalcat")
+        With tbl
+            .PrimaryKey("occupationalno", ddTypes.aInteger)
+            .Column("branchno", ddTypes.aInteger)
+            .Column("category", ddTypes.aString).Length(80)
+            .Column("editdate", ddTypes.aDateTime)
+            .Column("nota", ddTypes.aString).Length(255)
+            .Column("points", ddTypes.aDecimal).Precision(11, 2)
+            .Column("serverno", ddTypes.aInteger)
+            .Column("useredit", ddTypes.aInteger)
+        End With
+        Return tbl
+    End Function
+End Class
+End Namespace

@@ -1,0 +1,56 @@
+Namespace Invoice
+Public Class Inv_Creditnote
+    Implements IDataDictionary
+    Public Function schema() As ddTable Implements IDataDictionary.schema
+        Dim tbl As New ddTable("inv_creditnote")
+        With tbl
+            .PrimaryKey("creditnoteno", ddTypes.aInteger)
+            .Column("amount_cash", ddTypes.aDecimal).Precision(12, 2)
+            .Column("amount_cheque", ddTypes.aDecimal).Precision(12, 2)
+            .Column("amount_onaccount", ddTypes.aDecimal).Precision(12, 2)
+            .Column("amount_creditcard", ddTypes.aDecimal).Precision(12, 2)
+            .Column("amount_debitcard", ddTypes.aDecimal).Precision(12, 2)
+            .Column("amount_directbank", ddTypes.aDecimal).Precision(12, 2)
+            .Column("amount_other", ddTypes.aDecimal).Precision(12, 2)
+            .Column("auditno", ddTypes.aInteger).ForeignKey("c_audit_trail")
+            .Column("branchno", ddTypes.aInteger).ForeignKey("c_branches")
+            .Column("chequeno", ddTypes.aString).Length(20)
+            .Column("creditnotedate", ddTypes.aDateTime)
+            .Column("creditnotetype", ddTypes.aString).Length(255)
+            .Column("custno", ddTypes.aInteger).ForeignKey("dbmaster")
+            .Column("customer_address", ddTypes.aString).Length(1000)
+            .Column("customer_name", ddTypes.aString).Length(100)
+            .Column("customer_vatno", ddTypes.aString).Length(50)
+            .Column("due", ddTypes.aDecimal).Precision(12, 2)
+            .Column("edit_date", ddTypes.aDateTime)
+            .Column("edit_user", ddTypes.aInteger).ForeignKey("employees")
+            .Column("empno", ddTypes.aInteger).ForeignKey("employees")
+            .Column("invoiceno", ddTypes.aInteger).ForeignKey("inv_invoice")
+            .Column("note", ddTypes.aString).Length(100)
+            .Column("rounding", ddTypes.aDecimal).Precision(12, 2)
+            .Column("taxtotal", ddTypes.aDecimal).Precision(12, 2)
+            .Column("tillno", ddTypes.aInteger).ForeignKey("inv_tillno")
+            .Column("totalex", ddTypes.aDecimal).Precision(12, 2)
+            .Column("totalinc", ddTypes.aDecimal).Precision(12, 2)
+            .Column("transactiondate", ddTypes.aDate)
+            .Column("taxsystemno", ddTypes.aInteger).ForeignKey("c_tax_system")
+            .Column("discount_amount", ddTypes.aDecimal).Precision(12, 2)
+            .Column("discount_percent", ddTypes.aDecimal).Precision(12, 2)
+            .Column("total_discount_line", ddTypes.aDecimal).Precision(12, 2)
+            .Column("total_discount_amt", ddTypes.aDecimal).Precision(12, 2)
+            .Column("total_discount_perc", ddTypes.aDecimal).Precision(12, 2)
+            .Column("due_vat", ddTypes.aDecimal).Precision(12, 2)
+            .Column("receiving_warehouseno", ddTypes.aInteger).ForeignKey("stock_warehouse")
+            .Column("projectno", ddTypes.aInteger).ForeignKey("c_projects")
+            .Column("reference", ddTypes.aString).Length(40)
+            .Column("currencyno", ddTypes.aInteger).ForeignKey("c_currency")
+            .Column("currency_roe_default", ddTypes.aDecimal).Precision(12, 2)
+            .Column("sent_email_date", ddTypes.aDateTime)
+            .Column("unique_id", ddTypes.aString).Length(64)
+            .Column("customer_billing_addressno", ddTypes.aInteger).ForeignKey("dbmasteraddress")
+            .Column("customer_delivery_addressno", ddTypes.aInteger).ForeignKey("dbmasteraddress")
+        End With
+        Return tbl
+    End Function
+End Class
+End Namespace

@@ -1,0 +1,13 @@
+Namespace Jobcard_
+Public Class Jobstatus
+    Implements IDataDictionary
+    Public Function schema() As ddTable Implements IDataDictionary.schema
+        Dim tbl As New ddTable("jobstatus")
+        With tbl
+            .PrimaryKey("statusno", ddTypes.aInteger)
+            .Column("description", ddTypes.aString).Length(255)
+        End With
+        Return tbl
+    End Function
+End Class
+End Namespace

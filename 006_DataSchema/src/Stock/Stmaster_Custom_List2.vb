@@ -1,0 +1,13 @@
+Namespace Stock
+Public Class Stmaster_Custom_List2
+    Implements IDataDictionary
+    Public Function schema() As ddTable Implements IDataDictionary.schema
+        Dim tbl As New ddTable("stmaster_custom_list2")
+        With tbl
+            .PrimaryKey("customlist2no", ddTypes.aInteger)
+            .Column("description", ddTypes.aString).Length(255)
+        End With
+        Return tbl
+    End Function
+End Class
+End Namespace

@@ -1,0 +1,14 @@
+Namespace Supplier
+Public Class Crstatus2
+    Implements IDataDictionary
+    Public Function schema() As ddTable Implements IDataDictionary.schema
+        Dim tbl As New ddTable("crstatus2")
+        With tbl
+            .PrimaryKey("status2no", ddTypes.aInteger)
+            .Column("description", ddTypes.aString).Length(50)
+            .Column("nota", ddTypes.aString).Length(255)
+        End With
+        Return tbl
+    End Function
+End Class
+End Namespace

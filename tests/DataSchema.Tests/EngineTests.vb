@@ -1,0 +1,89 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+Public Class EngineTests
+    Implements IClassFixture(Of TestDatabase)
+
+    Private ReadOnly _db As TestDatabase
+
+    Public Sub New(db As TestDatabase)
+        _db = db
+    End Sub
+
+    <Fact>
+    Public Sub CreateDB_MakesTablesKeysSeedDataAndVersion()
+        Dim s = _db.Sync
+        Assert.True(s.TableExists("DBMARKACTION"))
+        Assert.True(CInt(s.getSQLvalue("SELECT COUNT(*) FROM RDB$GENERATORS WHERE RDB$GENERATOR_NAME = 'C_AUDITNO'")) = 1)
+        ' Seed rows, including warehouse 1 and the data of steps 20 and 354.
+        Assert.Equal(3, CInt(s.getSQLvalue("SELECT COUNT(*) FROM dbmarkaction")))
+        Assert.Equal("Main", s.getSQLvalue("SELECT name FROM stock_warehouse WHERE warehouseno = 1"))
+        Assert.Equal(500, CInt(s.getSQLvalue("SELECT COUNT(*) FROM core_intrange")))
+        Assert.Equal("Invoice", s.getSQLvalue("SELECT description FROM core_seq_start WHERE tblname = 'INV_INVOICE'"))
+        ' An insert with key 0, as melredor makes it, gets the next key from the generator.
+        Assert.Equal(4, CInt(s.getSQLvalue("INSERT INTO dbmarkaction (actionno, description) VALUES (0, 'x') RETURNING actionno")))
+        Assert.Equal(dbversioning.DBversion, s.GetDatabaseVersion())
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseRebuild_RebuildCopiesTheData()
+        Dim newPath = TestDatabase.NewPath()
+        Try
+            Dim r As New DatabaseRebuild With {.FirebirdPort = 55504, .Username = "SYSDBA", .Password = TestDatabase.Password()}
+            r.Rebuild(_db.Path, newPath, Nothing)
+            Using s As New TestSync(newPath)
+                Assert.Equal("Main", s.Sync.getSQLvalue("SELECT name FROM stock_warehouse WHERE warehouseno = 1"))
+            End Using
+        Finally
+            IO.File.Delete(newPath)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseRepair_RepairGivesAWorkingCopy()
+        Dim r As New DatabaseRepair With {.Username = "SYSDBA", .Password = TestDatabase.Password()}
+        Dim repaired = r.Repair(_db.Path)
+        Try
+            Using s As New TestSync(repaired)
+                Assert.Equal("Main", s.Sync.getSQLvalue("SELECT name FROM stock_warehouse WHERE warehouseno = 1"))
+            End Using
+        Finally
+            IO.File.Delete(repaired)
+        End Try
+    End Sub
+
+    Private Class TestSync
+        Implements IDisposable
+        Public ReadOnly Sync As ddSync
+        Public Sub New(path As String)
+            Sync = New ddSync("test", TestDatabase.ConnectionFor(path))
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Sync.Cleanup()
+        End Sub
+    End Class
+End Class
+
+Public Class UpgradeTests
+    <Fact>
+    Public Sub Upgrade_RunsPendingStepsInOrderSyncsAndStoresVersion()
+        Using db As New TestDatabase
+            Dim s = db.Sync
+            ' An older database: before step 410, without warehouse 1 and a column.
+            s.ExecuteSQL("DELETE FROM stock_warehouse")
+            s.ExecuteSQL("ALTER TABLE dbmarkaction DROP description")
+            s.ExecuteSQL("UPDATE c_database_info SET dbversion = 409")
+            Dim log As New List(Of String)
+            AddHandler s.Progress, Sub(p, m)
+                                       If Regex.IsMatch(m, "^Up(BeforeSync)? \d+$") Then log.Add(m)
+                                   End Sub
+
+            s.Upgrade()
+
+            Assert.Equal({"UpBeforeSync 410", "UpBeforeSync 438", "Up 410", "Up 438"}, log)
+            Assert.True(s.ColumnExists("DBMARKACTION", "DESCRIPTION"))
+            Assert.Equal("Master Warehouse", s.getSQLvalue("SELECT name FROM stock_warehouse WHERE warehouseno = 1"))
+            Assert.Equal(dbversioning.DBversion, s.GetDatabaseVersion())
+        End Using
+    End Sub
+End Class
