@@ -260,6 +260,7 @@ Public Class MainForm
         _glasspane.SetStatus("Testing windows service...")
         Application.DoEvents()
         If (svcrunning = False) Then 'maybe stopped
+            Try
             Dim m_srv As New System.ServiceProcess.ServiceController()
             m_srv.ServiceName = "sibackend"
             If m_srv.Status <> ServiceProcess.ServiceControllerStatus.Running Then
@@ -274,6 +275,9 @@ Public Class MainForm
 
                 End If
             End If
+            Catch ex As Exception
+                ' No service control here (Mono has none): the connect below reports the failure.
+            End Try
         End If
 
 

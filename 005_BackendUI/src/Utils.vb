@@ -22,6 +22,9 @@ Module Utils
     Public Sub msgboxExclaim(ByVal s As String)
         MsgBox(s, MsgBoxStyle.Exclamation, "Si")
     End Sub
+    Public Sub msgboxInfo(ByVal s As String)
+        MsgBox(s, MsgBoxStyle.Information, "Si")
+    End Sub
 
     Public Function ConfirmSerious(msg As String) As Boolean
         Dim choice = MessageBox.Show(msg, "Smart-IT", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)

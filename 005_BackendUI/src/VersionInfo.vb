@@ -1,9 +1,9 @@
 Imports System.Runtime.CompilerServices
 
 Module VersionInfo
-Public ReadOnly BuildDate As DateTime
+Public ReadOnly BuildDate As DateTime = IO.File.GetLastWriteTime(GetType(VersionInfo).Assembly.Location)
 
-Public ReadOnly BuildVersion As Version
+Public ReadOnly BuildVersion As Version = GetType(VersionInfo).Assembly.GetName().Version
 
 Public ReadOnly Property BuildString As String
     Get
