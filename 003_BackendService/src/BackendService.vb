@@ -420,15 +420,15 @@ Public Class DatabaseService
             Dim fbinfo = New FirebirdSql.Data.FirebirdClient.FbDatabaseInfo(conn)
             ' Backlog = next transaction minus oldest active transaction. Example: next 1500,
             ' oldest active 1200 gives 300. With no active transactions it is 0.
-            If fbinfo.ActiveTransactions = 0 Then
+            If fbinfo.GetActiveTransactionsCount() = 0 Then
                 backlog = 0
             Else
-                backlog = fbinfo.NextTransaction - fbinfo.OldestActiveTransaction
+                backlog = fbinfo.GetNextTransaction() - fbinfo.GetOldestActiveTransaction()
             End If
 
             database.TransactionBacklog = backlog
             ' The minus 1 leaves out the connection opened just above for this check.
-            database.ActiveUsers = fbinfo.ActiveUsers.Count - 1
+            database.ActiveUsers = fbinfo.GetActiveUsers().Count - 1
             conn.Close()
         End Using
     End Sub

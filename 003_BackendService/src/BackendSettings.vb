@@ -77,6 +77,9 @@ Public Class BackendSettings
 		ServerInfo.version = VersionInfo.BuildVersion.ToString()
 		ServerInfo.update_available = False
 		ServerInfo.update_available_date = VersionInfo.BuildDate
+		Dim fbcs = connectionStringBuilderForDatabase(New ServerDatabase)
+		ServerInfo.FirebirdVersion = FirebirdServerInfo.Version(fbcs)
+		ServerInfo.FirebirdMode = FirebirdServerInfo.Mode(fbcs)
 		' Falls back to a backup folder under the default database path when the stored folder is
 		' missing. That folder is not created here.
 		If Not Directory.Exists(Me.Backup.DefaultBackupPath) Then
@@ -266,7 +269,7 @@ Public Class BackendSettings
         Dim cs As New FirebirdSql.Data.FirebirdClient.FbConnectionStringBuilder
 		cs.Database = database.DatabasePath
 		cs.UserID = "SYSDBA"
-		cs.Password = "<firebird-password>"
+		cs.Password = AppCore.InstallSettings.FirebirdPassword()
 		cs.DataSource = "127.0.0.1"
 		cs.Port = ServerInfo.server_firebird_port
 		cs.Pooling = False

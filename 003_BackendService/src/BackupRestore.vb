@@ -134,8 +134,8 @@ Public Class BackupRestore
 		RaiseEvent BackupProgressEvent(String.Format("{0}: Compressing...", database.DatabaseName), 0)
 
 		Dim bkpfncompressed As String = String.Concat(bkpfn, ".7z")
-		bkpfncompressed = bkpfncompressed.Replace("/", "\")
-		bkpfn = bkpfn.Replace("/", "\")
+		bkpfncompressed = bkpfncompressed.Replace("/", Path.DirectorySeparatorChar)
+		bkpfn = bkpfn.Replace("/", Path.DirectorySeparatorChar)
 
 		' Clears the read-only flag left by an earlier run so the archive can be overwritten.
 		If File.Exists(bkpfncompressed) Then File.SetAttributes(bkpfncompressed, FileAttributes.Normal)

@@ -133,7 +133,7 @@ Public Class BackupScheduledTask
         Dim backupcompressed = p.CompressBackup(originalFn, brq.Database)
         Dim withimagesWasUsed As Boolean = False
         ' Locations without images are skipped here and trigger the second pass below.
-        For Each loc In _bc.Settings.Backup.Locations
+        For Each loc As ServerBackupLocation In _bc.Settings.Backup.Locations
             If loc.WithImages Then
                 brq.BackupLocation = loc.Copy
                 Try
@@ -176,7 +176,7 @@ Public Class BackupScheduledTask
             End If
 
             backupcompressed = p.CompressBackup(originalFn, brq.Database)
-            For Each loc In _bc.Settings.Backup.Locations
+            For Each loc As ServerBackupLocation In _bc.Settings.Backup.Locations
                 If loc.WithImages Then
                     'already did
                 Else

@@ -6,7 +6,7 @@ Public Class SharedTaskFunctions
 
     Public Shared Function CheckProgramUpdate() As ProgramUpdateInfo
 
-        Dim url As String = String.Format("http://update.example/updatecheck.php?version={0}", VersionInfo.BuildVersion.ToString)
+        Dim url As String = String.Format("{0}/updatecheck.php?version={1}", If(InstallSettings.GetValue("UpdateServerUrl"), "http://update.example"), VersionInfo.BuildVersion.ToString)
         Dim data As String = GetWebPageAsString(url, 5, Nothing, 0)
 
         Dim result As ProgramUpdateInfo = JsonSerializer.DeserializeFromString(Of ProgramUpdateInfo)(data)

@@ -1,6 +1,6 @@
 Module VersionInfo
-	Public ReadOnly BuildDate As DateTime
-	Public ReadOnly BuildVersion As System.Version
+	Public ReadOnly BuildDate As DateTime = IO.File.GetLastWriteTime(GetType(VersionInfo).Assembly.Location)
+	Public ReadOnly BuildVersion As System.Version = GetType(VersionInfo).Assembly.GetName().Version
 
 	Public ReadOnly Property BuildString As String
     Get

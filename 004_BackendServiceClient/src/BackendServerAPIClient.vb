@@ -29,7 +29,7 @@ Public Class BackendServerAPIClient
     ''' The databases registered on the server, from its server info.
     ''' </summary>
     Public Function GetDatabaseListAsync() As Task(Of List(Of ServerDatabase))
-        Return _call(Function(c) c.Get(Of ServerInfo)("/serverinfo").databases)
+        Return _call(Function(c) c.Get(Of List(Of ServerDatabase))("/database"))
     End Function
 
     Public Function GetSettingsAsync() As Task(Of API.Settings)

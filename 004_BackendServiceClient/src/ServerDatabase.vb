@@ -3,10 +3,10 @@
 ''' </summary>
 Public Class ServerDatabase
     ''' <summary>
-    ''' Each new instance gets a fresh GUID string, so a database attached or created without an ID has one. A
-    ''' deserialized ID replaces it.
+    ''' A database created with its name and path, or attached without an ID, gets a fresh GUID string; an empty
+    ''' request (the list of all databases) has none.
     ''' </summary>
-    Public Property ID As String = Guid.NewGuid.ToString
+    Public Property ID As String
     Public Property DatabaseName As String
     Public Property Description As String
     Public Property DatabasePath As String
@@ -24,6 +24,7 @@ Public Class ServerDatabase
         Me.DatabaseName = DatabaseName
         Me.Description = Description
         Me.DatabasePath = DatabasePath
+        Me.ID = Guid.NewGuid.ToString
     End Sub
 
     ''' <summary>

@@ -79,6 +79,7 @@ Public Class ServerDatabasesClient
     End Function
 
     Public Function Attach(sdb As ServerDatabase) As ServerDatabase
+        If sdb.ID Is Nothing Then sdb.ID = Guid.NewGuid.ToString
         Return _service_client.Post(Of ServerDatabase)("/database", sdb)
     End Function
     Public Function Update(sdb As ServerDatabase) As ServerDatabase

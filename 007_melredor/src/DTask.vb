@@ -7,6 +7,8 @@ Public Interface DTask
     ''' </summary>
     Delegate Sub ProgressEventHandler(taskperc As Integer, taskmsg As String)
     Delegate Sub CompletedEventHandler()
+    Event Progress As ProgressEventHandler
+    Event Completed As CompletedEventHandler
     Sub Run(ddx As MelreDorContext)
     Sub setUISyncContext()
     Property TaskController As DTaskMaster

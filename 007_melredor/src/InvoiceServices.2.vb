@@ -367,6 +367,70 @@ Public Class InvoiceServices_Detail
     End Function
 
     ''' <summary>
+    ''' Quote lines keep the rule action in inv_rule_actionno, as job card lines do.
+    ''' </summary>
+    Public Shared Function ForLine(line As melredor.Quote.Quotedetail) As InvoiceServices_Detail
+        If line.stockno Is Nothing OrElse line.is_grouper Then Return Blank()
+
+        Dim idetail = New InvoiceServices_Detail
+
+        idetail.unitprice_exc = line.unitprice_exc
+        idetail.unitprice_inc = line.unitprice_inc
+        idetail.discount_perc = line.discount_perc
+        idetail.quantity = line.quantity
+
+        idetail.hasNegativeEffect = line.Stock.is_trade_in Or line.Stock.is_discount Or line.is_return Or line.is_tradein
+
+        idetail.vattypeno = line.vattypeno
+        If idetail.vattypeno IsNot Nothing Then
+            idetail.Vattype = line.Vattype
+        End If
+
+        idetail._temp_rule_actionno = line.inv_rule_actionno
+        idetail._temp_rule_triggerline_idx = line._temp_rule_triggerline_idx
+
+        idetail.stockno = line.stockno
+        idetail.groupno = line.Stock.groupno
+
+        idetail.Origin = line
+
+        idetail.Calc()
+        Return idetail
+    End Function
+
+    ''' <summary>
+    ''' Sales order lines keep the rule action in inv_rule_actionno, as job card lines do.
+    ''' </summary>
+    Public Shared Function ForLine(line As melredor.Quote.Qu_Sales_Order_Detail) As InvoiceServices_Detail
+        If line.stockno Is Nothing OrElse line.is_grouper Then Return Blank()
+
+        Dim idetail = New InvoiceServices_Detail
+
+        idetail.unitprice_exc = line.unitprice_exc
+        idetail.unitprice_inc = line.unitprice_inc
+        idetail.discount_perc = line.discount_perc
+        idetail.quantity = line.quantity
+
+        idetail.hasNegativeEffect = line.Stock.is_trade_in Or line.Stock.is_discount Or line.is_return Or line.is_tradein
+
+        idetail.vattypeno = line.vattypeno
+        If idetail.vattypeno IsNot Nothing Then
+            idetail.Vattype = line.Vattype
+        End If
+
+        idetail._temp_rule_actionno = line.inv_rule_actionno
+        idetail._temp_rule_triggerline_idx = line._temp_rule_triggerline_idx
+
+        idetail.stockno = line.stockno
+        idetail.groupno = line.Stock.groupno
+
+        idetail.Origin = line
+
+        idetail.Calc()
+        Return idetail
+    End Function
+
+    ''' <summary>
     ''' Example: unitprice_exc 100, quantity 3, discount_perc 10 gives line_prc_decimal 0.9,
     ''' line_discount_amt 30 and linetotal_exc_notrounded 270, or -270 with hasNegativeEffect.
     ''' </summary>

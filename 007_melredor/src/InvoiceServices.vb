@@ -307,10 +307,10 @@ Public Class InvoiceServices
 		' Cash invoices are always rounded by the setting. Other types are rounded only when part
 		' of the payment is cash.
 		If invoicetype = "C" Then
-			due = Utils.RoundDownToSetting(_ddx, amountOutstanding)
+			due = RoundDownToSetting(_ddx, amountOutstanding)
 		Else
 			If amount_cash > 0 Then
-				due = Utils.RoundDownToSetting(_ddx, amountOutstanding)
+				due = RoundDownToSetting(_ddx, amountOutstanding)
 			Else
 				due = amountOutstanding
 			End If
@@ -386,6 +386,144 @@ Public Class InvoiceServices
 	Public Property __RuleDebug As Boolean = False
 	Private Sub RuleDebugPrint(ByVal m As String)
 	End Sub
+
+	''' <summary>
+	''' Runs the sales rules over the document. A rule applies when its branch (if any) and
+	''' invoice type (if any) match, the total reaches its minimum, it is not excluded for web
+	''' orders ("E") and its requirements are met by the document's own lines (every one with AND,
+	''' any one with OR; a rule without requirements always applies). An applying rule's actions
+	''' add their item for each trigger line (once with match_only_once), line_quantity times the
+	''' trigger quantity (times 1 once only), with the action's line discount and description; a
+	''' total discount prices the added discount item at that percentage of the document total. An
+	''' action without an item puts its line discount on the trigger lines. Lines added earlier by a
+	''' rule are brought to the wanted quantity, or removed when their trigger is gone. Quantity
+	''' checks of an applying rule that fail add their feedback to RulesErrors.
+	''' </summary>
+	Public Sub CheckRules()
+		RulesErrors.Clear()
+		If _ddx Is Nothing OrElse Origin Is Nothing Then Return
+		Dim key As Integer = Runtime.CompilerServices.RuntimeHelpers.GetHashCode(Origin)
+		SyncLock TLock
+			' Lines added or changed below raise CheckRules again on the same document.
+			If CheckRulesBusy.Contains(key) Then Return
+			CheckRulesBusy.Add(key)
+		End SyncLock
+		Try
+			_CheckRules()
+		Finally
+			SyncLock TLock
+				CheckRulesBusy.Remove(key)
+			End SyncLock
+		End Try
+	End Sub
+
+	Private Sub _CheckRules()
+		Dim ownlines = Details.Where(Function(l) l.Origin IsNot Nothing AndAlso l._temp_rule_actionno Is Nothing).ToList
+		Dim rulelines = Details.Where(Function(l) l.Origin IsNot Nothing AndAlso l._temp_rule_actionno IsNot Nothing).ToList
+		For Each l In ownlines
+			l.line_rule_triggerno = Nothing
+		Next
+
+		' Wanted rule lines by action and trigger line index, with their action and quantity.
+		Dim wanted As New Dictionary(Of String, Tuple(Of Inv_Rule_Action, Integer?, Decimal))
+		Dim rules = New MelreDorQuery(Of Inv_Rule)(_ddx)
+		rules.AddOrderBy("priority ASC, ruleno ASC")
+		rules.Run()
+		For Each rule In rules.List
+			If rule.branchno.HasValue AndAlso rule.branchno <> branchno Then Continue For
+			If Not String.IsNullOrEmpty(rule.invoicetype) AndAlso rule.invoicetype <> invoicetype Then Continue For
+			If IsWebOrder AndAlso rule.weborder = Inv_Rule.WebOrderRestrictions.Exclude Then Continue For
+			If totalinc < rule.minimum_total Then Continue For
+
+			Dim triggers As New List(Of InvoiceServices_Detail)
+			Dim metcount As Integer = 0
+			For Each req In rule.Requirements
+				Dim hits = ownlines.Where(Function(l) RuleLineMatches(l, req.stockno, req.groupno, req.is_subgroup)).ToList
+				If hits.Count > 0 Then metcount += 1
+				triggers.AddRange(hits.Except(triggers))
+			Next
+			Dim applies As Boolean
+			If rule.Requirements.Count = 0 Then
+				applies = True
+			ElseIf rule.requirement_operator = Inv_Rule.RequirementOperators.OP_OR Then
+				applies = metcount > 0
+			Else
+				applies = metcount = rule.Requirements.Count
+			End If
+			If Not applies Then Continue For
+
+			For Each t In triggers
+				t.line_rule_triggerno = rule.ruleno
+			Next
+
+			For Each chk In rule.Checks
+				Dim qty = ownlines.Where(Function(l) RuleLineMatches(l, chk.stockno, chk.groupno, chk.is_subgroup)).Sum(Function(l) l.quantity)
+				If Not chk.IsValidQty(qty) Then RulesErrors.Add(String.Format("{0}: {1}", rule.name, chk.InvalidQtyFeedback(qty)))
+			Next
+
+			For Each act In rule.Actions
+				If act.add_stockno Is Nothing Then
+					If act.line_discount_perc <> 0 Then
+						For Each t In triggers
+							t.line_discount_perc = act.line_discount_perc
+						Next
+					End If
+					Continue For
+				End If
+				If rule.match_only_once OrElse triggers.Count = 0 Then
+					Dim idx As Integer? = If(triggers.Count = 0, Nothing, CType(Details.IndexOf(triggers(0)), Integer?))
+					wanted(act.ruleactionno & ":" & idx) = Tuple.Create(act, idx, act.line_quantity)
+				Else
+					For Each t In triggers
+						Dim idx As Integer? = Details.IndexOf(t)
+						If t.quantity <> 0 Then wanted(act.ruleactionno & ":" & idx) = Tuple.Create(act, idx, act.line_quantity * t.quantity)
+					Next
+				End If
+			Next
+		Next
+
+		' Lines from earlier runs: kept at the wanted quantity, or removed.
+		For Each l In rulelines
+			Dim k = l._temp_rule_actionno & ":" & l._temp_rule_triggerline_idx
+			If wanted.ContainsKey(k) Then
+				If l.quantity <> wanted(k).Item3 Then l.LineQuantity = wanted(k).Item3
+				wanted.Remove(k)
+			Else
+				removeLine(l)
+				Details.Remove(l)
+			End If
+		Next
+
+		Dim ownTotal As Decimal = ownlines.Sum(Function(l) l.linetotal_inc)
+		For Each w In wanted.Values
+			Dim act = w.Item1
+			Dim nl = addLine(act.add_stockno.Value, Nothing, act, w.Item2)
+			nl.LineQuantity = w.Item3
+			If act.line_discount_perc <> 0 Then nl.line_discount_perc = act.line_discount_perc
+			If Not String.IsNullOrEmpty(act.line_description) Then nl.Description = act.line_description
+			If act.total_discount_perc > 0 Then nl.line_unit_price_incl = AppCore.Utils.SmartRound(ownTotal * act.total_discount_perc / 100, 2)
+			Details.Add(nl)
+		Next
+	End Sub
+
+	''' <summary>
+	''' True when the line is the stock item, or when it is in the group (or, with subgroup, in a
+	''' group below it). A requirement naming neither matches no line.
+	''' </summary>
+	Private Function RuleLineMatches(l As InvoiceServices_Detail, stockno As Integer?, groupno As Integer?, subgroup As Boolean) As Boolean
+		If stockno.HasValue Then Return l.stockno = stockno
+		If Not groupno.HasValue OrElse Not l.groupno.HasValue Then Return False
+		If l.groupno = groupno Then Return True
+		If Not subgroup Then Return False
+		Dim g = _ddx.LoadCached(Of Stock.Stgroups)(l.groupno.Value)
+		Dim depth = 0
+		While g IsNot Nothing AndAlso g.parentno.HasValue AndAlso depth < 100
+			If g.parentno = groupno Then Return True
+			g = _ddx.LoadCached(Of Stock.Stgroups)(g.parentno.Value)
+			depth += 1
+		End While
+		Return False
+	End Function
 
 	Public Function addLine(stockno As Integer, unitno As Integer?, Optional rule_action As Inv_Rule_Action = Nothing, Optional triggerline_idx As Integer? = Nothing) As InvoiceServices_Detail
 		' Origin must be set by one of the typed constructors. The type match is exact, so a

@@ -42,6 +42,14 @@ Public Module Main
         Return v * -1
     End Function
 
+    ''' <summary>
+    ''' Nothing and DBNull give Nothing; any other value is converted to Integer.
+    ''' </summary>
+    Public Function chkNullInt32(o As Object) As Integer?
+        If o Is Nothing OrElse o Is DBNull.Value Then Return Nothing
+        Return CInt(o)
+    End Function
+
     Private _app As AppCore.AppClass = Nothing
     Public ReadOnly Property ApplicationD As AppCore.AppClass
         Get

@@ -1157,7 +1157,7 @@ ORDER BY I.RDB$INDEX_NAME,S.RDB$FIELD_POSITION
     ''' <summary>
     ''' Always throws; it never returns normally.
     ''' </summary>
-    Public Sub FbExceptionConverterThrower(exfb As FbException, ob As Object, Optional sql As String = "")
+    Public Sub FbExceptionConverterThrower(exfb As FbException, Optional ob As Object = Nothing, Optional sql As String = "")
         Dim ex As Exception = FbExceptionConvert(exfb, CType(ob, DDbase), sql)
         Throw ex
 
@@ -1852,7 +1852,7 @@ ORDER BY I.RDB$INDEX_NAME,S.RDB$FIELD_POSITION
 
     End Function
 
-    Public Function getSQLvalue(sql As String) As Object
+    Public Function getSQLvalue(sql As String) As Object Implements ISmartConfigDataProvider.getSQLvalue
         Return getSQLvalue(sql, Nothing)
     End Function
 

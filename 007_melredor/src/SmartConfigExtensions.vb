@@ -2,6 +2,7 @@ Imports MelreDorBase
 Imports AppCore
 Public Module SmartConfigExtensions
 
+    <System.Runtime.CompilerServices.Extension()>
     Function GetProdRunStockReservationMode(config As SmartConfig) As melredor.Stock.St_Bom_Production_Run.StockReservationModes
         Dim md = config.getConfigStr("server.prodrun.reserve_stock_mode", True)
         If md = "none" Then
@@ -13,6 +14,7 @@ Public Module SmartConfigExtensions
         End If
     End Function
 
+    <System.Runtime.CompilerServices.Extension()>
     Sub SetProdRunStockReservationMode(config As SmartConfig, mode As melredor.Stock.St_Bom_Production_Run.StockReservationModes)
         Select Case mode
             Case Stock.St_Bom_Production_Run.StockReservationModes.None

@@ -65,7 +65,7 @@ Public Class PartnerOLEDBSource
     ' same name, for any casing of the folder.
     datapath = datapath.ToUpperInvariant
     Dim g = New Guid("EBD17BF3-DDC0-462F-9FFA-407BD5B9BA12")
-    Dim dtosession = DirectCast(Activator.CreateInstance(Type.GetTypeFromCLSID(g)), DTOLib2.DtoSession)
+    Dim dtosession = New DTOLib2.DtoSession
 
     Try
       Dim result = dtosession.Connect("localhost", "", "")
@@ -97,7 +97,7 @@ Public Class PartnerOLEDBSource
 
 
       g = New Guid("ACEA9F7C-B76B-43F1-81E4-AA7059FC093E")
-      Dim entry = DirectCast(Activator.CreateInstance(Type.GetTypeFromCLSID(g)), DTOLib2.DtoDatabase)
+      Dim entry = New DTOLib2.DtoDatabase
       entry.Name = dbname
       entry.DataPath = datapath
       entry.DdfPath = datapath

@@ -173,7 +173,7 @@ Public Class PastelPartner
         Try
             Dim clsid = New Guid("F4477C72-9446-4526-B949-54DCE2E09DFA")
             Dim sdk As PastelPartnerSDK
-            sdk = Activator.CreateInstance(Type.GetTypeFromCLSID(clsid))
+            sdk = New PastelPartnerSDK
             'PARTNER INITIALISATION
             sdk.SetLicense("<LICENSE_SERIAL>", "<LICENSE_AUTH_CODE>")
             'SET DATA PATH
@@ -270,7 +270,7 @@ Public Class PastelPartner
         ddx.Config.GL_NotPost_After = New Date(2030, 1, 1) 'for historical periods
         ' An existing account is reused, so a rerun does not add a second "Import Balances"
         ' account.
-        Dim ga = melredor.GL.Glaccount.FindByName(ddx, "Import Balances")
+        Dim ga = melredor.GL.Glaccount.FindByName(ddx, "Import Balances", Nothing)
         If ga Is Nothing Then
             ga = New melredor.GL.Glaccount
             ga.Init(ddx)

@@ -12,7 +12,7 @@ Partial Public Class PastelPartnerCustomer
     End Sub
 
 
-    Private Sub ImportCustomer(ByVal ddx As MelreDorContext, ByVal bits As String())
+    Private Sub ImportCustomer(ByVal ddx As MelreDorContext, ByRef bits As String())
         Dim custrec As New ACCMASD
         PastelPartner.FillStruct(bits, custrec)
 
@@ -354,6 +354,34 @@ Partial Public Class PastelPartnerCustomer
 
         Public Description As String
     End Class
+
+    ''' <summary>
+    ''' Adds a delivery address, and a contact when the record names one, to the customer the record's
+    ''' account number (Number) is mapped to; records of unmapped customers are skipped.
+    ''' </summary>
+    Private Sub ImportDelContact(ByVal ddx As MelreDorContext, ByRef bits As String())
+        Dim d As New ACCDELIV
+        PastelPartner.FillStruct(bits, d)
+        If Not hasLocalID(Of Customer.Dbmaster)(d.Number) Then Return
+        Dim cust = getLocalObject(Of Customer.Dbmaster)(ddx, d.Number)
+
+        If Not String.IsNullOrEmpty(d.Address1) Then
+            Dim daddress = CustomerAddress(ddx, New List(Of String)({d.Address1, d.Address2, d.Address3, d.Address4, d.Address5}))
+            daddress.addresstypeno = Common.C_Addresstype.Delivery(ddx).addresstypeno
+            daddress.setCust(cust)
+            ddx.Save(daddress)
+        End If
+
+        If Not String.IsNullOrWhiteSpace(d.Contact) Then
+            Dim c As New Customer.Dbcontactdetail
+            c.Init()
+            c.custno = cust.custno
+            c.name = d.Contact
+            c.cellno = If(String.IsNullOrWhiteSpace(d.CellPhone), d.Telephone, d.CellPhone)
+            c.emailaddress = d.Email
+            ddx.Save(c)
+        End If
+    End Sub
 
     Public NotInheritable Class ACCDELIV
         Public Number As String

@@ -1,5 +1,4 @@
 Imports melredor
-Imports melredor.DD
 Imports AppCore
 Imports System.Data.SqlClient
 Imports System.Threading

@@ -12,7 +12,7 @@ Public Class PastelPartnerStock
 
     Public Sub ImportMaster(ddx As MelreDorContext, bits As String(), index As Integer)
         Dim tx As New ACCPRD
-        FillStruct(bits, tx)
+        PastelPartner.FillStruct(bits, tx)
 
         ' An item code that is already mapped is skipped, so rows repeated in the file do not
         ' create a second item.
@@ -91,7 +91,7 @@ Public Class PastelPartnerStock
 
     Public Sub ImportPricesLevels(ddx As MelreDorContext, bits As String())
         Dim tx As New ACCSTKST
-        FillStruct(bits, tx)
+        PastelPartner.FillStruct(bits, tx)
 
         If Not hasLocalID(Of Stmaster)(tx.ProductCode) Then Return
 
@@ -234,7 +234,7 @@ Public Class PastelPartnerStock
 
     Public Sub ImportTempQty(ddx As MelreDorContext, bits As String())
         Dim tx As New ACCPRDQ
-        FillStruct(bits, tx)
+        PastelPartner.FillStruct(bits, tx)
 
         ' Quantity rows without a store are ignored.
         If String.IsNullOrEmpty(tx.Store) Then Return
@@ -255,7 +255,7 @@ Public Class PastelPartnerStock
 
     Public Sub ImportPrefSuppliers(ddx As MelreDorContext, bits As String())
         Dim tx As New ACCSTKPS
-        FillStruct(bits, tx)
+        PastelPartner.FillStruct(bits, tx)
 
         If Not hasLocalID(Of Stmaster)(tx.InventoryCode) Then Return
         If Not hasLocalID(Of Supplier.Crmaster)(tx.SupplierCode) Then Return

@@ -12,7 +12,7 @@ Public Class PastelPartnerStockGroup
 #Region "Private Methods"
 
 
-    Public Sub ImportCat(ddx As MelreDorContext, bits As String())
+    Public Sub ImportCat(ddx As MelreDorContext, ByRef bits As String())
         Dim item As New ACCICAT
         PastelPartner.FillStruct(bits, item)
 
@@ -29,7 +29,7 @@ Public Class PastelPartnerStockGroup
     End Sub
 
 
-    Public Sub ImportGrp(ddx As MelreDorContext, bits As String())
+    Public Sub ImportGrp(ddx As MelreDorContext, ByRef bits As String())
         Dim item As New ACCGRP
         PastelPartner.FillStruct(bits, item)
 

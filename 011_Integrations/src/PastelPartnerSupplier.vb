@@ -95,7 +95,7 @@ Public Class PastelPartnerSupplier
             line.description = String.Format("Pastel Balance {0:dd MMM yyyy}", datum)
             line.reference = line.description
             line.transdate = datum
-            line.glaccno = Importer.getObject(Of Glaccount)("import.balances").accountno
+            line.glaccno = Importer.getObject(Of GL.Glaccount)("import.balances").accountno
             line.vattypeno = ddx.DefaultTaxSystem.NotApplicable().vatno
 
             ' Positive amounts go to debit and negative amounts to credit as their absolute value.
@@ -123,7 +123,7 @@ Public Class PastelPartnerSupplier
                          line.description = String.Format("Pastel Balance {0:dd MMM yyyy}", datum)
                          line.reference = line.description
                          line.transdate = datum
-                         line.glaccno = Importer.getObject(Of Glaccount)("import.balances").accountno
+                         line.glaccno = Importer.getObject(Of GL.Glaccount)("import.balances").accountno
                          line.vattypeno = ddx.DefaultTaxSystem.NotApplicable().vatno
 
                          If bedrag > 0 Then
@@ -281,7 +281,7 @@ Public Class PastelPartnerSupplier
         _accperiodsThisYear = getObject(Of AccountingPeriods)("thisyear")
 
         DeliverP(ddx, "ACCMASC",
-                         Sub(addx, bits)
+                         Sub(addx, ByRef bits)
                              ' A "0" is prepended before the fields are filled, so every export
                              ' value moves one position along. ACCMASC starts with Category.
                              Dim mybits As New List(Of String)(bits)

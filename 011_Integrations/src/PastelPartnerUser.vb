@@ -8,7 +8,7 @@ Public Class PastelPartnerUser
     ''' </summary>
     Private Sub Import(ddx As melredor.MelreDorContext, bits() As String)
         Dim k As New ACCUSER
-        FillStruct(Of ACCUSER)(bits, k)
+        PastelPartner.FillStruct(Of ACCUSER)(bits, k)
 
         If String.IsNullOrWhiteSpace(k.Password) Then
 

@@ -108,6 +108,7 @@ End Class
 
 Public Class PricelistImportWSBase
     Inherits DTaskMaster
+    Implements IPricelistImageSource
     Public ImagesToGet As New Concurrent.ConcurrentQueue(Of PricelistImage)
 
     Public ItemsToImport As New Concurrent.ConcurrentQueue(Of PricelistItem)
@@ -135,6 +136,22 @@ Public Class PricelistImportWSBase
     ''' from it.
     ''' </summary>
     Public tmpdir As String
+
+    Private ReadOnly Property ImageSource_ImagesToGet As Concurrent.ConcurrentQueue(Of PricelistImage) Implements IPricelistImageSource.ImagesToGet
+        Get
+            Return ImagesToGet
+        End Get
+    End Property
+    Private ReadOnly Property ImageSource_tmpdir As String Implements IPricelistImageSource.tmpdir
+        Get
+            Return tmpdir
+        End Get
+    End Property
+    Private ReadOnly Property ImageSource_PlaceholderImageSHA1 As String Implements IPricelistImageSource.PlaceholderImageSHA1
+        Get
+            Return PlaceholderImageSHA1
+        End Get
+    End Property
 
 
     ''' <summary>
@@ -293,7 +310,7 @@ Public Class PricelistImportWS_Download
         ' The file is always named stock.xml, whatever the feed format; CSV feeds are saved under
         ' this name too.
         Dim lf = IO.Path.Combine(SharedData.tmpdir, "stock.xml")
-        Dim prx As New teldeRioRestClient
+        Dim prx As New siWebRestClient
 
         ' No Authorization header is sent when the token is empty or Nothing.
         If Not String.IsNullOrEmpty(SharedData.BearerToken) Then

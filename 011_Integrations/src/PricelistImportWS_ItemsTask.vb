@@ -525,7 +525,7 @@ Public Class PricelistImportWS_ItemsTask
         ' stock flag, or a stock flag mismatch on the main supplier.
         If ss Is Nothing OrElse (ss.list_price <> item.ListPrice Or ss.stock_onhand <> item.StockQty Or ss.has_stock <> item.HasStock) OrElse (st.supplierno = SharedData.supplierno) AndAlso (st.supplier_has_stock = item.HasStock) = False Then
             st = ddx.Load(Of Stmaster)(st.stockno)
-            st.UpdateAllPrices()
+            st.UpdateAllPrices(True)
         End If
 
         ddx.Save(st)

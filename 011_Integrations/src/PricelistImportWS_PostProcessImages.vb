@@ -78,10 +78,20 @@ End Class
 ''' Four workers drain SharedData.ImagesToGet concurrently, downloading each picture and
 ''' attaching it to its stock item.
 ''' </summary>
+''' <summary>
+''' What the images task reads from the import that queued the pictures: a price-list feed import or
+''' a brisaVex price-list subscription.
+''' </summary>
+Public Interface IPricelistImageSource
+    ReadOnly Property ImagesToGet As ConcurrentQueue(Of PricelistImage)
+    ReadOnly Property tmpdir As String
+    ReadOnly Property PlaceholderImageSHA1 As String
+End Interface
+
 Public Class PricelistImportWS_ImagesTask
     Inherits melredor.MaintenanceBase
 
-    Public Property SharedData As PricelistImportWSBase
+    Public Property SharedData As IPricelistImageSource
 
     ''' <summary>
     ''' Workers queue errors and notices here, and Run moves them into Exceptions and Notices

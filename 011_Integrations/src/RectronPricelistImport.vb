@@ -132,7 +132,7 @@ Public Class RectronPricelistImageCheck
         Me.workercount = 8
     End Sub
 
-    Dim rclient As New AppCore.Web.siWebRestClient
+    Dim rclient As New siWebRestClient
 
     Public Overrides Sub ProcessItem(itg As PricelistItem)
         ' Product codes may contain spaces, such as "HR6-S0005 B", so the code is escaped into
@@ -141,7 +141,7 @@ Public Class RectronPricelistImageCheck
         Dim r As String
         Try
             r = rclient.WebGetCached(url)
-        Catch ex As AppCore.Web.RestWebException
+        Catch ex As RestWebException
             ' A REST error leaves the item without images; other exceptions are not caught
             ' here.
             Exit Sub

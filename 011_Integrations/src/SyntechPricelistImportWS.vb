@@ -1,7 +1,7 @@
 Imports System.Xml.Linq
 Imports melredor
 Imports AppCore
-Imports Html.Helpers
+Imports csharpworkarounds
 
 Public Class SyntechPricelistImportWS
     Inherits PricelistImportWSBase
@@ -52,7 +52,7 @@ Public Class SyntechPricelistImportWS
             psi.Barcode = CStr(xproduct.Element("sku"))
             psi.ProductName = CStr(xproduct.Element("name"))
             psi.Memo = CStr(xproduct.Element("description"))
-            psi.Description = HtmlSanitizer.getText(CStr(xproduct.Element("shortdesc")))
+            psi.Description = csUtil.TextFromHTML(CStr(xproduct.Element("shortdesc")))
             ' weight is divided by 1000, so 2500 gives a mass_kg of 2.5.
             psi.mass_kg = coalesceDecimal(xproduct.Element("weight").Value, 0) / 1000
             psi.width_ = coalesceDecimal(xproduct.Element("width").Value, 0)

@@ -29,7 +29,7 @@ Public Class CustomerContactsFileImport
 
         End Sub
 
-      Private Sub CustomerContactsFileImport_OnRow(ByVal ddx As MelreDorContext, ByVal row As Dictionary(Of Integer, String)) Handles Me.OnRow
+      Private Sub CustomerContactsFileImport_OnRow(ByVal ddx As melredor.MelreDorContext, ByVal row As Dictionary(Of Integer, String)) Handles Me.OnRow
 
 
             Dim dbcode = getValue("dbcode", row)

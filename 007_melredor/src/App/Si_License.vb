@@ -12,7 +12,7 @@ Public Class Si_License
     Shared Sub SyncCustomerANA(ddx As MelreDorContext, customerno As Integer)
         Dim url As String = String.Format("{0}/license/sync_customer/{1}", LicenseInternet.serverurl, customerno)
         ' Sync customer - at webserver
-        ServiceStack.Text.JsConfig.DateHandler = ServiceStack.Text.JsonDateHandler.ISO8601
+        ServiceStack.Text.JsConfig.DateHandler = ServiceStack.Text.DateHandler.ISO8601
         Dim outboundser As New ServiceStack.Text.JsonSerializer(Of SyncCustomerPayload)()
         Dim inboundser As New ServiceStack.Text.JsonSerializer(Of SyncCustomerResult)()
         Dim dbm = ddx.Load(Of Customer.Dbmaster)(customerno)

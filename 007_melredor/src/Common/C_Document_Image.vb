@@ -782,7 +782,7 @@ Namespace Common
             allFormats.Add(ImageFormat.Tiff)
             allFormats.Add(ImageFormat.Wmf)
 
-            For Each format In allFormats
+            For Each format As ImageFormat In allFormats
                 If codec.FormatID = format.Guid Then
                     Return format
                 End If

@@ -114,7 +114,7 @@ Public Class C_Vattable
     ''' <value>GLAccount for vat type, GL LEDGER VAT</value>
     ''' <returns></returns>
     ''' <remarks>Only works for Input and Output</remarks>
-    Public Overridable ReadOnly Property VatGLAccountNo(ddx As MelreDorContext) As Integer
+    Default Public Overridable ReadOnly Property VatGLAccountNo(ddx As MelreDorContext) As Integer
         Get
             If Me.identification = "O" Then
                 Return ddx.Config.getConfigInt("gl.acc.vat.output")
@@ -127,6 +127,15 @@ Public Class C_Vattable
             Else
                 Throw New InvalidBizException($"GL Account requested for type {identification} which is not input or output")
             End If
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The VAT control account of this VAT type: the same account as VatGLAccountNo.
+    ''' </summary>
+    Public ReadOnly Property ControlAccount(ddx As MelreDorContext) As Integer
+        Get
+            Return VatGLAccountNo(ddx)
         End Get
     End Property
 

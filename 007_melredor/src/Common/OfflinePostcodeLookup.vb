@@ -22,7 +22,7 @@ Public Class OfflinePostcodeLookup
         ' The resource is GZip-compressed JSV of a PostcodeEntry list. Each call decompresses and
         ' holds the whole list in memory, so callers should keep the instance.
         Dim compressedData = My.Resources.OfflinePostcodeLookup_ZA_jsv
-        Dim jsv As New JsvSerializer(Of List(Of PostcodeEntry))
+        Dim jsv As New ServiceStack.Text.TypeSerializer(Of List(Of PostcodeEntry))
         Using zipStream = New MemoryStream(compressedData)
             Using unzipStream = New GZipStream(zipStream, CompressionMode.Decompress)
                 Using sr = New StreamReader(unzipStream)
@@ -46,7 +46,7 @@ Public Class OfflinePostcodeLookup
     ''' Produces uncompressed JSV in the same shape the resource holds after decompression.
     ''' </summary>
     Public Function ToJSV() As String
-        Dim jsv As New JsvSerializer(Of List(Of PostcodeEntry))
+        Dim jsv As New ServiceStack.Text.TypeSerializer(Of List(Of PostcodeEntry))
         Return jsv.SerializeToString(Entries)
     End Function
     Public Function Find(ByVal postcode As String) As PostcodeEntry

@@ -1,6 +1,6 @@
 Namespace Customer
 Public Class AgeAnalysisRunner
-    Inherits Runners.MultiConsumerTaskWithDBAndResult(Of Integer, Queries.customer_age_analysis)
+    Inherits MultiConsumerTaskWithDBAndResult(Of Integer, Queries.customer_age_analysis)
 
     Dim asOfDate As Date
     ''' <summary>
@@ -14,7 +14,7 @@ Public Class AgeAnalysisRunner
     End Sub
 
     Public Overrides Function ProduceItem(ddx As MelreDorContext, custno As Integer) As Queries.customer_age_analysis
-        Return ddx.AgeAnalysis(custno, asOfDate, Nothing, True)
+        Return DbMasterExtended.AgeAnalysis(ddx, custno, asOfDate, Nothing, True)
     End Function
 
     Public Function GetResult() As MelreDorBindingList(Of Queries.customer_age_analysis)
@@ -27,7 +27,7 @@ End Class
 ''' Convenience Task For Getting All Customers Age Analysis as of a specific Date. Call Go(), start the returned task, and Await on results
 ''' </summary>
 Public Class AgeAnalysisAllRunner
-    Inherits Runners.MultiConsumerTaskWithDBAndResult(Of Integer, Queries.customer_age_analysis)
+    Inherits MultiConsumerTaskWithDBAndResult(Of Integer, Queries.customer_age_analysis)
 
     Public Property CustomersWithTransactionsOnly As Boolean = True
 
@@ -38,7 +38,7 @@ Public Class AgeAnalysisAllRunner
     End Sub
 
     Public Overrides Function ProduceItem(ddx As MelreDorContext, custno As Integer) As Queries.customer_age_analysis
-        Return ddx.AgeAnalysis(custno, asOfDate, Nothing, True)
+        Return DbMasterExtended.AgeAnalysis(ddx, custno, asOfDate, Nothing, True)
     End Function
 
     ''' <summary>
@@ -64,7 +64,7 @@ Public Class AgeAnalysisAllRunner
     ''' The returned task is created but not started; the caller must call Start, or awaiting it
     ''' never completes.
     ''' </summary>
-    Shared Function Go(ddx As DD.MelreDorContext, asof As Date) As Task(Of MelreDorBindingList(Of Queries.customer_age_analysis))
+    Shared Function Go(ddx As MelreDorContext, asof As Date) As Task(Of MelreDorBindingList(Of Queries.customer_age_analysis))
         Return New Task(Of MelreDorBindingList(Of Queries.customer_age_analysis))(Function()
                                                                                         ' The runner is built inside the task body, so the
                                                                                         ' queue is filled by PreRun only when the task

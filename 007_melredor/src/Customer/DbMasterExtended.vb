@@ -386,7 +386,7 @@ Public Class DbMasterExtended
         ' Nothing.
         If found_customer_nos.Count > 0 Then
 
-            Dim q2 = New Queries.MelreDorQuery(Of Dbmaster)(ddx)
+            Dim q2 = New MelreDorQuery(Of Dbmaster)(ddx)
             ' The list holds only integers, so joining them into the SQL text adds no quoting.
             q2.AddCustomWhere("custno in (" & String.Join(",", found_customer_nos) & ")")
             q2.Run()
@@ -657,7 +657,7 @@ Public Class DbMasterExtended
         DateToAge = 0
         Dim numdays = 0
 
-        Dim stmtdate = BizObjects.Dbmaster.DefaultStatementDate(ddx, refdate)
+        Dim stmtdate = Dbmaster.DefaultStatementDate(ddx, refdate)
 
         ' Age is counted to the default statement date for refdate, not to refdate itself. For
         ' example, 45 days gives 30. A datum after the statement date gives a negative count,

@@ -1049,6 +1049,26 @@ Public Class Dbmaster
     End Sub
 
 
+    ''' <summary>
+    ''' Moves a card holder up to the card type with the highest invoice-count threshold the
+    ''' customer's invoice count has reached. Types with threshold 0 take no part, and a card is
+    ''' never moved down to a lower threshold. Customers without a card are left alone.
+    ''' </summary>
+    Public Sub UpdateLoyaltyCardByThreshold(ddx As MelreDorContext)
+        If Me.loyaltycard_typeno Is Nothing Then Exit Sub
+        Dim invcount As Integer = ddx.getSQLvalueInt("select count(*) from INV_INVOICE where custno = @custno", New With {.custno = Me.custno}).GetValueOrDefault(0)
+        Dim current As Integer = 0
+        Dim best As Db_Loyaltycard_Type = Nothing
+        For Each t In ddx.All(Of Db_Loyaltycard_Type)
+            If t.loyaltycard_typeno = Me.loyaltycard_typeno Then current = t.threshold_invoicecount
+            If t.threshold_invoicecount > 0 AndAlso t.threshold_invoicecount <= invcount AndAlso
+                (best Is Nothing OrElse t.threshold_invoicecount > best.threshold_invoicecount) Then best = t
+        Next
+        If best IsNot Nothing AndAlso best.threshold_invoicecount > current Then
+            Me.loyaltycard_typeno = best.loyaltycard_typeno
+        End If
+    End Sub
+
     Public Sub setLoyaltyCardExpiry1Year()
         ' One year ahead, then the first of the following month: mid-March gives the first of
         ' April next year.

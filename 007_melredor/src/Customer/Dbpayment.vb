@@ -1094,7 +1094,7 @@ Public Class Dbpayment
             Else
                 ' Before posting, the refund is rounded down as configured. After posting, the
                 ' stored amount is returned.
-                Return Utils.RoundDownToSetting(_ddx, Me.RefundAmountDue)
+                Return RoundDownToSetting(_ddx, Me.RefundAmountDue)
             End If
         End Get
     End Property

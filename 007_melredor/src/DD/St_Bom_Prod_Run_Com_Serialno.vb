@@ -71,12 +71,12 @@ Public Overridable Property prodruncomponentno() As Nullable(Of Integer)
     End Property
 
 
-Private _Prodruncomponent As St_Bom_Production_Run_Component = Nothing
+Private _Prodruncomponent As Global.melredor.Stock.St_Bom_Production_Run_Component = Nothing
 
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <Newtonsoft.Json.JsonIgnore()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Prodruncomponent() As St_Bom_Production_Run_Component
+    Public Overridable ReadOnly Property Prodruncomponent() As Global.melredor.Stock.St_Bom_Production_Run_Component
         Get
             ' With no key this returns Nothing without touching the database. An unloaded
             ' component is fetched only under __AutoLoad; otherwise this throws.
@@ -132,9 +132,9 @@ Private _Prodruncomponent As St_Bom_Production_Run_Component = Nothing
             If Me._Prodruncomponent Is Nothing OrElse CType(Me._Prodruncomponent, St_Bom_Production_Run_Component).__primarykey = Me._prodruncomponentno Then Exit Sub
         End If
         If cached Then
-            Me._Prodruncomponent = ddx.LoadCached(Of St_Bom_Production_Run_Component)(Me._prodruncomponentno)
+            Me._Prodruncomponent = ddx.LoadCached(Of Global.melredor.Stock.St_Bom_Production_Run_Component)(Me._prodruncomponentno)
         Else
-            Me._Prodruncomponent = ddx.Load(Of St_Bom_Production_Run_Component)(Me._prodruncomponentno)
+            Me._Prodruncomponent = ddx.Load(Of Global.melredor.Stock.St_Bom_Production_Run_Component)(Me._prodruncomponentno)
         End If
     End Sub
 
@@ -142,7 +142,7 @@ Private _Prodruncomponent As St_Bom_Production_Run_Component = Nothing
     ''' Sets the object and its key together, bypassing PropertyModify and the existence check. If
     ''' ob's key equals the stored key, no change is raised.
     ''' </summary>
-    Public Sub setProdruncomponent(ob As St_Bom_Production_Run_Component)
+    Public Sub setProdruncomponent(ob As Global.melredor.Stock.St_Bom_Production_Run_Component)
         Dim changed As Boolean
         If Me.isloadedProdruncomponent Then
             If Me.Prodruncomponent IsNot ob Then

@@ -70,12 +70,12 @@ Public Overridable Property prodrunno() As Nullable(Of Integer)
     End Property
 
 
-Private _Prodrun As St_Bom_Production_Run = Nothing
+Private _Prodrun As Global.melredor.Stock.St_Bom_Production_Run = Nothing
 
     <Newtonsoft.Json.JsonIgnore()> _
     <System.ComponentModel.Browsable(True)> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
-Public Overridable ReadOnly Property Prodrun() As St_Bom_Production_Run
+Public Overridable ReadOnly Property Prodrun() As Global.melredor.Stock.St_Bom_Production_Run
         Get
             ' No key gives Nothing without a database call. When not loaded, this loads under
             ' __AutoLoad and throws otherwise.
@@ -130,9 +130,9 @@ Public Overridable ReadOnly Property Prodrun() As St_Bom_Production_Run
             If Me._Prodrun Is Nothing OrElse CType(Me._Prodrun, St_Bom_Production_Run).__primarykey = Me._prodrunno Then Exit Sub
         End If
         If cached Then
-            Me._Prodrun = ddx.LoadCached(Of St_Bom_Production_Run)(Me._prodrunno)
+            Me._Prodrun = ddx.LoadCached(Of Global.melredor.Stock.St_Bom_Production_Run)(Me._prodrunno)
         Else
-            Me._Prodrun = ddx.Load(Of St_Bom_Production_Run)(Me._prodrunno)
+            Me._Prodrun = ddx.Load(Of Global.melredor.Stock.St_Bom_Production_Run)(Me._prodrunno)
         End If
     End Sub
 
@@ -140,7 +140,7 @@ Public Overridable ReadOnly Property Prodrun() As St_Bom_Production_Run
     ''' Assigns the object and copies its key, without PropertyModify or the existence check. If
     ''' ob's key equals the stored key, no change notification is raised.
     ''' </summary>
-    Public Sub setProdrun(ob As St_Bom_Production_Run)
+    Public Sub setProdrun(ob As Global.melredor.Stock.St_Bom_Production_Run)
         Dim changed As Boolean
         If Me.isloadedProdrun Then
             If Me.Prodrun IsNot ob Then
@@ -203,12 +203,12 @@ Public Overridable Property salesorderno() As Nullable(Of Integer)
     End Property
 
 
-Private _Salesorder As Qu_Sales_Order = Nothing
+Private _Salesorder As Global.melredor.Quote.Qu_Sales_Order = Nothing
 
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <Newtonsoft.Json.JsonIgnore()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Salesorder() As Qu_Sales_Order
+    Public Overridable ReadOnly Property Salesorder() As Global.melredor.Quote.Qu_Sales_Order
         Get
             ' No order number gives Nothing. An unloaded order loads only under __AutoLoad;
             ' otherwise this throws.
@@ -262,9 +262,9 @@ Private _Salesorder As Qu_Sales_Order = Nothing
             If Me._Salesorder Is Nothing OrElse CType(Me._Salesorder, MelreDor.DD.Quote.Qu_Sales_Order).__primarykey = Me._salesorderno Then Exit Sub
         End If
         If cached Then
-            Me._Salesorder = ddx.LoadCached(Of Qu_Sales_Order)(Me._salesorderno)
+            Me._Salesorder = ddx.LoadCached(Of Global.melredor.Quote.Qu_Sales_Order)(Me._salesorderno)
         Else
-            Me._Salesorder = ddx.Load(Of Qu_Sales_Order)(Me._salesorderno)
+            Me._Salesorder = ddx.Load(Of Global.melredor.Quote.Qu_Sales_Order)(Me._salesorderno)
         End If
     End Sub
 
@@ -272,7 +272,7 @@ Private _Salesorder As Qu_Sales_Order = Nothing
     ''' Binds the order object and its number together, bypassing PropertyModify and the existence
     ''' check. Nothing clears both.
     ''' </summary>
-    Public Sub setSalesorder(ob As Qu_Sales_Order)
+    Public Sub setSalesorder(ob As Global.melredor.Quote.Qu_Sales_Order)
         Dim changed As Boolean
         If Me.isloadedSalesorder Then
             If Me.Salesorder IsNot ob Then

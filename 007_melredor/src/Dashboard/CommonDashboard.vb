@@ -54,7 +54,7 @@ Namespace Dashboard
             For x = historyN To 0 Step -1
 
                 d2 = Date.Today.AddMonths(x * -1)
-                d2 = DateLastDayOfMonth(d2)
+                d2 = AppCore.Utils.DateLastDayOfMonth(d2)
 
                 d1 = DateFirstDayOfMonth(Date.Today.AddMonths(x * -1))
                 Dim sum = New GL.sGLaccount_Summary
@@ -105,7 +105,7 @@ Namespace Dashboard
             For x = historyN To 0 Step -1
 
                 d2 = Date.Today.AddMonths(x * -1)
-                d2 = DateLastDayOfMonth(d2)
+                d2 = AppCore.Utils.DateLastDayOfMonth(d2)
 
                 Dim sum = New GL.sGLaccount_Summary
                 sum.branchno = Me.branchno
@@ -147,7 +147,7 @@ Namespace Dashboard
             ' From the first day of the month historyN months back to the end of last month. The
             ' current partial month is excluded, so the totals cover exactly historyN full months.
             d1 = DateFirstDayOfMonth(Date.Today.AddMonths(historyN * -1))
-            d2 = DateLastDayOfMonth(Date.Today.AddMonths(-1))
+            d2 = AppCore.Utils.DateLastDayOfMonth(Date.Today.AddMonths(-1))
 
             Dim sum = New GL.sGLaccount_Summary
             sum.branchno = Me.branchno

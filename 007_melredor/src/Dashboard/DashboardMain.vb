@@ -12,6 +12,8 @@ Namespace Dashboard
             Elements = New List(Of IDashboardElement)
             Elements.Add(New FinRatios)
             Elements.Add(New StockDashboard)
+            Elements.Add(New Sales2)
+            Elements.Add(New SalesLead)
         End Sub
 
         Public Overloads Function GetElement(Of T)() As T
@@ -35,10 +37,10 @@ Namespace Dashboard
             ' figures are reused within one run.
             SharedD = New DashboardShared With {.sCache = scache, .brancho = BranchNo, .datum = Today, .CurrentMonth = DateRange.ThisMonth}
 
-            Dim bso = New cr(Of Integer)(Sub(m As Integer) ReportTaskProgressNonPerc(12, m, String.Format("Pre: 12 Month Balance Sheet {0}", m)))
+            Dim bso = New Action(Of Integer)(Sub(m As Integer) ReportTaskProgressNonPerc(12, m, String.Format("Pre: 12 Month Balance Sheet {0}", m)))
             SharedD.BalanceSheet12 = New BalanceSheet12(ddx, Today.Year, Today.Month, SharedD.brancho, 1000,
                                                         AddressOf bso.Invoke, scache, 12, GranularityTypes.Month)
-            Dim iso = New cr(Of Integer)(Sub(m As Integer) ReportTaskProgressNonPerc(12, m, String.Format("Pre: 12 Month Income Statement {0}", m)))
+            Dim iso = New Action(Of Integer)(Sub(m As Integer) ReportTaskProgressNonPerc(12, m, String.Format("Pre: 12 Month Income Statement {0}", m)))
             SharedD.IncomeStatement12 = New IncomeStatement12(ddx, Today.Year, Today.Month, SharedD.brancho, 1000, AddressOf iso.Invoke, scache, False, 12, GranularityTypes.Month)
 
             ReportProgress(80, "Income Statement Last Month Same Day")

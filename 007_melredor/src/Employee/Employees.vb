@@ -344,7 +344,7 @@ QUOTE.EMPLOYEENO = @empno
         End Function
 
         Public Sub saveDocImages(dimgs As ComponentModel.BindingList(Of Common.C_Document_Image)) Implements IHasDocImage.saveDocImages
-            MelreDor.DDimageSupport.saveDocImagesHelper(Of DD.Employee.Emp_Image, Employees)(_ddx, dimgs, Me.Images, Me)
+            MelreDor.DDimageSupport.saveDocImagesHelper(Of Emp_Image, Employees)(_ddx, dimgs, Me.Images, Me)
         End Sub
 
         Public Function NewImage(img As Common.C_Document_Image) As Object Implements IHasDocImageHelperSupport.NewImage
@@ -369,7 +369,7 @@ QUOTE.EMPLOYEENO = @empno
             Return empcode
         End Function
 
-        Public Function GetLocalIDByTransportID(ddx As MelreDorBase.MelreDorContext, id As String) As Object Implements ITransportable.GetLocalIDByTransportID
+        Public Function GetLocalIDByTransportID(ddx As MelreDorContext, id As String) As Object Implements ITransportable.GetLocalIDByTransportID
             Dim tgt = Employees.findByEmpCode(ddx, id)
             If tgt Is Nothing Then Return Nothing
             Return tgt.empno

@@ -491,6 +491,16 @@ End Class
 
 Public Class BudgetChartDatapoint
     ''' <summary>
+    ''' The point for month idx of the entry: its target as Budget, its actual and its month's date.
+    ''' </summary>
+    Public Sub New(entry As Budget12Entry, idx As Integer)
+        Dim b As Gl_Budget = entry._budgets(idx)
+        Budget = b.target
+        Actual = b.Actual
+        Datum = b.Datum
+    End Sub
+
+    ''' <summary>
     ''' Nothing marks a missing value, which is not the same as zero.
     ''' </summary>
     Public Property Budget As System.Nullable(Of Decimal)

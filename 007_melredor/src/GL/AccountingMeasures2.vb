@@ -8,7 +8,7 @@ Public Class AccountingMeasures2
     ''' Nothing is checked here. Every ratio reads inc or bs, and the averaged ratios also read
     ''' bsBefore.
     ''' </summary>
-    Sub New(_inc As IncomeStatement, _bs As BalanceSheet, _bsb As BalanceSheet)
+    Sub New(_inc As IncomeStatement, Optional _bs As BalanceSheet = Nothing, Optional _bsb As BalanceSheet = Nothing)
         inc = _inc
         bs = _bs
         bsBefore = _bsb

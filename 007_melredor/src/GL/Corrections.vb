@@ -6,6 +6,11 @@ Imports melredor.Fixes.Suppliers
 Namespace GL
 Public Class Corrections
 
+	''' <summary>Progress line for a correction run from the console.</summary>
+	Private Shared Sub ConsoleVerbose(msg As String)
+		Console.WriteLine(msg)
+	End Sub
+
 	Public Shared Sub CreditNoteChangeCustomer(ddx As MelreDorContext, creditnoteno As Integer, changetocustomerno As Integer)
 		ConsoleVerbose("Change customer from invoice")
 

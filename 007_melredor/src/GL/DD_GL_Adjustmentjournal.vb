@@ -181,6 +181,89 @@ Public Class Gl_Adjustmentjournal
         Return True
     End Function
 
+    ''' <summary>
+    ''' Posts the journal in one save: one audit number per sequence, and for each line a GL line
+    ''' to its account net of VAT, carrying the line's VAT type and VAT amount (positive on a credit,
+    ''' negative on a debit). A line with VAT of a VAT type with a rate also gets a VAT line on the
+    ''' same side to that type's VAT account. For example, debit 115 with VAT 15 posts debit 100 to
+    ''' the account and debit 15 to VAT input. Each line keeps its audit number (Reverse deletes by
+    ''' it) and the journal is marked completed. On failure nothing stays posted.
+    ''' </summary>
+    Public Sub Process(ByVal ddx As MelreDorContext)
+        If Me.completed Then Throw New InvalidBizException("Can't post a completed batch")
+        If Not isValid() Then Throw New InvalidBizException(_error)
+        BValidation.HasBeenProcessedCheck(ddx, Me)
+
+        Try
+            ddx.BeginSave(False, False, Nothing, Nothing)
+            ddx.Save(Me)
+            Dim audits As New Dictionary(Of Integer, Integer)
+            For Each l As Gl_Adjustmentjournal_Detail In Detail
+                If Not audits.ContainsKey(l.seq) Then audits(l.seq) = CInt(ddx.getAuditNo("AJ", ajno))
+                Dim an As Integer = audits(l.seq)
+                l.debit = AppCore.Utils.SmartRound(l.debit, 2)
+                l.credit = AppCore.Utils.SmartRound(l.credit, 2)
+                l.vatamount = AppCore.Utils.SmartRound(l.vatamount, 2)
+                Dim isdebit As Boolean = l.debit > l.credit
+
+                l.loadVattype(False, False)
+                Dim vat As Decimal = 0
+                If l.Vattype.rate_per > 0 AndAlso l.vatamount > 0 Then vat = l.vatamount
+
+                Dim g As New Gldetail
+                g.auditno = an
+                g.branchno = AppCore.Utils.coalesce(l.branchno, Me.branchno)
+                g.projectno = Me.projectno
+                g.debit = If(isdebit, l.debit - vat, 0D)
+                g.credit = If(isdebit, 0D, l.credit - vat)
+                g.description = l.description
+                g.reference = l.reference
+                g.docrefno = Me.ajno
+                g.gldate = l.gldate
+                g.createdate = DateTime.Now
+                g.nota = l.note
+                g.module_ = "AJ"
+                g.accountno = l.glaccno
+                g.vatno = l.vattypeno
+                g.vatamount = If(isdebit, -vat, vat)
+                g.usereditno = ddx.ActiveUserNo
+                ddx.Save(g)
+
+                If vat <> 0 Then
+                    Dim v As New Gldetail
+                    v.auditno = an
+                    v.branchno = g.branchno
+                    v.projectno = Me.projectno
+                    v.debit = If(isdebit, vat, 0D)
+                    v.credit = If(isdebit, 0D, vat)
+                    v.description = "VAT:" & l.description
+                    v.reference = l.reference
+                    v.docrefno = Me.ajno
+                    v.gldate = l.gldate
+                    v.createdate = DateTime.Now
+                    v.nota = l.note
+                    v.module_ = "AJ"
+                    v.accountno = l.Vattype(ddx)
+                    v.usereditno = ddx.ActiveUserNo
+                    ddx.Save(v)
+                End If
+
+                l.auditno = an
+            Next
+            Me.completed = True
+            ddx.Save(Me)
+            Detail.Save(ddx)
+            ddx.EndSave(False)
+        Catch ex As Exception
+            ddx.RollbackTransaction()
+            Me.completed = False
+            For Each l As Gl_Adjustmentjournal_Detail In Detail
+                l.auditno = Nothing
+            Next
+            Throw
+        End Try
+    End Sub
+
     Public Sub removeEmptyRows(ByVal ddx As MelreDorContext)
         Dim al As New ArrayList
         For Each d As Gl_Adjustmentjournal_Detail In Me.Detail

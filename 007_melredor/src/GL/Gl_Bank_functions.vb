@@ -17,14 +17,14 @@ Partial Public Class Gl_Bank
     Public Sub Init(ddx As MelreDorContext)
         Me._ddx = ddx
 
-        Me.matching = melredor.BankTransactionMatchingMethod.HASH
+        Me.matching = BankTransactionMatchingMethod.HASH
         Me.is_active = True
     End Sub
 
     Private Sub Gl_Bank_AfterLoad() Handles Me.AfterLoad
         ' Loaded rows with no matching method get HASH, the same default as Init.
         If String.IsNullOrEmpty(Me.matching) Then
-            Me.matching = melredor.BankTransactionMatchingMethod.HASH
+            Me.matching = BankTransactionMatchingMethod.HASH
         End If
     End Sub
     Public Delegate Sub ImportProgressEventHandler(msg As String)
@@ -182,6 +182,27 @@ rows 1000
     Public Property FromDate As Date
     Public Property ToDate As Date
     Public Property UnreconciledGLTotal As Decimal
+
+    ''' <summary>
+    ''' Bank balances less system balances, and, for statement lines already loaded, the running
+    ''' bank total, the running total of their posted details, the ledger balance at each line's
+    ''' date and that date's unmatched difference.
+    ''' </summary>
+    Private Sub UpdateDiff(ddx As MelreDorContext)
+        OpeningDifference = OpeningBalanceBank - OpeningBalanceSystem
+        ClosingDifference = ClosingBalanceBank - ClosingBalanceSystem
+        If ddx Is Nothing OrElse Not glaccountno.HasValue OrElse Not Transactions.IsLoaded Then Exit Sub
+        Dim runbank As Decimal = OpeningBalanceBank
+        Dim rungl As Decimal = OpeningBalanceSystem
+        For Each row In Transactions.asList.OrderBy(Function(t) t.datum)
+            runbank += row.amount
+            rungl += row.DetailAmountSum()
+            row.RunningTotalBank = runbank
+            row.RunningTotalGL = rungl
+            row.RunningRealGL = BalanceAt(ddx, row)
+            row.RunningRealGLDiff = DiffAt(ddx, row)
+        Next
+    End Sub
 
     ''' <summary>
     ''' Bank amounts are negated and added to the ledger movement for the same date, so matching

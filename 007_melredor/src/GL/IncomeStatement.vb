@@ -77,7 +77,7 @@ Public Class IncomeStatement
     Public Property EstimatedOtherIncomes As Decimal
     Public Property EstimatedOtherExpenses As Decimal
 
-    Public Sub New(pStart As DateTime, pEnd As DateTime, _branchno As Integer?, _
+    Public Sub New(pStart As DateTime, pEnd As DateTime, Optional _branchno As Integer? = Nothing, _
             Optional pLevel As Integer = 1000, _
             Optional cache As IDictionary(Of String, Object) = Nothing, _
             Optional oddx As MelreDorContext = Nothing, _

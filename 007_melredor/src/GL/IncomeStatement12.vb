@@ -353,6 +353,57 @@ Partial Public Class IncomeStatement12
     Public Property LinkedSalesTotal As StatementEntry
     Public Property LinkedCostOfSalesTotal As StatementEntry
 
+    ''' <summary>
+    ''' Builds the sections in statement order. Linked sales (when period 0 has links) come first:
+    ''' one group per link holding a "sales" and a "cos" line, the group showing sales less cost,
+    ''' followed by the linked sales and linked cost totals. The margin rows are added WithGP.
+    ''' </summary>
+    Private Sub MakeUnifiedList()
+        UnifiedList.Clear()
+
+        If HasLinkedSales Then
+            LinkedSales = _makeSection("Linked Sales", Nothing, Function(row As IncomeStatement) row.LinkedSalesTotal + row.LinkedCostOfSalesTotal)
+            For Each link In Data(0).LinkedSalesCoSAccounts
+                Dim g As New StatementEntry With {.ID = NextID(), .ParentID = LinkedSales.ID, .Name = link.groupingdescription}
+                Dim s As New StatementEntry With {.ID = NextID(), .ParentID = g.ID, .Name = link.SalesDescription, .Tag = "sales"}
+                Dim c As New StatementEntry With {.ID = NextID(), .ParentID = g.ID, .Name = link.CosDescription, .Tag = "cos", .IsExpense = True}
+                For ix = 0 To NPeriods
+                    Dim l = _getlinkedlinkrow(ix, link.linkno)
+                    s.Amounts(ix) = If(l Is Nothing, 0D, l.SalesTotal)
+                    c.Amounts(ix) = If(l Is Nothing, 0D, l.CosTotal)
+                    g.Amounts(ix) = s.Amounts(ix) - c.Amounts(ix)
+                    For Each e In {g, s, c}
+                        e.EndDates(ix) = Data(ix).DateEnd
+                        e.StartDates(ix) = Data(ix).DateStart
+                    Next
+                Next
+                g.Children.Add(s)
+                g.Children.Add(c)
+                LinkedSales.Children.Add(g)
+            Next
+            LinkedSalesTotal = _makeSection("Linked Sales Total", Nothing, Function(row As IncomeStatement) row.LinkedSalesTotal)
+            LinkedCostOfSalesTotal = _makeSection("Linked Cost of Sales Total", Nothing, Function(row As IncomeStatement) row.LinkedCostOfSalesTotal, True)
+        End If
+
+        Sales = _makeSection("Sales", Function(row As IncomeStatement) row.SalesNL, Function(row As IncomeStatement) row.SalesNLTotal)
+        CostOfSales = _makeSection("Cost of Sales", Function(row As IncomeStatement) row.CoSNL, Function(row As IncomeStatement) row.CoSNLTotal, True)
+        GrossProfit = _makeSection("Gross Profit", Nothing, Function(row As IncomeStatement) row.GrossProfit)
+        If WithGP Then GrossProfitMargin = _makeSection("Gross Profit %", Nothing, Function(row As IncomeStatement) row.GrossProfitMargin)
+
+        OperatingIncome = _makeSection("Operating Income", Function(row As IncomeStatement) row.OperatingIncome, Function(row As IncomeStatement) row.OperatingIncomeTotal)
+        OperatingExpenses = _makeSection("Operating Expenses", Function(row As IncomeStatement) row.OperatingExpense, Function(row As IncomeStatement) row.OperatingExpenseTotal, True)
+        NettOperatingProfit = _makeSection("Nett Operating Profit", Nothing, Function(row As IncomeStatement) row.NettOperatingProfit)
+
+        NonOperatingIncome = _makeSection("Non-Operating Income", Function(row As IncomeStatement) row.NonOperatingIncome, Function(row As IncomeStatement) row.NonOperatingIncomeTotal)
+        NonOperatingExpenses = _makeSection("Non-Operating Expenses", Function(row As IncomeStatement) row.NonOperatingExpense, Function(row As IncomeStatement) row.NonOperatingExpenseTotal, True)
+
+        NettProfitBeforeTax = _makeSection("Nett Profit Before Tax", Nothing, Function(row As IncomeStatement) row.NBPT_NettProfitBeforeTax)
+        If WithGP Then NettProfitMargin = _makeSection("Nett Profit %", Nothing, Function(row As IncomeStatement) row.NettProfitMargin)
+        IncomeTaxExpense = _makeSection("Income Tax Expenses", Function(row As IncomeStatement) row.IncomeTaxExpense, Function(row As IncomeStatement) row.IncomeTaxExpenseTotal, True)
+
+        NettProfitAfterTax = _makeSection("Nett Profit After Tax", Nothing, Function(row As IncomeStatement) row.NettProfitAfterTax)
+    End Sub
+
     Public Sub PrintToConsoleUnifiedList()
 
         ' The list is built again here before printing.

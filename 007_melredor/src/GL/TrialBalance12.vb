@@ -522,6 +522,39 @@ Partial Public Class TrialBalance12
 
 
     ''' <summary>
+    ''' Movement section: a header row with, per period, the total of the top-level accounts of the
+    ''' given types in that period's trial balance, plus one subtree per account taken from period 0.
+    ''' </summary>
+    Private Function _makeSection(sectionName As String, gltyps As String(), DebitMinCredit As Boolean) As StatementEntry
+
+        Dim sSection As New StatementEntry
+        sSection.ID = Me.NextID()
+        sSection.IsSectionHeader = True
+        sSection.Name = sectionName
+
+        sSection.HeadingsFromStartDate_MonthYear(Me.DateZero)
+
+        For i = 0 To Me.NPeriods
+            Dim rows = TrialBalanceHistory(i).GLSummaryForDateRange.byType(gltyps)
+            sSection.Amounts(i) = If(DebitMinCredit, rows.Sum(Function(r) r.DebitMinCredit), rows.Sum(Function(r) r.CreditMinDebit))
+            sSection.EndDates(i) = TrialBalanceHistory(i).DateTo
+        Next
+
+        Dim sSectionParent As StatementEntry = sSection
+
+        Me.UnifiedList.Add(sSection)
+
+        For Each row In TrialBalanceHistory(0).GLSummaryForDateRange.byType(gltyps)
+            sSection = _makeStatementEntryFromsGLaccount(sectionName, row, gltyps, DebitMinCredit)
+            sSection.ParentID = sSectionParent.ID
+            sSectionParent.Children.Add(sSection)
+        Next
+
+        Return sSectionParent
+
+    End Function
+
+    ''' <summary>
     ''' The account lines take their amounts from each period's trial balance summary for its date
     ''' range, looked up by account number. They therefore show movement within the period rather
     ''' than a balance at its end.

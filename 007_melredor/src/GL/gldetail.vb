@@ -216,7 +216,7 @@ WHERE
     ''' Matches the exact runtime type only, so a subclass of a listed type throws. Cr_Journal maps
     ''' to two module codes. A Nothing argument throws.
     ''' </summary>
-    Public Shared Function ModulesFor(ob As Common.DDbase) As List(Of String)
+    Public Shared Function ModulesFor(ob As DDbase) As List(Of String)
         If ob Is Nothing Then Throw New Exception("ModulesFor Source Doc Nothing")
 
         Dim r As New List(Of String)

@@ -300,7 +300,7 @@ Public Class sGLaccount_Summary
         Return byType(typsl)
     End Function
 
-    Public Function byTypeSortByName(ByVal typs() As String) As BindingList(Of sGLaccount)
+    Public Function byTypeSortByName(ByVal ParamArray typs() As String) As BindingList(Of sGLaccount)
         Dim typsl As New List(Of String)(typs)
         Return SortByName(byType(typsl))
     End Function
@@ -345,7 +345,7 @@ Public Class sGLaccount_Summary
         Return New BindingList(Of sGLaccount)(sl)
     End Function
 
-    Public Function byTypeNotLinked(ByVal atypes As IEnumerable(Of String)) As BindingList(Of sGLaccount)
+    Public Function byTypeNotLinked(ByVal ParamArray atypes() As String) As BindingList(Of sGLaccount)
         Dim l As New BindingList(Of sGLaccount)
         For Each row In AccountsNotLinked
             If atypes.Contains(row.AccTypeCode) Then

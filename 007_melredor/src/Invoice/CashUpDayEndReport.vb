@@ -67,7 +67,7 @@ Public Class CashUpDayEndReport
                     systillTotal.SystemSalesCash = CDec(systillTotal.SystemSalesCash) + a.amount_cash
                     systillTotal.SystemSalesCard = CDec(systillTotal.SystemSalesCard) + CDec(a.amount_debitcard) + CDec(a.amount_creditcard)
 
-                    Dim invoiceno As New bi(Of Integer)(a.invoiceno)
+                    Dim invoiceno = New With {.invoiceno = a.invoiceno}
                     ' A missing or null discount counts as 0. The amount is made VAT-inclusive at
                     ' the normal output rate, to 2 decimals.
                     Dim discount As Decimal = ddx.getSQLvalueDecimal("SELECT TOTAL_DISCOUNT_AMT FROM INV_INVOICE where invoiceno = @invoiceno", invoiceno).GetValueOrDefault()

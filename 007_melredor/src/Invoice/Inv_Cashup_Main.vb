@@ -14,6 +14,18 @@ Public Class Inv_Cashup_Main
         Inherits melredor.DD.Invoice.Inv_Cashup_Main
         Implements ITransportable, ITransportableDictionary
 
+    ''' <summary>
+    ''' A new, unsaved cash-up (cashupno 0) of the given date for one till (or all when Nothing) and
+    ''' one branch (or all when Nothing).
+    ''' </summary>
+    Public Overloads Sub Init(ddx As MelreDorContext, datum As Date, tillno As Integer?, branchno As Integer?)
+        _ddx = ddx
+        Me.datum = datum
+        Me.asof = datum
+        Me.tillno = tillno
+        Me.branchno = branchno
+    End Sub
+
 #Region " Summary "
     Public Summary As MelreDorBindingList(Of CashupSummary) = Nothing
     Private Function GetSummary(ddx As MelreDorContext) As MelreDorBindingList(Of CashupSummary)
@@ -55,7 +67,7 @@ Public Class Inv_Cashup_Main
             ft = 0
             cb = Me.total
         Else
-            For Each till In ctls
+            For Each till As Inv_Cashup_Till In ctls
                 till.Calc()
                 ft += till.FloatIncrease
                 cb += till.CashToBank
@@ -381,7 +393,7 @@ Public Class Inv_Cashup_Main
             ' Clocking out is on unless the setting is explicitly turned off.
             If ddx.Config.getConfigBool("employee.timeclock.clockout.after_tillcashup_processtoholding", True) Then
                 Dim emps As New List(Of Employees)
-                For Each till In cuma
+                For Each till As Inv_Tillno In cuma
                     ' Till cash-ups may hold tills that did not load.
                     If till Is Nothing Then Continue For
                     If till.employeeno IsNot Nothing Then

@@ -123,7 +123,7 @@ Public Class Inv_Creditnote
                 ICDET.last_purchase_cost = IDET.costprice
             Else
                 ICDET.costprice = ICDET.Stock.CostForValue(ICDET.Stock_Unit)
-                ICDET.last_purchase_cost = ICDET.Stock.CostForValueByValuationMethod(ICDET.Stock_Unit, valuationmethod:="LPUR")
+                ICDET.last_purchase_cost = ICDET.Stock.CostForValueByValuationMethod(ICDET.Stock_Unit, valmethod:="LPUR")
             End If
 
             ICDET.unitprice_exc = IDET.unitprice_exc
@@ -217,9 +217,9 @@ Public Class Inv_Creditnote
         If applyRounding Then
             ' A note with no invoice rounds up, and one against an invoice rounds down.
             If invoiceno Is Nothing Then
-                due = Utils.RoundUpToSetting(_ddx, due_exc)
+                due = RoundUpToSetting(_ddx, due_exc)
             Else
-                due = Utils.RoundDownToSetting(_ddx, due_exc)
+                due = RoundDownToSetting(_ddx, due_exc)
             End If
         Else
             due = due_exc

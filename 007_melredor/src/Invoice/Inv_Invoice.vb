@@ -84,7 +84,7 @@ Public Class Inv_Invoice
             directbank_bankglaccno = ddx.Config.getConfigInt("invoice.payment.eft.bankglaccountno")
         End If
         ' The invoice default currency is used unless it is zero; then the app default applies.
-        currencyno = AppCore.Utils.coalesceNonZero(Of Integer)(ddx.Config.getConfigInt("invoice.currency.default"), ddx.Config.getConfigInt("app.currency.default"))
+        currencyno = AppCore.Utils.coalesceNonZero(ddx.Config.getConfigInt("invoice.currency.default"), ddx.Config.getConfigInt("app.currency.default"))
 
         repno = usereditno
         'check tax stuff is setup correctly
@@ -909,7 +909,7 @@ Public Class Inv_Invoice
         If __CustomRounding Then should_round_down = False
 
         If should_round_down Then
-            due = Utils.RoundDownToSetting(_ddx, due_e)
+            due = RoundDownToSetting(_ddx, due_e)
         Else
             due = due_e
         End If
@@ -3225,7 +3225,7 @@ Public Class Inv_Invoice
         '=================================================================================================================================================
 
 
-        melredor.Invoice.BValidation.AssertCheckAudit(ctxlocal, CInt(auditno))
+        BValidation.AssertCheckAudit(ctxlocal, CInt(auditno))
 
         ' Links the security log, recorded under unique_id before the number existed, to the
         ' invoice number.
@@ -3269,7 +3269,7 @@ Public Class Inv_Invoice
 
 
         'SET SOURCE IM
-        melredor.Invoice.BValidation.AssertNoDuplicateInvoiceNoInInvTillTrans(ctxlocal, Me.invoiceno)
+        BValidation.AssertNoDuplicateInvoiceNoInInvTillTrans(ctxlocal, Me.invoiceno)
         ' Saved again because fields were set after the first save.
         ctxlocal.Save(Me)
 

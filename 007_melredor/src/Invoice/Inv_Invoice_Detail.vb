@@ -307,6 +307,54 @@ Namespace Invoice
         End Sub
 
         ''' <summary>
+        ''' Quote source. The line keeps its quote and quote line, quantity and prices as quoted. A
+        ''' grouper line copies only its heading text. Cost is copied only for NSI items.
+        ''' </summary>
+        Public Sub New(ByVal ddx As MelreDorContext, ByVal qd As melredor.Quote.Quotedetail, ByVal inv As Inv_Invoice)
+            MyBase.New()
+            Init(ddx)
+
+            _temp_quote_detail = qd
+            _temp_rule_actionno = qd.inv_rule_actionno
+
+            If qd.is_grouper Then
+                description = qd.description
+                group_heading = qd.group_heading
+                is_grouper = qd.is_grouper
+            Else
+                Me.is_return = qd.is_return
+                Me.is_tradein = qd.is_tradein
+                Me.stockno = qd.stockno
+                Me.stock_unitno = qd.stock_unitno
+                Me.setInvoice(inv)
+                Reset()
+
+                Me.quoteno = qd.quoteno
+                Me.setQuotedetail(qd)
+                Me.group_heading = qd.group_heading
+
+                Me.vattypeno = qd.vattypeno
+                Me.quantity = qd.quantity
+                Me.discount_perc = qd.discount_perc
+                Me.unitprice_exc = qd.unitprice_exc
+                Me.unitprice_inc = qd.unitprice_inc
+                Me.linetotal_exc = qd.linetotal_exc
+                Me.linetotal_inc = qd.linetotal_inc
+                Me.vatamount = qd.vatamount
+
+                Me.description = qd.description
+                Me.description_long = qd.description_long
+                Me.lookupcode = qd.lookupcode
+                Me.sending_warehouseno = qd.sending_warehouseno
+
+                loadStock(False, False)
+                If Me.Stock.nsiitem Then
+                    Me.costprice = qd.costprice
+                End If
+            End If
+        End Sub
+
+        ''' <summary>
         ''' Copy of another invoice line. Cost is copied only for NSI items.
         ''' </summary>
         Public Sub New(ByVal ddx As MelreDorContext, ByVal jd As Inv_Invoice_Detail, ByVal inv As Inv_Invoice)

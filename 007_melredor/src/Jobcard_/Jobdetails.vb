@@ -7,6 +7,25 @@ Namespace Jobcard_
 Public Class Jobdetails
     Inherits DD.Jobcard_.Jobdetails
     Implements IDetailObject(Of Jobcard)
+    Implements IStockRelatedDetail
+
+    Public Overrides Property stockno As Integer? Implements IStockRelatedDetail.stockno
+        Get
+            Return MyBase.stockno
+        End Get
+        Set(value As Integer?)
+            MyBase.stockno = value
+        End Set
+    End Property
+
+    Public Overrides Property quantity As Decimal Implements IStockRelatedDetail.quantity
+        Get
+            Return MyBase.quantity
+        End Get
+        Set(value As Decimal)
+            MyBase.quantity = value
+        End Set
+    End Property
 
     Public WithEvents Serials As New MelreDorDetailBindingList(Of Jobdetails, Jobcard_Serial)("jobcardetailno", Me, Nothing)
     Public WithEvents Labour As New MelreDorDetailBindingList(Of Jobdetails, Jobcard_Detail_Labour)("jobcardetailno", Me, Nothing)
@@ -691,7 +710,7 @@ Public Class Jobdetails
         If _ddx.Config.getConfigStr("quote.costprice.method", True) = "PRICING" Then
             Me.costprice = Me.Stock.CostForPrice(Nothing, True)
         Else
-            Me.costprice = Me.Stock.CostForValue(Nothing, Nothing)
+            Me.costprice = Me.Stock.CostForValue()
         End If
     End Sub
 
@@ -866,7 +885,7 @@ Public Class Jobdetails
     ''' <summary>
     ''' Errors are cleared first, and checking stops at the first failure.
     ''' </summary>
-    Public Function isValid() As Boolean
+    Public Function isValid() As Boolean Implements IStockRelatedDetail.isValid
         Dim seenSerials As New HashSet(Of String)
         Dim prodrun As St_Bom_Production_Run
 

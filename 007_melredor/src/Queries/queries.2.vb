@@ -25,13 +25,13 @@ Public Class customer_age_analysis_calendar_month_total
 
 #Region "Virtual Properties"
 
-	<IgnoreDataMember()> <System.Text.Json.Serialization.JsonIgnore()> Public ReadOnly Property __qhash As String
+	<IgnoreDataMember()> <Newtonsoft.Json.JsonIgnore()> Public ReadOnly Property __qhash As String
 		Get
 			Return "895e14b097e2ad1fff25be73e6a81f66c5307ec9"
 		End Get
 	End Property
 
-	<IgnoreDataMember()> <System.Text.Json.Serialization.JsonIgnore()> Public Overrides ReadOnly Property __table As String
+	<IgnoreDataMember()> <Newtonsoft.Json.JsonIgnore()> Public Overrides ReadOnly Property __table As String
 		Get
 			Return Nothing
 		End Get
@@ -40,7 +40,7 @@ Public Class customer_age_analysis_calendar_month_total
 	''' <summary>
 	''' The setter discards what is assigned, so this row never carries a key.
 	''' </summary>
-	<IgnoreDataMember()> <System.Text.Json.Serialization.JsonIgnore()> Public Overrides Property __primarykey As Object
+	<IgnoreDataMember()> <Newtonsoft.Json.JsonIgnore()> Public Overrides Property __primarykey As Object
 		Get
 			Return Nothing
 		End Get
@@ -48,7 +48,7 @@ Public Class customer_age_analysis_calendar_month_total
 		End Set
 	End Property
 
-	<IgnoreDataMember()> <System.Text.Json.Serialization.JsonIgnore()> Public Overrides ReadOnly Property __pkcolname As String
+	<IgnoreDataMember()> <Newtonsoft.Json.JsonIgnore()> Public Overrides ReadOnly Property __pkcolname As String
 		Get
 			Return ""
 		End Get
@@ -546,7 +546,7 @@ Public Class customer_age_analysis_calendar_month_total
 #End Region
 
 #Region "SQL"
-	<IgnoreDataMember()> <System.Text.Json.Serialization.JsonIgnore()> Public Overrides ReadOnly Property __SQL_Select_All As String
+	<IgnoreDataMember()> <Newtonsoft.Json.JsonIgnore()> Public Overrides ReadOnly Property __SQL_Select_All As String
 		Get
 			' Day buckets b_7 and b_14 overlap the month buckets rather than extending them, so
 			' the bucket columns do not add up to B_TOTAL. For example, an invoice dated 10 March
@@ -646,7 +646,7 @@ as detailgrouped
 		End Get
 	End Property
 
-	<IgnoreDataMember()> <System.Text.Json.Serialization.JsonIgnore()> Public Overrides ReadOnly Property __SQL_Count_All As String
+	<IgnoreDataMember()> <Newtonsoft.Json.JsonIgnore()> Public Overrides ReadOnly Property __SQL_Count_All As String
 		Get
 			' This wraps the same select text as __SQL_Select_All. A change to one must be copied
 			' to the other, or the count stops matching the rows returned.

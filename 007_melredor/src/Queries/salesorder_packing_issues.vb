@@ -32,7 +32,7 @@ Public Class salesorder_packing_issues
 #Region " Generated Members "
 
     <IgnoreDataMember>
-    <System.Text.Json.Serialization.JsonIgnore>
+    <Newtonsoft.Json.JsonIgnore>
     Public ReadOnly Property __qhash As String
         Get
             Return "c11eac5f4c6795736fe41536369aa2ad307d3e1c"
@@ -40,7 +40,7 @@ Public Class salesorder_packing_issues
     End Property
 
     <IgnoreDataMember>
-    <System.Text.Json.Serialization.JsonIgnore>
+    <Newtonsoft.Json.JsonIgnore>
     Public Overrides ReadOnly Property __table As String
         Get
             Return Nothing
@@ -52,7 +52,7 @@ Public Class salesorder_packing_issues
     ''' primary key.
     ''' </summary>
     <IgnoreDataMember>
-    <System.Text.Json.Serialization.JsonIgnore>
+    <Newtonsoft.Json.JsonIgnore>
     Public Overrides Property __primarykey As Object
         Get
             Return Nothing
@@ -62,7 +62,7 @@ Public Class salesorder_packing_issues
     End Property
 
     <IgnoreDataMember>
-    <System.Text.Json.Serialization.JsonIgnore>
+    <Newtonsoft.Json.JsonIgnore>
     Public Overrides ReadOnly Property __pkcolname As String
         Get
             Return ""
@@ -523,7 +523,7 @@ Public Class salesorder_packing_issues
 
     
         <IgnoreDataMember>
-        <System.Text.Json.Serialization.JsonIgnore>
+        <Newtonsoft.Json.JsonIgnore>
         Public Overrides ReadOnly Property __SQL_Select_All() as String
             Get
                 ' Rows are grouped by item, sending warehouse, packing warehouse and both on-hand
@@ -571,7 +571,7 @@ group by stmaster.stcode,STMASTER.DESCRIPTION1,QU_SALES_ORDER_DETAIL.stockno,STM
         End Property
 
         <IgnoreDataMember>
-        <System.Text.Json.Serialization.JsonIgnore>
+        <Newtonsoft.Json.JsonIgnore>
         Public Overrides ReadOnly Property __SQL_Count_All() as String
             Get
                 ' This wraps the whole select as a derived table, so it counts grouped rows, not

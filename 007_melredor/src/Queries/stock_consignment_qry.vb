@@ -17,7 +17,7 @@ Public Class stock_component_qry
 	''' <summary>
 	''' Get all components
 	''' </summary>
-	Public Shared Function All(ddx As MelreDorContext) As melredor.MelreDor.MelreDorBindingList(Of stock_component)
+	Public Shared Function All(ddx As MelreDorContext) As MelreDorBindingList(Of stock_component)
 
 		Dim dq As New stock_component_qry(ddx)
 		' Run must finish before List is read; each call builds a new query.

@@ -155,7 +155,7 @@ Public Class stock_label_ext
                     mlp.quantity = 1
                     mlp.lotno = l.lotno
                     ddx.Save(mlp)
-                Catch ex As Data.DatabaseException
+                Catch ex As DatabaseException
                     mlp = Nothing 'should already exist, presumably
                 End Try
                 If Not mlp Is Nothing Then

@@ -5,7 +5,7 @@ Imports melredor.Stock
 
 Namespace Queries
 Public Class stock_purchase_planning_ext_qry
-    Inherits Data.MelreDorQuery(Of stock_purchase_planning_ext)
+    Inherits MelreDorQuery(Of stock_purchase_planning_ext)
 
     Public Sub New(ByVal ddx As MelreDorContext)
         MyBase.New(ddx)
@@ -17,7 +17,7 @@ Public Class stock_purchase_planning_ext_qry
     ''' Runs stock_purchase_planning_qry rather than this extended query, so rows carry none of the
     ''' ext members.
     ''' </summary>
-    Public Shared Function All(ByVal ddx As MelreDorContext) As MelreDorBindingList(Of Stock.Forecasting.stock_purchase_planning)
+    Public Shared Function All(ByVal ddx As MelreDorContext) As MelreDorBindingList(Of Queries.stock_purchase_planning)
         Dim q As New stock_purchase_planning_qry(ddx)
         q.Run()
         Return q.List

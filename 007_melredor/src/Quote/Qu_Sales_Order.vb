@@ -536,11 +536,11 @@ Public Class Qu_Sales_Order
 
     Public Sub ResetPrices()
         If is_complete Then Return
-        For Each sln In Details
-            If sln.stockno IsNot Nothing Then
-                If sln.Stock.nsiitem Then
+        For Each soline In Details
+            If soline.stockno IsNot Nothing Then
+                If soline.Stock.nsiitem Then
                 Else
-                    sln.ResetPrice(False)
+                    soline.ResetPrice(False)
                 End If
             End If
         Next

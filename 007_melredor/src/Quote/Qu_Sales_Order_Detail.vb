@@ -58,6 +58,38 @@ Public Class Qu_Sales_Order_Detail
         MyBase.New
     End Sub
 
+    ''' <summary>
+    ''' A sales order line from a quote line: priced by Reset, then the quote's figures win. Nothing
+    ''' is allocated.
+    ''' </summary>
+    Public Sub New(ddx As MelreDorContext, qd As Quotedetail, so As Qu_Sales_Order)
+        MyBase.New
+        Init(ddx)
+        inv_rule_actionno = qd.inv_rule_actionno
+        If qd.is_grouper Then
+            description = qd.description
+            group_heading = qd.group_heading
+            is_grouper = qd.is_grouper
+        Else
+            stockno = qd.stockno
+            setSalesorder(so)
+            stock_unitno = qd.stock_unitno
+            Reset()
+            is_return = qd.is_return
+            is_tradein = qd.is_tradein
+            quantity = qd.quantity
+            vattypeno = qd.vattypeno
+            discount_perc = qd.discount_perc
+            unitprice_exc = qd.unitprice_exc
+            description = qd.description
+            description_long = qd.description_long
+            lookupcode = qd.lookupcode
+            If qd.sending_warehouseno.HasValue Then sending_warehouseno = qd.sending_warehouseno
+            loadStock(False, False)
+            If Me.Stock.nsiitem Then costprice = qd.costprice
+        End If
+    End Sub
+
     Public Sub New(ddx As MelreDorContext, qd As Inv_Invoice_Detail, so As Qu_Sales_Order)
         MyBase.New
         Init(ddx)
@@ -153,6 +185,65 @@ Public Class Qu_Sales_Order_Detail
         End Get
     End Property
 
+
+    ''' <summary>
+    ''' Ordered less invoiced less cancelled, in the line's unit.
+    ''' </summary>
+    Public ReadOnly Property Quantity_left_to_invoice As Decimal
+        Get
+            Return quantity - quantity_invoiced - quantity_cancelled
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The line quantity in base units, as stock levels are kept.
+    ''' </summary>
+    Public ReadOnly Property QuantityInMainUnit As Decimal
+        Get
+            If Not stock_unitno.HasValue Then Return quantity
+            loadStock_Unit(False, False)
+            Return quantity * Stock_Unit.unit_quantity
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' What this line may have allocated: stock on hand in the sending warehouse less job card and
+    ''' component reservations (base units, turned into the line's unit), less what other orders
+    ''' and this order's other lines hold unpacked there, plus what is already packed for this line.
+    ''' Items that hold no stock can have all of it. Never below 0.
+    ''' </summary>
+    Public Function CalcStockAvailToAllocate() As Decimal
+        If Not stockno.HasValue Then Return 0
+        loadStock(False, False)
+        If Stock.serviceitem Or Stock.nsiitem Or Stock.is_discount Then Return Quantity_left_to_invoice
+        Dim unitqty As Decimal = 1
+        If stock_unitno.HasValue Then
+            loadStock_Unit(False, False)
+            If Stock_Unit.unit_quantity <> 0 Then unitqty = Stock_Unit.unit_quantity
+        End If
+        Dim avail As Decimal = (InStock - AllocatedJobcards - AllocatedSalesOrdersWhereThisIsAComponent) / unitqty
+        avail -= (AllocatedOtherSalesOrders - PackedOtherSalesOrders)
+        avail -= (AllocatedThisSalesOrderOtherLines - PackedThisSalesOrderOtherLines)
+        avail += quantity_packed
+        Return Math.Max(0, avail)
+    End Function
+
+    ''' <summary>
+    ''' A stock line cannot have packed below 0 or more than is left to invoice.
+    ''' </summary>
+    Public Function isValidPacking() As Boolean
+        ClearErrors()
+        If is_grouper OrElse Not stockno.HasValue Then Return True
+        If quantity_packed < 0 Then
+            SetColumnError("quantity_packed", "Packed quantity below 0")
+            Return False
+        End If
+        If quantity_packed > Quantity_left_to_invoice Then
+            SetColumnError("quantity_packed", "Packed more than left to invoice")
+            Return False
+        End If
+        Return True
+    End Function
 
     Public ReadOnly Property CompletelyInvoiced As Boolean
         Get
@@ -251,6 +342,17 @@ Public Class Qu_Sales_Order_Detail
     Public Sub setParent(ob As Qu_Sales_Order) Implements IDetailObject(Of Qu_Sales_Order).setParent
         Me.setSalesorder(ob)
     End Sub
+
+    ''' <summary>
+    ''' A heading line needs nothing; a stock line needs its item and unit.
+    ''' </summary>
+    Public Function isValid() As Boolean Implements IStockRelatedDetail.isValid
+        ClearErrors()
+        If is_grouper Then Return True
+        If Not stockno.HasValue Then SetColumnError("stockno", "Stock Item Required") : Return False
+        If Not stock_unitno.HasValue Then SetColumnError("stock_unitno", "Unit Required") : Return False
+        Return True
+    End Function
 
     Public ReadOnly Property StockAvailToAllocate As Decimal
         Get
@@ -421,7 +523,7 @@ Public Class Qu_Sales_Order_Detail
     Private Sub Qu_Sales_Order_Detail_PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Handles Me.PropertyChanged
     End Sub
 
-    Public Shadows Property stockno() As Integer?
+    Public Shadows Property stockno() As Integer? Implements IStockRelatedDetail.stockno
         Get
             Return MyBase.stockno
         End Get
@@ -439,7 +541,7 @@ Public Class Qu_Sales_Order_Detail
         End Set
     End Property
 
-    Public Overrides Property quantity() As Decimal
+    Public Overrides Property quantity() As Decimal Implements IStockRelatedDetail.quantity
         Get
             Return MyBase.quantity
         End Get
@@ -635,7 +737,10 @@ Public Class Qu_Sales_Order_Detail
         End Get
     End Property
 
-    Public WriteOnly Property Markup As Decimal
+    Public Property Markup As Decimal
+        Get
+            Return UtilPricing.CalcMarkupFromExcl(unitprice_exc, CostpriceCurrency)
+        End Get
         Set(markupvalue As Decimal)
             Dim c As Decimal = CostpriceCurrency
             ' For example, a cost of 10 with a markup of 25 gives 12.50, rounded by SmartRound to
@@ -715,7 +820,7 @@ Public Class Qu_Sales_Order_Detail
 #Region "ITransportableDictionary"
 
     Public Function GetTransportableDictionary() As Dictionary(Of String, Object) Implements ITransportableDictionary.GetTransportableDictionary
-        Dim d As Dictionary(Of String, Object) = BunnyBase.DDbase.TransportDictionary(Me)
+        Dim d As Dictionary(Of String, Object) = DDbase.TransportDictionary(Me)
         If stockno IsNot Nothing Then
             loadStock(False, False)
             loadStock_Unit(False, False)

@@ -82,7 +82,7 @@ Partial Public Class Quote
         Calc()
     End Sub
 
-    Public Overloads Sub InitFrom(ddx As MelreDorContext, jc As Service.Qu_Sales_Order)
+    Public Overloads Sub InitFrom(ddx As MelreDorContext, jc As melredor.Quote.Qu_Sales_Order)
         Init(ddx)
         If jc.paytype = "A" Then
             quotepaytype = "A"
@@ -124,6 +124,26 @@ Partial Public Class Quote
         Init(ddx)
         qt.Details.Load()
         AddItemsFromQuoteTemplate(qt)
+    End Sub
+
+    ''' <summary>
+    ''' Appends the template's lines in order: headings as they are, stock lines priced afresh
+    ''' for this quote with the template's quantity and descriptions.
+    ''' </summary>
+    Public Sub AddItemsFromQuoteTemplate(qt As Quote)
+        For Each tl As Quotedetail In qt.Details
+            If tl.is_grouper Then
+                Dim h = addHeadingLine(Details.Count)
+                h.description = tl.description
+                h.group_heading = tl.group_heading
+            ElseIf tl.stockno.HasValue Then
+                Dim d = addLine(_ddx, tl.stockno.Value, tl.stock_unitno)
+                d.quantity = tl.quantity
+                d.description = tl.description
+                d.description_long = tl.description_long
+            End If
+        Next
+        Calc()
     End Sub
 
     Public Sub InitFromInvoice(ddx As MelreDorContext, _

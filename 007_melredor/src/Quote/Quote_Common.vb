@@ -96,6 +96,33 @@ Namespace Quote
 
         End Sub
 
+        ''' <summary>
+        ''' Copies a sales order line as it stands, like InitFromJobcardDetail.
+        ''' </summary>
+        Public Sub InitFrom(ddx As MelreDorContext, qd As Qu_Sales_Order_Detail)
+            Me._ddx = ddx
+
+            Me.is_return = qd.is_return
+            Me.is_grouper = qd.is_grouper
+            Me.description = qd.description
+            Me.group_heading = qd.group_heading
+
+            Me.stockno = qd.stockno
+            Me.stock_unitno = qd.stock_unitno
+            Me.quantity = qd.quantity
+            Me.lookupcode = qd.lookupcode
+            Me.vattypeno = qd.vattypeno
+            Me.sending_warehouseno = qd.sending_warehouseno
+
+            Me.costprice = qd.costprice
+            Me.unitprice_exc = qd.unitprice_exc
+            Me.unitprice_inc = qd.unitprice_inc
+            Me.discount_perc = qd.discount_perc
+            Me.description_long = qd.description_long
+
+            Extra.Add(Me)
+        End Sub
+
         Public Sub InitFrom(ddx As MelreDorContext, qd As melredor.Invoice.Inv_Invoice_Detail, q As Quote)
             Me._ddx = ddx
             Me.setQuote(q)
@@ -243,6 +270,17 @@ Namespace Quote
         End Sub
 
         ''' <summary>
+        ''' A heading line needs nothing; a stock line needs its item and unit.
+        ''' </summary>
+        Public Function isValid() As Boolean Implements IStockRelatedDetail.isValid
+            ClearErrors()
+            If is_grouper Then Return True
+            If Not stockno.HasValue Then SetColumnError("stockno", "Stock Item Required") : Return False
+            If Not stock_unitno.HasValue Then SetColumnError("stock_unitno", "Unit Required") : Return False
+            Return True
+        End Function
+
+        ''' <summary>
         ''' Used to remove a manual discount on Paynow
         ''' </summary>
 
@@ -269,6 +307,22 @@ Namespace Quote
             loadQuote(False, False)
             If Me.Quote.completed Then Exit Sub
             Me.PropertyHasChanged("quantity")
+        End Sub
+
+        ''' <summary>
+        ''' A heading mirrors its description; a stock line keeps its measures in step with the
+        ''' quantity and its totals with every change, and tells its quote.
+        ''' </summary>
+        Private Sub Quotedetail_PropertyChanged(sender As Object, e As PropertyChangedEventArgs)
+            If Me.is_grouper Then
+                If e.PropertyName = "description" Then Me.group_heading = Me.description
+                Return
+            End If
+            If e.PropertyName = "quantity" Then Me.Measures.UpdateFromQuoteDetailQty()
+            If Me.stockno.HasValue AndAlso Me._ddx IsNot Nothing AndAlso Not e.PropertyName.StartsWith("linetotal") AndAlso e.PropertyName <> "vatamount" Then
+                Me.Calc()
+            End If
+            If Me.isloadedQuote() Then Me.Quote.DetailChanged(e.PropertyName)
         End Sub
 
         ''' <summary>
@@ -400,7 +454,10 @@ Namespace Quote
         ''' Price = cost × (100 + markup) / 100, rounded to 2 places. A cost of 10 with markup 25
         ''' gives 12.50.
         ''' </summary>
-        WriteOnly Property Markup As Decimal
+        Property Markup As Decimal
+            Get
+                Return UtilPricing.CalcMarkupFromExcl(Me.unitprice_exc, CostpriceCurrency)
+            End Get
             Set(value As Decimal)
                 Dim ccp As Decimal = CostpriceCurrency
                 Dim v = ccp * (value + 100) / 100

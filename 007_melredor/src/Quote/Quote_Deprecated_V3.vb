@@ -122,6 +122,15 @@ Namespace Quote
         End Sub
 
         ''' <summary>
+        ''' Expresses the quote line's quantity, in base units, in this row's unit.
+        ''' </summary>
+        Public Sub UpdateFromQuoteDetail()
+            If Me.Measureconversion.conversion_factor = 0 Then Exit Sub
+            Dim baseqty As Decimal = Me.Quotedetail.quantity * Me.Quotedetail.Stock_Unit.unit_quantity
+            UpdateFromOther(baseqty, baseqty)
+        End Sub
+
+        ''' <summary>
         ''' Takes base-unit values and expresses them in this row's unit. Events are suspended so
         ''' this does not re-enter the raw_qty handler and loop through the other rows.
         ''' </summary>

@@ -129,6 +129,24 @@ Namespace Stock
          Return Nothing
       End Function
 
+      ''' <summary>
+      ''' A line needs its stock item and unit.
+      ''' </summary>
+      Public Function isValid() As Boolean Implements IStockRelatedDetail.isValid
+         ClearErrors()
+         If Not stockno.HasValue Then SetColumnError("stockno", "Stock Item Required") : Return False
+         If Not unitno.HasValue Then SetColumnError("unitno", "Unit Required") : Return False
+         Return True
+      End Function
+
+      Public Function GetTransportableDictionary() As Dictionary(Of String, Object) Implements ITransportableDictionary.GetTransportableDictionary
+         Return DDbase.TransportDictionary(Me)
+      End Function
+
+      Public Sub LoadFromTransportableDictionary(d As Dictionary(Of String, Object)) Implements ITransportableDictionary.LoadFromTransportableDictionary
+         DDbase.BaseLoadFromTransportableDictionary(Me, d)
+      End Sub
+
       Public Sub Unload()
 
       End Sub

@@ -116,7 +116,7 @@ Namespace Stock
       ''' quantity is the batch size, so each component's extended cost is scaled per unit made. For
       ''' example, batch 4, component 20.00, qty 2 gives 10.00. With no components the result is 0.
       ''' </summary>
-      Public Function EstimateCostToManufacture(qty As Decimal) As Decimal
+      Public Function EstimateCostToManufacture(Optional qty As Decimal = 1) As Decimal
 
          Dim returnS As Decimal
          Dim itmcostvalue As Decimal

@@ -5,14 +5,14 @@ Imports System.Xml.Linq
 Namespace Stock
 
 Public Class St_Bill_Of_MaterialMaintenance
-    Inherits ddsystem.MaintenanceBase
+    Inherits MaintenanceBase
     Public Overrides ReadOnly Property TaskName As String
         Get
             Return "BoM Maintenance"
         End Get
     End Property
 
-    Public Overrides Sub Run(ddx As DD.MelreDorContext)
+    Public Overrides Sub Run(ddx As MelreDorContext)
 
         ReportProgress(0, "Cleanup old BoM for non BoM items")
         ' Also catches BoMs with no stock master row, because the left join leaves bom null for

@@ -571,6 +571,28 @@ Partial Public Class St_Bom_Production_Run
 #Region "Processing"
 
     ''' <summary>
+    ''' Posts the run and then recalculates the levels and average cost of the finished item and
+    ''' its components. A recipe run, made on the fly for an invoice or another run, is posted
+    ''' inside its caller's save without the run's own validation (it is never approved).
+    ''' </summary>
+    Public Sub Process(ddx As MelreDorContext, Optional IsRecipeRun As Boolean = False, Optional cb As Action(Of String) = Nothing)
+        If is_complete Then Throw New InvalidBizException("Already Completed")
+        If Not IsRecipeRun AndAlso Not IsValid() Then Throw New InvalidBizException(_error)
+        _Process(ddx)
+        Dim stocknos As New List(Of Integer?)
+        For Each comp As St_Bom_Production_Run_Component In Components
+            If Not stocknos.Contains(comp.stockno) Then stocknos.Add(comp.stockno)
+        Next
+        If Not stocknos.Contains(stockno) Then stocknos.Add(stockno)
+        Dim i As Integer = 0
+        For Each sno In stocknos
+            i += 1
+            If cb IsNot Nothing Then cb(String.Format("Calc Stock Level: {0} of {1}", i, stocknos.Count))
+            StMasterStatic.CalcStockLevels(ddx, sno, True)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' All postings happen between BeginSave and EndSave. When manufacturing, component stock is
     ''' credited and the finished item is debited with the same total. Breaking up reverses this.
     ''' Either way the two sides of the audit match.
@@ -821,7 +843,7 @@ Partial Public Class St_Bom_Production_Run
 
         ' This runs before is_complete, production_date and auditno are set. If it throws, the run
         ' is not marked complete.
-        AppCore.BValidation.AssertCheckAudit(ddx, auditno)
+        BValidation.AssertCheckAudit(ddx, auditno)
         is_complete = True
         production_date = DateTime.Now
         Me.auditno = auditno

@@ -4,7 +4,7 @@ Imports ServiceStack.Text
 Imports Newtonsoft.Json
 
 Namespace Stock
-    Public Class St_Goods_Receiving
+    Partial Public Class St_Goods_Receiving
         Inherits DD.Stock.St_Goods_Receiving
         Implements IHasDocImage, IHasDocImageHelperSupport
         Public WithEvents Details As MelreDorDetailBindingList(Of St_Goods_Receiving, St_Goods_Receiving_Detail)

@@ -193,7 +193,7 @@ Public Class St_Goods_Receiving_Detail
                 With __itemforSellPriceDiffPerc
                     .loadMain_Unit(False)
                     With .Main_Unit
-                        ._Stock = __itemforSellPriceDiffPerc
+                        .setStock(__itemforSellPriceDiffPerc)
                         .Stock.avecopr = Me.costprice
                         .Stock.supplistprice = Me.costprice
                         .pricetype = "M"
@@ -813,10 +813,10 @@ Public Class St_Goods_Receiving_Detail
         End If
         Dim goodstockItemUnit As Stock_Unit_Price = Nothing
         goodstockitem.Units.Load()
-        For Each unit In goodstockitem.Units
-            If unit.unit_name = detail.Unit.unit_name Then
-                If unit.unit_quantity = detail.Unit.unit_quantity Then
-                    goodstockItemUnit = unit
+        For Each u In goodstockitem.Units
+            If u.unit_name = detail.Unit.unit_name Then
+                If u.unit_quantity = detail.Unit.unit_quantity Then
+                    goodstockItemUnit = u
                     Exit For
                 End If
             End If
@@ -836,7 +836,7 @@ Public Class St_Goods_Receiving_Detail
             detailQty = Math.Abs(detail.quantity_arrived) * -1
         End If
 
-        Dim stdetQ As New Firebase.MelreDorQuery(Of Firebase.Stdetail)(ddx)
+        Dim stdetQ As New MelreDorQuery(Of Stdetail)(ddx)
         stdetQ.AddWhere("auditno", detail.Grv.auditno)
         stdetQ.AddWhere("stockno", detail.stockno)
         stdetQ.AddWhere("qty", detailQty)

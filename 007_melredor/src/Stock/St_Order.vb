@@ -330,6 +330,20 @@ Partial Public Class St_Order
 
     End Sub
 
+    ''' <summary>
+    ''' Recalculates the stock levels of every item on the order, each in a save of its own,
+    ''' reporting each item to cb.
+    ''' </summary>
+    Public Sub UpdateStockLevels(ddx As MelreDorContext, Optional cb As Action(Of String) = Nothing)
+        Details.Load(ddx)
+        Dim i As Integer = 0
+        For Each d As St_Order_Detail In Details
+            i += 1
+            If cb IsNot Nothing Then cb(String.Format("Updating stock levels {0} of {1}", i, Details.Count))
+            StMasterStatic.CalcStockLevels(ddx, d.stockno)
+        Next
+    End Sub
+
     Public Sub CheckPartialArrivedStatus()
         If is_cancelled Then Exit Sub
 
@@ -553,7 +567,7 @@ Partial Public Class St_Order
 
     End Sub
 
-    Public Function findOrAddLine(stockno As Integer, unitno As Integer?) As St_Order_Detail
+    Public Function findOrAddLine(stockno As Integer, Optional unitno As Integer? = Nothing) As St_Order_Detail
 
         For Each d As St_Order_Detail In Details
             If d.stockno = stockno Then

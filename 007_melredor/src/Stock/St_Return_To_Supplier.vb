@@ -418,6 +418,17 @@ Partial Public Class St_Return_To_Supplier_Detail
     End Sub
 
     ''' <summary>
+    ''' A line needs its stock item, unit and a quantity above 0.
+    ''' </summary>
+    Public Function isValid() As Boolean Implements IStockRelatedDetail.isValid
+        ClearErrors()
+        If Not stockno.HasValue Then SetColumnError("stockno", "Stock Item Required") : Return False
+        If Not unitno.HasValue Then SetColumnError("unitno", "Unit Required") : Return False
+        If quantity <= 0 Then SetColumnError("quantity", "Return qty 0 or below") : Return False
+        Return True
+    End Function
+
+    ''' <summary>
     ''' Used for real time updates on serial tab
     ''' </summary>
     ''' <param name="sender"></param>

@@ -83,7 +83,7 @@ Public Class StMasterRecalcMaintenance
 
             ddx.Save(stmaster)
             Stock_Global_Level.Update(ddx, stmaster.stockno)
-        Catch ex As DD.DatabaseConstraintException
+        Catch ex As DatabaseConstraintException
             ' A constraint violation is rethrown as a plain Exception whose message names the
             ' item.
             If ex.ConstraintName = "U_BARCODE_STMASTER" Then

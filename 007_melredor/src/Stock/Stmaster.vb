@@ -1097,10 +1097,10 @@ End
         Dim wl As Stock_warehouse_level = getWarehouseLevel(whno)
         Return wl.quantity_reserved
     End Function
-    Public Function Calculated_InStock_Warehouse(ByVal ddx As MelreDorContext, ByVal warehouseno As Integer?, asof As DateTime?, Optional ByVal asof_edit As DateTime? = Nothing, Optional ByVal end_auditno As Integer? = Nothing) As Decimal
+    Public Function Calculated_InStock_Warehouse(ByVal ddx As MelreDorContext, Optional ByVal warehouseno As Integer? = Nothing, Optional Datum As DateTime? = Nothing, Optional ByVal asof_edit As DateTime? = Nothing, Optional ByVal EndAuditno As Integer? = Nothing) As Decimal
         If Me.nsiitem Or Me.serviceitem Or Me.is_discount Then Return 0
 
-        Dim d = StMasterStatic.Calculate_StockOnHand(ddx, Me.stockno, warehouseno, asof, asof_edit, end_auditno)
+        Dim d = StMasterStatic.Calculate_StockOnHand(ddx, Me.stockno, warehouseno, Datum, asof_edit, EndAuditno)
         Return d
     End Function
 
@@ -2777,7 +2777,7 @@ group by ST_BILL_OF_MATERIAL.stockno
     ''' A customer's tax override applies only when the code is the item's own. A code missing from
     ''' the tax system is replaced with its Similar code.
     ''' </summary>
-    Public Function VatNoForSale(ByVal ts As melredor.Common.C_Tax_System, ByVal customer As Customer.Dbmaster, Optional ByVal IsTradeInSell As Boolean = False, Optional ByVal IsTradeInLine As Boolean = False) As Integer
+    Public Function VatNoForSale(ByVal ts As melredor.Common.C_Tax_System, Optional ByVal customer As Customer.Dbmaster = Nothing, Optional ByVal IsTradeInSell As Boolean = False, Optional ByVal IsTradeInLine As Boolean = False) As Integer
 
 
         Dim r As Integer

@@ -413,7 +413,7 @@ Partial Public Class St_Adjustment
         Me.SuspendPropertyChangeEvent()
         ' Init runs first, so values loaded from the dictionary replace its defaults.
         Me.Init(_ddx)
-        DD.DDbase.BaseLoadFromTransportableDictionary(Me, d)
+        DDbase.BaseLoadFromTransportableDictionary(Me, d)
 
 
         For Each lineDict As Dictionary(Of String, Object) In CType(d("[lines]"), System.Collections.IEnumerable)

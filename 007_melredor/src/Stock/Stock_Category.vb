@@ -13,9 +13,9 @@ End Class
 ''' Category links of one stock item, edited as tick marks on the full list of groups.
 ''' </summary>
 Public Class propStock_Category
-    Inherits MelreDorDetailBindingList(Of melredor.Stmaster, melredor.Stock.Stock_Category)
+    Inherits MelreDorDetailBindingList(Of melredor.Stock.Stmaster, melredor.Stock.Stock_Category)
     Private _list As MelreDorBindingList(Of Stgroups) = Nothing
-    Public Sub New(ByVal stm As melredor.Stmaster)
+    Public Sub New(ByVal stm As melredor.Stock.Stmaster)
         MyBase.New("stockno", stm)
     End Sub
     Public Sub SetList(ByVal nl As MelreDorBindingList(Of Stgroups))

@@ -237,6 +237,8 @@ st.stockno IN (@where@)
         End If
 
         Dim locddx = newMelreDorContext()
+        ' The take is posted through locddx, so its audit number is checked there.
+        _ddx = locddx
 
         Dim mp As Integer = 0
 
@@ -387,8 +389,8 @@ st.stockno IN (@where@)
                     ' the group's stock adjustment account, then the configured default. The same
                     ' amount goes to the stock account below, so every line feeds a balancing
                     ' pair.
-                    negative_accList.Add(Utils.coalesce(adjustmentaccountno, stdetail.Stock.Group.accountno_stockadj, GLStockAdjust), stdetail.Amount, 0)
-                    posting_accList.Add(Utils.coalesce(stdetail.Stock.Group.accountno_stock, GLStock), stdetail.Amount, 0)
+                    negative_accList.Add(Utils.coalesce(adjustmentaccountno, stdetail.Stock.Group.accountno_stockadj, GLStockAdjust), stdetail.Amount, 0, 0)
+                    posting_accList.Add(Utils.coalesce(stdetail.Stock.Group.accountno_stock, GLStock), stdetail.Amount, 0, 0)
 
                 End If
 
@@ -480,7 +482,7 @@ st.stockno IN (@where@)
         row_total = ToProcessList.Count
         mp = 0
 
-        For Each stock In ToProcessList
+        For Each stk In ToProcessList
             row_count += 1
             perc = row_count / row_total * 100
             RaiseEvent ProcessProgress(perc, $"Calc Stock Level: {row_count} of {row_total}")
@@ -491,13 +493,13 @@ st.stockno IN (@where@)
             While passed = False
                 Try
                     locddx.BeginSave(True, True)
-                    stock._ddx = locddx
-                    stock.UpdateStockLevels(locddx, False, warehouseno)
+                    stk._ddx = locddx
+                    stk.UpdateStockLevels(locddx, False, warehouseno)
 
 
-                    stock.avecopr = stock.Calculate_AverageCostPrice(locddx)
+                    stk.avecopr = stk.Calculate_AverageCostPrice(locddx)
 
-                    locddx.Save(stock)
+                    locddx.Save(stk)
                     locddx.EndSave(True)
                     passed = True
                     ' The backoff restarts for the next item after a success.
@@ -551,11 +553,11 @@ st.stockno IN (@where@)
 
     Public Function getDocImages() As MelreDorBindingList(Of Common.C_Document_Image) Implements IHasDocImage.getDocImages
         Me.Images.Load()
-        Return melredor.Common.DDimageSupport.getDocImagesHelper(Of Stock_Take_Image)(Me.Images)
+        Return DDimageSupport.getDocImagesHelper(Of Stock_Take_Image)(Me.Images)
     End Function
 
     Public Sub saveDocImages(dimgs As ComponentModel.BindingList(Of Common.C_Document_Image)) Implements IHasDocImage.saveDocImages
-        Common.DDimageSupport.saveDocImagesHelper(Of Stock_Take_Image, Stock_Take)(_ddx, dimgs, Me.Images, Me)
+        DDimageSupport.saveDocImagesHelper(Of Stock_Take_Image, Stock_Take)(_ddx, dimgs, Me.Images, Me)
     End Sub
 
     Public Function NewImage(img As Common.C_Document_Image) As Object Implements IHasDocImageHelperSupport.NewImage

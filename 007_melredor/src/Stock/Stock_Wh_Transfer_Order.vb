@@ -288,6 +288,185 @@ Public Class Stock_Wh_Transfer_Order
     End Sub
 
     ''' <summary>
+    ''' Sends the order: each line's sent quantity leaves the sending warehouse and, with a
+    ''' transit warehouse, goes into transit. An external order posts its value from the item
+    ''' group's stock account to the external account. Approval is checked only when asked, so
+    ''' orders made and moved in one step (packing) can send. Levels are recalculated per item
+    ''' after the commit.
+    ''' </summary>
+    Public Sub Send(ByVal ddx As MelreDorContext, Optional ByVal ApprovalCheck As Boolean = False)
+        If is_sent Then Throw New InvalidBizException("Already Sent")
+        _ddx = ddx
+        Details.Load(ddx)
+        If Not isValid(ApprovalCheck) Then Throw New InvalidBizException([Error])
+        Try
+            ddx.BeginSave()
+            ddx.Save(Me)
+            Dim an As Integer = CInt(ddx.getAuditNo("WTO"))
+            For Each line In Details
+                If line.quantity_sent = 0 Then Continue For
+                MoveStock(ddx, an, line, sending_warehouseno, -line.quantity_sent, "Transfer Sent")
+                If is_external Then
+                    PostExternal(ddx, an, line, -line.quantity_sent)
+                ElseIf transit_warehouseno.HasValue Then
+                    MoveStock(ddx, an, line, transit_warehouseno, line.quantity_sent, "Transfer In Transit")
+                End If
+                MoveSerials(ddx, line, False, If(is_external, Nothing, transit_warehouseno))
+            Next
+            is_sent = True
+            send_datetime = DateTime.Now
+            send_userno = ddx.ActiveUserNo
+            If Not auditno.HasValue Then auditno = an
+            BValidation.AssertCheckAudit(ddx, an)
+            ddx.Save(Me)
+            Details.Save(ddx)
+            ddx.EndSave()
+        Catch ex As Exception
+            is_sent = False
+            ddx.RollbackTransaction()
+            Throw
+        End Try
+        UpdateLevels(ddx)
+    End Sub
+
+    ''' <summary>
+    ''' Receives the order: each line's received quantity (the sent quantity when none is given)
+    ''' comes into the receiving warehouse; what was sent leaves transit, and a difference
+    ''' between received and sent is taken from, or given back to, the sending warehouse. An
+    ''' external order needs no send and posts its value from the external account to stock.
+    ''' </summary>
+    Public Sub Receive(ByVal ddx As MelreDorContext, Optional ByVal ApprovalCheck As Boolean = False)
+        If is_received Then Throw New InvalidBizException("Already Received")
+        If Not is_sent AndAlso Not is_external Then Throw New InvalidBizException("Not Sent")
+        _ddx = ddx
+        Details.Load(ddx)
+        For Each line In Details
+            If line.quantity_received = 0 Then
+                line.quantity_received = line.quantity_sent
+                For Each sr As Stock_Wh_Transfer_Serial In line.Serials
+                    sr.is_received = True
+                Next
+            End If
+        Next
+        If Not isValid(ApprovalCheck) Then Throw New InvalidBizException([Error])
+        Try
+            ddx.BeginSave()
+            ddx.Save(Me)
+            Dim an As Integer = CInt(ddx.getAuditNo("WTO"))
+            For Each line In Details
+                If is_external Then
+                    If line.quantity_received = 0 Then Continue For
+                    MoveStock(ddx, an, line, receiving_warehouseno, line.quantity_received, "Transfer Received")
+                    PostExternal(ddx, an, line, line.quantity_received)
+                Else
+                    If transit_warehouseno.HasValue AndAlso line.quantity_sent <> 0 Then
+                        MoveStock(ddx, an, line, transit_warehouseno, -line.quantity_sent, "Transfer Out Of Transit")
+                    End If
+                    If line.quantity_received <> 0 Then
+                        MoveStock(ddx, an, line, receiving_warehouseno, line.quantity_received, "Transfer Received")
+                    End If
+                    If line.QtyDiff <> 0 Then
+                        MoveStock(ddx, an, line, sending_warehouseno, line.QtyDiff, "Transfer Difference")
+                    End If
+                End If
+                MoveSerials(ddx, line, True, receiving_warehouseno)
+            Next
+            is_received = True
+            receive_datetime = DateTime.Now
+            receive_userno = ddx.ActiveUserNo
+            If Not auditno.HasValue Then auditno = an
+            BValidation.AssertCheckAudit(ddx, an)
+            ddx.Save(Me)
+            Details.Save(ddx)
+            ddx.EndSave()
+        Catch ex As Exception
+            is_received = False
+            ddx.RollbackTransaction()
+            Throw
+        End Try
+        UpdateLevels(ddx)
+    End Sub
+
+    ''' <summary>
+    ''' One WTO movement of the line's item at its cost price: incoming rows are debits, outgoing
+    ''' rows credits.
+    ''' </summary>
+    Private Sub MoveStock(ddx As MelreDorContext, an As Integer, line As Stock_Wh_Transfer_Order_Detail, warehouseno As Integer?, qty As Decimal, description As String)
+        line.loadStock(False, False)
+        Dim sd As New Stdetail
+        sd.auditno = an
+        sd.module_ = "WTO"
+        sd.docrefno = orderno
+        sd.stdate = Date.Today
+        sd.editdate = DateTime.Now
+        sd.usereditno = ddx.ActiveUserNo
+        sd.branchno = If(qty < 0, sending_branchno, receiving_branchno)
+        sd.warehouseno = warehouseno
+        sd.stockno = line.stockno
+        sd.unitno = line.unitno
+        sd.lotno = line.lotno
+        sd.qty = qty
+        sd.costprice = line.costprice
+        sd.description = String.Format("{0} #{1}", description, orderno)
+        sd.is_consignment = line.Stock.is_consignment
+        Dim value As Decimal = Utils.SmartRound(Math.Abs(qty * line.costprice), 2)
+        If qty > 0 Then sd.debit = value Else sd.credit = value
+        ddx.Save(sd)
+    End Sub
+
+    ''' <summary>
+    ''' The value of an external movement: stock in debits the item group's stock account and
+    ''' credits the external account; stock out the other way round.
+    ''' </summary>
+    Private Sub PostExternal(ddx As MelreDorContext, an As Integer, line As Stock_Wh_Transfer_Order_Detail, qty As Decimal)
+        If line.Stock.is_consignment Then Return
+        Dim value As Decimal = Utils.SmartRound(Math.Abs(qty * line.costprice), 2)
+        If value = 0 Then Return
+        line.Stock.loadGroup(False, False)
+        Dim stockacc As Integer = Utils.coalesce(line.Stock.Group.accountno_stock, ddx.Config.GL_Stock)
+        Dim stockin As Boolean = qty > 0
+        For Each acc In {stockacc, external_accountno.Value}
+            Dim gl As New GL.Gldetail
+            gl.auditno = an
+            gl.module_ = "WTO"
+            gl.docrefno = orderno
+            gl.accountno = acc
+            gl.gldate = Date.Today
+            gl.editdate = DateTime.Now
+            gl.usereditno = ddx.ActiveUserNo
+            gl.branchno = If(stockin, receiving_branchno, sending_branchno)
+            gl.description = String.Format("External Transfer #{0} {1}", orderno, line.stcode)
+            If (acc = stockacc) = stockin Then gl.debit = value Else gl.credit = value
+            ddx.Save(gl)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Serials of serial-numbered lines follow the stock: on send all rows, on receive the rows
+    ''' marked received, get this order and the warehouse they are now in.
+    ''' </summary>
+    Private Sub MoveSerials(ddx As MelreDorContext, line As Stock_Wh_Transfer_Order_Detail, receiving As Boolean, warehouseno As Integer?)
+        If Not line.Stock.serialno Then Return
+        For Each sr As Stock_Wh_Transfer_Serial In line.Serials
+            If String.IsNullOrWhiteSpace(sr.serial) Then Continue For
+            If receiving AndAlso Not sr.is_received Then Continue For
+            Dim sn = St_Serial_Number.ForSerialAndStockNo(ddx, sr.serial, line.stockno)
+            sn.wh_transfer_orderno = orderno
+            sn.warehouseno = warehouseno
+            ddx.Save(sn)
+        Next
+    End Sub
+
+    Private Sub UpdateLevels(ddx As MelreDorContext)
+        Dim done As New HashSet(Of Integer)
+        For Each line In Details
+            If line.stockno.HasValue AndAlso done.Add(line.stockno.Value) Then
+                StMasterStatic.CalcStockLevels(ddx, line.stockno, is_external)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
     ''' A change to any line marks the order itself as changed.
     ''' </summary>
     Private Sub Details_ItemChanged() Handles Details.ItemChanged
@@ -368,7 +547,7 @@ Public Class Stock_Wh_Transfer_Order
             data("details").add(rowData)
         Next
 
-        Dim json = JsonConvert.SerializeObject(data, Formatting.Indented)
+        Dim json = JsonConvert.SerializeObject(data, Newtonsoft.Json.Formatting.Indented)
 
         ' File.CreateText overwrites an existing file with the same order number.
         Dim fn = System.IO.Path.Combine(foldername, String.Format("STO_{0}.sie", orderno))

@@ -7,7 +7,7 @@ Namespace Stock
 ''' </summary>
 Public Class Stock_Wh_Transfer_Order_Detail
     Inherits Global.melredor.DD.Stock.Stock_Wh_Transfer_Order_Detail
-    Implements DD.IDetailObject(Of Stock_Wh_Transfer_Order)
+    Implements IDetailObject(Of Stock_Wh_Transfer_Order)
 
     Public WithEvents Serials As New propWTSerial(Me)
 
@@ -78,7 +78,7 @@ Public Class Stock_Wh_Transfer_Order_Detail
         End Get
     End Property
 
-    Public Sub setParent(ob As Stock_Wh_Transfer_Order) Implements DD.IDetailObject(Of Stock_Wh_Transfer_Order).setParent
+    Public Sub setParent(ob As Stock_Wh_Transfer_Order) Implements IDetailObject(Of Stock_Wh_Transfer_Order).setParent
         setOrder(ob)
     End Sub
 

@@ -3,13 +3,13 @@ Imports AppCore
 Namespace Stock
 Public Class Stock_Wh_Transfer_Serial
     Inherits Global.melredor.DD.Stock.Stock_Wh_Transfer_Serial
-    Implements DD.IDetailObject(Of Stock_Wh_Transfer_Order_Detail)
+    Implements IDetailObject(Of Stock_Wh_Transfer_Order_Detail)
 
 
     ''' <summary>
     ''' Sets the line this serial belongs to.
     ''' </summary>
-    Public Sub setParent(ob As Stock_Wh_Transfer_Order_Detail) Implements DD.IDetailObject(Of Stock_Wh_Transfer_Order_Detail).setParent
+    Public Sub setParent(ob As Stock_Wh_Transfer_Order_Detail) Implements IDetailObject(Of Stock_Wh_Transfer_Order_Detail).setParent
         setDetail(ob)
     End Sub
 

@@ -59,22 +59,21 @@ Public Class CrMasterExtended
             _trans_active = True
         End If
 
-        Dim pr As New ParallelRunner
-        pr.UseSavepoints = False
-        pr.RowsPerTransaction = 99999999
-        If cb IsNot Nothing Then
-            AddHandler pr.Progress, Sub(percP As Decimal, ByVal msgP As String)
-                                        cb(msgP)
-                                    End Sub
-        End If
-
-        Dim errors As List(Of Exception) = pr.RunPara(Of supplier_main_lookup)(ddx, cl.List,
-            Sub(lddx As MelreDorContext, ByRef cust As supplier_main_lookup)
+        Dim pr As New MPCDBTaskList(Of supplier_main_lookup)(cl.List,
+            Sub(lddx As MelreDorContext, cust As supplier_main_lookup)
                 Dim statement = CrMasterExtended.AgeAnalysis(lddx, cust.creditorno, asof)
                 If statement IsNot Nothing Then
                     ageanalysislist.Add(statement)
                 End If
             End Sub)
+        pr.UseSavepoints = False
+        If cb IsNot Nothing Then
+            AddHandler pr.Progress, Sub(percP As Integer, ByVal msgP As String)
+                                        cb(msgP)
+                                    End Sub
+        End If
+        pr.Run(ddx)
+        Dim errors As List(Of Exception) = pr.Exceptions
         ' Only the first collected error is rethrown. Any later errors are not reported.
         For Each ex In errors
             Throw ex

@@ -372,7 +372,7 @@ Public Class Crstatus
     End Function
 
     Public Function GetLocalIDByTransportID(ddx As MelreDorContext, id As String) As Object Implements ITransportable.GetLocalIDByTransportID
-        Return ddx.GetLocalIDByTransportIDBySingleColumn(Of Crstatus)(id, "description")
+        Return TransportableHelper.GetLocalIDByTransportIDBySingleColumn(Of Crstatus)(ddx, id, "description")
     End Function
 #End Region
 End Class

@@ -114,7 +114,7 @@ Namespace DearInventory
             Return s.ToLowerInvariant.Trim
         End Function
 
-        Public Overrides Sub Run(ddx As MelreDorContext)
+        Public Overrides Sub Run(ddx As MelreDorContext) Implements IScheduledTask.Run
             ReportProgress(0, "Init")
             ' Init is repeated here because the scheduler may build the task with the
             ' parameterless constructor. This also re-reads the settings on every run.
@@ -140,7 +140,7 @@ Namespace DearInventory
 
             ReportProgress(1, "Build Lookup Table")
             Dim lookup As New Concurrent.ConcurrentDictionary(Of String, Integer)
-            Dim dt As List(Of Dictionary(Of String, Object)) = ddx.getSQLvalues("SELECT supplier_stcode,stockno FROM Stock_Supplier WHERE supplierno = @supplierno", New sqlparam(Of Integer)(supplierno))
+            Dim dt As List(Of Dictionary(Of String, Object)) = ddx.getSQLvalues("SELECT supplier_stcode,stockno FROM Stock_Supplier WHERE supplierno = @supplierno", New With {.supplierno = supplierno})
             For Each d As Dictionary(Of String, Object) In dt
                 ' Codes are keyed lower-cased and trimmed. If two rows normalise to the same code,
                 ' the later row's stockno wins.
@@ -291,6 +291,24 @@ Namespace DearInventory
         Property QuantityToProduce As Int64?
         Property AssemblyInstructionURL As String
         Property AssemblyCostEstimationMethod As String
+    End Class
+
+    ''' <summary>
+    ''' One row of ref/productavailability: a product's stock at one location (and bin or batch).
+    ''' </summary>
+    Public Class ProductAvailability
+        Property ID As String
+        Property SKU As String
+        Property Name As String
+        Property Barcode As String
+        Property Location As String
+        Property Bin As String
+        Property Batch As String
+        Property OnHand As Decimal
+        Property Allocated As Decimal
+        Property Available As Decimal
+        Property OnOrder As Decimal
+        Property InTransit As Decimal
     End Class
 
     Public Class ProductAvailabilityPageResult

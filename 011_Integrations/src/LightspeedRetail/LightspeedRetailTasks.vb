@@ -133,7 +133,7 @@ Namespace LightspeedRetail
         ''' lastupdate is written only when the run was not cancelled. GetRunInfo reads it back as
         ''' LastRun.
         ''' </summary>
-        Public Overrides Sub Run(ddx As MelreDor.MelreDorContext)
+        Public Overrides Sub Run(ddx As MelreDor.MelreDorContext) Implements IScheduledTask.Run
             MyBase.Run(ddx)
             If CancellationRequested Then Return
             ddx.Config.setConfig("integrate.lightspeed.lastupdate", DateTime.Now)
@@ -143,7 +143,7 @@ Namespace LightspeedRetail
         ''' <summary>
         ''' Only the per-task part of the progress is passed to the scheduler.
         ''' </summary>
-        Private Sub _Progress(totalperc As Integer, totalmsg As String, taskperc As Integer, taskmsg As String) Handles MyBase.Progress
+        Private Sub _Progress(totalperc As Integer, totalmsg As String, taskperc As Integer, taskmsg As String) Handles MyBase.ProgressEvent
             RaiseEvent ScheduledTaskProgress(taskperc, taskmsg)
         End Sub
         Public Function GetRunInfo(ddx As MelreDor.MelreDorContext) As ScheduledTaskRunInfo Implements IScheduledTask.GetRunInfo

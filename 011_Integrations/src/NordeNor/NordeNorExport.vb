@@ -110,13 +110,13 @@ Public Class NordeNorScheduledTask
         If Not ddx.Config.getConfigBool("integrate.nordenor.autosync", True) Then Exit Sub
         Dim t = New NordeNorAll
         t.setUISyncContext()
-        AddHandler t.Progress, AddressOf logProgress
-        AddHandler t.Completed, AddressOf logComplete
+        AddHandler t.ProgressEvent, AddressOf logProgress
+        AddHandler t.CompletedEvent, AddressOf logComplete
         AddHandler t.ExceptionHappened, AddressOf logEx
         t.Run(ddx)
     End Sub
 
-    Public Event Progress(totalperc As Integer, totalmsg As String, taskperc As Integer, taskmsg As String) Implements IScheduledTask.Progress
+    Public Event Progress(taskperc As Integer, taskmsg As String) Implements IScheduledTask.Progress
 
     Private Shared Sub logProgress(totalperc As Integer, totalmsg As String, taskperc As Integer, taskmsg As String)
         Console.WriteLine("NordeNor:{0}% {1} - {2}% {3}", totalperc, totalmsg, taskperc, taskmsg)
@@ -137,6 +137,11 @@ Public Class NordeNorFTP
     Inherits MaintenanceBase
     Dim main As NordeNorDay
 
+    ''' <summary>
+    ''' The FTP folder the day files are uploaded to.
+    ''' </summary>
+    Public Shared Property FTPRoot As String = "ftp://exports.example/"
+
     Public Sub New(m As NordeNorDay)
         main = m
     End Sub
@@ -155,7 +160,7 @@ Public Class NordeNorFTP
         For Each fn In main.files
             Dim fs As New IO.FileInfo(fn)
             ReportTaskProgressNonPerc(main.files.Count, i, String.Format("Uploading:{0}", fn))
-            ftpaddress = String.Format("ftp://exports.example/{0}", fs.Name)
+            ftpaddress = String.Format("{0}{1}", FTPRoot, fs.Name)
             Dim request As System.Net.FtpWebRequest = Nothing
             request = CType(System.Net.FtpWebRequest.Create(New Uri(ftpaddress)), System.Net.FtpWebRequest)
             request.Credentials = New System.Net.NetworkCredential(user, pwd)
@@ -293,7 +298,7 @@ Public Class NordeNorSales
             l.Add(bemail)
             w.WriteRow(l)
         Next
-        w.Close()
+        w.Dispose()
     End Sub
 End Class
 End Namespace

@@ -153,6 +153,43 @@ Namespace Prestashop
             End Try
         End Function
 
+        ''' <summary>
+        ''' Uploads the images of the exported items that are not on the shop yet (checked on the shop when
+        ''' VerifyServerSide), each in its own transaction; with VerifyServerSide, images on a product that
+        ''' are no longer linked are removed.
+        ''' </summary>
+        Public Overrides Sub Run(ddx As MelreDorContext)
+            _tempdir = Path.Combine(Path.GetTempPath(), "si-prestashop-images")
+            Directory.CreateDirectory(_tempdir)
+            psmapProduct = ImporterMain.Resolve(Of PrestashopProductExport).Mapping
+            RemoveNotExistOnWebImages(Mapping, ddx)
+
+            Dim rows = ddx.getSQLvalues("select stock_image.stockimageno, stock_image.stockno, stock_image.docimgno from stock_image inner join stmaster on (stmaster.stockno = stock_image.stockno) where stock_image.docimgno is not null and " & ImporterMain.SQLItemsWhere & " order by stock_image.stockno, stock_image.stockimageno")
+            Dim products As New HashSet(Of Integer)
+            Dim n = 0
+            For Each r In rows
+                n += 1
+                Dim img As New pImage(CInt(r("docimgno")), CInt(r("stockno")), CStr(r("stockimageno")))
+                RaiseItemProgress(rows.Count, n, String.Format("Image {0}", img.stockimageno))
+                Try
+                    ddx.BeginSave()
+                    doImage(ddx, img)
+                    ddx.EndSave()
+                Catch ex As Exception
+                    ddx.RollbackTransaction()
+                    ImporterMain.Notices.Enqueue(String.Format("Image {0}: {1}", img.stockimageno, ex.Message))
+                End Try
+                products.Add(img.stockno)
+                If ImporterMain.cts.IsCancellationRequested Then Return
+            Next
+
+            If ImporterMain.VerifyServerSide Then
+                For Each stockno In products
+                    If psmapProduct.ContainsKey(stockno) Then CheckImageOnProduct(psmapProduct(stockno))
+                Next
+            End If
+        End Sub
+
         Public Sub RemoveNotExistOnWebImages(ByRef mapper As Core_Prestashop_LinkMapper, ddx As MelreDorContext)
             'remove images no longer on web
             If ImporterMain.SyncMode = PrestashopSyncModes.FastUpdate Then Exit Sub
@@ -163,9 +200,9 @@ Namespace Prestashop
 
             Dim xr As XElement = ImporterMain.WebGet(ImporterMain.buildAPIUrl("/images/products"), 0, 5)
             Dim webimageids As New List(Of Integer)
-            For Each tr In xr.Descendants("image")
+            For Each trx In xr.Descendants("image")
                 Try
-                    Dim imgid As Integer = tr.Attribute("id").Value
+                    Dim imgid As Integer = trx.Attribute("id").Value
                     webimageids.Add(imgid)
                 Catch ex As Exception
 
@@ -183,9 +220,9 @@ Namespace Prestashop
                 ' images/products path. So the declination ids collected here are image ids, which
                 ' is what the mapper values hold.
                 xr = ImporterMain.WebGet(ImporterMain.buildAPIUrl("/images/products/{0}", imageid), 0, 5)
-                For Each tr In xr.Descendants("declination")
+                For Each trx In xr.Descendants("declination")
                     Try
-                        Dim imgid As Integer = tr.Attribute("id").Value
+                        Dim imgid As Integer = trx.Attribute("id").Value
                         webimagecombinationsids.Add(imgid)
                     Catch ex As Exception
 

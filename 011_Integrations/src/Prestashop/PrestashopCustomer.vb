@@ -77,8 +77,8 @@ order by dbmaster.AKTIEF desc</sql>.Value)
         PrestashopCustomer_Pre(ddx)
         Dim apipath = ImporterMain.buildAPIUrl("/customers/{0}", psID)
         Dim xdoc = ImporterMain.WebGet(apipath, 0, 5)
-        For Each xml In xdoc.Descendants(XML_list_elm)
-            PrestashopCustomer_Process(ddx, xml)
+        For Each xmlitem In xdoc.Descendants(XML_list_elm)
+            PrestashopCustomer_Process(ddx, xmlitem)
         Next
 
 

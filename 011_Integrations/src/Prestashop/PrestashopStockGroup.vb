@@ -44,6 +44,50 @@ Namespace Prestashop
         End Sub
 
 
+        ''' <summary>
+        ''' Exports the stock groups of the exported items, with their parent groups, as categories under
+        ''' the shop's home category; parents go first so each child can name its parent's category.
+        ''' </summary>
+        Public Overrides Sub Run(ByVal ddx As MelreDorContext)
+            Dim PSConfig = ImporterMain.Resolve(Of PrestashopConfig).Mapping
+            Dim home As String = If(PSConfig.ContainsKey("PS_HOME_CATEGORY"), PSConfig("PS_HOME_CATEGORY"), "2")
+            Dim groups As New Dictionary(Of Integer, Stgroups)
+            For Each no In ddx.getSQLScalarValuesInteger("select distinct groupno from stmaster where groupno is not null and " & ImporterMain.SQLItemsWhere, Nothing)
+                Dim g = ddx.Load(Of Stgroups)(no)
+                Do While g IsNot Nothing AndAlso Not groups.ContainsKey(g.groupno)
+                    groups(g.groupno) = g
+                    g = If(g.parentno.HasValue, ddx.Load(Of Stgroups)(g.parentno.Value), Nothing)
+                Loop
+            Next
+            Dim depth = Function(g As Stgroups) As Integer
+                            Dim d = 0
+                            Do While g.parentno.HasValue AndAlso groups.ContainsKey(g.parentno.Value) AndAlso d < 100
+                                g = groups(g.parentno.Value)
+                                d += 1
+                            Loop
+                            Return d
+                        End Function
+
+            RemoveNotExistOnWeb(Mapping, ddx, "category", "categories")
+            Dim n = 0
+            For Each g In groups.Values.OrderBy(depth).ToList
+                n += 1
+                RaiseItemProgress(groups.Count, n, g.description)
+                Dim parentid As String = If(g.parentno.HasValue AndAlso Mapping.ContainsKey(g.parentno.Value), Mapping(g.parentno.Value), home)
+                Dim doc As XDocument = <?xml version="1.0" encoding="UTF-8"?>
+                                       <prestashop xmlns:xlink="http://www.w3.org/1999/xlink">
+                                           <category>
+                                               <id_parent><%= parentid %></id_parent>
+                                               <active>1</active>
+                                               <name><language id="1"><%= string2CatalogName(g.description, 128) %></language></name>
+                                               <link_rewrite><language id="1"><%= string2url(g.description) %></language></link_rewrite>
+                                           </category>
+                                       </prestashop>
+                AddUpdateXML(Mapping, ddx, If(Mapping.ContainsKey(g.groupno), Mapping(g.groupno), Nothing), g.groupno, doc, "category", "categories")
+                If ImporterMain.cts.IsCancellationRequested Then Return
+            Next
+        End Sub
+
         Public Overrides Sub Cleanup(ByVal ddx As MelreDorContext)
             ' The set makes sure each category is deleted only once.
             Dim delIDs As New HashSet(Of String)

@@ -168,8 +168,8 @@ Public Class ShopifyAPIClient
                 ' Only these two spellings of the header name are matched.
                 If header = "Link" Or header = "link" Then
                     Dim vals = res.Headers.Get(header).Split(",")
-                    For Each val In vals
-                        Dim parts = val.Split(";")
+                    For Each linkval In vals
+                        Dim parts = linkval.Split(";")
                         Dim href = parts(0).Trim()
                         ' Each entry looks like <url>; rel="next", and the angle brackets are
                         ' stripped. The next URL comes complete with its own query, so the params

@@ -153,6 +153,7 @@ Public Class ShopifySyncAll
         Tasks.Clear()
         'get all links
         Dim ctx = Core_Link_Main.RetrieveTagged(baseddx, Core_Link_Main.Tag_Shopify)
+        Dim invalid As New SyncNoticeTask
         For Each c In ctx
             Try
                 Dim sync As New ShopifySync(c)
@@ -161,9 +162,10 @@ Public Class ShopifySyncAll
                 Me.addTask(sync)
             Catch bx As InvalidBizException
                 ' An invalid link is reported by name and the other shops still run.
-                Notices.Add(String.Format("{0}:{1}", c.name, bx.Message))
+                invalid.Notices.Add(String.Format("{0}:{1}", c.name, bx.Message))
             End Try
         Next
+        If invalid.Notices.Count > 0 Then Me.addTask(invalid)
         MyBase.Run(baseddx)
     End Sub
 End Class

@@ -77,7 +77,7 @@ Public Class AxizPricelistImportWS_RequestNewFromProxy
 
     Public Overrides Sub Run(ddx As MelreDorContext)
         Dim req As New Request
-        req.password = "TBD"
+        req.password = _password
         Dim reqJson As String = AppCore.DataTransfer.SerializeJson(Of Request)(req, False, False, True)
         Using client As New siWebRestClientWebClient
             client.AllowInsecureSSL = False

@@ -32,7 +32,7 @@ Namespace Woocommerce
 			End Get
 		End Property
 
-		Sub New(s As Integrations.Settings, sl As App.Core_Link_Main)
+		Sub New(s As Settings, sl As App.Core_Link_Main)
 			mybase.New(s, sl)
 		End Sub
 

@@ -74,14 +74,14 @@ Public Class StockUpdateBySKU
                                     ' warehouses are left out of the list.
                                     If locations.Count > 0 Then
                                         iv.locations = New List(Of StockLocationQuantity)
-                                        For Each loc In melredor.Stock.Stock_Warehouse_Level.GetLevels(ddx, s.stockno)
+                                        For Each whlevel In melredor.Stock.Stock_Warehouse_Level.GetLevels(ddx, s.stockno)
                                             For Each assoc In locations
-                                                If assoc.local_id = loc.warehouseno Then
+                                                If assoc.local_id = whlevel.warehouseno Then
                                                     Dim siv As New StockLocationQuantity
                                                     ' A remote_id that CInt can't convert throws, and
                                                     ' the per-product handler records it.
                                                     siv.id = CInt(assoc.remote_id)
-                                                    siv.quantity = Convert.ToInt32(GetLevel(loc).Available)
+                                                    siv.quantity = Convert.ToInt32(GetLevel(whlevel).Available)
                                                     iv.locations.Add(siv)
                                                 End If
                                             Next
@@ -141,12 +141,12 @@ Public Class StockUpdateBySKU
                                 itm.stock_quantity = Convert.ToInt32(level.Available)
                                 If locations.Count > 0 Then
                                     itm.locations = New List(Of StockLocationQuantity)
-                                    For Each loc In melredor.Stock.Stock_Warehouse_Level.GetLevels(ddx, s.stockno)
+                                    For Each whlevel In melredor.Stock.Stock_Warehouse_Level.GetLevels(ddx, s.stockno)
                                         For Each assoc In locations
-                                            If assoc.local_id = loc.warehouseno Then
+                                            If assoc.local_id = whlevel.warehouseno Then
                                                 Dim siv As New StockLocationQuantity
                                                 siv.id = CInt(assoc.remote_id)
-                                                siv.quantity = Convert.ToInt32(GetLevel(loc).Available)
+                                                siv.quantity = Convert.ToInt32(GetLevel(whlevel).Available)
                                                 itm.locations.Add(siv)
                                             End If
                                         Next

@@ -278,7 +278,7 @@ Public Class WooCommerceOrders
 
         ReportProgress(1, String.Format("Update {0}", order.number))
 
-        Dim so As Quote.Qu_Sales_Order = ddx.Load(Of Quote.Qu_Sales_Order)(assoc.local_salesorderno.Value)
+        Dim so As MelreDor.Quote.Qu_Sales_Order = ddx.Load(Of MelreDor.Quote.Qu_Sales_Order)(assoc.local_salesorderno.Value)
 
 
         ' These are the status slugs WooCommerce accepts. The local status description,

@@ -7,7 +7,7 @@ Namespace Zallevik
 ''' </summary>
 Public Class ZenrirenScheduledTask
 Implements IScheduledTask
-	Public Event Progress(totalperc As Integer, totalmsg As String, taskperc As Integer, taskmsg As String) Implements IScheduledTask.Progress
+	Public Event Progress(taskperc As Integer, taskmsg As String) Implements IScheduledTask.Progress
 	
 	Public Function GetRunInfo(ddx as MelreDorContext) As ScheduledTaskRunInfo Implements IScheduledTask.GetRunInfo
 		Dim res = new ScheduledTaskRunInfo

@@ -4,8 +4,6 @@ Imports melredor.App
 Imports melredor.DD
 
 Namespace brisaVex
-#If DEBUG Then
-#Else
 ''' <summary>
 ''' Exists only in non-DEBUG builds. Makes the remote customer list match the locally enabled
 ''' customers: it posts new or changed customers and deletes remote ones no longer enabled.
@@ -39,7 +37,7 @@ Public Class Customer_Publish
 
         progressor.StepOne("Getting Customers...")
 
-        Dim qu As New MelreDorQuery(Of melredor.Customer.Dbmaster)(ddx)
+        Dim qu As New melredor.MelreDorQuery(Of melredor.Customer.Dbmaster)(ddx)
         qu.AddWhere("brisavex_enable", True)
         qu.Run()
 
@@ -102,7 +100,7 @@ Public Class Customer_Publish
 
                 If doUpdate Then
                     Try
-                        client.WebPost(client.BuildURL({"customer", ln.custno}), rootCheck.ToString)
+                        client.WebPost(client.BuildURL("customer", ln.custno), rootCheck.ToString)
                     Catch ex As Exception
                         Exceptions.Add(ex)
                     End Try
@@ -122,7 +120,7 @@ Public Class Customer_Publish
         ' These are remote customers with no enabled local counterpart.
         For Each custno In dic.Keys
             Try
-                client.WebDelete(client.BuildURL({"customer", custno}))
+                client.WebDelete(client.BuildURL("customer", custno))
             Catch ex As Exception
                 Notices.Add(String.Format("Could Not Remove Customer {0}", custno))
                 Exceptions.Add(ex)
@@ -133,5 +131,4 @@ Public Class Customer_Publish
 
     End Sub
 End Class
-#End If
 End Namespace

@@ -6,8 +6,6 @@ Imports melredor.Stock
 Imports melredor.DD
 
 Namespace brisaVex
-#If DEBUG Then
-#Else
 
 ''' <summary>
 ''' The element names form the XML contract with the remote service. Order_Subscribe reads incoming
@@ -38,7 +36,7 @@ Public Class Order_Publish
         Dim progressor As New Progressor(Me)
         Dim etype = melredor.App.Core_Brisavex_Entitytype.Order(ddx)
 
-        Dim qu As New MelreDorQuery(Of melredor.Supplier.Crmaster)(ddx)
+        Dim qu As New melredor.MelreDorQuery(Of melredor.Supplier.Crmaster)(ddx)
         qu.AddWhere("brisavex_enable", True)
         qu.Run()
 
@@ -60,7 +58,7 @@ Public Class Order_Publish
             progressor.Add(orderList.Count)
             For Each order_no In orderList
                 Dim ord = ddx.Load(Of St_Order)(order_no)
-                ord.Details.Load(throwExceptionIfNot1:=False)
+                ord.Details.Load()
 
 
                 Dim payload As New OrderPayload
@@ -108,5 +106,4 @@ Public Class Order_Publish
 
     End Sub
 End Class
-#End If
 End Namespace

@@ -3,8 +3,6 @@ Imports melredor.App
 Imports melredor.DD
 
 Namespace brisaVex
-#If DEBUG Then
-#Else
 
 ''' <summary>
 ''' Imports remote orders as local sales orders. Each remote ID is mapped to its local order so that
@@ -39,7 +37,7 @@ Public Class Order_Subscribe
         progressor.BeginLevel(Nothing)
         progressor.Add(rootXml.Elements("order").Count)
         For Each xitem In rootXml.Elements("order")
-            progressor.StepOne(item:="")
+            progressor.StepOne(msg:="")
             ' The remote ID has the form "custno-ref", e.g. "1042-A17" gives customer 1042 and ref
             ' "A17". An ID without "-" or with a non-numeric customer part throws outside the Try
             ' and stops the run.
@@ -53,9 +51,9 @@ Public Class Order_Subscribe
                 If CancellationRequested Then Exit Sub
                 Continue For
             Else
-                progressor.StepZero(item:=String.Format("Get Order CustRef {0}", remoteOrderNo))
+                progressor.StepZero(msg:=String.Format("Get Order CustRef {0}", remoteOrderNo))
                 xmlstr = client.WebGetNoCache(client.BuildURL({"order", href}))
-                progressor.StepZero(item:=String.Format("Processing Order CustRef {0}", remoteOrderNo))
+                progressor.StepZero(msg:=String.Format("Processing Order CustRef {0}", remoteOrderNo))
 
                 Dim deserializer As New ServiceStack.Text.XmlSerializer
                 Dim payload = deserializer.DeserializeFromString(Of OrderPayload)(xmlstr)
@@ -118,5 +116,4 @@ Public Class Order_Subscribe
 
     End Sub
 End Class
-#End If
 End Namespace

@@ -21,8 +21,6 @@ Public Class PurchaseOrderPayload
     End Class
     <DataMember> Public Property items As New List(Of Item)
 End Class
-#If DEBUG Then
-#Else
 ''' <summary>
 ''' Sends purchase orders flagged as ready for a branch to the "po2po" endpoint. Each order is sent
 ''' once, logged the same way as Order_Publish.
@@ -56,7 +54,7 @@ Public Class PO2PO_Publish
         For Each order_no In orderList
             progressor.StepOne("")
             Dim ord = ddx.Load(Of St_Order)(order_no)
-            ord.Details.Load(throwExceptionIfNot1:=False)
+            ord.Details.Load()
 
 
             Dim payload As New PurchaseOrderPayload
@@ -122,5 +120,4 @@ Public Class PO2PO_Publish
 
     End Sub
 End Class
-#End If
 End Namespace

@@ -1,5 +1,5 @@
 Imports Integrations.brisaVex
-Imports siWebRestClient
+Imports Integrations.siWebRestClient
 Imports ServiceStack.Text
 Imports csharpworkarounds
 Namespace brisaVex

@@ -18,9 +18,9 @@ Public Class Pricelist_Subscribe
         Dim qs = New MelreDorQuery(Of Supplier.Crmaster)(ddx)
         qs.AddWhere("brisavex_enable", True)
         qs.Run()
-        For Each supplier In qs.List
+        For Each supp In qs.List
             Dim import = New brisaVexPricelistImport
-            import.supplier = supplier
+            import.supplier = supp
             ' Hands the controller's cancellation source to the import only when a controller
             ' exists.
             If Not TaskController Is Nothing Then import.cts = TaskController.cts

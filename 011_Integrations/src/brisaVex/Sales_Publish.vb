@@ -34,17 +34,17 @@ Public Class Sales_Publish
         qs.AddWhere("brisavex_enable", True)
         qs.Run()
 
-        For Each supplier In qs.List
+        For Each supp In qs.List
 
             Dim cli = New brisaVexClient
             ' The same API key is passed as both parts of the auth.
-            cli.setAuth(supplier.brisavex_apikey, supplier.brisavex_apikey)
+            cli.setAuth(supp.brisavex_apikey, supp.brisavex_apikey)
             AddHandler cli.Progress, Sub(perc As Integer, status As String) Call qf.StepZero(status)
 
             Dim ety = App.Core_Brisavex_Entitytype.BrisaVexPricelistItem(ddx)
             ' Maps local stock numbers to this supplier's pricelist items; sales lines without a
             ' mapping are not sent.
-            Dim slsub = App.Core_Brisavex_Subscribe.forEntity(ddx, ety, supplier.creditorno)
+            Dim slsub = App.Core_Brisavex_Subscribe.forEntity(ddx, ety, supp.creditorno)
 
 
             Dim salesETY = App.Core_Brisavex_Entitytype.BrisaVexSalesDataDateExportedFor(ddx)

@@ -7,12 +7,32 @@ Imports ServiceStack.Text
 Namespace brisaVex
     Public Class brisaVexPricelistImport
         Inherits DTaskMaster
+        Implements IPricelistImageSource
         Public ImagesToGet As New ConcurrentQueue(Of PricelistImage)
         Public ItemsToImport As New ConcurrentQueue(Of Pricelist_Payload.Item)
         Public tmpdir As String
         Public Property ImportImages As Boolean = True
         Public Property supplier As melredor.Supplier.Crmaster
         Public Property PricelistGenerated As Date = Date.Today
+
+        Private ReadOnly Property ImageSource_ImagesToGet As ConcurrentQueue(Of PricelistImage) Implements IPricelistImageSource.ImagesToGet
+            Get
+                Return ImagesToGet
+            End Get
+        End Property
+        Private ReadOnly Property ImageSource_tmpdir As String Implements IPricelistImageSource.tmpdir
+            Get
+                Return tmpdir
+            End Get
+        End Property
+        ''' <summary>
+        ''' The hub's price lists carry no placeholder image to skip.
+        ''' </summary>
+        Private ReadOnly Property ImageSource_PlaceholderImageSHA1 As String Implements IPricelistImageSource.PlaceholderImageSHA1
+            Get
+                Return Nothing
+            End Get
+        End Property
 
 
         Sub Setup(ByVal baseddx As MelreDorContext)
@@ -45,7 +65,7 @@ Namespace brisaVex
                 addTask(itemstask)
 
                 If ImportImages Then
-                    Dim imgstask As New brisaVexPricelistImport_ImagesTask
+                    Dim imgstask As New PricelistImportWS_ImagesTask
                     imgstask.SharedData = Me
                     addTask(imgstask)
                 End If

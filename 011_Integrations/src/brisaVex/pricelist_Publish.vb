@@ -8,7 +8,7 @@ Imports System.Collections.Generic
 Imports System.ComponentModel
 Imports System.Text.RegularExpressions
 
-Imports siWebRestClient
+Imports Integrations.siWebRestClient
 Imports ServiceStack.Text
 Imports dd = melredor
 Imports melredor.Integrations
@@ -55,13 +55,13 @@ Namespace brisaVex
             ps.Add(pricelistids.Count)
 
             For Each stockno As Integer In pricelistids
-                Dim sq As New MelreDorQuery(Of Pricelist)(ddx)
+                Dim sq As New MelreDorQuery(Of melredor.Stock.Stmaster)(ddx)
                 sq.AddWhere("stockno", stockno)
                 sq.Run()
                 ' Stock items that do not load exactly one pricelist row are left out of the
                 ' payload.
                 If sq.List.Count <> 1 Then Continue For
-                Dim pricelist As Pricelist = sq.List(0)
+                Dim pricelist As melredor.Stock.Stmaster = sq.List(0)
                 Dim itemprice_excl_vat As Decimal = 0
                 Dim itemprice_incl_vat As Decimal
                 Dim unitprice As Stock_Unit_Price = pricelist.Main_Unit
@@ -212,7 +212,7 @@ Namespace brisaVex
                     psp.custom_list4 = csUtil.CleanInvalidXmlChars(pricelist.Custom_List4.description)
                 End If
 
-                For Each dimg As C_Document_Image In pricelist.Images
+                For Each dimg As C_Document_Image In pricelist.getDocImages()
                     ' Image file names are the image's MD5 plus ".jpg", so identical images share
                     ' one server file. UploadPayload rebuilds the same name, and the two must stay
                     ' in step.
@@ -227,7 +227,7 @@ Namespace brisaVex
                 Next
                 ' The image references have been copied into the payload, so the images are
                 ' unloaded before the next item.
-                pricelist.UnloadImages()
+                pricelist.Images.Unload()
 
                 payload.items.Add(psp)
                 ps.StepOne("")

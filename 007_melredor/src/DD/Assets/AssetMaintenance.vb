@@ -13,7 +13,7 @@ Namespace DD.Assets
 	<Serializable> _
 	<DataContract> _
 	Public Class Assetmaintenance
-		Inherits Assets.DDbase
+		Inherits DDbase
 
         Private _assetmaintid As Integer
         Private _branchno As Nullable(Of Integer)

@@ -338,7 +338,7 @@ Public Class C_Branches
 				' the old key and the loaded City untouched. And, not AndAlso, joins the loading
 				' flag and __checkForeignExists, so both are read, but the database lookup is
 				' still skipped when their result is False.
-				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Common.C_Town)(value) Then
+				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Town)(value) Then
 						Throw New DatabaseNotFoundException(String.Format("C_TOWN #{0} Does Not Exist In Database [C_Branches]", value))
 				End If
 				' Drops the held town so that the next read of City fetches the one for the new
@@ -355,7 +355,7 @@ Public Class C_Branches
 	''' Town for cityno, loaded on demand. It is excluded from DataContract and Json.NET output, so
 	''' only the key is serialized.
 	''' </summary>
-	<IgnoreDataMember()> <Browsable(True)> <JsonIgnore()> Public Overridable ReadOnly Property City() As melredor.DD.Common.C_Town			
+	<IgnoreDataMember()> <Browsable(True)> <JsonIgnore()> Public Overridable ReadOnly Property City() As Global.melredor.Common.C_Town			
 		Get
 			' No key means no town; the context is not touched and nothing is loaded.
 			If not _cityno.HasValue Then Return nothing									
@@ -377,7 +377,7 @@ Public Class C_Branches
 		End Get
 		
     End Property
-	Private _City as melredor.DD.Common.C_Town 
+	Private _City as Global.melredor.Common.C_Town 
 	''' <summary>
 	''' Nothing when cityno is unset; otherwise the number as text, so 42 gives "42".
 	''' </summary>
@@ -431,9 +431,9 @@ Public Class C_Branches
 		End If
 B:
 		If cached Then
-			_City = ddx.LoadCached(Of melredor.DD.Common.C_Town)(_cityno)
+			_City = ddx.LoadCached(Of Global.melredor.Common.C_Town)(_cityno)
 		Else
-			_City = ddx.Load(Of melredor.DD.Common.C_Town)(_cityno)
+			_City = ddx.Load(Of Global.melredor.Common.C_Town)(_cityno)
 		End If
 			
 A:
@@ -443,7 +443,7 @@ A:
 	''' PropertyModify, no 0-to-Nothing mapping and no existence check run. Passing Nothing clears
 	''' both the object and the key.
 	''' </summary>
-	Public Sub setCity(ob As melredor.DD.Common.C_Town)
+	Public Sub setCity(ob As Global.melredor.Common.C_Town)
 		Dim dirty As Boolean
 		
 		If isloadedCity Then
@@ -530,7 +530,7 @@ A:
 			
 			
 			If dirty Then
-				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Common.C_Country)(value) Then
+				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Country)(value) Then
 						Throw New DatabaseNotFoundException(String.Format("C_COUNTRY #{0} Does Not Exist In Database [C_Branches]", value))
 				End If
 				' Drops the held country so the next read fetches the one for the new key.
@@ -542,7 +542,7 @@ A:
     	End Set
     End Property
 	Private _countryno as Nullable(Of Integer) 
-	<IgnoreDataMember()><JsonIgnore()><Browsable(True)> Public Overridable ReadOnly Property Country() As melredor.DD.Common.C_Country			
+	<IgnoreDataMember()><JsonIgnore()><Browsable(True)> Public Overridable ReadOnly Property Country() As Global.melredor.Common.C_Country			
 		Get
 			If not _countryno.HasValue Then Return nothing									
 			If _Country is nothing Then 			
@@ -561,7 +561,7 @@ A:
 		End Get
 		
     End Property
-	Private _Country as melredor.DD.Common.C_Country 
+	Private _Country as Global.melredor.Common.C_Country 
 	Public ReadOnly Property countryno_NiceID() as string
 		get
 			If not countryno.HasValue Then Return nothing
@@ -595,9 +595,9 @@ A:
 		End If
 B:
 		If cached Then
-			_Country = ddx.LoadCached(Of melredor.DD.Common.C_Country)(_countryno)
+			_Country = ddx.LoadCached(Of Global.melredor.Common.C_Country)(_countryno)
 		Else
-			_Country = ddx.Load(Of melredor.DD.Common.C_Country)(_countryno)
+			_Country = ddx.Load(Of Global.melredor.Common.C_Country)(_countryno)
 		End If
 			
 A:
@@ -606,7 +606,7 @@ A:
 	''' Bypasses the countryno setter, so there is no PropertyModify, no 0 mapping and no existence
 	''' check. The same key on a different instance raises no notification.
 	''' </summary>
-	Public Sub setCountry(ob As melredor.DD.Common.C_Country)
+	Public Sub setCountry(ob As Global.melredor.Common.C_Country)
 		Dim dirty As Boolean
 		
 		If isloadedCountry Then
@@ -1117,7 +1117,7 @@ A:
 			
 			
 			If dirty Then
-				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Common.C_Province)(value) Then
+				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Province)(value) Then
 						Throw New DatabaseNotFoundException(String.Format("C_PROVINCE #{0} Does Not Exist In Database [C_Branches]", value))
 				End If
 				_Province = nothing
@@ -1128,7 +1128,7 @@ A:
     	End Set
     End Property
 	Private _provinceno as Nullable(Of Integer) 
-	<IgnoreDataMember()><JsonIgnore()><Browsable(True)> Public Overridable ReadOnly Property Province() As melredor.DD.Common.C_Province			
+	<IgnoreDataMember()><JsonIgnore()><Browsable(True)> Public Overridable ReadOnly Property Province() As Global.melredor.Common.C_Province			
 		Get
 			If not _provinceno.HasValue Then Return nothing									
 			If _Province is nothing Then 			
@@ -1145,7 +1145,7 @@ A:
 		End Get
 		
     End Property
-	Private _Province as melredor.DD.Common.C_Province 
+	Private _Province as Global.melredor.Common.C_Province 
 	Public ReadOnly Property provinceno_NiceID() as string
 		get
 			If not provinceno.HasValue Then Return nothing
@@ -1179,9 +1179,9 @@ A:
 		End If
 B:
 		If cached Then
-			_Province = ddx.LoadCached(Of melredor.DD.Common.C_Province)(_provinceno)
+			_Province = ddx.LoadCached(Of Global.melredor.Common.C_Province)(_provinceno)
 		Else
-			_Province = ddx.Load(Of melredor.DD.Common.C_Province)(_provinceno)
+			_Province = ddx.Load(Of Global.melredor.Common.C_Province)(_provinceno)
 		End If
 			
 A:
@@ -1190,7 +1190,7 @@ A:
 	''' Bypasses the provinceno setter; Convert.ToInt32 throws on a non-numeric key, and 0 is stored
 	''' as 0.
 	''' </summary>
-	Public Sub setProvince(ob As melredor.DD.Common.C_Province)
+	Public Sub setProvince(ob As Global.melredor.Common.C_Province)
 		Dim dirty As Boolean
 		
 		If isloadedProvince Then
@@ -1329,7 +1329,7 @@ A:
 			
 			
 			If dirty Then
-				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Common.C_Suburb)(value) Then
+				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Suburb)(value) Then
 						Throw New DatabaseNotFoundException(String.Format("C_SUBURB #{0} Does Not Exist In Database [C_Branches]", value))
 				End If
 				_Suburb = nothing
@@ -1340,7 +1340,7 @@ A:
     	End Set
     End Property
 	Private _suburbno as Nullable(Of Integer) 
-	<JsonIgnore()><IgnoreDataMember()><Browsable(True)> Public Overridable ReadOnly Property Suburb() As melredor.DD.Common.C_Suburb			
+	<JsonIgnore()><IgnoreDataMember()><Browsable(True)> Public Overridable ReadOnly Property Suburb() As Global.melredor.Common.C_Suburb			
 		Get
 			If not _suburbno.HasValue Then Return nothing									
 			If _Suburb is nothing Then 			
@@ -1357,7 +1357,7 @@ A:
 		End Get
 		
     End Property
-	Private _Suburb as melredor.DD.Common.C_Suburb 
+	Private _Suburb as Global.melredor.Common.C_Suburb 
 	Public ReadOnly Property suburbno_NiceID() as string
 		get
 			If not suburbno.HasValue Then Return nothing
@@ -1391,9 +1391,9 @@ A:
 		End If
 B:
 		If cached Then
-			_Suburb = ddx.LoadCached(Of melredor.DD.Common.C_Suburb)(_suburbno)
+			_Suburb = ddx.LoadCached(Of Global.melredor.Common.C_Suburb)(_suburbno)
 		Else
-			_Suburb = ddx.Load(Of melredor.DD.Common.C_Suburb)(_suburbno)
+			_Suburb = ddx.Load(Of Global.melredor.Common.C_Suburb)(_suburbno)
 		End If
 			
 A:
@@ -1401,7 +1401,7 @@ A:
 	''' <summary>
 	''' Bypasses the suburbno setter; the same key on a different instance raises no notification.
 	''' </summary>
-	Public Sub setSuburb(ob As melredor.DD.Common.C_Suburb)
+	Public Sub setSuburb(ob As Global.melredor.Common.C_Suburb)
 		Dim dirty As Boolean
 		
 		If isloadedSuburb Then
@@ -1573,7 +1573,7 @@ A:
 			
 			
 			If dirty Then
-				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Employee.Employees)(value) Then
+				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
 						Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [C_Branches]", value))
 				End If
 				_Useredit = nothing
@@ -1584,7 +1584,7 @@ A:
     	End Set
     End Property
 	Private _usereditno as Nullable(Of Integer) 
-	<Browsable(True)> <IgnoreDataMember()> <JsonIgnore()> Public Overridable ReadOnly Property Useredit() As melredor.DD.Employee.Employees			
+	<Browsable(True)> <IgnoreDataMember()> <JsonIgnore()> Public Overridable ReadOnly Property Useredit() As Global.melredor.Employee.Employees			
 		Get
 			If not _usereditno.HasValue Then Return nothing									
 			If _Useredit is nothing Then 			
@@ -1601,7 +1601,7 @@ A:
 		End Get
 		
     End Property
-	Private _Useredit as melredor.DD.Employee.Employees 
+	Private _Useredit as Global.melredor.Employee.Employees 
 	Public ReadOnly Property usereditno_NiceID() as string
 		get
 			If not usereditno.HasValue Then Return nothing
@@ -1635,9 +1635,9 @@ A:
 		End If
 B:
 		If cached Then
-			_Useredit = ddx.LoadCached(Of melredor.DD.Employee.Employees)(_usereditno)
+			_Useredit = ddx.LoadCached(Of Global.melredor.Employee.Employees)(_usereditno)
 		Else
-			_Useredit = ddx.Load(Of melredor.DD.Employee.Employees)(_usereditno)
+			_Useredit = ddx.Load(Of Global.melredor.Employee.Employees)(_usereditno)
 		End If
 			
 A:
@@ -1645,7 +1645,7 @@ A:
 	''' <summary>
 	''' Bypasses the usereditno setter; Convert.ToInt32 throws on a non-numeric key.
 	''' </summary>
-	Public Sub setUseredit(ob As melredor.DD.Employee.Employees)
+	Public Sub setUseredit(ob As Global.melredor.Employee.Employees)
 		Dim dirty As Boolean
 		
 		If isloadedUseredit Then
@@ -1846,7 +1846,7 @@ A:
 			
 			
 			If dirty Then
-				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Stock.Stock_Warehouse)(value) Then
+				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stock_Warehouse)(value) Then
 						Throw New DatabaseNotFoundException(String.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [C_Branches]", value))
 				End If
 				_Warehouse = nothing
@@ -1857,7 +1857,7 @@ A:
     	End Set
     End Property
 	Private _warehouseno as Nullable(Of Integer) 
-	<JsonIgnore()> <Browsable(True)> <IgnoreDataMember()> Public Overridable ReadOnly Property Warehouse() As melredor.DD.Stock.Stock_Warehouse			
+	<JsonIgnore()> <Browsable(True)> <IgnoreDataMember()> Public Overridable ReadOnly Property Warehouse() As Global.melredor.Stock.Stock_Warehouse			
 		Get
 			If not _warehouseno.HasValue Then Return nothing									
 			If _Warehouse is nothing Then 			
@@ -1874,7 +1874,7 @@ A:
 		End Get
 		
     End Property
-	Private _Warehouse as melredor.DD.Stock.Stock_Warehouse 
+	Private _Warehouse as Global.melredor.Stock.Stock_Warehouse 
 	Public ReadOnly Property warehouseno_NiceID() as string
 		get
 			If not warehouseno.HasValue Then Return nothing
@@ -1908,9 +1908,9 @@ A:
 		End If
 B:
 		If cached Then
-			_Warehouse = ddx.LoadCached(Of melredor.DD.Stock.Stock_Warehouse)(_warehouseno)
+			_Warehouse = ddx.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(_warehouseno)
 		Else
-			_Warehouse = ddx.Load(Of melredor.DD.Stock.Stock_Warehouse)(_warehouseno)
+			_Warehouse = ddx.Load(Of Global.melredor.Stock.Stock_Warehouse)(_warehouseno)
 		End If
 			
 A:
@@ -1919,7 +1919,7 @@ A:
 	''' Bypasses the warehouseno setter, so there is no PropertyModify, no 0 mapping and no
 	''' existence check.
 	''' </summary>
-	Public Sub setWarehouse(ob As melredor.DD.Stock.Stock_Warehouse)
+	Public Sub setWarehouse(ob As Global.melredor.Stock.Stock_Warehouse)
 		Dim dirty As Boolean
 		
 		If isloadedWarehouse Then
@@ -1992,7 +1992,7 @@ A:
 			
 			
 			If dirty Then
-				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Common.C_Report_Custom_Layout)(value) Then
+				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Report_Custom_Layout)(value) Then
 						Throw New DatabaseNotFoundException(String.Format("C_REPORT_CUSTOM_LAYOUT #{0} Does Not Exist In Database [C_Branches]", value))
 				End If
 				_Custom_Report_Header = nothing
@@ -2003,7 +2003,7 @@ A:
     	End Set
     End Property
 	Private _custom_report_headerno as Nullable(Of Integer) 
-	<Browsable(True)> <IgnoreDataMember()> <JsonIgnore()> Public Overridable ReadOnly Property Custom_Report_Header() As melredor.DD.Common.C_Report_Custom_Layout			
+	<Browsable(True)> <IgnoreDataMember()> <JsonIgnore()> Public Overridable ReadOnly Property Custom_Report_Header() As Global.melredor.Common.C_Report_Custom_Layout			
 		Get
 			If not _custom_report_headerno.HasValue Then Return nothing									
 			If _Custom_Report_Header is nothing Then 			
@@ -2020,7 +2020,7 @@ A:
 		End Get
 		
     End Property
-	Private _Custom_Report_Header as melredor.DD.Common.C_Report_Custom_Layout 
+	Private _Custom_Report_Header as Global.melredor.Common.C_Report_Custom_Layout 
 	Public ReadOnly Property custom_report_headerno_NiceID() as string
 		get
 			If not custom_report_headerno.HasValue Then Return nothing
@@ -2054,9 +2054,9 @@ A:
 		End If
 B:
 		If cached Then
-			_Custom_Report_Header = ddx.LoadCached(Of melredor.DD.Common.C_Report_Custom_Layout)(_custom_report_headerno)
+			_Custom_Report_Header = ddx.LoadCached(Of Global.melredor.Common.C_Report_Custom_Layout)(_custom_report_headerno)
 		Else
-			_Custom_Report_Header = ddx.Load(Of melredor.DD.Common.C_Report_Custom_Layout)(_custom_report_headerno)
+			_Custom_Report_Header = ddx.Load(Of Global.melredor.Common.C_Report_Custom_Layout)(_custom_report_headerno)
 		End If
 			
 A:
@@ -2065,7 +2065,7 @@ A:
 	''' Bypasses the custom_report_headerno setter; the same key on a different instance raises no
 	''' notification.
 	''' </summary>
-	Public Sub setCustom_Report_Header(ob As melredor.DD.Common.C_Report_Custom_Layout)
+	Public Sub setCustom_Report_Header(ob As Global.melredor.Common.C_Report_Custom_Layout)
 		Dim dirty As Boolean
 		
 		If isloadedCustom_Report_Header Then
@@ -2114,7 +2114,7 @@ A:
 			
 			
 			If dirty Then
-				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Common.C_Report_Custom_Layout)(value) Then
+				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Report_Custom_Layout)(value) Then
 						Throw New DatabaseNotFoundException(String.Format("C_REPORT_CUSTOM_LAYOUT #{0} Does Not Exist In Database [C_Branches]", value))
 				End If
 				_Custom_Report_Footer = nothing
@@ -2125,7 +2125,7 @@ A:
     	End Set
     End Property
 	Private _custom_report_footerno as Nullable(Of Integer) 
-	<Browsable(True)> <JsonIgnore()> <IgnoreDataMember()> Public Overridable ReadOnly Property Custom_Report_Footer() As melredor.DD.Common.C_Report_Custom_Layout			
+	<Browsable(True)> <JsonIgnore()> <IgnoreDataMember()> Public Overridable ReadOnly Property Custom_Report_Footer() As Global.melredor.Common.C_Report_Custom_Layout			
 		Get
 			If not _custom_report_footerno.HasValue Then Return nothing									
 			If _Custom_Report_Footer is nothing Then 			
@@ -2142,7 +2142,7 @@ A:
 		End Get
 		
     End Property
-	Private _Custom_Report_Footer as melredor.DD.Common.C_Report_Custom_Layout 
+	Private _Custom_Report_Footer as Global.melredor.Common.C_Report_Custom_Layout 
 	Public ReadOnly Property custom_report_footerno_NiceID() as string
 		get
 			If not custom_report_footerno.HasValue Then Return nothing
@@ -2176,9 +2176,9 @@ A:
 		End If
 B:
 		If cached Then
-			_Custom_Report_Footer = ddx.LoadCached(Of melredor.DD.Common.C_Report_Custom_Layout)(_custom_report_footerno)
+			_Custom_Report_Footer = ddx.LoadCached(Of Global.melredor.Common.C_Report_Custom_Layout)(_custom_report_footerno)
 		Else
-			_Custom_Report_Footer = ddx.Load(Of melredor.DD.Common.C_Report_Custom_Layout)(_custom_report_footerno)
+			_Custom_Report_Footer = ddx.Load(Of Global.melredor.Common.C_Report_Custom_Layout)(_custom_report_footerno)
 		End If
 			
 A:
@@ -2186,7 +2186,7 @@ A:
 	''' <summary>
 	''' Bypasses the custom_report_footerno setter; Convert.ToInt32 throws on a non-numeric key.
 	''' </summary>
-	Public Sub setCustom_Report_Footer(ob As melredor.DD.Common.C_Report_Custom_Layout)
+	Public Sub setCustom_Report_Footer(ob As Global.melredor.Common.C_Report_Custom_Layout)
 		Dim dirty As Boolean
 		
 		If isloadedCustom_Report_Footer Then
@@ -2234,7 +2234,7 @@ A:
 			
 			
 			If dirty Then
-				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Stock.Stock_Warehouse)(value) Then
+				if not _ddx is nothing AndAlso value.HasValue andalso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stock_Warehouse)(value) Then
 						Throw New DatabaseNotFoundException(String.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [C_Branches]", value))
 				End If
 				_Regional_Warehouse = nothing
@@ -2245,7 +2245,7 @@ A:
     	End Set
     End Property
 	Private _regional_warehouseno as Nullable(Of Integer) 
-	<JsonIgnore()> <Browsable(True)> <IgnoreDataMember()> Public Overridable ReadOnly Property Regional_Warehouse() As melredor.DD.Stock.Stock_Warehouse			
+	<JsonIgnore()> <Browsable(True)> <IgnoreDataMember()> Public Overridable ReadOnly Property Regional_Warehouse() As Global.melredor.Stock.Stock_Warehouse			
 		Get
 			If not _regional_warehouseno.HasValue Then Return nothing									
 			If _Regional_Warehouse is nothing Then 			
@@ -2262,7 +2262,7 @@ A:
 		End Get
 		
     End Property
-	Private _Regional_Warehouse as melredor.DD.Stock.Stock_Warehouse 
+	Private _Regional_Warehouse as Global.melredor.Stock.Stock_Warehouse 
 	Public ReadOnly Property regional_warehouseno_NiceID() as string
 		get
 			If not regional_warehouseno.HasValue Then Return nothing
@@ -2296,9 +2296,9 @@ A:
 		End If
 B:
 		If cached Then
-			_Regional_Warehouse = ddx.LoadCached(Of melredor.DD.Stock.Stock_Warehouse)(_regional_warehouseno)
+			_Regional_Warehouse = ddx.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(_regional_warehouseno)
 		Else
-			_Regional_Warehouse = ddx.Load(Of melredor.DD.Stock.Stock_Warehouse)(_regional_warehouseno)
+			_Regional_Warehouse = ddx.Load(Of Global.melredor.Stock.Stock_Warehouse)(_regional_warehouseno)
 		End If
 			
 A:
@@ -2307,7 +2307,7 @@ A:
 	''' Bypasses the regional_warehouseno setter; 0 is stored as 0 here, unlike through the
 	''' property.
 	''' </summary>
-	Public Sub setRegional_Warehouse(ob As melredor.DD.Stock.Stock_Warehouse)
+	Public Sub setRegional_Warehouse(ob As Global.melredor.Stock.Stock_Warehouse)
 		Dim dirty As Boolean
 		
 		If isloadedRegional_Warehouse Then

@@ -11,7 +11,7 @@ Namespace DD.Common
 <Serializable()>
 <DataContract()>
 Public Class C_Creditcardname
-    Inherits Entity.DDbase
+    Inherits DDbase
 
     ''' <summary>
     ''' Record for one row of C_CREDITCARDNAME, keyed by creditcardno. The setters cap cardname and

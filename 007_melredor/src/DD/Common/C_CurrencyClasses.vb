@@ -11,7 +11,7 @@ Namespace DD.Common
 <Serializable()>
 <DataContract()>
 Public Class C_Currency
-    Inherits Entity.DDbase
+    Inherits DDbase
 
     ''' <summary>
     ''' Record for one row of C_CURRENCY, keyed by currencyno. The public setters trim strings,

@@ -11,7 +11,7 @@ Namespace DD.Common
 <Serializable()>
 <DataContract()>
 Public Class C_Database_Info
-    Inherits Entity.DDbase
+    Inherits DDbase
 
     ''' <summary>
     ''' Record for one row of C_DATABASE_INFO holding dbversion, keyed by prikey.

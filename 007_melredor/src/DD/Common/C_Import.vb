@@ -308,7 +308,7 @@ Namespace DD.Common
             ' For example, if record 5 is cached and the field now holds 9, this jumps to LOADDATA
             ' and fetches record 9.
             If (Not Me._Dbcontactdetail_ Is Nothing) AndAlso Not reload Then
-                If Me._Dbcontactdetail_ IsNot Nothing AndAlso CType(Me._Dbcontactdetail_, DD.Customer.Dbcontactdetail).__primarykey <> Me._dbcontactdetail_no Then
+                If Me._Dbcontactdetail_ IsNot Nothing AndAlso CType(Me._Dbcontactdetail_, Global.melredor.Customer.Dbcontactdetail).__primarykey <> Me._dbcontactdetail_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -352,13 +352,13 @@ LOADDATA:
                 ' Equal keys force the flag to False. This holds even when a different instance
                 ' with the same key has just replaced the cached one, so only a new number reports
                 ' a change.
-                If Me._dbcontactdetail_no.HasValue AndAlso Me._dbcontactdetail_no = CType(ob, DD.Customer.Dbcontactdetail).__primarykey Then
+                If Me._dbcontactdetail_no.HasValue AndAlso Me._dbcontactdetail_no = CType(ob, Global.melredor.Customer.Dbcontactdetail).__primarykey Then
                     changed = False
                 Else
                     ' Convert.ToInt32 throws OverflowException for a key outside the Int32 range,
                     ' and InvalidCastException or FormatException for a key it cannot convert. A
                     ' record whose key is 0 is stored here as 0, not as Nothing.
-                    Me._dbcontactdetail_no = Convert.ToInt32(CType(ob, DD.Customer.Dbcontactdetail).__primarykey)
+                    Me._dbcontactdetail_no = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbcontactdetail).__primarykey)
                     changed = True
                 End If
             End If
@@ -449,7 +449,7 @@ LOADDATA:
             If (Not Me._Dbconversations_ Is Nothing) AndAlso Not reload Then
                 ' A cached record whose key no longer matches dbconversations_no is fetched again,
                 ' even without reload. This can happen after _FromDictionary or _FromSQLReader.
-                If Me._Dbconversations_ IsNot Nothing AndAlso CType(Me._Dbconversations_, DD.Customer.Dbconversations).__primarykey <> Me._dbconversations_no Then
+                If Me._Dbconversations_ IsNot Nothing AndAlso CType(Me._Dbconversations_, Global.melredor.Customer.Dbconversations).__primarykey <> Me._dbconversations_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -479,10 +479,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._dbconversations_no = Nothing
             Else
-                If Me._dbconversations_no.HasValue AndAlso Me._dbconversations_no = CType(ob, DD.Customer.Dbconversations).__primarykey Then
+                If Me._dbconversations_no.HasValue AndAlso Me._dbconversations_no = CType(ob, Global.melredor.Customer.Dbconversations).__primarykey Then
                     changed = False
                 Else
-                    Me._dbconversations_no = Convert.ToInt32(CType(ob, DD.Customer.Dbconversations).__primarykey)
+                    Me._dbconversations_no = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbconversations).__primarykey)
                     changed = True
                 End If
             End If
@@ -567,7 +567,7 @@ LOADDATA:
             If (Not Me._Dbmaster_ Is Nothing) AndAlso Not reload Then
                 ' Refetches when the cached Dbmaster no longer carries the key in dbmaster_no,
                 ' even though reload is False.
-                If Me._Dbmaster_ IsNot Nothing AndAlso CType(Me._Dbmaster_, DD.Customer.Dbmaster).__primarykey <> Me._dbmaster_no Then
+                If Me._Dbmaster_ IsNot Nothing AndAlso CType(Me._Dbmaster_, Global.melredor.Customer.Dbmaster).__primarykey <> Me._dbmaster_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -597,10 +597,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._dbmaster_no = Nothing
             Else
-                If Me._dbmaster_no.HasValue AndAlso Me._dbmaster_no = CType(ob, DD.Customer.Dbmaster).__primarykey Then
+                If Me._dbmaster_no.HasValue AndAlso Me._dbmaster_no = CType(ob, Global.melredor.Customer.Dbmaster).__primarykey Then
                     changed = False
                 Else
-                    Me._dbmaster_no = Convert.ToInt32(CType(ob, DD.Customer.Dbmaster).__primarykey)
+                    Me._dbmaster_no = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbmaster).__primarykey)
                     changed = True
                 End If
             End If
@@ -685,7 +685,7 @@ LOADDATA:
             If (Not Me._Dbmasteraddress_ Is Nothing) AndAlso Not reload Then
                 ' A stale cached Dbmasteraddress is replaced here when its key differs from
                 ' dbmasteraddress_no.
-                If Me._Dbmasteraddress_ IsNot Nothing AndAlso CType(Me._Dbmasteraddress_, DD.Customer.Dbmasteraddress).__primarykey <> Me._dbmasteraddress_no Then
+                If Me._Dbmasteraddress_ IsNot Nothing AndAlso CType(Me._Dbmasteraddress_, Global.melredor.Customer.Dbmasteraddress).__primarykey <> Me._dbmasteraddress_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -716,10 +716,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._dbmasteraddress_no = Nothing
             Else
-                If Me._dbmasteraddress_no.HasValue AndAlso Me._dbmasteraddress_no = CType(ob, DD.Customer.Dbmasteraddress).__primarykey Then
+                If Me._dbmasteraddress_no.HasValue AndAlso Me._dbmasteraddress_no = CType(ob, Global.melredor.Customer.Dbmasteraddress).__primarykey Then
                     changed = False
                 Else
-                    Me._dbmasteraddress_no = Convert.ToInt32(CType(ob, DD.Customer.Dbmasteraddress).__primarykey)
+                    Me._dbmasteraddress_no = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbmasteraddress).__primarykey)
                     changed = True
                 End If
             End If
@@ -805,7 +805,7 @@ LOADDATA:
             If (Not Me._Employees_ Is Nothing) AndAlso Not reload Then
                 ' Fetches again when the cached Employees key differs from employees_no, which can
                 ' happen after direct field writes.
-                If Me._Employees_ IsNot Nothing AndAlso CType(Me._Employees_, DD.Employee.Employees).__primarykey <> Me._employees_no Then
+                If Me._Employees_ IsNot Nothing AndAlso CType(Me._Employees_, Global.melredor.Employee.Employees).__primarykey <> Me._employees_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -835,10 +835,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._employees_no = Nothing
             Else
-                If Me._employees_no.HasValue AndAlso Me._employees_no = CType(ob, DD.Employee.Employees).__primarykey Then
+                If Me._employees_no.HasValue AndAlso Me._employees_no = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
                     changed = False
                 Else
-                    Me._employees_no = Convert.ToInt32(CType(ob, DD.Employee.Employees).__primarykey)
+                    Me._employees_no = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
                     changed = True
                 End If
             End If
@@ -922,7 +922,7 @@ LOADDATA:
             If (Not Me._Gldetail_ Is Nothing) AndAlso Not reload Then
                 ' A cached Gldetail with a different key from gldetail_no is reloaded, even
                 ' without reload.
-                If Me._Gldetail_ IsNot Nothing AndAlso CType(Me._Gldetail_, DD.GL.Gldetail).__primarykey <> Me._gldetail_no Then
+                If Me._Gldetail_ IsNot Nothing AndAlso CType(Me._Gldetail_, Global.melredor.GL.Gldetail).__primarykey <> Me._gldetail_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -952,10 +952,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._gldetail_no = Nothing
             Else
-                If Me._gldetail_no.HasValue AndAlso Me._gldetail_no = CType(ob, DD.GL.Gldetail).__primarykey Then
+                If Me._gldetail_no.HasValue AndAlso Me._gldetail_no = CType(ob, Global.melredor.GL.Gldetail).__primarykey Then
                     changed = False
                 Else
-                    Me._gldetail_no = Convert.ToInt32(CType(ob, DD.GL.Gldetail).__primarykey)
+                    Me._gldetail_no = Convert.ToInt32(CType(ob, Global.melredor.GL.Gldetail).__primarykey)
                     changed = True
                 End If
             End If
@@ -1039,7 +1039,7 @@ LOADDATA:
             If Not Me._glaccount_no.HasValue Then Me._Glaccount_ = Nothing : Return
             If (Not Me._Glaccount_ Is Nothing) AndAlso Not reload Then
                 ' A key mismatch between the cached Glaccount and glaccount_no forces a fetch.
-                If Me._Glaccount_ IsNot Nothing AndAlso CType(Me._Glaccount_, DD.GL.Glaccount).__primarykey <> Me._glaccount_no Then
+                If Me._Glaccount_ IsNot Nothing AndAlso CType(Me._Glaccount_, Global.melredor.GL.Glaccount).__primarykey <> Me._glaccount_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -1069,10 +1069,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._glaccount_no = Nothing
             Else
-                If Me._glaccount_no.HasValue AndAlso Me._glaccount_no = CType(ob, DD.GL.Glaccount).__primarykey Then
+                If Me._glaccount_no.HasValue AndAlso Me._glaccount_no = CType(ob, Global.melredor.GL.Glaccount).__primarykey Then
                     changed = False
                 Else
-                    Me._glaccount_no = Convert.ToInt32(CType(ob, DD.GL.Glaccount).__primarykey)
+                    Me._glaccount_no = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
                     changed = True
                 End If
             End If
@@ -1154,7 +1154,7 @@ LOADDATA:
             If Not Me._stgroup_no.HasValue Then Me._Stgroup_ = Nothing : Return
             If (Not Me._Stgroup_ Is Nothing) AndAlso Not reload Then
                 ' Reloads when the cached Stgroups key no longer equals stgroup_no.
-                If Me._Stgroup_ IsNot Nothing AndAlso CType(Me._Stgroup_, DD.Stock.Stgroups).__primarykey <> Me._stgroup_no Then
+                If Me._Stgroup_ IsNot Nothing AndAlso CType(Me._Stgroup_, Global.melredor.Stock.Stgroups).__primarykey <> Me._stgroup_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -1184,10 +1184,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._stgroup_no = Nothing
             Else
-                If Me._stgroup_no.HasValue AndAlso Me._stgroup_no = CType(ob, DD.Stock.Stgroups).__primarykey Then
+                If Me._stgroup_no.HasValue AndAlso Me._stgroup_no = CType(ob, Global.melredor.Stock.Stgroups).__primarykey Then
                     changed = False
                 Else
-                    Me._stgroup_no = Convert.ToInt32(CType(ob, DD.Stock.Stgroups).__primarykey)
+                    Me._stgroup_no = Convert.ToInt32(CType(ob, Global.melredor.Stock.Stgroups).__primarykey)
                     changed = True
                 End If
             End If
@@ -1272,7 +1272,7 @@ LOADDATA:
             If (Not Me._Stmaster_ Is Nothing) AndAlso Not reload Then
                 ' A stale cached Stmaster, whose key differs from stmaster_no, is fetched again
                 ' here.
-                If Me._Stmaster_ IsNot Nothing AndAlso CType(Me._Stmaster_, DD.Stock.Stmaster).__primarykey <> Me._stmaster_no Then
+                If Me._Stmaster_ IsNot Nothing AndAlso CType(Me._Stmaster_, Global.melredor.Stock.Stmaster).__primarykey <> Me._stmaster_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -1302,10 +1302,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._stmaster_no = Nothing
             Else
-                If Me._stmaster_no.HasValue AndAlso Me._stmaster_no = CType(ob, DD.Stock.Stmaster).__primarykey Then
+                If Me._stmaster_no.HasValue AndAlso Me._stmaster_no = CType(ob, Global.melredor.Stock.Stmaster).__primarykey Then
                     changed = False
                 Else
-                    Me._stmaster_no = Convert.ToInt32(CType(ob, DD.Stock.Stmaster).__primarykey)
+                    Me._stmaster_no = Convert.ToInt32(CType(ob, Global.melredor.Stock.Stmaster).__primarykey)
                     changed = True
                 End If
             End If
@@ -1388,7 +1388,7 @@ LOADDATA:
             If Not Me._crmaster_no.HasValue Then Me._Crmaster_ = Nothing : Return
             If (Not Me._Crmaster_ Is Nothing) AndAlso Not reload Then
                 ' Refetches when the cached Crmaster key differs from crmaster_no.
-                If Me._Crmaster_ IsNot Nothing AndAlso CType(Me._Crmaster_, DD.Supplier.Crmaster).__primarykey <> Me._crmaster_no Then
+                If Me._Crmaster_ IsNot Nothing AndAlso CType(Me._Crmaster_, Global.melredor.Supplier.Crmaster).__primarykey <> Me._crmaster_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -1418,10 +1418,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._crmaster_no = Nothing
             Else
-                If Me._crmaster_no.HasValue AndAlso Me._crmaster_no = CType(ob, DD.Supplier.Crmaster).__primarykey Then
+                If Me._crmaster_no.HasValue AndAlso Me._crmaster_no = CType(ob, Global.melredor.Supplier.Crmaster).__primarykey Then
                     changed = False
                 Else
-                    Me._crmaster_no = Convert.ToInt32(CType(ob, DD.Supplier.Crmaster).__primarykey)
+                    Me._crmaster_no = Convert.ToInt32(CType(ob, Global.melredor.Supplier.Crmaster).__primarykey)
                     changed = True
                 End If
             End If
@@ -1509,7 +1509,7 @@ LOADDATA:
             If (Not Me._Crmasteraddress_ Is Nothing) AndAlso Not reload Then
                 ' A cached Crmasteraddress whose key differs from crmasteraddress_no is reloaded,
                 ' even without reload.
-                If Me._Crmasteraddress_ IsNot Nothing AndAlso CType(Me._Crmasteraddress_, DD.Supplier.Crmasteraddress).__primarykey <> Me._crmasteraddress_no Then
+                If Me._Crmasteraddress_ IsNot Nothing AndAlso CType(Me._Crmasteraddress_, Global.melredor.Supplier.Crmasteraddress).__primarykey <> Me._crmasteraddress_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -1539,10 +1539,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._crmasteraddress_no = Nothing
             Else
-                If Me._crmasteraddress_no.HasValue AndAlso Me._crmasteraddress_no = CType(ob, DD.Supplier.Crmasteraddress).__primarykey Then
+                If Me._crmasteraddress_no.HasValue AndAlso Me._crmasteraddress_no = CType(ob, Global.melredor.Supplier.Crmasteraddress).__primarykey Then
                     changed = False
                 Else
-                    Me._crmasteraddress_no = Convert.ToInt32(CType(ob, DD.Supplier.Crmasteraddress).__primarykey)
+                    Me._crmasteraddress_no = Convert.ToInt32(CType(ob, Global.melredor.Supplier.Crmasteraddress).__primarykey)
                     changed = True
                 End If
             End If
@@ -1625,7 +1625,7 @@ LOADDATA:
             If Not Me._crcontactdetail_no.HasValue Then Me._Crcontactdetail_ = Nothing : Return
             If (Not Me._Crcontactdetail_ Is Nothing) AndAlso Not reload Then
                 ' A key mismatch with the cached Crcontactdetail forces a fresh fetch.
-                If Me._Crcontactdetail_ IsNot Nothing AndAlso CType(Me._Crcontactdetail_, DD.Supplier.Crcontactdetail).__primarykey <> Me._crcontactdetail_no Then
+                If Me._Crcontactdetail_ IsNot Nothing AndAlso CType(Me._Crcontactdetail_, Global.melredor.Supplier.Crcontactdetail).__primarykey <> Me._crcontactdetail_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -1655,10 +1655,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._crcontactdetail_no = Nothing
             Else
-                If Me._crcontactdetail_no.HasValue AndAlso Me._crcontactdetail_no = CType(ob, DD.Supplier.Crcontactdetail).__primarykey Then
+                If Me._crcontactdetail_no.HasValue AndAlso Me._crcontactdetail_no = CType(ob, Global.melredor.Supplier.Crcontactdetail).__primarykey Then
                     changed = False
                 Else
-                    Me._crcontactdetail_no = Convert.ToInt32(CType(ob, DD.Supplier.Crcontactdetail).__primarykey)
+                    Me._crcontactdetail_no = Convert.ToInt32(CType(ob, Global.melredor.Supplier.Crcontactdetail).__primarykey)
                     changed = True
                 End If
             End If
@@ -1740,7 +1740,7 @@ LOADDATA:
             If Not Me._inv_invoice_no.HasValue Then Me._Inv_Invoice_ = Nothing : Return
             If (Not Me._Inv_Invoice_ Is Nothing) AndAlso Not reload Then
                 ' Reloads when the cached Inv_Invoice key no longer matches inv_invoice_no.
-                If Me._Inv_Invoice_ IsNot Nothing AndAlso CType(Me._Inv_Invoice_, DD.Invoice.Inv_Invoice).__primarykey <> Me._inv_invoice_no Then
+                If Me._Inv_Invoice_ IsNot Nothing AndAlso CType(Me._Inv_Invoice_, Global.melredor.Invoice.Inv_Invoice).__primarykey <> Me._inv_invoice_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -1769,10 +1769,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._inv_invoice_no = Nothing
             Else
-                If Me._inv_invoice_no.HasValue AndAlso Me._inv_invoice_no = CType(ob, DD.Invoice.Inv_Invoice).__primarykey Then
+                If Me._inv_invoice_no.HasValue AndAlso Me._inv_invoice_no = CType(ob, Global.melredor.Invoice.Inv_Invoice).__primarykey Then
                     changed = False
                 Else
-                    Me._inv_invoice_no = Convert.ToInt32(CType(ob, DD.Invoice.Inv_Invoice).__primarykey)
+                    Me._inv_invoice_no = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_Invoice).__primarykey)
                     changed = True
                 End If
             End If
@@ -1864,7 +1864,7 @@ LOADDATA:
             If (Not Me._Inv_Invoice_Detail_ Is Nothing) AndAlso Not reload Then
                 ' A stale cached Inv_Invoice_Detail is fetched again when its key differs from
                 ' inv_invoice_detail_no.
-                If Me._Inv_Invoice_Detail_ IsNot Nothing AndAlso CType(Me._Inv_Invoice_Detail_, DD.Invoice.Inv_Invoice_Detail).__primarykey <> Me._inv_invoice_detail_no Then
+                If Me._Inv_Invoice_Detail_ IsNot Nothing AndAlso CType(Me._Inv_Invoice_Detail_, Global.melredor.Invoice.Inv_Invoice_Detail).__primarykey <> Me._inv_invoice_detail_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -1894,10 +1894,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._inv_invoice_detail_no = Nothing
             Else
-                If Me._inv_invoice_detail_no.HasValue AndAlso Me._inv_invoice_detail_no = CType(ob, DD.Invoice.Inv_Invoice_Detail).__primarykey Then
+                If Me._inv_invoice_detail_no.HasValue AndAlso Me._inv_invoice_detail_no = CType(ob, Global.melredor.Invoice.Inv_Invoice_Detail).__primarykey Then
                     changed = False
                 Else
-                    Me._inv_invoice_detail_no = Convert.ToInt32(CType(ob, DD.Invoice.Inv_Invoice_Detail).__primarykey)
+                    Me._inv_invoice_detail_no = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_Invoice_Detail).__primarykey)
                     changed = True
                 End If
             End If
@@ -1980,7 +1980,7 @@ LOADDATA:
             If Not Me._dbdetail_no.HasValue Then Me._Dbdetail_ = Nothing : Return
             If (Not Me._Dbdetail_ Is Nothing) AndAlso Not reload Then
                 ' Refetches when the cached Dbdetail key differs from dbdetail_no.
-                If Me._Dbdetail_ IsNot Nothing AndAlso CType(Me._Dbdetail_, DD.Customer.Dbdetail).__primarykey <> Me._dbdetail_no Then
+                If Me._Dbdetail_ IsNot Nothing AndAlso CType(Me._Dbdetail_, Global.melredor.Customer.Dbdetail).__primarykey <> Me._dbdetail_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -2009,10 +2009,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._dbdetail_no = Nothing
             Else
-                If Me._dbdetail_no.HasValue AndAlso Me._dbdetail_no = CType(ob, DD.Customer.Dbdetail).__primarykey Then
+                If Me._dbdetail_no.HasValue AndAlso Me._dbdetail_no = CType(ob, Global.melredor.Customer.Dbdetail).__primarykey Then
                     changed = False
                 Else
-                    Me._dbdetail_no = Convert.ToInt32(CType(ob, DD.Customer.Dbdetail).__primarykey)
+                    Me._dbdetail_no = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbdetail).__primarykey)
                     changed = True
                 End If
             End If
@@ -2095,7 +2095,7 @@ LOADDATA:
             If Not Me._crdetail_no.HasValue Then Me._Crdetail_ = Nothing : Return
             If (Not Me._Crdetail_ Is Nothing) AndAlso Not reload Then
                 ' A cached Crdetail with a different key from crdetail_no is reloaded.
-                If Me._Crdetail_ IsNot Nothing AndAlso CType(Me._Crdetail_, DD.Supplier.Crdetail).__primarykey <> Me._crdetail_no Then
+                If Me._Crdetail_ IsNot Nothing AndAlso CType(Me._Crdetail_, Global.melredor.Supplier.Crdetail).__primarykey <> Me._crdetail_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -2125,10 +2125,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._crdetail_no = Nothing
             Else
-                If Me._crdetail_no.HasValue AndAlso Me._crdetail_no = CType(ob, DD.Supplier.Crdetail).__primarykey Then
+                If Me._crdetail_no.HasValue AndAlso Me._crdetail_no = CType(ob, Global.melredor.Supplier.Crdetail).__primarykey Then
                     changed = False
                 Else
-                    Me._crdetail_no = Convert.ToInt32(CType(ob, DD.Supplier.Crdetail).__primarykey)
+                    Me._crdetail_no = Convert.ToInt32(CType(ob, Global.melredor.Supplier.Crdetail).__primarykey)
                     changed = True
                 End If
             End If
@@ -2219,7 +2219,7 @@ LOADDATA:
             If (Not Me._Inv_Recur_Invoice_ Is Nothing) AndAlso Not reload Then
                 ' Reloads when the cached Inv_Recur_Invoice key no longer equals
                 ' inv_recur_invoice_no.
-                If Me._Inv_Recur_Invoice_ IsNot Nothing AndAlso CType(Me._Inv_Recur_Invoice_, DD.Invoice.Inv_Recur_Invoice).__primarykey <> Me._inv_recur_invoice_no Then
+                If Me._Inv_Recur_Invoice_ IsNot Nothing AndAlso CType(Me._Inv_Recur_Invoice_, Global.melredor.Invoice.Inv_Recur_Invoice).__primarykey <> Me._inv_recur_invoice_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -2248,10 +2248,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._inv_recur_invoice_no = Nothing
             Else
-                If Me._inv_recur_invoice_no.HasValue AndAlso Me._inv_recur_invoice_no = CType(ob, DD.Invoice.Inv_Recur_Invoice).__primarykey Then
+                If Me._inv_recur_invoice_no.HasValue AndAlso Me._inv_recur_invoice_no = CType(ob, Global.melredor.Invoice.Inv_Recur_Invoice).__primarykey Then
                     changed = False
                 Else
-                    Me._inv_recur_invoice_no = Convert.ToInt32(CType(ob, DD.Invoice.Inv_Recur_Invoice).__primarykey)
+                    Me._inv_recur_invoice_no = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_Recur_Invoice).__primarykey)
                     changed = True
                 End If
             End If
@@ -2334,7 +2334,7 @@ LOADDATA:
             If Not Me._inv_recur_invoice_detail_no.HasValue Then Me._Inv_Recur_Invoice_Detail_ = Nothing : Return
             If (Not Me._Inv_Recur_Invoice_Detail_ Is Nothing) AndAlso Not reload Then
                 ' A key mismatch with the cached Inv_Recur_Invoice_Detail forces a fetch.
-                If Me._Inv_Recur_Invoice_Detail_ IsNot Nothing AndAlso CType(Me._Inv_Recur_Invoice_Detail_, DD.Invoice.Inv_Recur_Invoice_Detail).__primarykey <> Me._inv_recur_invoice_detail_no Then
+                If Me._Inv_Recur_Invoice_Detail_ IsNot Nothing AndAlso CType(Me._Inv_Recur_Invoice_Detail_, Global.melredor.Invoice.Inv_Recur_Invoice_Detail).__primarykey <> Me._inv_recur_invoice_detail_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -2364,10 +2364,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._inv_recur_invoice_detail_no = Nothing
             Else
-                If Me._inv_recur_invoice_detail_no.HasValue AndAlso Me._inv_recur_invoice_detail_no = CType(ob, DD.Invoice.Inv_Recur_Invoice_Detail).__primarykey Then
+                If Me._inv_recur_invoice_detail_no.HasValue AndAlso Me._inv_recur_invoice_detail_no = CType(ob, Global.melredor.Invoice.Inv_Recur_Invoice_Detail).__primarykey Then
                     changed = False
                 Else
-                    Me._inv_recur_invoice_detail_no = Convert.ToInt32(CType(ob, DD.Invoice.Inv_Recur_Invoice_Detail).__primarykey)
+                    Me._inv_recur_invoice_detail_no = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_Recur_Invoice_Detail).__primarykey)
                     changed = True
                 End If
             End If
@@ -2457,7 +2457,7 @@ LOADDATA:
             If Not Me._dbcrapplication_no.HasValue Then Me._Dbcrapplication_ = Nothing : Return
             If (Not Me._Dbcrapplication_ Is Nothing) AndAlso Not reload Then
                 ' Refetches when the cached Dbcrapplication key differs from dbcrapplication_no.
-                If Me._Dbcrapplication_ IsNot Nothing AndAlso CType(Me._Dbcrapplication_, DD.Customer.Dbcrapplication).__primarykey <> Me._dbcrapplication_no Then
+                If Me._Dbcrapplication_ IsNot Nothing AndAlso CType(Me._Dbcrapplication_, Global.melredor.Customer.Dbcrapplication).__primarykey <> Me._dbcrapplication_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -2487,10 +2487,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._dbcrapplication_no = Nothing
             Else
-                If Me._dbcrapplication_no.HasValue AndAlso Me._dbcrapplication_no = CType(ob, DD.Customer.Dbcrapplication).__primarykey Then
+                If Me._dbcrapplication_no.HasValue AndAlso Me._dbcrapplication_no = CType(ob, Global.melredor.Customer.Dbcrapplication).__primarykey Then
                     changed = False
                 Else
-                    Me._dbcrapplication_no = Convert.ToInt32(CType(ob, DD.Customer.Dbcrapplication).__primarykey)
+                    Me._dbcrapplication_no = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbcrapplication).__primarykey)
                     changed = True
                 End If
             End If
@@ -2582,7 +2582,7 @@ LOADDATA:
             If (Not Me._St_Multiple_Barcode_ Is Nothing) AndAlso Not reload Then
                 ' A stale cached St_Multiple_Barcode is fetched again when its key differs from
                 ' st_multiple_barcode_no.
-                If Me._St_Multiple_Barcode_ IsNot Nothing AndAlso CType(Me._St_Multiple_Barcode_, DD.Stock.St_Multiple_Barcode).__primarykey <> Me._st_multiple_barcode_no Then
+                If Me._St_Multiple_Barcode_ IsNot Nothing AndAlso CType(Me._St_Multiple_Barcode_, Global.melredor.Stock.St_Multiple_Barcode).__primarykey <> Me._st_multiple_barcode_no Then
                     GoTo LOADDATA
                 End If
                 Return
@@ -2612,10 +2612,10 @@ LOADDATA:
             If ob Is Nothing Then
                 Me._st_multiple_barcode_no = Nothing
             Else
-                If Me._st_multiple_barcode_no.HasValue AndAlso Me._st_multiple_barcode_no = CType(ob, DD.Stock.St_Multiple_Barcode).__primarykey Then
+                If Me._st_multiple_barcode_no.HasValue AndAlso Me._st_multiple_barcode_no = CType(ob, Global.melredor.Stock.St_Multiple_Barcode).__primarykey Then
                     changed = False
                 Else
-                    Me._st_multiple_barcode_no = Convert.ToInt32(CType(ob, DD.Stock.St_Multiple_Barcode).__primarykey)
+                    Me._st_multiple_barcode_no = Convert.ToInt32(CType(ob, Global.melredor.Stock.St_Multiple_Barcode).__primarykey)
                     changed = True
                 End If
             End If

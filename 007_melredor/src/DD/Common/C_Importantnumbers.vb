@@ -84,7 +84,7 @@ Namespace DD.Common
                     ' checks enabled and no database load in progress. It throws before any field
                     ' is touched, so a failed set leaves the old key and loaded branch in place.
                     If (_ddx IsNot Nothing) AndAlso (value IsNot Nothing) AndAlso (Not _ddx._loading = True And __checkForeignExists) Then       'Dont check C_BRANCHES if we are loading the database.
-                        If Not _ddx.Exists(Of C_Branches)(value) Then Throw New DatabaseNotFoundException($"C_BRANCHES #{value} Does Not Exist In Database [C_Importantnumbers]")
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Branches)(value) Then Throw New DatabaseNotFoundException($"C_BRANCHES #{value} Does Not Exist In Database [C_Importantnumbers]")
                     End If
                     ' Drops the branch loaded for the old key, so the next Branch access loads the
                     ' new one.
@@ -95,7 +95,7 @@ Namespace DD.Common
             End Set
         End Property
 
-        Private _Branch As Common.C_Branches = Nothing
+        Private _Branch As Global.melredor.Common.C_Branches = Nothing
         ''' <summary>
         ''' Only the key is serialized. The loaded object stays out of both JSON and data-contract
         ''' output.
@@ -103,7 +103,7 @@ Namespace DD.Common
         <JsonIgnore()> _
         <IgnoreDataMember()> _
         <System.ComponentModel.Browsable(True)> _
-        Public Overridable ReadOnly Property Branch As Common.C_Branches
+        Public Overridable ReadOnly Property Branch As Global.melredor.Common.C_Branches
             Get
                 ' A missing key yields Nothing without loading. With auto-load on but no data
                 ' context, loadBranch returns quietly and this also yields Nothing.
@@ -150,13 +150,13 @@ Namespace DD.Common
                 If (Not reload) Then
                     ' Skips the database call when the held branch already matches the current
                     ' key, unless reload is requested.
-                    If (TypeOf _Branch Is C_Branches) AndAlso (DirectCast(_Branch, C_Branches).__primarykey = _branchno) Then Return
+                    If (TypeOf _Branch Is Global.melredor.Common.C_Branches) AndAlso (DirectCast(_Branch, Global.melredor.Common.C_Branches).__primarykey = _branchno) Then Return
                 End If
             End If
             If cached Then
-                _Branch = db.LoadCached(Of C_Branches)(_branchno)
+                _Branch = db.LoadCached(Of Global.melredor.Common.C_Branches)(_branchno)
             Else
-                _Branch = db.Load(Of C_Branches)(_branchno)
+                _Branch = db.Load(Of Global.melredor.Common.C_Branches)(_branchno)
             End If
         End Sub
 
@@ -165,7 +165,7 @@ Namespace DD.Common
         ''' the flag set here. Unlike the branchno setter, no existence check and no PropertyModify
         ''' hook run here.
         ''' </summary>
-        Public Sub setBranch(ob As Common.C_Branches)
+        Public Sub setBranch(ob As Global.melredor.Common.C_Branches)
             Dim changed As Boolean
             If isloadedBranch() Then
                 If (Not Branch Is ob) Then changed = True Else changed = False
@@ -301,7 +301,7 @@ Namespace DD.Common
                     ' checks enabled and no database load in progress. It throws before any field
                     ' is touched, so a failed set leaves the old key and loaded employee in place.
                     If (_ddx IsNot Nothing) AndAlso (value IsNot Nothing) AndAlso (Not _ddx._loading = True And __checkForeignExists) Then       'Dont check EMPLOYEES if we are loading the database.
-                        If Not _ddx.Exists(Of Employee.Employees)(value) Then Throw New DatabaseNotFoundException($"EMPLOYEES #{value} Does Not Exist In Database [C_Importantnumbers]")
+                        If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then Throw New DatabaseNotFoundException($"EMPLOYEES #{value} Does Not Exist In Database [C_Importantnumbers]")
                     End If
                     ' Drops the employee loaded for the old key, so the next Useredit access loads
                     ' the new one.
@@ -312,11 +312,11 @@ Namespace DD.Common
             End Set
         End Property
 
-        Private _Useredit As Employee.Employees = Nothing
+        Private _Useredit As Global.melredor.Employee.Employees = Nothing
         <System.ComponentModel.Browsable(True)> _
         <IgnoreDataMember()> _
         <JsonIgnore()> _
-        Public Overridable ReadOnly Property Useredit As Employee.Employees
+        Public Overridable ReadOnly Property Useredit As Global.melredor.Employee.Employees
             Get
                 If (Not _usereditno.HasValue) Then Return Nothing
                 If (_Useredit Is Nothing) Then
@@ -360,13 +360,13 @@ Namespace DD.Common
                 If (Not reload) Then
                     ' Skips the database call when the held employee already matches the current
                     ' key, unless reload is requested.
-                    If (TypeOf _Useredit Is Employee.Employees) AndAlso (DirectCast(_Useredit, Employee.Employees).__primarykey = _usereditno) Then Return
+                    If (TypeOf _Useredit Is Global.melredor.Employee.Employees) AndAlso (DirectCast(_Useredit, Global.melredor.Employee.Employees).__primarykey = _usereditno) Then Return
                 End If
             End If
             If cached Then
-                _Useredit = db.LoadCached(Of Employee.Employees)(_usereditno)
+                _Useredit = db.LoadCached(Of Global.melredor.Employee.Employees)(_usereditno)
             Else
-                _Useredit = db.Load(Of Employee.Employees)(_usereditno)
+                _Useredit = db.Load(Of Global.melredor.Employee.Employees)(_usereditno)
             End If
         End Sub
 
@@ -374,7 +374,7 @@ Namespace DD.Common
         ''' Only the key comparison below decides whether a change is raised. No existence check and
         ''' no PropertyModify hook run here.
         ''' </summary>
-        Public Sub setUseredit(ob As Employee.Employees)
+        Public Sub setUseredit(ob As Global.melredor.Employee.Employees)
             Dim changed As Boolean
             If isloadedUseredit() Then
                 If (Not Useredit Is ob) Then changed = True Else changed = False

@@ -11,9 +11,9 @@ Public Class C_Importantnumbers_Images
 	Inherits DDbase
 	Private _importantnumberimageno As Int32
 	Private _importantnumberno As Nullable(Of Integer)
-	Private _Importantnumber As C_Importantnumbers = Nothing
+	Private _Importantnumber As Global.melredor.Common.C_Importantnumbers = Nothing
 	Private _docimgno As Nullable(Of Integer)
-	Private _Docimg As C_Document_Image = Nothing
+	Private _Docimg As Global.melredor.Common.C_Document_Image = Nothing
 	
 	#Region "Properties"
 	<IgnoreDataMember()> _
@@ -86,7 +86,7 @@ Public Class C_Importantnumbers_Images
 	    If mod__ Then
 	      ' Run DataContext Related Routines prior to data being initially set, if context is set
 				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (_ddx._loading = False And __checkForeignExists) Then
-					If _ddx.Exists(Of C_Importantnumbers)(value) = False Then
+					If _ddx.Exists(Of Global.melredor.Common.C_Importantnumbers)(value) = False Then
 						Throw New DatabaseNotFoundException("C_IMPORTANTNUMBERS #" & value.ToString & " Does Not Exist In Database [C_Importantnumbers_Images]")
 					End If
 				End If
@@ -99,7 +99,7 @@ Public Class C_Importantnumbers_Images
 	End Property
 	
 	<Browsable(True), IgnoreDataMember(), Newtonsoft.Json.JsonIgnore()> _
-	Public Overridable ReadOnly Property Importantnumber() As C_Importantnumbers
+	Public Overridable ReadOnly Property Importantnumber() As Global.melredor.Common.C_Importantnumbers
 		Get
 			If _importantnumberno Is Nothing Then Return Nothing
 			If _Importantnumber Is Nothing Then
@@ -143,9 +143,9 @@ Public Class C_Importantnumbers_Images
 		  ' Load Foreign Data
 		  If reload = True OrElse _Importantnumber Is Nothing OrElse _Importantnumber.__primarykey <> _importantnumberno Then
 		    If cached = True Then ' will use cached data if available...
-					_Importantnumber = CType(ddx.LoadCached(Of C_Importantnumbers)(_importantnumberno), C_Importantnumbers)
+					_Importantnumber = CType(ddx.LoadCached(Of Global.melredor.Common.C_Importantnumbers)(_importantnumberno), C_Importantnumbers)
 		    Else        ' always goes to database...
-		  		_Importantnumber = CType(ddx.Load(Of C_Importantnumbers)(_importantnumberno), C_Importantnumbers)
+		  		_Importantnumber = CType(ddx.Load(Of Global.melredor.Common.C_Importantnumbers)(_importantnumberno), C_Importantnumbers)
 		    End If
 		  End If
 		End If
@@ -154,7 +154,7 @@ Public Class C_Importantnumbers_Images
 	''' Sets the object and its key together, without PropertyModify or the existence check. A
 	''' change is raised when the key differs or the link is cleared.
 	''' </summary>
-	Public Sub setImportantnumber(ob As C_Importantnumbers)
+	Public Sub setImportantnumber(ob As Global.melredor.Common.C_Importantnumbers)
 		Dim mod_ As Boolean = False
   	If isloadedImportantnumber() = True Then
   		If Importantnumber IsNot ob Then mod_ = True
@@ -194,7 +194,7 @@ Public Class C_Importantnumbers_Images
 	    If mod__ Then
 	      ' Run DataContext Related Routines prior to data being initially set, if context is set
 				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (_ddx._loading = False And __checkForeignExists) Then
-					If _ddx.Exists(Of C_Document_Image)(value) = False Then
+					If _ddx.Exists(Of Global.melredor.Common.C_Document_Image)(value) = False Then
 						Throw New DatabaseNotFoundException("C_DOCUMENT_IMAGE #" & value.ToString & " Does Not Exist In Database [C_Importantnumbers_Images]")
 					End If
 				End If
@@ -206,7 +206,7 @@ Public Class C_Importantnumbers_Images
 	End Property
 	
 	<Browsable(True), Newtonsoft.Json.JsonIgnore(), IgnoreDataMember()> _
-	Public Overridable ReadOnly Property Docimg() As C_Document_Image
+	Public Overridable ReadOnly Property Docimg() As Global.melredor.Common.C_Document_Image
 		Get
 			If _docimgno Is Nothing Then Return Nothing
 			If _Docimg Is Nothing Then
@@ -246,9 +246,9 @@ Public Class C_Importantnumbers_Images
 		  ' Load Foreign Data
 		  If reload = True OrElse _Docimg Is Nothing OrElse _Docimg.__primarykey <> _docimgno Then
 		    If cached = True Then ' will use cached data if available...
-					_Docimg = CType(ddx.LoadCached(Of C_Document_Image)(_docimgno), C_Document_Image)
+					_Docimg = CType(ddx.LoadCached(Of Global.melredor.Common.C_Document_Image)(_docimgno), C_Document_Image)
 		    Else        ' always goes to database...
-		  		_Docimg = CType(ddx.Load(Of C_Document_Image)(_docimgno), C_Document_Image)
+		  		_Docimg = CType(ddx.Load(Of Global.melredor.Common.C_Document_Image)(_docimgno), C_Document_Image)
 		    End If
 		  End If
 		End If
@@ -256,7 +256,7 @@ Public Class C_Importantnumbers_Images
 	''' <summary>
 	''' Same rules as setImportantnumber.
 	''' </summary>
-	Public Sub setDocimg(ob As C_Document_Image)
+	Public Sub setDocimg(ob As Global.melredor.Common.C_Document_Image)
 		Dim mod_ As Boolean = False
   	If isloadedDocimg() = True Then
   		If Docimg IsNot ob Then mod_ = True

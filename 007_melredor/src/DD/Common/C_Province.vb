@@ -100,7 +100,7 @@ Public Class C_Province
                 ' Nothing, the context is not loading, and __checkForeignExists is set. Otherwise
                 ' any number is accepted. It throws before any field changes, so a failed set
                 ' keeps the old number and the loaded Country.
-                If Not _ddx Is Nothing AndAlso Not value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of C_Country)(value) Then
+                If Not _ddx Is Nothing AndAlso Not value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Country)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("C_COUNTRY #{0} Does Not Exist In Database [C_Province]", value))
                 End If
 
@@ -114,10 +114,10 @@ Public Class C_Province
     End Property
 
 #Region "_Country FK definition"
-    Private _Country As C_Country = Nothing
+    Private _Country As Global.melredor.Common.C_Country = Nothing
 
     <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore(), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Country() As C_Country 'Country
+    Public Overridable ReadOnly Property Country() As Global.melredor.Common.C_Country 'Country
         Get
             ' With no country number this returns Nothing without touching the context, even when
             ' __AutoLoad is off.
@@ -179,9 +179,9 @@ Public Class C_Province
             ' Reached when nothing is loaded, when reload is set, or when the loaded record's key
             ' differs from _countryno.
             If cached Then
-                _Country = ddx.LoadCached(Of C_Country)(_countryno)
+                _Country = ddx.LoadCached(Of Global.melredor.Common.C_Country)(_countryno)
             Else
-                _Country = ddx.Load(Of C_Country)(_countryno)
+                _Country = ddx.Load(Of Global.melredor.Common.C_Country)(_countryno)
             End If
 
         End If
@@ -190,7 +190,7 @@ Public Class C_Province
     ''' Links a record object and keeps _countryno in step with its key. This bypasses
     ''' PropertyModify and the existence check that the countryno setter applies.
     ''' </summary>
-    Sub setCountry(ByVal ob As C_Country) '_Country
+    Sub setCountry(ByVal ob As Global.melredor.Common.C_Country) '_Country
         Dim PropertyHasChanged As Boolean
         If isloadedCountry() Then
             If Not Object.ReferenceEquals(Country, ob) Then

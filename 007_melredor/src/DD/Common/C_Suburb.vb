@@ -95,7 +95,7 @@ Public Class C_Suburb
 	<JsonIgnore()>
 	<Browsable(True)>
 	<IgnoreDataMember>
-	Public Overridable ReadOnly Property Town As C_Town
+	Public Overridable ReadOnly Property Town As Global.melredor.Common.C_Town
 		Get
 			' No town number means no town, and the data context is not touched.
 			If Not _townno.HasValue Then Return Nothing
@@ -111,7 +111,7 @@ Public Class C_Suburb
 			Return _Town
 		End Get
 	End Property
-	Private _Town As C_Town = Nothing
+	Private _Town As Global.melredor.Common.C_Town = Nothing
 	Public ReadOnly Property townno_NiceID() As String
 		Get
 			If Not townno.HasValue Then Return Nothing
@@ -145,9 +145,9 @@ Public Class C_Suburb
 		End If
 		' cached chooses LoadCached instead of a direct Load of the town.
 		If cached Then
-			_Town = _ddx.LoadCached(Of C_Town)(_townno)
+			_Town = _ddx.LoadCached(Of Global.melredor.Common.C_Town)(_townno)
 		Else
-			_Town = _ddx.Load(Of C_Town)(_townno)
+			_Town = _ddx.Load(Of Global.melredor.Common.C_Town)(_townno)
 		End If
 
 	End Sub
@@ -156,7 +156,7 @@ Public Class C_Suburb
 	''' Sets the linked town and its key together, skipping the existence check and PropertyModify.
 	''' A change is reported only when the key changes or the link is cleared.
 	''' </summary>
-	Public Sub setTown(ByVal ob As C_Town)
+	Public Sub setTown(ByVal ob As Global.melredor.Common.C_Town)
 		Dim changed As Boolean
 		If isloadedTown() Then
 			If ((Not Town Is ob)) Then
@@ -205,7 +205,7 @@ Public Class C_Suburb
 			If changed Then
 				' The existence check runs only with a data context, outside loading, and with
 				' __checkForeignExists on. A missing town throws before anything is changed.
-				If (_ddx IsNot Nothing) AndAlso (value IsNot Nothing) AndAlso ((Not _ddx._loading) And (__checkForeignExists)) AndAlso (Not _ddx.Exists(Of C_Town)(value)) Then Throw New DatabaseNotFoundException(String.Format("C_TOWN #{0} Does Not Exist In Database [C_Suburb]", value))
+				If (_ddx IsNot Nothing) AndAlso (value IsNot Nothing) AndAlso ((Not _ddx._loading) And (__checkForeignExists)) AndAlso (Not _ddx.Exists(Of Global.melredor.Common.C_Town)(value)) Then Throw New DatabaseNotFoundException(String.Format("C_TOWN #{0} Does Not Exist In Database [C_Suburb]", value))
 				' A new key drops the loaded town, so the next access loads the matching one.
 				_Town = Nothing
 				_townno = value

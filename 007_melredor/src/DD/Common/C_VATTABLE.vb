@@ -367,7 +367,7 @@ Namespace DD.Common
                     ' missing it throws before anything is stored, so the old key and the loaded
                     ' object stay as they were.
                     If Not (_ddx Is Nothing) AndAlso value.HasValue AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                        If Not _ddx.Exists(Of C_Tax_System)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Tax_System)(value) Then
                             Throw New DatabaseNotFoundException(String.Format("C_TAX_SYSTEM #{0} Does Not Exist In Database [C_Vattable]", value))
                         End If
                     End If
@@ -380,11 +380,11 @@ Namespace DD.Common
             End Set
         End Property
 
-        Private _Taxsystem As C_Tax_System = Nothing
+        Private _Taxsystem As Global.melredor.Common.C_Tax_System = Nothing
         <Browsable(True)> _
         <JsonIgnore()> _
         <IgnoreDataMember()> _
-        Overridable ReadOnly Property Taxsystem() As C_Tax_System
+        Overridable ReadOnly Property Taxsystem() As Global.melredor.Common.C_Tax_System
             Get
                 ' With no key there is nothing to load, so this returns Nothing without loading or
                 ' throwing.
@@ -459,9 +459,9 @@ Namespace DD.Common
             ' cached chooses LoadCached over Load. Either result replaces the current object,
             ' including a Nothing result.
             If cached Then
-                _Taxsystem = db.LoadCached(Of C_Tax_System)(_taxsystemno)
+                _Taxsystem = db.LoadCached(Of Global.melredor.Common.C_Tax_System)(_taxsystemno)
             Else
-                _Taxsystem = db.Load(Of C_Tax_System)(_taxsystemno)
+                _Taxsystem = db.Load(Of Global.melredor.Common.C_Tax_System)(_taxsystemno)
             End If
             Exit Sub
         End Sub
@@ -472,7 +472,7 @@ Namespace DD.Common
         ''' a different instance is passed. With Nothing, a change is reported if another object was
         ''' loaded or if none was.
         ''' </summary>
-        Public Sub setTaxsystem(ByVal ob As C_Tax_System)
+        Public Sub setTaxsystem(ByVal ob As Global.melredor.Common.C_Tax_System)
             Dim haschanged As Boolean
             If isloadedTaxsystem() Then
                 If Not Taxsystem Is ob Then haschanged = True Else haschanged = False

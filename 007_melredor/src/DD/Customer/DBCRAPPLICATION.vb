@@ -28,15 +28,15 @@ Public Class Dbcrapplication
     ''' resets it whenever the key changes. The other object fields below follow the same rule for
     ''' their own keys.
     ''' </summary>
-    Private _Cust As Dbmaster = Nothing
+    Private _Cust As Global.melredor.Customer.Dbmaster = Nothing
     Private _auditorsname As String
     Private _bankno As System.Nullable(Of Integer)
-    Private _Bank As Common.C_Banks = Nothing
+    Private _Bank As Global.melredor.Common.C_Banks = Nothing
     Private _bankacc As String
     Private _bankaccounttypeno As System.Nullable(Of Integer)
-    Private _Bankaccounttype As Common.C_Bankaccountype = Nothing
+    Private _Bankaccounttype As Global.melredor.Common.C_Bankaccountype = Nothing
     Private _bankbranchno As System.Nullable(Of Integer)
-    Private _Bankbranch As Common.C_Bankbranches = Nothing
+    Private _Bankbranch As Global.melredor.Common.C_Bankbranches = Nothing
     Private _bankcontactperson As String
     ''' <summary>
     ''' Plain Integer, Boolean and Decimal fields cannot hold Nothing. A DBNull read into one of
@@ -45,14 +45,14 @@ Public Class Dbcrapplication
     Private _bankcredit As Integer
     Private _bankriskcode As Integer
     Private _businessformno As System.Nullable(Of Integer)
-    Private _Businessform As Common.C_Businessform = Nothing
+    Private _Businessform As Global.melredor.Common.C_Businessform = Nothing
     Private _businesstypeno As System.Nullable(Of Integer)
-    Private _Businesstype As Common.C_Businesstypes = Nothing
+    Private _Businesstype As Global.melredor.Common.C_Businesstypes = Nothing
     Private _creditcardccv As String
     Private _creditcardexpirydate As System.Nullable(Of Date)
     Private _creditcardholder As String
     Private _creditcardnameno As System.Nullable(Of Integer)
-    Private _Creditcardname As Common.C_Creditcardname = Nothing
+    Private _Creditcardname As Global.melredor.Common.C_Creditcardname = Nothing
     Private _creditcardno As String
     Private _creditgranted As Boolean
     Private _creditrequired As Integer
@@ -103,10 +103,10 @@ Public Class Dbcrapplication
     Private _trade3tel As String
     Private _edit_date As System.Nullable(Of DateTime)
     Private _edit_userno As System.Nullable(Of Integer)
-    Private _Edit_User As Employee.Employees = Nothing
+    Private _Edit_User As Global.melredor.Employee.Employees = Nothing
     Private _yearsatpremises As Integer
     Private _employerno As System.Nullable(Of Integer)
-    Private _Employer As Db_Employer = Nothing
+    Private _Employer As Global.melredor.Customer.Db_Employer = Nothing
     Private _employer_salary_paydate As System.Nullable(Of DateTime)
     Private _employer_salary_payday As Integer
     Private _employer_foreman_name As String
@@ -189,7 +189,7 @@ Public Class Dbcrapplication
                     ' Nothing, the context is not loading, and __checkForeignExists is set. If it
                     ' throws, the stored key and any loaded object stay as they were.
                     If Not value Is Nothing AndAlso (Not _ddx._loading _
-                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Customer.Dbmaster)(value) Then _
+                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbmaster)(value) Then _
                                     Throw New DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [Dbcrapplication]", value))
                 End If
                 ' The old object is dropped before the key moves, so Cust never hands back the row
@@ -206,7 +206,7 @@ Public Class Dbcrapplication
     ''' __AutoLoad is set and throws otherwise.
     ''' </summary>
     <Browsable(True), IgnoreDataMember(), JsonIgnore()> _
-    Public Overridable ReadOnly Property Cust() As melredor.DD.Customer.Dbmaster
+    Public Overridable ReadOnly Property Cust() As Global.melredor.Customer.Dbmaster
         Get
             If Not _custno.HasValue Then Return Nothing
             If _Cust Is Nothing Then
@@ -257,9 +257,9 @@ Public Class Dbcrapplication
         ' equals _custno.
         If Not _Cust Is Nothing Then If Not reload Then If _Cust Is Nothing OrElse Not (_Cust.__primarykey <> _custno) Then Exit Sub
         If cached Then
-            _Cust = _ddx.LoadCached(Of melredor.DD.Customer.Dbmaster)(_custno)
+            _Cust = _ddx.LoadCached(Of Global.melredor.Customer.Dbmaster)(_custno)
         Else
-            _Cust = _ddx.Load(Of melredor.DD.Customer.Dbmaster)(_custno)
+            _Cust = _ddx.Load(Of Global.melredor.Customer.Dbmaster)(_custno)
         End If
     End Sub
 
@@ -268,7 +268,7 @@ Public Class Dbcrapplication
     ''' the zero mapping and the existence check. Example: if ob has key 42 and _custno is already
     ''' 42, no notice is raised. If _custno is 7, it becomes 42 and a notice is raised.
     ''' </summary>
-    Public Sub setCust(ByVal ob As melredor.DD.Customer.Dbmaster)
+    Public Sub setCust(ByVal ob As Global.melredor.Customer.Dbmaster)
         Dim _pc As Boolean
         ' Cust is read only when an object is already loaded, so this line never triggers an
         ' autoload or the not-loaded exception.
@@ -357,7 +357,7 @@ Public Class Dbcrapplication
                 If Not _ddx Is Nothing Then
                     ' If this throws, _bankno and _Bank keep their previous values.
                     If Not value Is Nothing AndAlso (Not _ddx._loading _
-                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Common.C_Banks)(value) Then _
+                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Banks)(value) Then _
                                     Throw New DatabaseNotFoundException(String.Format("C_BANKS #{0} Does Not Exist In Database [Dbcrapplication]", value))
                 End If
                 ' The old C_BANKS object is dropped before the key changes, so Bank cannot return
@@ -370,7 +370,7 @@ Public Class Dbcrapplication
     End Property
 
     <Browsable(True), IgnoreDataMember(), JsonIgnore()> _
-    Public Overridable ReadOnly Property Bank() As Common.C_Banks
+    Public Overridable ReadOnly Property Bank() As Global.melredor.Common.C_Banks
         Get
             ' No key means Nothing. When the object is not loaded, it autoloads or throws, as Cust
             ' does.
@@ -420,9 +420,9 @@ Public Class Dbcrapplication
         ' Exits without loading when an object with the same key is held and reload is False.
         If Not _Bank Is Nothing Then If Not reload Then If _Bank Is Nothing OrElse Not (_Bank.__primarykey <> _bankno) Then Exit Sub
         If cached Then
-            _Bank = _ddx.LoadCached(Of Common.C_Banks)(_bankno)
+            _Bank = _ddx.LoadCached(Of Global.melredor.Common.C_Banks)(_bankno)
         Else
-            _Bank = _ddx.Load(Of Common.C_Banks)(_bankno)
+            _Bank = _ddx.Load(Of Global.melredor.Common.C_Banks)(_bankno)
         End If
     End Sub
 
@@ -430,7 +430,7 @@ Public Class Dbcrapplication
     ''' Sets the bank object and _bankno together, with no existence check or PropertyModify. A
     ''' matching key raises no notice.
     ''' </summary>
-    Public Sub setBank(ByVal ob As Common.C_Banks)
+    Public Sub setBank(ByVal ob As Global.melredor.Common.C_Banks)
         Dim _pc As Boolean
         If isloadedBank() Then
             _pc = (Not Bank Is ob)
@@ -501,7 +501,7 @@ Public Class Dbcrapplication
             If _pc Then
                 If Not _ddx Is Nothing Then
                     If Not value Is Nothing AndAlso (Not _ddx._loading _
-                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Common.C_Bankaccountype)(value) Then _
+                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Bankaccountype)(value) Then _
                                     Throw New DatabaseNotFoundException(String.Format("C_BANKACCOUNTYPE #{0} Does Not Exist In Database [Dbcrapplication]", value))
                 End If
                 ' Dropped before the key changes, so Bankaccounttype never returns the row for the
@@ -514,7 +514,7 @@ Public Class Dbcrapplication
     End Property
 
     <Browsable(True), IgnoreDataMember(), JsonIgnore()> _
-    Public Overridable ReadOnly Property Bankaccounttype() As melredor.DD.Common.C_Bankaccountype
+    Public Overridable ReadOnly Property Bankaccounttype() As Global.melredor.Common.C_Bankaccountype
         Get
             ' No key means Nothing. When the object is not loaded, it autoloads or throws.
             If Not _bankaccounttypeno.HasValue Then Return Nothing
@@ -560,9 +560,9 @@ Public Class Dbcrapplication
         ' reload is False.
         If Not _Bankaccounttype Is Nothing Then If Not reload Then If _Bankaccounttype Is Nothing OrElse Not (_Bankaccounttype.__primarykey <> _bankaccounttypeno) Then Exit Sub
         If cached Then
-            _Bankaccounttype = _ddx.LoadCached(Of melredor.DD.Common.C_Bankaccountype)(_bankaccounttypeno)
+            _Bankaccounttype = _ddx.LoadCached(Of Global.melredor.Common.C_Bankaccountype)(_bankaccounttypeno)
         Else
-            _Bankaccounttype = _ddx.Load(Of melredor.DD.Common.C_Bankaccountype)(_bankaccounttypeno)
+            _Bankaccounttype = _ddx.Load(Of Global.melredor.Common.C_Bankaccountype)(_bankaccounttypeno)
         End If
     End Sub
 
@@ -570,7 +570,7 @@ Public Class Dbcrapplication
     ''' Sets the object and the key together, with no existence check or PropertyModify. A matching
     ''' key raises no notice.
     ''' </summary>
-    Public Sub setBankaccounttype(ByVal ob As melredor.DD.Common.C_Bankaccountype)
+    Public Sub setBankaccounttype(ByVal ob As Global.melredor.Common.C_Bankaccountype)
         Dim _pc As Boolean
         If isloadedBankaccounttype() Then
             _pc = (Not Bankaccounttype Is ob)
@@ -613,7 +613,7 @@ Public Class Dbcrapplication
             If _pc Then
                 If Not _ddx Is Nothing Then
                     If Not value Is Nothing AndAlso (Not _ddx._loading _
-                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Common.C_Bankbranches)(value) Then _
+                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Bankbranches)(value) Then _
                                     Throw New DatabaseNotFoundException(String.Format("C_BANKBRANCHES #{0} Does Not Exist In Database [Dbcrapplication]", value))
                 End If
                 ' The object is dropped before the key moves, as for the other links.
@@ -625,7 +625,7 @@ Public Class Dbcrapplication
     End Property
 
     <Browsable(True), IgnoreDataMember(), JsonIgnore()> _
-    Public Overridable ReadOnly Property Bankbranch() As Common.C_Bankbranches
+    Public Overridable ReadOnly Property Bankbranch() As Global.melredor.Common.C_Bankbranches
         Get
             ' No key means Nothing. When the object is not loaded, it autoloads or throws.
             If Not _bankbranchno.HasValue Then Return Nothing
@@ -670,9 +670,9 @@ Public Class Dbcrapplication
         ' Exits without loading when the held object matches _bankbranchno and reload is False.
         If Not _Bankbranch Is Nothing Then If Not reload Then If _Bankbranch Is Nothing OrElse Not (_Bankbranch.__primarykey <> _bankbranchno) Then Exit Sub
         If cached Then
-            _Bankbranch = _ddx.LoadCached(Of Common.C_Bankbranches)(_bankbranchno)
+            _Bankbranch = _ddx.LoadCached(Of Global.melredor.Common.C_Bankbranches)(_bankbranchno)
         Else
-            _Bankbranch = _ddx.Load(Of Common.C_Bankbranches)(_bankbranchno)
+            _Bankbranch = _ddx.Load(Of Global.melredor.Common.C_Bankbranches)(_bankbranchno)
         End If
     End Sub
 
@@ -680,7 +680,7 @@ Public Class Dbcrapplication
     ''' Sets the object and the key together, with no existence check or PropertyModify. A matching
     ''' key raises no notice.
     ''' </summary>
-    Public Sub setBankbranch(ByVal ob As Common.C_Bankbranches)
+    Public Sub setBankbranch(ByVal ob As Global.melredor.Common.C_Bankbranches)
         Dim _pc As Boolean
         If isloadedBankbranch() Then
             _pc = (Not Bankbranch Is ob)
@@ -789,7 +789,7 @@ Public Class Dbcrapplication
             If _pc Then
                 If Not _ddx Is Nothing Then
                     If Not value Is Nothing AndAlso (Not _ddx._loading _
-                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Common.C_Businessform)(value) Then _
+                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Businessform)(value) Then _
                                     Throw New DatabaseNotFoundException(String.Format("C_BUSINESSFORM #{0} Does Not Exist In Database [Dbcrapplication]", value))
                 End If
                 ' The object is dropped before the key moves.
@@ -801,7 +801,7 @@ Public Class Dbcrapplication
     End Property
 
     <Browsable(True), IgnoreDataMember(), JsonIgnore()> _
-    Public Overridable ReadOnly Property Businessform() As melredor.DD.Common.C_Businessform
+    Public Overridable ReadOnly Property Businessform() As Global.melredor.Common.C_Businessform
         Get
             ' No key means Nothing. When the object is not loaded, it autoloads or throws.
             If Not _businessformno.HasValue Then Return Nothing
@@ -846,9 +846,9 @@ Public Class Dbcrapplication
         ' Exits without loading when the held object matches _businessformno and reload is False.
         If Not _Businessform Is Nothing Then If Not reload Then If _Businessform Is Nothing OrElse Not (_Businessform.__primarykey <> _businessformno) Then Exit Sub
         If cached Then
-            _Businessform = _ddx.LoadCached(Of melredor.DD.Common.C_Businessform)(_businessformno)
+            _Businessform = _ddx.LoadCached(Of Global.melredor.Common.C_Businessform)(_businessformno)
         Else
-            _Businessform = _ddx.Load(Of melredor.DD.Common.C_Businessform)(_businessformno)
+            _Businessform = _ddx.Load(Of Global.melredor.Common.C_Businessform)(_businessformno)
         End If
     End Sub
 
@@ -856,7 +856,7 @@ Public Class Dbcrapplication
     ''' Sets the object and the key together, with no existence check or PropertyModify. A matching
     ''' key raises no notice.
     ''' </summary>
-    Public Sub setBusinessform(ByVal ob As melredor.DD.Common.C_Businessform)
+    Public Sub setBusinessform(ByVal ob As Global.melredor.Common.C_Businessform)
         Dim _pc As Boolean
         If isloadedBusinessform() Then
             _pc = (Not Businessform Is ob)
@@ -899,7 +899,7 @@ Public Class Dbcrapplication
             If _pc Then
                 If Not _ddx Is Nothing Then
                     If Not value Is Nothing AndAlso (Not _ddx._loading _
-                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Common.C_Businesstypes)(value) Then _
+                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Businesstypes)(value) Then _
                                     Throw New DatabaseNotFoundException(String.Format("C_BUSINESSTYPES #{0} Does Not Exist In Database [Dbcrapplication]", value))
                 End If
                 ' The object is dropped before the key moves.
@@ -911,7 +911,7 @@ Public Class Dbcrapplication
     End Property
 
     <Browsable(True), IgnoreDataMember(), JsonIgnore()> _
-    Public Overridable ReadOnly Property Businesstype() As Common.C_Businesstypes
+    Public Overridable ReadOnly Property Businesstype() As Global.melredor.Common.C_Businesstypes
         Get
             ' No key means Nothing. When the object is not loaded, it autoloads or throws.
             If Not _businesstypeno.HasValue Then Return Nothing
@@ -956,9 +956,9 @@ Public Class Dbcrapplication
         ' Exits without loading when the held object matches _businesstypeno and reload is False.
         If Not _Businesstype Is Nothing Then If Not reload Then If _Businesstype Is Nothing OrElse Not (_Businesstype.__primarykey <> _businesstypeno) Then Exit Sub
         If cached Then
-            _Businesstype = _ddx.LoadCached(Of Common.C_Businesstypes)(_businesstypeno)
+            _Businesstype = _ddx.LoadCached(Of Global.melredor.Common.C_Businesstypes)(_businesstypeno)
         Else
-            _Businesstype = _ddx.Load(Of Common.C_Businesstypes)(_businesstypeno)
+            _Businesstype = _ddx.Load(Of Global.melredor.Common.C_Businesstypes)(_businesstypeno)
         End If
     End Sub
 
@@ -966,7 +966,7 @@ Public Class Dbcrapplication
     ''' Sets the object and the key together, with no existence check or PropertyModify. A matching
     ''' key raises no notice.
     ''' </summary>
-    Public Sub setBusinesstype(ByVal ob As Common.C_Businesstypes)
+    Public Sub setBusinesstype(ByVal ob As Global.melredor.Common.C_Businesstypes)
         Dim _pc As Boolean
         If isloadedBusinesstype() Then
             _pc = (Not Businesstype Is ob)
@@ -1087,7 +1087,7 @@ Public Class Dbcrapplication
             If _pc Then
                 If Not _ddx Is Nothing Then
                     If Not value Is Nothing AndAlso (Not _ddx._loading _
-                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Common.C_Creditcardname)(value) Then _
+                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Creditcardname)(value) Then _
                                     Throw New DatabaseNotFoundException(String.Format("C_CREDITCARDNAME #{0} Does Not Exist In Database [Dbcrapplication]", value))
                 End If
                 ' The object is dropped before the key moves.
@@ -1099,7 +1099,7 @@ Public Class Dbcrapplication
     End Property
 
     <Browsable(True), IgnoreDataMember(), JsonIgnore()> _
-    Public Overridable ReadOnly Property Creditcardname() As Common.C_Creditcardname
+    Public Overridable ReadOnly Property Creditcardname() As Global.melredor.Common.C_Creditcardname
         Get
             ' No key means Nothing. When the object is not loaded, it autoloads or throws.
             If Not _creditcardnameno.HasValue Then Return Nothing
@@ -1145,9 +1145,9 @@ Public Class Dbcrapplication
         ' False.
         If Not _Creditcardname Is Nothing Then If Not reload Then If _Creditcardname Is Nothing OrElse Not (_Creditcardname.__primarykey <> _creditcardnameno) Then Exit Sub
         If cached Then
-            _Creditcardname = _ddx.LoadCached(Of Common.C_Creditcardname)(_creditcardnameno)
+            _Creditcardname = _ddx.LoadCached(Of Global.melredor.Common.C_Creditcardname)(_creditcardnameno)
         Else
-            _Creditcardname = _ddx.Load(Of Common.C_Creditcardname)(_creditcardnameno)
+            _Creditcardname = _ddx.Load(Of Global.melredor.Common.C_Creditcardname)(_creditcardnameno)
         End If
     End Sub
 
@@ -1155,7 +1155,7 @@ Public Class Dbcrapplication
     ''' Sets the object and the key together, with no existence check or PropertyModify. A matching
     ''' key raises no notice.
     ''' </summary>
-    Public Sub setCreditcardname(ByVal ob As Common.C_Creditcardname)
+    Public Sub setCreditcardname(ByVal ob As Global.melredor.Common.C_Creditcardname)
         Dim _pc As Boolean
         If isloadedCreditcardname() Then
             _pc = (Not Creditcardname Is ob)
@@ -2306,7 +2306,7 @@ Public Class Dbcrapplication
             If _pc Then
                 If Not _ddx Is Nothing Then
                     If Not value Is Nothing AndAlso (Not _ddx._loading _
-                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Employee.Employees)(value) Then _
+                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then _
                                     Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Dbcrapplication]", value))
                 End If
                 ' The object is dropped before the key moves.
@@ -2318,7 +2318,7 @@ Public Class Dbcrapplication
     End Property
 
     <Browsable(True), IgnoreDataMember(), JsonIgnore()> _
-    Public Overridable ReadOnly Property Edit_User() As melredor.DD.Employee.Employees
+    Public Overridable ReadOnly Property Edit_User() As Global.melredor.Employee.Employees
         Get
             ' No key means Nothing. When the object is not loaded, it autoloads or throws.
             If Not _edit_userno.HasValue Then Return Nothing
@@ -2363,9 +2363,9 @@ Public Class Dbcrapplication
         ' Exits without loading when the held object matches _edit_userno and reload is False.
         If Not _Edit_User Is Nothing Then If Not reload Then If _Edit_User Is Nothing OrElse Not (_Edit_User.__primarykey <> _edit_userno) Then Exit Sub
         If cached Then
-            _Edit_User = _ddx.LoadCached(Of Employee.Employees)(_edit_userno)
+            _Edit_User = _ddx.LoadCached(Of Global.melredor.Employee.Employees)(_edit_userno)
         Else
-            _Edit_User = _ddx.Load(Of Employee.Employees)(_edit_userno)
+            _Edit_User = _ddx.Load(Of Global.melredor.Employee.Employees)(_edit_userno)
         End If
     End Sub
 
@@ -2373,7 +2373,7 @@ Public Class Dbcrapplication
     ''' Sets the object and the key together, with no existence check or PropertyModify. A matching
     ''' key raises no notice.
     ''' </summary>
-    Public Sub setEdit_User(ByVal ob As Employee.Employees)
+    Public Sub setEdit_User(ByVal ob As Global.melredor.Employee.Employees)
         Dim _pc As Boolean
         If isloadedEdit_User() Then
             _pc = (Not Edit_User Is ob)
@@ -2434,7 +2434,7 @@ Public Class Dbcrapplication
             If _pc Then
                 If Not _ddx Is Nothing Then
                     If Not value Is Nothing AndAlso (Not _ddx._loading _
-                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Customer.Db_Employer)(value) Then _
+                                And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Db_Employer)(value) Then _
                                     Throw New DatabaseNotFoundException(String.Format("DB_EMPLOYER #{0} Does Not Exist In Database [Dbcrapplication]", value))
                 End If
                 ' The object is dropped before the key moves.
@@ -2446,7 +2446,7 @@ Public Class Dbcrapplication
     End Property
 
     <IgnoreDataMember(), JsonIgnore(), Browsable(True)> _
-    Public Overridable ReadOnly Property Employer() As melredor.DD.Customer.Db_Employer
+    Public Overridable ReadOnly Property Employer() As Global.melredor.Customer.Db_Employer
         Get
             ' No key means Nothing. When the object is not loaded, it autoloads or throws.
             If Not _employerno.HasValue Then Return Nothing
@@ -2491,9 +2491,9 @@ Public Class Dbcrapplication
         ' Exits without loading when the held object matches _employerno and reload is False.
         If Not _Employer Is Nothing Then If Not reload Then If _Employer Is Nothing OrElse Not (_Employer.__primarykey <> _employerno) Then Exit Sub
         If cached Then
-            _Employer = _ddx.LoadCached(Of melredor.DD.Customer.Db_Employer)(_employerno)
+            _Employer = _ddx.LoadCached(Of Global.melredor.Customer.Db_Employer)(_employerno)
         Else
-            _Employer = _ddx.Load(Of melredor.DD.Customer.Db_Employer)(_employerno)
+            _Employer = _ddx.Load(Of Global.melredor.Customer.Db_Employer)(_employerno)
         End If
     End Sub
 
@@ -2501,7 +2501,7 @@ Public Class Dbcrapplication
     ''' Sets the object and the key together, with no existence check or PropertyModify. A matching
     ''' key raises no notice.
     ''' </summary>
-    Public Sub setEmployer(ByVal ob As melredor.DD.Customer.Db_Employer)
+    Public Sub setEmployer(ByVal ob As Global.melredor.Customer.Db_Employer)
         Dim _pc As Boolean
         If isloadedEmployer() Then
             _pc = (Not Employer Is ob)

@@ -68,7 +68,7 @@ Partial Public Class Dbmaster
                 ' load is in progress and __checkForeignExists is set. It throws before any field
                 ' is touched, so a rejected key leaves the old key and the cached object as they
                 ' were.
-                If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of C_Currency)(value) Then
+                If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Currency)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("C_CURRENCY #{0} Does Not Exist In Database [Dbmaster]", value))
                 End If
                 ' Dropping the cached object makes the next Currency access or loadCurrency fetch
@@ -83,7 +83,7 @@ Partial Public Class Dbmaster
     <IgnoreDataMember>
     <JsonIgnore>
     <Browsable(True)>
-    Public Overridable ReadOnly Property Currency As C_Currency
+    Public Overridable ReadOnly Property Currency As Global.melredor.Common.C_Currency
         Get
             ' No key means no linked record, so Nothing comes back without touching the context or
             ' __AutoLoad.
@@ -150,9 +150,9 @@ Partial Public Class Dbmaster
             If _Currency Is Nothing OrElse reload OrElse (_Currency IsNot Nothing AndAlso _Currency.__primarykey <> _currencyno) Then
                 ' cached picks LoadCached over Load for the fetch.
                 If cached Then
-                    _Currency = context.LoadCached(Of C_Currency)(_currencyno)
+                    _Currency = context.LoadCached(Of Global.melredor.Common.C_Currency)(_currencyno)
                 Else
-                    _Currency = context.Load(Of C_Currency)(_currencyno)
+                    _Currency = context.Load(Of Global.melredor.Common.C_Currency)(_currencyno)
                 End If
             End If
         End If
@@ -162,7 +162,7 @@ Partial Public Class Dbmaster
     ''' Links a currency object and takes its key. This skips PropertyModify, the zero check and the
     ''' existence check that the currencyno setter applies.
     ''' </summary>
-    Public Sub setCurrency(ob As C_Currency)
+    Public Sub setCurrency(ob As Global.melredor.Common.C_Currency)
         Dim changed As Boolean
         If isloadedCurrency() Then
             If Currency IsNot ob Then
@@ -455,7 +455,7 @@ Partial Public Class Dbmaster
             If changed Then
                 ' Same rules as currencyno: the check runs only outside a load with
                 ' __checkForeignExists set, and it throws before the key or cached object change.
-                If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of C_Freightmethods)(value) Then
+                If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Freightmethods)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("C_FREIGHTMETHODS #{0} Does Not Exist In Database [Dbmaster]", value))
                 End If
                 ' Clearing the cached object forces the next access to fetch the record for the
@@ -470,7 +470,7 @@ Partial Public Class Dbmaster
     <Browsable(True)>
     <IgnoreDataMember>
     <JsonIgnore>
-    Public Overridable ReadOnly Property Freightmethods As C_Freightmethods
+    Public Overridable ReadOnly Property Freightmethods As Global.melredor.Common.C_Freightmethods
         Get
             If Not _freightmethodsno.HasValue Then
                 Return Nothing
@@ -522,15 +522,15 @@ Partial Public Class Dbmaster
             ' A cached object whose key differs from _freightmethodsno is replaced as well.
             If _Freightmethods Is Nothing OrElse reload OrElse (_Freightmethods IsNot Nothing AndAlso _Freightmethods.__primarykey <> _freightmethodsno) Then
                 If cached Then
-                    _Freightmethods = context.LoadCached(Of C_Freightmethods)(_freightmethodsno)
+                    _Freightmethods = context.LoadCached(Of Global.melredor.Common.C_Freightmethods)(_freightmethodsno)
                 Else
-                    _Freightmethods = context.Load(Of C_Freightmethods)(_freightmethodsno)
+                    _Freightmethods = context.Load(Of Global.melredor.Common.C_Freightmethods)(_freightmethodsno)
                 End If
             End If
         End If
     End Sub
 
-    Public Sub setFreightmethods(ob As C_Freightmethods)
+    Public Sub setFreightmethods(ob As Global.melredor.Common.C_Freightmethods)
         Dim changed As Boolean
         If isloadedFreightmethods() Then
             If Freightmethods IsNot ob Then
@@ -576,7 +576,7 @@ Partial Public Class Dbmaster
             If changed Then
                 ' Same rules as currencyno: the check is skipped during a load and throws before
                 ' anything is stored.
-                If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Dbgroupdifferentiation)(value) Then
+                If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbgroupdifferentiation)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("DBGROUPDIFFERENTIATION #{0} Does Not Exist In Database [Dbmaster]", value))
                 End If
                 ' Clearing the cached object forces the next access to fetch the record for the
@@ -591,7 +591,7 @@ Partial Public Class Dbmaster
     <JsonIgnore>
     <IgnoreDataMember>
     <Browsable(True)>
-    Public Overridable ReadOnly Property Groupdif As Dbgroupdifferentiation
+    Public Overridable ReadOnly Property Groupdif As Global.melredor.Customer.Dbgroupdifferentiation
         Get
             If Not _groupdifno.HasValue Then
                 Return Nothing
@@ -641,15 +641,15 @@ Partial Public Class Dbmaster
             ' A cached object whose key differs from _groupdifno is replaced as well.
             If _Groupdif Is Nothing OrElse reload OrElse (_Groupdif IsNot Nothing AndAlso _Groupdif.__primarykey <> _groupdifno) Then
                 If cached Then
-                    _Groupdif = context.LoadCached(Of Dbgroupdifferentiation)(_groupdifno)
+                    _Groupdif = context.LoadCached(Of Global.melredor.Customer.Dbgroupdifferentiation)(_groupdifno)
                 Else
-                    _Groupdif = context.Load(Of Dbgroupdifferentiation)(_groupdifno)
+                    _Groupdif = context.Load(Of Global.melredor.Customer.Dbgroupdifferentiation)(_groupdifno)
                 End If
             End If
         End If
     End Sub
 
-    Public Sub setGroupdif(ob As Dbgroupdifferentiation)
+    Public Sub setGroupdif(ob As Global.melredor.Customer.Dbgroupdifferentiation)
         Dim changed As Boolean
         If isloadedGroupdif() Then
             If Groupdif IsNot ob Then
@@ -695,7 +695,7 @@ Partial Public Class Dbmaster
             If changed Then
                 ' Same rules as currencyno: the check is skipped during a load and throws before
                 ' anything is stored.
-                If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Dbgroups)(value) Then
+                If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbgroups)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("DBGROUPS #{0} Does Not Exist In Database [Dbmaster]", value))
                 End If
                 ' Clearing the cached object forces the next access to fetch the record for the
@@ -710,7 +710,7 @@ Partial Public Class Dbmaster
     <Browsable(True)>
     <JsonIgnore>
     <IgnoreDataMember>
-    Public Overridable ReadOnly Property Group As Dbgroups
+    Public Overridable ReadOnly Property Group As Global.melredor.Customer.Dbgroups
         Get
             If Not _groupno.HasValue Then
                 Return Nothing
@@ -760,15 +760,15 @@ Partial Public Class Dbmaster
             ' A cached object whose key differs from _groupno is replaced as well.
             If _Group Is Nothing OrElse reload OrElse (_Group IsNot Nothing AndAlso _Group.__primarykey <> _groupno) Then
                 If cached Then
-                    _Group = context.LoadCached(Of Dbgroups)(_groupno)
+                    _Group = context.LoadCached(Of Global.melredor.Customer.Dbgroups)(_groupno)
                 Else
-                    _Group = context.Load(Of Dbgroups)(_groupno)
+                    _Group = context.Load(Of Global.melredor.Customer.Dbgroups)(_groupno)
                 End If
             End If
         End If
     End Sub
 
-    Public Sub setGroup(ob As Dbgroups)
+    Public Sub setGroup(ob As Global.melredor.Customer.Dbgroups)
         Dim changed As Boolean
         If isloadedGroup() Then
             If Group IsNot ob Then
@@ -814,7 +814,7 @@ Partial Public Class Dbmaster
             If changed Then
                 ' Same rules as currencyno: the check is skipped during a load and throws before
                 ' anything is stored.
-                If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Dbgroupsize)(value) Then
+                If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbgroupsize)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("DBGROUPSIZE #{0} Does Not Exist In Database [Dbmaster]", value))
                 End If
                 ' Clearing the cached object forces the next access to fetch the record for the
@@ -829,7 +829,7 @@ Partial Public Class Dbmaster
     <Browsable(True)>
     <JsonIgnore>
     <IgnoreDataMember>
-    Public Overridable ReadOnly Property Groupsize As Dbgroupsize
+    Public Overridable ReadOnly Property Groupsize As Global.melredor.Customer.Dbgroupsize
         Get
             If Not _groupsizeno.HasValue Then
                 Return Nothing

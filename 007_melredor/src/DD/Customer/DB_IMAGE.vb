@@ -102,7 +102,7 @@ Public Class Db_Image
 				' The existence check runs only with a data context, a non-null key,
 				' __checkForeignExists set and no load in progress. It throws before anything is
 				' stored, so a failure leaves the key and the reference unchanged.
-				If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Customer.Dbmaster)(value) Then
+				If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbmaster)(value) Then
 					Throw New DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [Db_Image]", value))
 				End If
 
@@ -124,11 +124,11 @@ Public Class Db_Image
 
 #Region "Links To Parents"
 
-	Private _Cust As Dbmaster = Nothing
+	Private _Cust As Global.melredor.Customer.Dbmaster = Nothing
 	<Newtonsoft.Json.JsonIgnore()>
 	<Runtime.Serialization.IgnoreDataMember()>
 	<System.ComponentModel.Browsable(True)>
-	Public Overridable ReadOnly Property Cust() As Dbmaster
+	Public Overridable ReadOnly Property Cust() As Global.melredor.Customer.Dbmaster
 		Get
 			If Not _custno.HasValue Then
 				Return Nothing
@@ -190,9 +190,9 @@ Public Class Db_Image
 			' _FromSQLReader write _custno without clearing _Cust.
 			If _Cust Is Nothing OrElse reload OrElse (_Cust Is Nothing OrElse _Cust.__primarykey <> _custno) Then
 				If cached Then
-					_Cust = _ddx.LoadCached(Of Dbmaster)(_custno)
+					_Cust = _ddx.LoadCached(Of Global.melredor.Customer.Dbmaster)(_custno)
 				Else
-					_Cust = _ddx.Load(Of Dbmaster)(_custno)
+					_Cust = _ddx.Load(Of Global.melredor.Customer.Dbmaster)(_custno)
 				End If
 			End If
 		End If
@@ -202,7 +202,7 @@ Public Class Db_Image
 	''' This bypasses the custno setter, so there is no zero-to-Nothing step, no PropertyModify and
 	''' no existence check.
 	''' </summary>
-	Public Sub setCust(ByVal ob As Dbmaster)
+	Public Sub setCust(ByVal ob As Global.melredor.Customer.Dbmaster)
 
 		Dim _doset As Boolean
 		If isloadedCust() Then
@@ -264,7 +264,7 @@ Public Class Db_Image
 			If _doset Then
 
 				' This is the same existence check as custno, against C_DOCUMENT_IMAGE.
-				If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Common.C_Document_Image)(value) Then
+				If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Document_Image)(value) Then
 					Throw New DatabaseNotFoundException(String.Format("C_DOCUMENT_IMAGE #{0} Does Not Exist In Database [Db_Image]", value))
 				End If
 
@@ -285,11 +285,11 @@ Public Class Db_Image
 
 #Region "Links To Parents"
 
-	Private _Docimg As melredor.DD.Common.C_Document_Image = Nothing
+	Private _Docimg As Global.melredor.Common.C_Document_Image = Nothing
 	<Newtonsoft.Json.JsonIgnore()>
 	<Runtime.Serialization.IgnoreDataMember()>
 	<System.ComponentModel.Browsable(True)>
-	Public Overridable ReadOnly Property Docimg() As melredor.DD.Common.C_Document_Image
+	Public Overridable ReadOnly Property Docimg() As Global.melredor.Common.C_Document_Image
 		Get
 			If Not _docimgno.HasValue Then
 				Return Nothing
@@ -346,15 +346,15 @@ Public Class Db_Image
 			' A reference whose key no longer matches _docimgno is reloaded, as in loadCust.
 			If _Docimg Is Nothing OrElse reload OrElse (_Docimg Is Nothing OrElse _Docimg.__primarykey <> _docimgno) Then
 				If cached Then
-					_Docimg = _ddx.LoadCached(Of melredor.DD.Common.C_Document_Image)(_docimgno)
+					_Docimg = _ddx.LoadCached(Of Global.melredor.Common.C_Document_Image)(_docimgno)
 				Else
-					_Docimg = _ddx.Load(Of melredor.DD.Common.C_Document_Image)(_docimgno)
+					_Docimg = _ddx.Load(Of Global.melredor.Common.C_Document_Image)(_docimgno)
 				End If
 			End If
 		End If
 	End Sub
 
-	Public Sub setDocimg(ByVal ob As melredor.DD.Common.C_Document_Image)
+	Public Sub setDocimg(ByVal ob As Global.melredor.Common.C_Document_Image)
 
 		Dim _doset As Boolean
 		If isloadedDocimg() Then

@@ -301,7 +301,7 @@ If Not _customerno.HasValue Then
 End If
 
 
-    If Not (Not _Customer Is Nothing AndAlso Not reload AndAlso (Not _Customer Is Nothing AndAlso CType(_Customer,Dbmaster).__primarykey = _customerno))
+    If Not (Not _Customer Is Nothing AndAlso Not reload AndAlso (Not _Customer Is Nothing AndAlso CType(_Customer,Global.melredor.Customer.Dbmaster).__primarykey = _customerno))
 		If cached Then
 			_Customer = ddx.LoadCached(Of melredor.Customer.Dbmaster)(_customerno)
 		Else
@@ -324,7 +324,7 @@ If ob Is Nothing Then
     _customerno = Nothing
     Exit Sub
 End If
-If _customerno.HasValue AndAlso _customerno = CType(ob, Dbmaster).__primarykey Then outdated = false Else  _customerno = CInt(CType(ob, Dbmaster).__primarykey): outdated = True
+If _customerno.HasValue AndAlso _customerno = CType(ob, Global.melredor.Customer.Dbmaster).__primarykey Then outdated = false Else  _customerno = CInt(CType(ob, Global.melredor.Customer.Dbmaster).__primarykey): outdated = True
 If outdated Then PropertyHasChanged("customerno")
 
 End Sub
@@ -627,7 +627,7 @@ If Not _vattypeno.HasValue Then
 End If
 
 
-    If Not (Not _Vattype Is Nothing AndAlso Not reload AndAlso (Not _Vattype Is Nothing AndAlso CType(_Vattype,Melredor.DD.Common.C_Vattable).__primarykey = _vattypeno))
+    If Not (Not _Vattype Is Nothing AndAlso Not reload AndAlso (Not _Vattype Is Nothing AndAlso CType(_Vattype,Global.melredor.Common.C_Vattable).__primarykey = _vattypeno))
 		If cached Then
 			_Vattype = ddx.LoadCached(Of C_Vattable)(_vattypeno)
 		Else
@@ -747,7 +747,7 @@ If Not _invoiceno.HasValue Then
 End If
 
 
-    If Not (Not _Invoice Is Nothing AndAlso Not reload AndAlso (Not _Invoice Is Nothing AndAlso CType(_Invoice,Melredor.DD.Invoice.Inv_Invoice).__primarykey = _invoiceno))
+    If Not (Not _Invoice Is Nothing AndAlso Not reload AndAlso (Not _Invoice Is Nothing AndAlso CType(_Invoice,Global.melredor.Invoice.Inv_Invoice).__primarykey = _invoiceno))
 		If cached Then
 			_Invoice = ddx.LoadCached(Of Inv_Invoice)(_invoiceno)
 		Else

@@ -107,7 +107,7 @@ Partial Public Class Dbmaster
                 ' record as it was. It is skipped when there is no context, while the context is
                 ' loading, or when __CheckForeignExists is False. Not binds tighter than And, so
                 ' the middle test reads (Not _Loading) And __CheckForeignExists.
-                If _ddx IsNot Nothing Then If value IsNot Nothing AndAlso (Not _ddx._Loading And __CheckForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Employee.Employees)(value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Dbmaster]", value))
+                If _ddx IsNot Nothing Then If value IsNot Nothing AndAlso (Not _ddx._Loading And __CheckForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Dbmaster]", value))
                 ' The getter loads only when this field is Nothing. Clearing it here makes the
                 ' next Edit_User access fetch the employee that matches the new number.
                 _Edit_User = Nothing
@@ -122,7 +122,7 @@ Partial Public Class Dbmaster
     ''' </summary>
     <JsonIgnore()> _
     <System.ComponentModel.Browsable(True), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Edit_User() As melredor.DD.Employee.Employees
+    Public Overridable ReadOnly Property Edit_User() As Global.melredor.Employee.Employees
         Get
             ' With no number there is no employee, and the context is not consulted.
             If _edit_userno Is Nothing Then Return Nothing
@@ -182,9 +182,9 @@ Partial Public Class Dbmaster
             ' Load.
             If _Edit_User Is Nothing OrElse reload OrElse _Edit_User.__primarykey <> _edit_userno Then
                 If cached Then
-                    _Edit_User = ddx.LoadCached(Of melredor.DD.Employee.Employees)(_edit_userno)
+                    _Edit_User = ddx.LoadCached(Of Global.melredor.Employee.Employees)(_edit_userno)
                 Else
-                    _Edit_User = ddx.Load(Of melredor.DD.Employee.Employees)(_edit_userno)
+                    _Edit_User = ddx.Load(Of Global.melredor.Employee.Employees)(_edit_userno)
                 End If
             End If
         End If
@@ -194,7 +194,7 @@ Partial Public Class Dbmaster
     ''' existence check done in the edit_userno setter. A change is reported under "edit_userno",
     ''' never under "Edit_User".
     ''' </summary>
-    Public Sub setEdit_User(ob As melredor.DD.Employee.Employees)
+    Public Sub setEdit_User(ob As Global.melredor.Employee.Employees)
         Dim ischanged As Boolean
         If isloadedEdit_User() Then
             ' The object is loaded here, so this getter call cannot start a load. IsNot compares
@@ -442,7 +442,7 @@ Partial Public Class Dbmaster
             If ischanged Then
                 ' The existence check runs under the same conditions as for edit_userno and throws
                 ' before any field changes.
-                If _ddx IsNot Nothing Then If value IsNot Nothing AndAlso (Not _ddx._Loading And __CheckForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Customer.Db_Loyaltycard_Type)(value) Then Throw New DatabaseNotFoundException(String.Format("DB_LOYALTYCARD_TYPE #{0} Does Not Exist In Database [Dbmaster]", value))
+                If _ddx IsNot Nothing Then If value IsNot Nothing AndAlso (Not _ddx._Loading And __CheckForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Db_Loyaltycard_Type)(value) Then Throw New DatabaseNotFoundException(String.Format("DB_LOYALTYCARD_TYPE #{0} Does Not Exist In Database [Dbmaster]", value))
                 ' Clearing the cached card type makes the next Loyaltycard_Type access load the
                 ' one for the new number.
                 _Loyaltycard_Type = Nothing
@@ -457,7 +457,7 @@ Partial Public Class Dbmaster
     <System.ComponentModel.Browsable(True)> _
     <IgnoreDataMember()> _
     <JsonIgnore()> _
-    Public Overridable ReadOnly Property Loyaltycard_Type() As melredor.DD.Customer.Db_Loyaltycard_Type
+    Public Overridable ReadOnly Property Loyaltycard_Type() As Global.melredor.Customer.Db_Loyaltycard_Type
         Get
             If _loyaltycard_typeno Is Nothing Then Return Nothing
             If _Loyaltycard_Type Is Nothing Then
@@ -506,9 +506,9 @@ Partial Public Class Dbmaster
             ' key differs from loyaltycard_typeno.
             If _Loyaltycard_Type Is Nothing OrElse reload OrElse _Loyaltycard_Type.__primarykey <> _loyaltycard_typeno Then
                 If cached Then
-                    _Loyaltycard_Type = ddx.LoadCached(Of melredor.DD.Customer.Db_Loyaltycard_Type)(_loyaltycard_typeno)
+                    _Loyaltycard_Type = ddx.LoadCached(Of Global.melredor.Customer.Db_Loyaltycard_Type)(_loyaltycard_typeno)
                 Else
-                    _Loyaltycard_Type = ddx.Load(Of melredor.DD.Customer.Db_Loyaltycard_Type)(_loyaltycard_typeno)
+                    _Loyaltycard_Type = ddx.Load(Of Global.melredor.Customer.Db_Loyaltycard_Type)(_loyaltycard_typeno)
                 End If
             End If
         End If
@@ -517,7 +517,7 @@ Partial Public Class Dbmaster
     ''' Works like setEdit_User. It bypasses PropertyModify and the existence check, reports under
     ''' "loyaltycard_typeno", and reports a change for Nothing even when no type was linked.
     ''' </summary>
-    Public Sub setLoyaltycard_Type(ob As melredor.DD.Customer.Db_Loyaltycard_Type)
+    Public Sub setLoyaltycard_Type(ob As Global.melredor.Customer.Db_Loyaltycard_Type)
         Dim ischanged As Boolean
         If isloadedLoyaltycard_Type() Then
             If Loyaltycard_Type IsNot ob Then ischanged = True Else ischanged = False

@@ -120,7 +120,7 @@ Namespace DD.Customer
                         If Not value Is Nothing AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
                             ' The throw comes before any field is written, so a failed check
                             ' leaves the old key and any loaded Service_Contract in place.
-                            If Not _ddx.Exists(Of Db_Service_Contract)(value) Then
+                            If Not _ddx.Exists(Of Global.melredor.Customer.Db_Service_Contract)(value) Then
                                 Throw New DatabaseNotFoundException("DB_SERVICE_CONTRACT #" & value.ToString & " Does Not Exist In Database [Db_Srvce_Contract_Stockgroup]")
                             End If
                         End If
@@ -135,11 +135,11 @@ Namespace DD.Customer
             End Set
         End Property
 
-        Dim _Service_Contract As melredor.DD.Customer.Db_Service_Contract = Nothing
+        Dim _Service_Contract As Global.melredor.Customer.Db_Service_Contract = Nothing
 
 
         <JsonIgnore, IgnoreDataMember, Browsable(True)>
-        Public Overridable ReadOnly Property Service_Contract() As melredor.DD.Customer.Db_Service_Contract
+        Public Overridable ReadOnly Property Service_Contract() As Global.melredor.Customer.Db_Service_Contract
 
             Get
                 ' A row with no key returns Nothing even when __AutoLoad is off, so unlinked rows
@@ -212,7 +212,7 @@ Namespace DD.Customer
             ' Loading is skipped only when a record is already held, reload is False and that
             ' record's primary key equals the stored key. Otherwise the record is fetched again.
             If Not Me._Service_Contract Is Nothing Then
-                If reload OrElse Me._Service_Contract Is Nothing OrElse CType(Me._Service_Contract, Db_Service_Contract).__primarykey <> Me._service_contractno Then
+                If reload OrElse Me._Service_Contract Is Nothing OrElse CType(Me._Service_Contract, Global.melredor.Customer.Db_Service_Contract).__primarykey <> Me._service_contractno Then
                 Else
                     Return
                 End If
@@ -221,9 +221,9 @@ Namespace DD.Customer
             ' With cached True the record comes from LoadCached rather than Load. The result
             ' replaces whatever was held, even if it is Nothing.
             If cached Then
-                Me._Service_Contract = _ddx.LoadCached(Of melredor.DD.Customer.Db_Service_Contract)(Me._service_contractno)
+                Me._Service_Contract = _ddx.LoadCached(Of Global.melredor.Customer.Db_Service_Contract)(Me._service_contractno)
             Else
-                Me._Service_Contract = _ddx.Load(Of melredor.DD.Customer.Db_Service_Contract)(Me._service_contractno)
+                Me._Service_Contract = _ddx.Load(Of Global.melredor.Customer.Db_Service_Contract)(Me._service_contractno)
             End If
         End Sub
 
@@ -231,7 +231,7 @@ Namespace DD.Customer
         ''' Sets the link from a record. It writes the fields directly and bypasses PropertyModify,
         ''' the 0-to-Nothing step and the existence check.
         ''' </summary>
-        Public Sub setService_Contract(ByVal ob As melredor.DD.Customer.Db_Service_Contract)
+        Public Sub setService_Contract(ByVal ob As Global.melredor.Customer.Db_Service_Contract)
 
             Dim changed As Boolean
             If Me.isloadedService_Contract Then
@@ -252,12 +252,12 @@ Namespace DD.Customer
             ' already Nothing.
             If ob Is Nothing Then
                 Me._service_contractno = Nothing
-            ElseIf (Not Me._service_contractno Is Nothing) AndAlso Me._service_contractno = CType(ob, Db_Service_Contract).__primarykey Then
+            ElseIf (Not Me._service_contractno Is Nothing) AndAlso Me._service_contractno = CType(ob, Global.melredor.Customer.Db_Service_Contract).__primarykey Then
                 changed = False
             Else
                 ' The key is taken from the record's __primarykey through Convert.ToInt32, so that
                 ' key must be convertible to Int32.
-                Me._service_contractno = Convert.ToInt32(CType(ob, Db_Service_Contract).__primarykey)
+                Me._service_contractno = Convert.ToInt32(CType(ob, Global.melredor.Customer.Db_Service_Contract).__primarykey)
                 changed = True
             End If
 
@@ -299,7 +299,7 @@ Namespace DD.Customer
                         ' Same conditions as for service_contractno. The check queries Stgroups,
                         ' and the throw leaves the current key and loaded Stockgroup untouched.
                         If Not value Is Nothing AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                            If Not _ddx.Exists(Of Stock.Stgroups)(value) Then
+                            If Not _ddx.Exists(Of Global.melredor.Stock.Stgroups)(value) Then
                                 Throw New DatabaseNotFoundException("STGROUPS #" & value.ToString & " Does Not Exist In Database [Db_Srvce_Contract_Stockgroup]")
                             End If
                         End If
@@ -314,11 +314,11 @@ Namespace DD.Customer
             End Set
         End Property
 
-        Dim _Stockgroup As melredor.DD.Stock.Stgroups = Nothing
+        Dim _Stockgroup As Global.melredor.Stock.Stgroups = Nothing
 
 
         <IgnoreDataMember, Browsable(True), JsonIgnore>
-        Public Overridable ReadOnly Property Stockgroup() As melredor.DD.Stock.Stgroups
+        Public Overridable ReadOnly Property Stockgroup() As Global.melredor.Stock.Stgroups
 
             Get
                 If Not Me._stockgroupno.HasValue Then
@@ -381,20 +381,20 @@ Namespace DD.Customer
             ' Returns early only for a held group with a matching key and reload False. Any other
             ' case fetches again.
             If Not Me._Stockgroup Is Nothing Then
-                If reload OrElse Me._Stockgroup Is Nothing OrElse CType(Me._Stockgroup, melredor.DD.Stock.Stgroups).__primarykey <> Me._stockgroupno Then
+                If reload OrElse Me._Stockgroup Is Nothing OrElse CType(Me._Stockgroup, Global.melredor.Stock.Stgroups).__primarykey <> Me._stockgroupno Then
                 Else
                     Return
                 End If
             End If
 
             If cached Then
-                Me._Stockgroup = _ddx.LoadCached(Of melredor.DD.Stock.Stgroups)(Me._stockgroupno)
+                Me._Stockgroup = _ddx.LoadCached(Of Global.melredor.Stock.Stgroups)(Me._stockgroupno)
             Else
-                Me._Stockgroup = _ddx.Load(Of melredor.DD.Stock.Stgroups)(Me._stockgroupno)
+                Me._Stockgroup = _ddx.Load(Of Global.melredor.Stock.Stgroups)(Me._stockgroupno)
             End If
         End Sub
 
-        Public Sub setStockgroup(ByVal ob As melredor.DD.Stock.Stgroups)
+        Public Sub setStockgroup(ByVal ob As Global.melredor.Stock.Stgroups)
 
             Dim changed As Boolean
             If Me.isloadedStockgroup Then
@@ -413,10 +413,10 @@ Namespace DD.Customer
             ' key never does.
             If ob Is Nothing Then
                 Me._stockgroupno = Nothing
-            ElseIf (Not Me._stockgroupno Is Nothing) AndAlso Me._stockgroupno = CType(ob, melredor.DD.Stock.Stgroups).__primarykey Then
+            ElseIf (Not Me._stockgroupno Is Nothing) AndAlso Me._stockgroupno = CType(ob, Global.melredor.Stock.Stgroups).__primarykey Then
                 changed = False
             Else
-                Me._stockgroupno = Convert.ToInt32(CType(ob, melredor.DD.Stock.Stgroups).__primarykey)
+                Me._stockgroupno = Convert.ToInt32(CType(ob, Global.melredor.Stock.Stgroups).__primarykey)
                 changed = True
             End If
 

@@ -117,7 +117,7 @@ Namespace DD.Customer
                 If Not _ddx Is Nothing AndAlso _
                  value.HasValue AndAlso _
                  (Not _ddx._loading And __checkForeignExists) AndAlso _
-                 Not _ddx.Exists(Of C_Audit_Trail)(value) Then
+                 Not _ddx.Exists(Of Global.melredor.Common.C_Audit_Trail)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("C_AUDIT_TRAIL #{0} Does Not Exist In Database [Db_Journal]", value))
                 End If
                 ' The cached object belongs to the old key. Clearing it makes the next Audit
@@ -132,7 +132,7 @@ Namespace DD.Customer
     ''' <summary>
     ''' Holds the loaded record for _auditno. Nothing means either not loaded yet or no key.
     ''' </summary>
-    Dim _Audit As C_Audit_Trail = Nothing
+    Dim _Audit As Global.melredor.Common.C_Audit_Trail = Nothing
     ''' <summary>
     ''' Linked objects are left out of DataContract and JSON output, and only the DataMember key
     ''' fields are carried. After deserialisation the object has to be loaded again or auto-loaded.
@@ -140,7 +140,7 @@ Namespace DD.Customer
     <Browsable(True)> _
     <IgnoreDataMember()> _
     <JsonIgnore()> _
-    Public Overridable ReadOnly Property Audit() As C_Audit_Trail
+    Public Overridable ReadOnly Property Audit() As Global.melredor.Common.C_Audit_Trail
         Get
             If Not _auditno.HasValue Then
                 Return Nothing
@@ -198,9 +198,9 @@ Namespace DD.Customer
         ' requested.
         If Not _Audit Is Nothing AndAlso Not reload AndAlso _Audit.__primarykey = _auditno Then GoTo exitproc
         If cached Then
-            _Audit = ctx.LoadCached(Of C_Audit_Trail)(_auditno)
+            _Audit = ctx.LoadCached(Of Global.melredor.Common.C_Audit_Trail)(_auditno)
         Else
-            _Audit = ctx.Load(Of C_Audit_Trail)(_auditno)
+            _Audit = ctx.Load(Of Global.melredor.Common.C_Audit_Trail)(_auditno)
         End If
 
 exitproc:
@@ -210,7 +210,7 @@ exitproc:
     ''' is no zero rule, no existence check and no PropertyModify. Passing Nothing clears both the
     ''' object and the key.
     ''' </summary>
-    Public Sub setAudit(ByVal ob As C_Audit_Trail)
+    Public Sub setAudit(ByVal ob As Global.melredor.Common.C_Audit_Trail)
         Dim hasChanged As Boolean
         If isloadedAudit() Then
             If Audit IsNot ob Then
@@ -266,7 +266,7 @@ exitproc:
                 If Not _ddx Is Nothing AndAlso _
                  value.HasValue AndAlso _
                  (Not _ddx._loading And __checkForeignExists) AndAlso _
-                 Not _ddx.Exists(Of C_Branches)(value) Then
+                 Not _ddx.Exists(Of Global.melredor.Common.C_Branches)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [Db_Journal]", value))
                 End If
                 _Branch = Nothing
@@ -276,11 +276,11 @@ exitproc:
         End Set
     End Property
 
-    Dim _Branch As C_Branches = Nothing
+    Dim _Branch As Global.melredor.Common.C_Branches = Nothing
     <IgnoreDataMember()> _
     <Browsable(True)> _
     <JsonIgnore()> _
-    Public Overridable ReadOnly Property Branch() As C_Branches
+    Public Overridable ReadOnly Property Branch() As Global.melredor.Common.C_Branches
         Get
             If Not _branchno.HasValue Then
                 Return Nothing
@@ -327,9 +327,9 @@ exitproc:
         End If
         If Not _Branch Is Nothing AndAlso Not reload AndAlso _Branch.__primarykey = _branchno Then GoTo exitproc
         If cached Then
-            _Branch = ctx.LoadCached(Of C_Branches)(_branchno)
+            _Branch = ctx.LoadCached(Of Global.melredor.Common.C_Branches)(_branchno)
         Else
-            _Branch = ctx.Load(Of C_Branches)(_branchno)
+            _Branch = ctx.Load(Of Global.melredor.Common.C_Branches)(_branchno)
         End If
 
 exitproc:
@@ -337,7 +337,7 @@ exitproc:
     ''' <summary>
     ''' Behaves like setAudit: the key decides the change flag, and there is no existence check.
     ''' </summary>
-    Public Sub setBranch(ByVal ob As C_Branches)
+    Public Sub setBranch(ByVal ob As Global.melredor.Common.C_Branches)
         Dim hasChanged As Boolean
         If isloadedBranch() Then
             If Branch IsNot ob Then
@@ -462,7 +462,7 @@ exitproc:
                 If Not _ddx Is Nothing AndAlso _
                  value.HasValue AndAlso _
                  (Not _ddx._loading And __checkForeignExists) AndAlso _
-                 Not _ddx.Exists(Of Employees)(value) Then
+                 Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Db_Journal]", value))
                 End If
                 _Edituser = Nothing
@@ -472,11 +472,11 @@ exitproc:
         End Set
     End Property
 
-    Dim _Edituser As Employees = Nothing
+    Dim _Edituser As Global.melredor.Employee.Employees = Nothing
     <IgnoreDataMember()> _
     <JsonIgnore()> _
     <Browsable(True)> _
-    Public Overridable ReadOnly Property Edituser() As Employees
+    Public Overridable ReadOnly Property Edituser() As Global.melredor.Employee.Employees
         Get
             If Not _edituserno.HasValue Then
                 Return Nothing
@@ -523,9 +523,9 @@ exitproc:
         End If
         If Not _Edituser Is Nothing AndAlso Not reload AndAlso _Edituser.__primarykey = _edituserno Then GoTo exitproc
         If cached Then
-            _Edituser = ctx.LoadCached(Of Employees)(_edituserno)
+            _Edituser = ctx.LoadCached(Of Global.melredor.Employee.Employees)(_edituserno)
         Else
-            _Edituser = ctx.Load(Of Employees)(_edituserno)
+            _Edituser = ctx.Load(Of Global.melredor.Employee.Employees)(_edituserno)
         End If
 
 exitproc:
@@ -533,7 +533,7 @@ exitproc:
     ''' <summary>
     ''' Behaves like setAudit, and only edituserno is reported as changed.
     ''' </summary>
-    Public Sub setEdituser(ByVal ob As Employees)
+    Public Sub setEdituser(ByVal ob As Global.melredor.Employee.Employees)
         Dim hasChanged As Boolean
         If isloadedEdituser() Then
             If Edituser IsNot ob Then
@@ -630,7 +630,7 @@ exitproc:
                 If Not _ddx Is Nothing AndAlso _
                  value.HasValue AndAlso _
                  (Not _ddx._loading And __checkForeignExists) AndAlso _
-                 Not _ddx.Exists(Of C_Projects)(value) Then
+                 Not _ddx.Exists(Of Global.melredor.Common.C_Projects)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("C_PROJECTS #{0} Does Not Exist In Database [Db_Journal]", value))
                 End If
                 _Project = Nothing
@@ -640,11 +640,11 @@ exitproc:
         End Set
     End Property
 
-    Dim _Project As C_Projects = Nothing
+    Dim _Project As Global.melredor.Common.C_Projects = Nothing
     <JsonIgnore()> _
     <IgnoreDataMember()> _
     <Browsable(True)> _
-    Public Overridable ReadOnly Property Project() As C_Projects
+    Public Overridable ReadOnly Property Project() As Global.melredor.Common.C_Projects
         Get
             If Not _projectno.HasValue Then
                 Return Nothing
@@ -691,9 +691,9 @@ exitproc:
         End If
         If Not _Project Is Nothing AndAlso Not reload AndAlso _Project.__primarykey = _projectno Then GoTo exitproc
         If cached Then
-            _Project = ctx.LoadCached(Of C_Projects)(_projectno)
+            _Project = ctx.LoadCached(Of Global.melredor.Common.C_Projects)(_projectno)
         Else
-            _Project = ctx.Load(Of C_Projects)(_projectno)
+            _Project = ctx.Load(Of Global.melredor.Common.C_Projects)(_projectno)
         End If
 
 exitproc:
@@ -701,7 +701,7 @@ exitproc:
     ''' <summary>
     ''' Behaves like setAudit, including the key-only change test for non-null objects.
     ''' </summary>
-    Public Sub setProject(ByVal ob As C_Projects)
+    Public Sub setProject(ByVal ob As Global.melredor.Common.C_Projects)
         Dim hasChanged As Boolean
         If isloadedProject() Then
             If Project IsNot ob Then
@@ -750,7 +750,7 @@ exitproc:
                 If Not _ddx Is Nothing AndAlso _
                  value.HasValue AndAlso _
                  (Not _ddx._loading And __checkForeignExists) AndAlso _
-                 Not _ddx.Exists(Of C_Currency)(value) Then
+                 Not _ddx.Exists(Of Global.melredor.Common.C_Currency)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("C_CURRENCY #{0} Does Not Exist In Database [Db_Journal]", value))
                 End If
                 _Currency = Nothing
@@ -760,11 +760,11 @@ exitproc:
         End Set
     End Property
 
-    Dim _Currency As C_Currency = Nothing
+    Dim _Currency As Global.melredor.Common.C_Currency = Nothing
     <IgnoreDataMember()> _
     <Browsable(True)> _
     <JsonIgnore()> _
-    Public Overridable ReadOnly Property Currency() As C_Currency
+    Public Overridable ReadOnly Property Currency() As Global.melredor.Common.C_Currency
         Get
             If Not _currencyno.HasValue Then
                 Return Nothing
@@ -811,9 +811,9 @@ exitproc:
         End If
         If Not _Currency Is Nothing AndAlso Not reload AndAlso _Currency.__primarykey = _currencyno Then GoTo exitproc
         If cached Then
-            _Currency = ctx.LoadCached(Of C_Currency)(_currencyno)
+            _Currency = ctx.LoadCached(Of Global.melredor.Common.C_Currency)(_currencyno)
         Else
-            _Currency = ctx.Load(Of C_Currency)(_currencyno)
+            _Currency = ctx.Load(Of Global.melredor.Common.C_Currency)(_currencyno)
         End If
 
 exitproc:
@@ -821,7 +821,7 @@ exitproc:
     ''' <summary>
     ''' Behaves like setAudit and leaves currency_roe_default as it is.
     ''' </summary>
-    Public Sub setCurrency(ByVal ob As C_Currency)
+    Public Sub setCurrency(ByVal ob As Global.melredor.Common.C_Currency)
         Dim hasChanged As Boolean
         If isloadedCurrency() Then
             If Currency IsNot ob Then

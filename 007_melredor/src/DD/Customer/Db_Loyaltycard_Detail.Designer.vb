@@ -85,18 +85,18 @@ Public Class Db_Loyaltycard_Detail
             End If
              
             If Not propswrite Then Exit Property
-            If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Dbmaster)(value) Then Throw New DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [Db_Loyaltycard_Detail]", value))
+            If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbmaster)(value) Then Throw New DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [Db_Loyaltycard_Detail]", value))
             _Customer = Nothing
             _customerno = value
             PropertyHasChanged("customerno")
         End Set
     End Property
     
-    Private _Customer As Dbmaster = Nothing
+    Private _Customer As Global.melredor.Customer.Dbmaster = Nothing
     <Browsable(True)> _
     <IgnoreDataMember> _
     <JsonIgnore> _
-    Public Overridable ReadOnly Property Customer() As Dbmaster
+    Public Overridable ReadOnly Property Customer() As Global.melredor.Customer.Dbmaster
         Get
             If Not _customerno.HasValue Then Return Nothing
             If _Customer Is Nothing Then
@@ -150,14 +150,14 @@ Public Class Db_Loyaltycard_Detail
         End If
 DoLoad:
         If cached Then
-            _Customer = _ddx1.LoadCached(Of Dbmaster)(_customerno)
+            _Customer = _ddx1.LoadCached(Of Global.melredor.Customer.Dbmaster)(_customerno)
         Else
-            _Customer = _ddx1.Load(Of Dbmaster)(_customerno)
+            _Customer = _ddx1.Load(Of Global.melredor.Customer.Dbmaster)(_customerno)
         End If
 PostLoad:
     End Sub
     
-    Public Sub setCustomer(ob As Dbmaster)
+    Public Sub setCustomer(ob As Global.melredor.Customer.Dbmaster)
         Dim changed As Boolean
         If isloadedCustomer Then
             If CObj(Customer) IsNot CObj(ob) Then
@@ -227,18 +227,18 @@ Dim propswrite As Boolean = False
             End If
              
             If Not propswrite Then Exit Property
-            If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Invoice.Inv_Invoice)(value) Then Throw New DatabaseNotFoundException(String.Format("INV_INVOICE #{0} Does Not Exist In Database [Db_Loyaltycard_Detail]", value))
+            If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Invoice.Inv_Invoice)(value) Then Throw New DatabaseNotFoundException(String.Format("INV_INVOICE #{0} Does Not Exist In Database [Db_Loyaltycard_Detail]", value))
             _Invoice = Nothing
             _invoiceno = value
             PropertyHasChanged("invoiceno")
         End Set
     End Property
     
-    Private _Invoice As Invoice.Inv_Invoice = Nothing
+    Private _Invoice As Global.melredor.Invoice.Inv_Invoice = Nothing
     <Browsable(True)> _
     <IgnoreDataMember> _
     <JsonIgnore> _
-    Public Overridable ReadOnly Property Invoice() As Invoice.Inv_Invoice
+    Public Overridable ReadOnly Property Invoice() As Global.melredor.Invoice.Inv_Invoice
         Get
             If Not _invoiceno.HasValue Then Return Nothing
             If _Invoice Is Nothing Then
@@ -292,14 +292,14 @@ Dim propswrite As Boolean = False
         End If
 DoLoad:
         If cached Then
-            _Invoice = _ddx1.LoadCached(Of Invoice.Inv_Invoice)(_invoiceno)
+            _Invoice = _ddx1.LoadCached(Of Global.melredor.Invoice.Inv_Invoice)(_invoiceno)
         Else
-            _Invoice = _ddx1.Load(Of Invoice.Inv_Invoice)(_invoiceno)
+            _Invoice = _ddx1.Load(Of Global.melredor.Invoice.Inv_Invoice)(_invoiceno)
         End If
 PostLoad:
     End Sub
     
-    Public Sub setInvoice(ob As Invoice.Inv_Invoice)
+    Public Sub setInvoice(ob As Global.melredor.Invoice.Inv_Invoice)
         Dim changed As Boolean
         If isloadedInvoice Then
             If CObj(Invoice) IsNot CObj(ob) Then
@@ -404,18 +404,18 @@ Dim propswrite As Boolean = False
             End If
              
             If Not propswrite Then Exit Property
-            If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Common.C_Audit_Trail)(value) Then Throw New DatabaseNotFoundException(String.Format("C_AUDIT_TRAIL #{0} Does Not Exist In Database [Db_Loyaltycard_Detail]", value))
+            If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Audit_Trail)(value) Then Throw New DatabaseNotFoundException(String.Format("C_AUDIT_TRAIL #{0} Does Not Exist In Database [Db_Loyaltycard_Detail]", value))
             _Audit = Nothing
             _auditno = value
             PropertyHasChanged("auditno")
         End Set
     End Property
     
-    Private _Audit As Common.C_Audit_Trail = Nothing
+    Private _Audit As Global.melredor.Common.C_Audit_Trail = Nothing
     <Browsable(True)> _
     <IgnoreDataMember> _
     <JsonIgnore> _
-    Public Overridable ReadOnly Property Audit() As Common.C_Audit_Trail
+    Public Overridable ReadOnly Property Audit() As Global.melredor.Common.C_Audit_Trail
         Get
             If Not _auditno.HasValue Then Return Nothing
             If _Audit Is Nothing Then
@@ -469,14 +469,14 @@ Dim propswrite As Boolean = False
         End If
 DoLoad:
         If cached Then
-            _Audit = _ddx1.LoadCached(Of Common.C_Audit_Trail)(_auditno)
+            _Audit = _ddx1.LoadCached(Of Global.melredor.Common.C_Audit_Trail)(_auditno)
         Else
-            _Audit = _ddx1.Load(Of Common.C_Audit_Trail)(_auditno)
+            _Audit = _ddx1.Load(Of Global.melredor.Common.C_Audit_Trail)(_auditno)
         End If
 PostLoad:
     End Sub
     
-    Public Sub setAudit(ob As Common.C_Audit_Trail)
+    Public Sub setAudit(ob As Global.melredor.Common.C_Audit_Trail)
         Dim changed As Boolean
         If isloadedAudit Then
             If CObj(Audit) IsNot CObj(ob) Then
@@ -523,18 +523,18 @@ PostLoad:
             End If
              
             If Not propswrite Then Exit Property
-            If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Employee.Employees)(value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Db_Loyaltycard_Detail]", value))
+            If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Db_Loyaltycard_Detail]", value))
             _Rep = Nothing
             _repno = value
             PropertyHasChanged("repno")
         End Set
     End Property
     
-    Private _Rep As Employee.Employees = Nothing
+    Private _Rep As Global.melredor.Employee.Employees = Nothing
     <Browsable(True)> _
     <IgnoreDataMember> _
     <JsonIgnore> _
-    Public Overridable ReadOnly Property Rep() As Employee.Employees
+    Public Overridable ReadOnly Property Rep() As Global.melredor.Employee.Employees
         Get
             If Not _repno.HasValue Then Return Nothing
             If _Rep Is Nothing Then
@@ -588,14 +588,14 @@ PostLoad:
         End If
 DoLoad:
         If cached Then
-            _Rep = _ddx1.LoadCached(Of Employee.Employees)(_repno)
+            _Rep = _ddx1.LoadCached(Of Global.melredor.Employee.Employees)(_repno)
         Else
-            _Rep = _ddx1.Load(Of Employee.Employees)(_repno)
+            _Rep = _ddx1.Load(Of Global.melredor.Employee.Employees)(_repno)
         End If
 PostLoad:
     End Sub
     
-    Public Sub setRep(ob As Employee.Employees)
+    Public Sub setRep(ob As Global.melredor.Employee.Employees)
         Dim changed As Boolean
         If isloadedRep Then
             If CObj(Rep) IsNot CObj(ob) Then
@@ -642,18 +642,18 @@ PostLoad:
             End If
              
             If Not propswrite Then Exit Property
-            If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Employee.Employees)(value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Db_Loyaltycard_Detail]", value))
+            If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Db_Loyaltycard_Detail]", value))
             _Edit_User = Nothing
             _edit_userno = value
             PropertyHasChanged("edit_userno")
         End Set
     End Property
     
-    Private _Edit_User As Employee.Employees = Nothing
+    Private _Edit_User As Global.melredor.Employee.Employees = Nothing
     <Browsable(True)> _
     <IgnoreDataMember> _
     <JsonIgnore> _
-    Public Overridable ReadOnly Property Edit_User() As Employee.Employees
+    Public Overridable ReadOnly Property Edit_User() As Global.melredor.Employee.Employees
         Get
             If Not _edit_userno.HasValue Then Return Nothing
             If _Edit_User Is Nothing Then
@@ -707,14 +707,14 @@ PostLoad:
         End If
 DoLoad:
         If cached Then
-            _Edit_User = _ddx1.LoadCached(Of Employee.Employees)(_edit_userno)
+            _Edit_User = _ddx1.LoadCached(Of Global.melredor.Employee.Employees)(_edit_userno)
         Else
-            _Edit_User = _ddx1.Load(Of Employee.Employees)(_edit_userno)
+            _Edit_User = _ddx1.Load(Of Global.melredor.Employee.Employees)(_edit_userno)
         End If
 PostLoad:
     End Sub
     
-    Public Sub setEdit_User(ob As Employee.Employees)
+    Public Sub setEdit_User(ob As Global.melredor.Employee.Employees)
         Dim changed As Boolean
         If isloadedEdit_User Then
             If CObj(Edit_User) IsNot CObj(ob) Then
@@ -784,18 +784,18 @@ Dim propswrite As Boolean = False
             End If
              
             If Not propswrite Then Exit Property
-            If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Invoice.Inv_Creditnote)(value) Then Throw New DatabaseNotFoundException(String.Format("INV_CREDITNOTE #{0} Does Not Exist In Database [Db_Loyaltycard_Detail]", value))
+            If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Invoice.Inv_Creditnote)(value) Then Throw New DatabaseNotFoundException(String.Format("INV_CREDITNOTE #{0} Does Not Exist In Database [Db_Loyaltycard_Detail]", value))
             _Creditnote = Nothing
             _creditnoteno = value
             PropertyHasChanged("creditnoteno")
         End Set
     End Property
     
-    Private _Creditnote As Invoice.Inv_Creditnote = Nothing
+    Private _Creditnote As Global.melredor.Invoice.Inv_Creditnote = Nothing
     <Browsable(True)> _
     <IgnoreDataMember> _
     <JsonIgnore> _
-    Public Overridable ReadOnly Property Creditnote() As Invoice.Inv_Creditnote
+    Public Overridable ReadOnly Property Creditnote() As Global.melredor.Invoice.Inv_Creditnote
         Get
             If Not _creditnoteno.HasValue Then Return Nothing
             If _Creditnote Is Nothing Then
@@ -849,14 +849,14 @@ Dim propswrite As Boolean = False
         End If
 DoLoad:
         If cached Then
-            _Creditnote = _ddx1.LoadCached(Of Invoice.Inv_Creditnote)(_creditnoteno)
+            _Creditnote = _ddx1.LoadCached(Of Global.melredor.Invoice.Inv_Creditnote)(_creditnoteno)
         Else
-            _Creditnote = _ddx1.Load(Of Invoice.Inv_Creditnote)(_creditnoteno)
+            _Creditnote = _ddx1.Load(Of Global.melredor.Invoice.Inv_Creditnote)(_creditnoteno)
         End If
 PostLoad:
     End Sub
     
-    Public Sub setCreditnote(ob As Invoice.Inv_Creditnote)
+    Public Sub setCreditnote(ob As Global.melredor.Invoice.Inv_Creditnote)
         Dim changed As Boolean
         If isloadedCreditnote Then
             If CObj(Creditnote) IsNot CObj(ob) Then

@@ -82,7 +82,7 @@ Namespace DD.Customer
                     ' progress and __checkForeignExists set. A failed check throws before anything
                     ' is assigned, so the old key and loaded item stay in place.
                     If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                        If Not _ddx.Exists(Of Db_Serviceitems)(value) Then Throw New DatabaseNotFoundException(String.Format("DB_SERVICEITEMS #{0} Does Not Exist In Database [Db_Serviceitem_Image]", value))
+                        If Not _ddx.Exists(Of Global.melredor.Customer.Db_Serviceitems)(value) Then Throw New DatabaseNotFoundException(String.Format("DB_SERVICEITEMS #{0} Does Not Exist In Database [Db_Serviceitem_Image]", value))
                     End If
                     ' Drops the loaded item so the next access loads the one matching the new key.
                     _Serviceitem = Nothing
@@ -93,9 +93,9 @@ Namespace DD.Customer
         End Property
 
 
-        Private _Serviceitem As Db_Serviceitems = Nothing
+        Private _Serviceitem As Global.melredor.Customer.Db_Serviceitems = Nothing
         <JsonIgnore()> <IgnoreDataMember()> <Browsable(True)> _
-        Public Overridable ReadOnly Property Serviceitem As Db_Serviceitems
+        Public Overridable ReadOnly Property Serviceitem As Global.melredor.Customer.Db_Serviceitems
             Get
                 If Not _serviceitemno.HasValue Then Return Nothing
                 If _Serviceitem Is Nothing Then
@@ -142,9 +142,9 @@ Namespace DD.Customer
                 ' item's key differs from serviceitemno; cached picks LoadCached over Load.
                 If _Serviceitem Is Nothing OrElse reload OrElse _Serviceitem.__primarykey <> _serviceitemno Then
                     If cached Then
-                        _Serviceitem = ddx.LoadCached(Of Db_Serviceitems)(_serviceitemno)
+                        _Serviceitem = ddx.LoadCached(Of Global.melredor.Customer.Db_Serviceitems)(_serviceitemno)
                     Else
-                        _Serviceitem = ddx.Load(Of Db_Serviceitems)(_serviceitemno)
+                        _Serviceitem = ddx.Load(Of Global.melredor.Customer.Db_Serviceitems)(_serviceitemno)
                     End If
                 End If
             End If
@@ -155,7 +155,7 @@ Namespace DD.Customer
         ''' An item keyed 7 sets the key to 7 and raises one. Passing Nothing clears both and always
         ''' raises a notice.
         ''' </summary>
-        Public Sub setServiceitem(ByVal ob As Db_Serviceitems)
+        Public Sub setServiceitem(ByVal ob As Global.melredor.Customer.Db_Serviceitems)
             Dim haschanged As Boolean
             If isloadedServiceitem() Then
                 If Me.Serviceitem Is ob Then
@@ -203,7 +203,7 @@ Namespace DD.Customer
                 If haschanged Then
                     ' Same conditions and throw-before-assign order as the serviceitemno check.
                     If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                        If Not _ddx.Exists(Of C_Document_Image)(value) Then Throw New DatabaseNotFoundException(String.Format("C_DOCUMENT_IMAGE #{0} Does Not Exist In Database [Db_Serviceitem_Image]", value))
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Document_Image)(value) Then Throw New DatabaseNotFoundException(String.Format("C_DOCUMENT_IMAGE #{0} Does Not Exist In Database [Db_Serviceitem_Image]", value))
                     End If
                     ' Clears the loaded image so Docimg reloads for the new key.
                     _Docimg = Nothing
@@ -214,9 +214,9 @@ Namespace DD.Customer
         End Property
 
 
-        Private _Docimg As C_Document_Image = Nothing
+        Private _Docimg As Global.melredor.Common.C_Document_Image = Nothing
         <JsonIgnore()> <IgnoreDataMember()> <Browsable(True)> _
-        Public Overridable ReadOnly Property Docimg As C_Document_Image
+        Public Overridable ReadOnly Property Docimg As Global.melredor.Common.C_Document_Image
             Get
                 If Not _docimgno.HasValue Then Return Nothing
                 If _Docimg Is Nothing Then
@@ -259,9 +259,9 @@ Namespace DD.Customer
                 ' matches docimgno.
                 If _Docimg Is Nothing OrElse reload OrElse _Docimg.__primarykey <> _docimgno Then
                     If cached Then
-                        _Docimg = ddx.LoadCached(Of C_Document_Image)(_docimgno)
+                        _Docimg = ddx.LoadCached(Of Global.melredor.Common.C_Document_Image)(_docimgno)
                     Else
-                        _Docimg = ddx.Load(Of C_Document_Image)(_docimgno)
+                        _Docimg = ddx.Load(Of Global.melredor.Common.C_Document_Image)(_docimgno)
                     End If
                 End If
             End If
@@ -270,7 +270,7 @@ Namespace DD.Customer
         ''' Same notice rules as setServiceitem: a matching key raises none, a new key or Nothing
         ''' raises one.
         ''' </summary>
-        Public Sub setDocimg(ByVal ob As C_Document_Image)
+        Public Sub setDocimg(ByVal ob As Global.melredor.Common.C_Document_Image)
             Dim haschanged As Boolean
             If isloadedDocimg() Then
                 If Me.Docimg Is ob Then

@@ -96,7 +96,7 @@ Public Class Dbconversations
 				' old key and cached object in place. The check is skipped when there is no
 				' context, when the context is loading, when __checkForeignExists is off, or when
 				' the new value is Nothing.
-				If _ddx IsNot Nothing AndAlso value IsNot Nothing Then If Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Dbconvabout)(value) Then Throw New DatabaseNotFoundException(String.Format("DBCONVABOUT #{0} Does Not Exist In Database [Dbconversations]", value))
+				If _ddx IsNot Nothing AndAlso value IsNot Nothing Then If Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbconvabout)(value) Then Throw New DatabaseNotFoundException(String.Format("DBCONVABOUT #{0} Does Not Exist In Database [Dbconversations]", value))
 				' Drops the cached Dbconvabout so that the next About access or loadAbout fetches
 				' the record for the new key.
 				_About = Nothing
@@ -109,7 +109,7 @@ Public Class Dbconversations
 	<IgnoreDataMember>
 	<Newtonsoft.Json.JsonIgnore>
 	<System.ComponentModel.Browsable(True)>
-	Public Overridable ReadOnly Property About() As Dbconvabout
+	Public Overridable ReadOnly Property About() As Global.melredor.Customer.Dbconvabout
 		Get
 			' With no key this returns Nothing without touching the database. Otherwise an
 			' unloaded object is fetched when __AutoLoad is on, and access throws when it is off,
@@ -133,7 +133,7 @@ Public Class Dbconversations
 		End Get
 	End Property
 	<NonSerialized()>
-	Dim _About As Dbconvabout = Nothing
+	Dim _About As Global.melredor.Customer.Dbconvabout = Nothing
 
 	Public Function isloadedAbout() As Boolean
 		If _About Is Nothing Then Return False
@@ -167,9 +167,9 @@ Public Class Dbconversations
 		End If
 		' cached picks LoadCached over Load, and either result is stored as returned.
 		If cached Then
-			_About = _ddx.LoadCached(Of Dbconvabout)(_aboutno)
+			_About = _ddx.LoadCached(Of Global.melredor.Customer.Dbconvabout)(_aboutno)
 		Else
-			_About = _ddx.Load(Of Dbconvabout)(_aboutno)
+			_About = _ddx.Load(Of Global.melredor.Customer.Dbconvabout)(_aboutno)
 		End If
 	End Sub
 
@@ -178,7 +178,7 @@ Public Class Dbconversations
 	''' check of the aboutno setter. No change is raised when the new object's key equals the
 	''' current key. Passing Nothing always raises a change, even when aboutno was already Nothing.
 	''' </summary>
-	Public Sub setAbout(ob As Dbconvabout)
+	Public Sub setAbout(ob As Global.melredor.Customer.Dbconvabout)
 		Dim chg As Boolean
 		If isloadedAbout() Then
 			If Me.About IsNot ob Then chg = True Else chg = False
@@ -288,7 +288,7 @@ Public Class Dbconversations
 				chg = True
 			End If
 			If chg Then
-				If _ddx IsNot Nothing AndAlso value IsNot Nothing Then If Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Dbmaster)(value) Then Throw New DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [Dbconversations]", value))
+				If _ddx IsNot Nothing AndAlso value IsNot Nothing Then If Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbmaster)(value) Then Throw New DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [Dbconversations]", value))
 				_Cust = Nothing
 				_custno = value
 				Me.PropertyHasChanged("custno")
@@ -299,7 +299,7 @@ Public Class Dbconversations
 	<Newtonsoft.Json.JsonIgnore()>
 	<System.ComponentModel.Browsable(True)>
 	<IgnoreDataMember()>
-	Public Overridable ReadOnly Property Cust() As Dbmaster
+	Public Overridable ReadOnly Property Cust() As Global.melredor.Customer.Dbmaster
 		Get
 			If Not _custno.HasValue Then Return Nothing
 			If _Cust Is Nothing Then
@@ -319,7 +319,7 @@ Public Class Dbconversations
 		End Get
 	End Property
 	<NonSerialized()>
-	Dim _Cust As Dbmaster = Nothing
+	Dim _Cust As Global.melredor.Customer.Dbmaster = Nothing
 
 	Public Function isloadedCust() As Boolean
 		If _Cust Is Nothing Then Return False
@@ -347,13 +347,13 @@ Public Class Dbconversations
 			End If
 		End If
 		If cached Then
-			_Cust = _ddx.LoadCached(Of Dbmaster)(_custno)
+			_Cust = _ddx.LoadCached(Of Global.melredor.Customer.Dbmaster)(_custno)
 		Else
-			_Cust = _ddx.Load(Of Dbmaster)(_custno)
+			_Cust = _ddx.Load(Of Global.melredor.Customer.Dbmaster)(_custno)
 		End If
 	End Sub
 
-	Public Sub setCust(ob As Dbmaster)
+	Public Sub setCust(ob As Global.melredor.Customer.Dbmaster)
 		Dim chg As Boolean
 		If isloadedCust() Then
 			If Me.Cust IsNot ob Then chg = True Else chg = False
@@ -391,7 +391,7 @@ Public Class Dbconversations
 				chg = True
 			End If
 			If chg Then
-				If _ddx IsNot Nothing AndAlso value IsNot Nothing Then If Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Employee.Employees)(value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Dbconversations]", value))
+				If _ddx IsNot Nothing AndAlso value IsNot Nothing Then If Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Dbconversations]", value))
 				_Emp = Nothing
 				_empno = value
 				Me.PropertyHasChanged("empno")
@@ -402,7 +402,7 @@ Public Class Dbconversations
 	<IgnoreDataMember>
 	<System.ComponentModel.Browsable(True)>
 	<Newtonsoft.Json.JsonIgnore()>
-	Public Overridable ReadOnly Property Emp() As Employee.Employees
+	Public Overridable ReadOnly Property Emp() As Global.melredor.Employee.Employees
 		Get
 			If Not _empno.HasValue Then Return Nothing
 			If _Emp Is Nothing Then
@@ -422,7 +422,7 @@ Public Class Dbconversations
 		End Get
 	End Property
 	<NonSerialized()>
-	Dim _Emp As Employee.Employees = Nothing
+	Dim _Emp As Global.melredor.Employee.Employees = Nothing
 
 	Public Function isloadedEmp() As Boolean
 		If _Emp Is Nothing Then Return False
@@ -450,13 +450,13 @@ Public Class Dbconversations
 			End If
 		End If
 		If cached Then
-			_Emp = _ddx.LoadCached(Of Employee.Employees)(_empno)
+			_Emp = _ddx.LoadCached(Of Global.melredor.Employee.Employees)(_empno)
 		Else
-			_Emp = _ddx.Load(Of Employee.Employees)(_empno)
+			_Emp = _ddx.Load(Of Global.melredor.Employee.Employees)(_empno)
 		End If
 	End Sub
 
-	Public Sub setEmp(ob As Employee.Employees)
+	Public Sub setEmp(ob As Global.melredor.Employee.Employees)
 		Dim chg As Boolean
 		If isloadedEmp() Then
 			If Me.Emp IsNot ob Then chg = True Else chg = False
@@ -546,7 +546,7 @@ Public Class Dbconversations
 				chg = True
 			End If
 			If chg Then
-				If _ddx IsNot Nothing AndAlso value IsNot Nothing Then If Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Dbconvtype)(value) Then Throw New DatabaseNotFoundException(String.Format("DBCONVTYPE #{0} Does Not Exist In Database [Dbconversations]", value))
+				If _ddx IsNot Nothing AndAlso value IsNot Nothing Then If Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbconvtype)(value) Then Throw New DatabaseNotFoundException(String.Format("DBCONVTYPE #{0} Does Not Exist In Database [Dbconversations]", value))
 				_Type = Nothing
 				_typeno = value
 				Me.PropertyHasChanged("typeno")
@@ -557,7 +557,7 @@ Public Class Dbconversations
 	<Newtonsoft.Json.JsonIgnore()>
 	<System.ComponentModel.Browsable(True)>
 	<IgnoreDataMember()>
-	Public Overridable ReadOnly Property Type() As Dbconvtype
+	Public Overridable ReadOnly Property Type() As Global.melredor.Customer.Dbconvtype
 		Get
 			If Not _typeno.HasValue Then Return Nothing
 			If _Type Is Nothing Then
@@ -577,7 +577,7 @@ Public Class Dbconversations
 		End Get
 	End Property
 	<NonSerialized()>
-	Dim _Type As Dbconvtype = Nothing
+	Dim _Type As Global.melredor.Customer.Dbconvtype = Nothing
 
 	Public Function isloadedType() As Boolean
 		If _Type Is Nothing Then Return False
@@ -605,13 +605,13 @@ Public Class Dbconversations
 			End If
 		End If
 		If cached Then
-			_Type = _ddx.LoadCached(Of Dbconvtype)(_typeno)
+			_Type = _ddx.LoadCached(Of Global.melredor.Customer.Dbconvtype)(_typeno)
 		Else
-			_Type = _ddx.Load(Of Dbconvtype)(_typeno)
+			_Type = _ddx.Load(Of Global.melredor.Customer.Dbconvtype)(_typeno)
 		End If
 	End Sub
 
-	Public Sub setType(ob As Dbconvtype)
+	Public Sub setType(ob As Global.melredor.Customer.Dbconvtype)
 		Dim chg As Boolean
 		If isloadedType() Then
 			If Me.Type IsNot ob Then chg = True Else chg = False
@@ -682,7 +682,7 @@ Public Class Dbconversations
 				chg = True
 			End If
 			If chg Then
-				If _ddx IsNot Nothing AndAlso value IsNot Nothing Then If Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Dbsalespipeline)(value) Then Throw New DatabaseNotFoundException(String.Format("DBSALESPIPELINE #{0} Does Not Exist In Database [Dbconversations]", value))
+				If _ddx IsNot Nothing AndAlso value IsNot Nothing Then If Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbsalespipeline)(value) Then Throw New DatabaseNotFoundException(String.Format("DBSALESPIPELINE #{0} Does Not Exist In Database [Dbconversations]", value))
 				_Pipeline_Stage = Nothing
 				_pipeline_stageno = value
 				Me.PropertyHasChanged("pipeline_stageno")
@@ -693,7 +693,7 @@ Public Class Dbconversations
 	<Newtonsoft.Json.JsonIgnore()>
 	<System.ComponentModel.Browsable(True)>
 	<IgnoreDataMember()>
-	Public Overridable ReadOnly Property Pipeline_Stage() As Dbsalespipeline
+	Public Overridable ReadOnly Property Pipeline_Stage() As Global.melredor.Customer.Dbsalespipeline
 		Get
 			If Not _pipeline_stageno.HasValue Then Return Nothing
 			If _Pipeline_Stage Is Nothing Then
@@ -713,7 +713,7 @@ Public Class Dbconversations
 		End Get
 	End Property
 	<NonSerialized()>
-	Dim _Pipeline_Stage As Dbsalespipeline = Nothing
+	Dim _Pipeline_Stage As Global.melredor.Customer.Dbsalespipeline = Nothing
 
 	Public Function isloadedPipeline_Stage() As Boolean
 		If _Pipeline_Stage Is Nothing Then Return False
@@ -741,13 +741,13 @@ Public Class Dbconversations
 			End If
 		End If
 		If cached Then
-			_Pipeline_Stage = _ddx.LoadCached(Of Dbsalespipeline)(_pipeline_stageno)
+			_Pipeline_Stage = _ddx.LoadCached(Of Global.melredor.Customer.Dbsalespipeline)(_pipeline_stageno)
 		Else
-			_Pipeline_Stage = _ddx.Load(Of Dbsalespipeline)(_pipeline_stageno)
+			_Pipeline_Stage = _ddx.Load(Of Global.melredor.Customer.Dbsalespipeline)(_pipeline_stageno)
 		End If
 	End Sub
 
-	Public Sub setPipeline_Stage(ob As Dbsalespipeline)
+	Public Sub setPipeline_Stage(ob As Global.melredor.Customer.Dbsalespipeline)
 		Dim chg As Boolean
 		If isloadedPipeline_Stage() Then
 			If Me.Pipeline_Stage IsNot ob Then chg = True Else chg = False
@@ -855,7 +855,7 @@ Public Class Dbconversations
 				chg = True
 			End If
 			If chg Then
-				If _ddx IsNot Nothing AndAlso value IsNot Nothing Then If Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Dbcontactdetail)(value) Then Throw New DatabaseNotFoundException(String.Format("DBCONTACTDETAIL #{0} Does Not Exist In Database [Dbconversations]", value))
+				If _ddx IsNot Nothing AndAlso value IsNot Nothing Then If Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbcontactdetail)(value) Then Throw New DatabaseNotFoundException(String.Format("DBCONTACTDETAIL #{0} Does Not Exist In Database [Dbconversations]", value))
 				_Contact = Nothing
 				_contactno = value
 				Me.PropertyHasChanged("contactno")
@@ -866,7 +866,7 @@ Public Class Dbconversations
 	<System.ComponentModel.Browsable(True)>
 	<Newtonsoft.Json.JsonIgnore()>
 	<IgnoreDataMember()>
-	Public Overridable ReadOnly Property Contact() As Dbcontactdetail
+	Public Overridable ReadOnly Property Contact() As Global.melredor.Customer.Dbcontactdetail
 		Get
 			If Not _contactno.HasValue Then Return Nothing
 			If _Contact Is Nothing Then
@@ -886,7 +886,7 @@ Public Class Dbconversations
 		End Get
 	End Property
 	<NonSerialized()>
-	Dim _Contact As Dbcontactdetail = Nothing
+	Dim _Contact As Global.melredor.Customer.Dbcontactdetail = Nothing
 
 	Public Function isloadedContact() As Boolean
 		If _Contact Is Nothing Then Return False
@@ -914,16 +914,16 @@ Public Class Dbconversations
 			End If
 		End If
 		If cached Then
-			_Contact = _ddx.LoadCached(Of Dbcontactdetail)(_contactno)
+			_Contact = _ddx.LoadCached(Of Global.melredor.Customer.Dbcontactdetail)(_contactno)
 		Else
-			_Contact = _ddx.Load(Of Dbcontactdetail)(_contactno)
+			_Contact = _ddx.Load(Of Global.melredor.Customer.Dbcontactdetail)(_contactno)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Follows the same rules as setAbout, with the key comparison split into nested branches.
 	''' </summary>
-	Public Sub setContact(ob As Dbcontactdetail)
+	Public Sub setContact(ob As Global.melredor.Customer.Dbcontactdetail)
 		Dim chg As Boolean
 		If isloadedContact() Then
 			If Me.Contact IsNot ob Then chg = True Else chg = False

@@ -7,7 +7,7 @@ Namespace DD.Customer
     <Serializable()>
     <Runtime.Serialization.DataContract()>
     Public Class Dbleadstatus
-        Inherits ModelDB.DDbase
+        Inherits DDbase
 
         Public Sub New()
             MyBase.New()

@@ -8,7 +8,7 @@ Namespace DD.Customer
     <Serializable()>
     <Runtime.Serialization.DataContract()>
     Public Class Dbmarkaction
-        Inherits ModelDB.DDbase
+        Inherits DDbase
 
         Public Sub New()
             MyBase.New()

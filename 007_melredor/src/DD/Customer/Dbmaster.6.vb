@@ -93,7 +93,7 @@ Partial Public Class Dbmaster
                 ' the loaded object in place. Values set during loading are accepted without a
                 ' lookup per key.
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of C_Tax_System)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Common.C_Tax_System)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("C_TAX_SYSTEM #{0} Does Not Exist In Database [Dbmaster]", value))
                     End If
                 End If
@@ -113,7 +113,7 @@ Partial Public Class Dbmaster
     ''' JsonIgnore and IgnoreDataMember keep the loaded C_Tax_System out of JSON and data-contract
     ''' output. Only taxsystemno is serialized, and the object has to be loaded again from that key.
     ''' </summary>
-    <Newtonsoft.Json.JsonIgnore()> <IgnoreDataMember()> <Browsable(True)> Public Overridable ReadOnly Property Taxsystem() As melredor.DD.Common.C_Tax_System
+    <Newtonsoft.Json.JsonIgnore()> <IgnoreDataMember()> <Browsable(True)> Public Overridable ReadOnly Property Taxsystem() As Global.melredor.Common.C_Tax_System
         Get
             ' An empty key returns Nothing without needing a context. When a key is set but
             ' nothing is loaded, the getter either loads on demand (__AutoLoad) or throws. Callers
@@ -185,9 +185,9 @@ Partial Public Class Dbmaster
 lll:
         ' cached chooses LoadCached over Load. Both are keyed by the current _taxsystemno.
         If cached Then
-            _Taxsystem = x.LoadCached(Of C_Tax_System)(_taxsystemno)
+            _Taxsystem = x.LoadCached(Of Global.melredor.Common.C_Tax_System)(_taxsystemno)
         Else
-            _Taxsystem = x.Load(Of C_Tax_System)(_taxsystemno)
+            _Taxsystem = x.Load(Of Global.melredor.Common.C_Tax_System)(_taxsystemno)
         End If
     End Sub
 
@@ -197,7 +197,7 @@ lll:
     ''' matches reports nothing. Passing Nothing always reports a change, even if the key was
     ''' already empty.
     ''' </summary>
-    Public Sub setTaxsystem(ob As melredor.DD.Common.C_Tax_System)
+    Public Sub setTaxsystem(ob As Global.melredor.Common.C_Tax_System)
         Dim loc__x As Boolean
         If isloadedTaxsystem() Then
             ' Only reached when an object is loaded, so this read of Taxsystem returns the held
@@ -707,7 +707,7 @@ lll:
                 ' A set number must exist as a C_VATTABLE row, unless loading, checks are off, or
                 ' no context is attached.
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of C_Vattable)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Common.C_Vattable)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("C_VATTABLE #{0} Does Not Exist In Database [Dbmaster]", value))
                     End If
                 End If
@@ -721,7 +721,7 @@ lll:
     End Property
 
 
-    <Browsable(True)> <IgnoreDataMember()> <Newtonsoft.Json.JsonIgnore()> Public Overridable ReadOnly Property Salestaxoverride() As melredor.DD.Common.C_Vattable
+    <Browsable(True)> <IgnoreDataMember()> <Newtonsoft.Json.JsonIgnore()> Public Overridable ReadOnly Property Salestaxoverride() As Global.melredor.Common.C_Vattable
         Get
             If (Not _salestaxoverrideno.HasValue) Then Return Nothing
             If (_Salestaxoverride Is Nothing) Then
@@ -774,16 +774,16 @@ lll:
         End If
 lll:
         If cached Then
-            _Salestaxoverride = x.LoadCached(Of C_Vattable)(_salestaxoverrideno)
+            _Salestaxoverride = x.LoadCached(Of Global.melredor.Common.C_Vattable)(_salestaxoverrideno)
         Else
-            _Salestaxoverride = x.Load(Of C_Vattable)(_salestaxoverrideno)
+            _Salestaxoverride = x.Load(Of Global.melredor.Common.C_Vattable)(_salestaxoverrideno)
         End If
     End Sub
 
     ''' <summary>
     ''' Same rules as setTaxsystem, reporting on salestaxoverrideno.
     ''' </summary>
-    Public Sub setSalestaxoverride(ob As melredor.DD.Common.C_Vattable)
+    Public Sub setSalestaxoverride(ob As Global.melredor.Common.C_Vattable)
         Dim loc__x As Boolean
         If isloadedSalestaxoverride() Then
             If (Not Salestaxoverride Is ob) Then

@@ -368,7 +368,7 @@ End Sub
    ' Same existence rule as pricecontractno. A missing DB_WEBGROUP throws before the number or the
    ' loaded object changes.
    If Not _ddx Is Nothing AndAlso Not value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
-    If _ddx.Exists(Of Db_Webgroup)(value) = False Then
+    If _ddx.Exists(Of Global.melredor.Customer.Db_Webgroup)(value) = False Then
      Throw New DatabaseNotFoundException(String.Format("DB_WEBGROUP #{0} Does Not Exist In Database [Dbmaster]", value))
     End If 
    End If 
@@ -384,7 +384,7 @@ End Sub
   ''' Lazy accessor: Nothing without a number, an auto-load when __AutoLoad is set, otherwise an
   ''' exception if not yet loaded.
   ''' </summary>
-  <System.ComponentModel.Browsable(True)> <Newtonsoft.Json.JsonIgnore()> <System.Runtime.Serialization.IgnoreDataMember()> Public Overridable ReadOnly Property Webgroup() As Db_Webgroup
+  <System.ComponentModel.Browsable(True)> <Newtonsoft.Json.JsonIgnore()> <System.Runtime.Serialization.IgnoreDataMember()> Public Overridable ReadOnly Property Webgroup() As Global.melredor.Customer.Db_Webgroup
     Get
         If Not _webgroupno.HasValue Then
             Return Nothing
@@ -449,9 +449,9 @@ Public Sub loadWebgroup(Optional ByVal reload As Boolean = False, Optional ByVal
     End If
     If dopull Then
         If cached Then
-            _Webgroup = dd.LoadCached(Of Db_Webgroup)(_webgroupno)
+            _Webgroup = dd.LoadCached(Of Global.melredor.Customer.Db_Webgroup)(_webgroupno)
         Else
-            _Webgroup = dd.Load(Of Db_Webgroup)(_webgroupno)
+            _Webgroup = dd.Load(Of Global.melredor.Customer.Db_Webgroup)(_webgroupno)
         End If
     End If
 End Sub
@@ -459,7 +459,7 @@ End Sub
 ''' Same rules as setPricecontract. Nothing always reports a change, and otherwise only a differing
 ''' key does.
 ''' </summary>
-Public Sub setWebgroup(ob As Db_Webgroup)
+Public Sub setWebgroup(ob As Global.melredor.Customer.Db_Webgroup)
     Dim changed As Boolean
     If isloadedWebgroup() Then
         If Webgroup IsNot ob Then

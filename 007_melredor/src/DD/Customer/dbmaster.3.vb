@@ -38,9 +38,9 @@ Partial Public Class Dbmaster
 			Else
             End If
 			If cached = True Then
-				_Groupsize = ddx.LoadCached(Of Dbgroupsize) (_groupsizeno)
+				_Groupsize = ddx.LoadCached(Of Global.melredor.Customer.Dbgroupsize) (_groupsizeno)
 			else
-				_Groupsize = ddx.Load(Of Dbgroupsize) (_groupsizeno)
+				_Groupsize = ddx.Load(Of Global.melredor.Customer.Dbgroupsize) (_groupsizeno)
 			End If
         End If
     End Sub
@@ -48,7 +48,7 @@ Partial Public Class Dbmaster
     ''' Sets the group size link from an object. It follows the same change and key rules as
     ''' setInteraction, with no existence check.
     ''' </summary>
-    Public Sub setGroupsize(ob as Dbgroupsize)
+    Public Sub setGroupsize(ob as Global.melredor.Customer.Dbgroupsize)
         Dim modified As Boolean
         If isloadedGroupsize() Then
 			If Not Groupsize Is ob Then
@@ -135,7 +135,7 @@ Dim oValue
 						' loading and with __checkForeignExists on. It throws before any field
 						' changes, so a rejected key leaves the old key and loaded record in
 						' place.
-						If Not _ddx is nothing AndAlso Not value is Nothing AndAlso Not _ddx._loading AndAlso __checkForeignExists AndAlso Not _ddx.Exists(Of Dbinteractions) (value) Then
+						If Not _ddx is nothing AndAlso Not value is Nothing AndAlso Not _ddx._loading AndAlso __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbinteractions) (value) Then
 			    Throw New DatabaseNotFoundException(string.format("DBINTERACTIONS #{0} Does Not Exist In Database [Dbmaster]", value ))
 			end if
                 ' Drops the loaded record so the next Interaction read loads the one matching the
@@ -150,7 +150,7 @@ Dim oValue
 	<System.ComponentModel.Browsable(true)> _
        <System.Runtime.Serialization.IgnoreDataMember()> _
        <Newtonsoft.json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Interaction() As Dbinteractions
+    Public Overridable ReadOnly Property Interaction() As Global.melredor.Customer.Dbinteractions
         Get
             ' No key means no link, so this returns Nothing without consulting the context.
             If _interactionno Is Nothing Then Return Nothing
@@ -220,9 +220,9 @@ Dim oValue
 			Else
             End If
 			If cached = True Then
-				_Interaction = ddx.LoadCached(Of Dbinteractions) (_interactionno)
+				_Interaction = ddx.LoadCached(Of Global.melredor.Customer.Dbinteractions) (_interactionno)
 			else
-				_Interaction = ddx.Load(Of Dbinteractions) (_interactionno)
+				_Interaction = ddx.Load(Of Global.melredor.Customer.Dbinteractions) (_interactionno)
 			End If
         End If
     End Sub
@@ -230,7 +230,7 @@ Dim oValue
     ''' Sets the link from an object and copies its key. Unlike the interactionno setter, it does no
     ''' existence check and does not call propertyModify.
     ''' </summary>
-    Public Sub setInteraction(ob as Dbinteractions)
+    Public Sub setInteraction(ob as Global.melredor.Customer.Dbinteractions)
         Dim modified As Boolean
         If isloadedInteraction() Then
 			' The getter returns the held object here without loading, since isloadedInteraction
@@ -632,7 +632,7 @@ Dim oValue
                 modified = True
             End If
             If modified = True Then
-						If Not _ddx is nothing AndAlso Not value is Nothing AndAlso Not _ddx._loading AndAlso __checkForeignExists AndAlso Not _ddx.Exists(Of Dbleadrating) (value) Then
+						If Not _ddx is nothing AndAlso Not value is Nothing AndAlso Not _ddx._loading AndAlso __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbleadrating) (value) Then
 			    Throw New DatabaseNotFoundException(string.format("DBLEADRATING #{0} Does Not Exist In Database [Dbmaster]", value ))
 			end if
                 _Leadrating = nothing
@@ -645,7 +645,7 @@ Dim oValue
 	<System.ComponentModel.Browsable(true)> _
        <System.Runtime.Serialization.IgnoreDataMember()> _
        <Newtonsoft.json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Leadrating() As Dbleadrating
+    Public Overridable ReadOnly Property Leadrating() As Global.melredor.Customer.Dbleadrating
         Get
             ' Same access rules as Interaction: Nothing without a key, and autoload or throw when
             ' not yet loaded.
@@ -707,16 +707,16 @@ Dim oValue
 			Else
             End If
 			If cached = True Then
-				_Leadrating = ddx.LoadCached(Of Dbleadrating) (_leadratingno)
+				_Leadrating = ddx.LoadCached(Of Global.melredor.Customer.Dbleadrating) (_leadratingno)
 			else
-				_Leadrating = ddx.Load(Of Dbleadrating) (_leadratingno)
+				_Leadrating = ddx.Load(Of Global.melredor.Customer.Dbleadrating) (_leadratingno)
 			End If
         End If
     End Sub
     ''' <summary>
     ''' Same rules as setInteraction. The key is taken from ob without an existence check.
     ''' </summary>
-    Public Sub setLeadrating(ob as Dbleadrating)
+    Public Sub setLeadrating(ob as Global.melredor.Customer.Dbleadrating)
         Dim modified As Boolean
         If isloadedLeadrating() Then
 			If Not Leadrating is ob Then
@@ -764,7 +764,7 @@ Dim oValue
                 modified = True
             End If
             If modified = True Then
-						If Not _ddx is nothing AndAlso Not value is Nothing AndAlso Not _ddx._loading AndAlso __checkForeignExists AndAlso Not _ddx.Exists(Of Dbleadsource) (value) Then
+						If Not _ddx is nothing AndAlso Not value is Nothing AndAlso Not _ddx._loading AndAlso __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbleadsource) (value) Then
 			    Throw New DatabaseNotFoundException(string.format("DBLEADSOURCE #{0} Does Not Exist In Database [Dbmaster]", value ))
 			end if
                 _Leadsource = nothing
@@ -777,7 +777,7 @@ Dim oValue
 	<System.ComponentModel.Browsable(true)> _
        <System.Runtime.Serialization.IgnoreDataMember()> _
        <Newtonsoft.json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Leadsource() As Dbleadsource
+    Public Overridable ReadOnly Property Leadsource() As Global.melredor.Customer.Dbleadsource
         Get
             ' Same access rules as Interaction: Nothing without a key, and autoload or throw when
             ' not yet loaded.
@@ -839,16 +839,16 @@ Dim oValue
 			Else
             End If
 			If cached = True Then
-				_Leadsource = ddx.LoadCached(Of Dbleadsource) (_leadsourceno)
+				_Leadsource = ddx.LoadCached(Of Global.melredor.Customer.Dbleadsource) (_leadsourceno)
 			else
-				_Leadsource = ddx.Load(Of Dbleadsource) (_leadsourceno)
+				_Leadsource = ddx.Load(Of Global.melredor.Customer.Dbleadsource) (_leadsourceno)
 			End If
         End If
     End Sub
     ''' <summary>
     ''' Same rules as setInteraction. The key is taken from ob without an existence check.
     ''' </summary>
-    Public Sub setLeadsource(ob as Dbleadsource)
+    Public Sub setLeadsource(ob as Global.melredor.Customer.Dbleadsource)
         Dim modified As Boolean
         If isloadedLeadsource() Then
 			If Not Leadsource is ob Then
@@ -896,7 +896,7 @@ Dim oValue
                 modified = True
             End If
             If modified = True Then
-						If Not _ddx is nothing AndAlso Not value is Nothing AndAlso Not _ddx._loading AndAlso __checkForeignExists AndAlso Not _ddx.Exists(Of Dbleadstatus) (value) Then
+						If Not _ddx is nothing AndAlso Not value is Nothing AndAlso Not _ddx._loading AndAlso __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbleadstatus) (value) Then
 			    Throw New DatabaseNotFoundException(string.format("DBLEADSTATUS #{0} Does Not Exist In Database [Dbmaster]", value ))
 			end if
                 _Leadstatus = nothing
@@ -909,7 +909,7 @@ Dim oValue
 	<System.ComponentModel.Browsable(true)> _
        <System.Runtime.Serialization.IgnoreDataMember()> _
        <Newtonsoft.json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Leadstatus() As Dbleadstatus
+    Public Overridable ReadOnly Property Leadstatus() As Global.melredor.Customer.Dbleadstatus
         Get
             ' Same access rules as Interaction: Nothing without a key, and autoload or throw when
             ' not yet loaded.

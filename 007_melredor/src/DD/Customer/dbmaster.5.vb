@@ -34,7 +34,7 @@ Partial Public Class Dbmaster
                 ' being cleared, while the context is loading, and when __checkForeignExists is
                 ' off. A failed check throws before any field is touched, so the old key and
                 ' object stay.
-                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Dbsatisfaction)(value) Then
+                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbsatisfaction)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("DBSATISFACTION #{0} Does Not Exist In Database [Dbmaster]", value))
                 End If
                 ' The held object is dropped before the new key is stored, so Satisfaction never
@@ -52,7 +52,7 @@ Partial Public Class Dbmaster
     <Browsable(True)> _
     <IgnoreDataMember()> _
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Satisfaction() As Dbsatisfaction
+    Public Overridable ReadOnly Property Satisfaction() As Global.melredor.Customer.Dbsatisfaction
         Get
             ' This reads as "if the key is Nothing". No link always gives Nothing without touching
             ' the context.
@@ -119,9 +119,9 @@ Partial Public Class Dbmaster
             End If
         End If
         If cached Then
-            _Satisfaction = tmp.LoadCached(Of Dbsatisfaction)(_satisfactionno)
+            _Satisfaction = tmp.LoadCached(Of Global.melredor.Customer.Dbsatisfaction)(_satisfactionno)
         Else
-            _Satisfaction = tmp.Load(Of Dbsatisfaction)(_satisfactionno)
+            _Satisfaction = tmp.Load(Of Global.melredor.Customer.Dbsatisfaction)(_satisfactionno)
         End If
     End Sub
     ''' <summary>
@@ -129,7 +129,7 @@ Partial Public Class Dbmaster
     ''' object's primary key. This path does not call PropertyModify and does not run the existence
     ''' check done by the satisfactionno setter.
     ''' </summary>
-    Public Sub setSatisfaction(ob As Dbsatisfaction)
+    Public Sub setSatisfaction(ob As Global.melredor.Customer.Dbsatisfaction)
         Dim dochanged As Boolean
         ' The comparison is by reference against the held object. When nothing is held, a change
         ' is assumed.
@@ -150,12 +150,12 @@ Partial Public Class Dbmaster
             _satisfactionno = Nothing
         Else
             ' A matching key cancels the event decided above, whichever instance was passed.
-            If _satisfactionno IsNot Nothing AndAlso _satisfactionno = CType(ob, Dbsatisfaction).__primarykey Then
+            If _satisfactionno IsNot Nothing AndAlso _satisfactionno = CType(ob, Global.melredor.Customer.Dbsatisfaction).__primarykey Then
                 dochanged = False
             Else
                 ' Convert.ToInt32 throws for a key that cannot be converted or lies outside the
                 ' Int32 range. By then the object is already stored.
-                _satisfactionno = Convert.ToInt32(CType(ob, Dbsatisfaction).__primarykey)
+                _satisfactionno = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbsatisfaction).__primarykey)
                 dochanged = True
             End If
         End If
@@ -329,7 +329,7 @@ Partial Public Class Dbmaster
                 notifyExists = True
             End If
             If notifyExists Then
-                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Db_Service_Contract)(value) Then
+                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Db_Service_Contract)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("DB_SERVICE_CONTRACT #{0} Does Not Exist In Database [Dbmaster]", value))
                 End If
                 ' Drops the held Servicecontract so it cannot outlive its key.
@@ -345,7 +345,7 @@ Partial Public Class Dbmaster
     <Browsable(True)> _
     <IgnoreDataMember()> _
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Servicecontract() As Db_Service_Contract
+    Public Overridable ReadOnly Property Servicecontract() As Global.melredor.Customer.Db_Service_Contract
         Get
             ' No key always gives Nothing. A set key with nothing loaded is auto-loaded or throws.
             If Not _servicecontractno IsNot Nothing Then Return Nothing
@@ -394,16 +394,16 @@ Partial Public Class Dbmaster
             End If
         End If
         If cached Then
-            _Servicecontract = tmp.LoadCached(Of Db_Service_Contract)(_servicecontractno)
+            _Servicecontract = tmp.LoadCached(Of Global.melredor.Customer.Db_Service_Contract)(_servicecontractno)
         Else
-            _Servicecontract = tmp.Load(Of Db_Service_Contract)(_servicecontractno)
+            _Servicecontract = tmp.Load(Of Global.melredor.Customer.Db_Service_Contract)(_servicecontractno)
         End If
     End Sub
     ''' <summary>
     ''' The rules are the same as setSatisfaction. This path also skips PropertyModify and the
     ''' existence check.
     ''' </summary>
-    Public Sub setServicecontract(ob As Db_Service_Contract)
+    Public Sub setServicecontract(ob As Global.melredor.Customer.Db_Service_Contract)
         Dim dochanged As Boolean
         If isloadedServicecontract() Then
             If (Servicecontract IsNot ob) Then
@@ -418,10 +418,10 @@ Partial Public Class Dbmaster
         If ob Is Nothing Then
             _servicecontractno = Nothing
         Else
-            If _servicecontractno IsNot Nothing AndAlso _servicecontractno = CType(ob, Db_Service_Contract).__primarykey Then
+            If _servicecontractno IsNot Nothing AndAlso _servicecontractno = CType(ob, Global.melredor.Customer.Db_Service_Contract).__primarykey Then
                 dochanged = False
             Else
-                _servicecontractno = Convert.ToInt32(CType(ob, Db_Service_Contract).__primarykey)
+                _servicecontractno = Convert.ToInt32(CType(ob, Global.melredor.Customer.Db_Service_Contract).__primarykey)
                 dochanged = True
             End If
         End If
@@ -448,7 +448,7 @@ Partial Public Class Dbmaster
             End If
             If notifyExists Then
                 ' A missing DBSTATUS1 row throws before the key or the held object changes.
-                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Dbstatus1)(value) Then
+                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbstatus1)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("DBSTATUS1 #{0} Does Not Exist In Database [Dbmaster]", value))
                 End If
                 _Status1 = Nothing
@@ -463,7 +463,7 @@ Partial Public Class Dbmaster
     <Browsable(True)> _
     <IgnoreDataMember()> _
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Status1() As Dbstatus1
+    Public Overridable ReadOnly Property Status1() As Global.melredor.Customer.Dbstatus1
         Get
             If Not _statusno1 IsNot Nothing Then Return Nothing
             If _Status1 Is Nothing Then
@@ -511,16 +511,16 @@ Partial Public Class Dbmaster
             End If
         End If
         If cached Then
-            _Status1 = tmp.LoadCached(Of Dbstatus1)(_statusno1)
+            _Status1 = tmp.LoadCached(Of Global.melredor.Customer.Dbstatus1)(_statusno1)
         Else
-            _Status1 = tmp.Load(Of Dbstatus1)(_statusno1)
+            _Status1 = tmp.Load(Of Global.melredor.Customer.Dbstatus1)(_statusno1)
         End If
     End Sub
     ''' <summary>
     ''' This does not call PropertyModify and skips the existence check done by the statusno1
     ''' setter.
     ''' </summary>
-    Public Sub setStatus1(ob As Dbstatus1)
+    Public Sub setStatus1(ob As Global.melredor.Customer.Dbstatus1)
         Dim dochanged As Boolean
         If isloadedStatus1() Then
             If (Status1 IsNot ob) Then
@@ -535,10 +535,10 @@ Partial Public Class Dbmaster
         If ob Is Nothing Then
             _statusno1 = Nothing
         Else
-            If _statusno1 IsNot Nothing AndAlso _statusno1 = CType(ob, Dbstatus1).__primarykey Then
+            If _statusno1 IsNot Nothing AndAlso _statusno1 = CType(ob, Global.melredor.Customer.Dbstatus1).__primarykey Then
                 dochanged = False
             Else
-                _statusno1 = Convert.ToInt32(CType(ob, Dbstatus1).__primarykey)
+                _statusno1 = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbstatus1).__primarykey)
                 dochanged = True
             End If
         End If
@@ -565,7 +565,7 @@ Partial Public Class Dbmaster
             End If
             If notifyExists Then
                 ' A missing DBSTATUS2 row throws before the key or the held object changes.
-                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Dbstatus2)(value) Then
+                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbstatus2)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("DBSTATUS2 #{0} Does Not Exist In Database [Dbmaster]", value))
                 End If
                 _Status2 = Nothing
@@ -580,7 +580,7 @@ Partial Public Class Dbmaster
     <Browsable(True)> _
     <IgnoreDataMember()> _
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Status2() As Dbstatus2
+    Public Overridable ReadOnly Property Status2() As Global.melredor.Customer.Dbstatus2
         Get
             If Not _statusno2 IsNot Nothing Then Return Nothing
             If _Status2 Is Nothing Then
@@ -625,16 +625,16 @@ Partial Public Class Dbmaster
             End If
         End If
         If cached Then
-            _Status2 = tmp.LoadCached(Of Dbstatus2)(_statusno2)
+            _Status2 = tmp.LoadCached(Of Global.melredor.Customer.Dbstatus2)(_statusno2)
         Else
-            _Status2 = tmp.Load(Of Dbstatus2)(_statusno2)
+            _Status2 = tmp.Load(Of Global.melredor.Customer.Dbstatus2)(_statusno2)
         End If
     End Sub
     ''' <summary>
     ''' This does not call PropertyModify and skips the existence check done by the statusno2
     ''' setter.
     ''' </summary>
-    Public Sub setStatus2(ob As Dbstatus2)
+    Public Sub setStatus2(ob As Global.melredor.Customer.Dbstatus2)
         Dim dochanged As Boolean
         If isloadedStatus2() Then
             If (Status2 IsNot ob) Then
@@ -649,10 +649,10 @@ Partial Public Class Dbmaster
         If ob Is Nothing Then
             _statusno2 = Nothing
         Else
-            If _statusno2 IsNot Nothing AndAlso _statusno2 = CType(ob, Dbstatus2).__primarykey Then
+            If _statusno2 IsNot Nothing AndAlso _statusno2 = CType(ob, Global.melredor.Customer.Dbstatus2).__primarykey Then
                 dochanged = False
             Else
-                _statusno2 = Convert.ToInt32(CType(ob, Dbstatus2).__primarykey)
+                _statusno2 = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbstatus2).__primarykey)
                 dochanged = True
             End If
         End If
@@ -739,7 +739,7 @@ Partial Public Class Dbmaster
             End If
             If notifyExists Then
                 ' A missing C_TITLE row throws before the key or the held object changes.
-                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Common.C_Title)(value) Then
+                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Title)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("C_TITLE #{0} Does Not Exist In Database [Dbmaster]", value))
                 End If
                 _Title = Nothing
@@ -754,7 +754,7 @@ Partial Public Class Dbmaster
     <Browsable(True)> _
     <IgnoreDataMember()> _
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Title() As melredor.DD.Common.C_Title
+    Public Overridable ReadOnly Property Title() As Global.melredor.Common.C_Title
         Get
             If Not _titleno IsNot Nothing Then Return Nothing
             If _Title Is Nothing Then

@@ -91,7 +91,7 @@ Namespace DD.Employee
                 ' The existence check runs only with a context, a value, the context not loading,
                 ' and __checkForeignExists set. Clearing the key never queries the database.
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of Emp_Leave_Sick)(value) Then Throw New DatabaseNotFoundException(String.Format("EMP_LEAVE_SICK #{0} Does Not Exist In Database [Emp_Leave_Sick_Image]", value))
+                    If Not _ddx.Exists(Of Global.melredor.Employee.Emp_Leave_Sick)(value) Then Throw New DatabaseNotFoundException(String.Format("EMP_LEAVE_SICK #{0} Does Not Exist In Database [Emp_Leave_Sick_Image]", value))
                 End If
                 ' The cached record is dropped so the next access loads the record for the new key
                 ' instead of returning the old one.
@@ -103,7 +103,7 @@ Namespace DD.Employee
     End Property
 
     <JsonIgnore, Browsable(True), IgnoreDataMember>
-    Public Overridable ReadOnly Property Sickleave() As Emp_Leave_Sick
+    Public Overridable ReadOnly Property Sickleave() As Global.melredor.Employee.Emp_Leave_Sick
         Get
             If Not _sickleaveno.HasValue Then : Return Nothing : End If
             If _Sickleave Is Nothing Then
@@ -123,7 +123,7 @@ Namespace DD.Employee
         End Get
     End Property
 
-    Private _Sickleave As Emp_Leave_Sick = Nothing
+    Private _Sickleave As Global.melredor.Employee.Emp_Leave_Sick = Nothing
     Public Function isloadedSickleave() As Boolean
         If _Sickleave Is Nothing Then : Return False : Else : Return True : End If
     End Function
@@ -145,11 +145,11 @@ Namespace DD.Employee
         End If
         ' Returns early when a record is already loaded, no reload was asked for, and its key
         ' equals the current key. A changed key always loads again.
-        If Not _Sickleave Is Nothing AndAlso Not reload AndAlso (Not _Sickleave Is Nothing AndAlso Not ((CType(_Sickleave, Emp_Leave_Sick)).__primarykey <> _sickleaveno)) Then : Exit Sub : End If
+        If Not _Sickleave Is Nothing AndAlso Not reload AndAlso (Not _Sickleave Is Nothing AndAlso Not ((CType(_Sickleave, Global.melredor.Employee.Emp_Leave_Sick)).__primarykey <> _sickleaveno)) Then : Exit Sub : End If
         If cached Then
-            _Sickleave = __ddx.LoadCached(Of Emp_Leave_Sick)(_sickleaveno)
+            _Sickleave = __ddx.LoadCached(Of Global.melredor.Employee.Emp_Leave_Sick)(_sickleaveno)
         Else
-            _Sickleave = __ddx.Load(Of Emp_Leave_Sick)(_sickleaveno)
+            _Sickleave = __ddx.Load(Of Global.melredor.Employee.Emp_Leave_Sick)(_sickleaveno)
         End If
     End Sub
     ''' <summary>
@@ -157,7 +157,7 @@ Namespace DD.Employee
     ''' check. The change is raised only when the key moves; passing Nothing clears the key and
     ''' always raises it.
     ''' </summary>
-    Public Sub setSickleave(ByVal ob As Emp_Leave_Sick)
+    Public Sub setSickleave(ByVal ob As Global.melredor.Employee.Emp_Leave_Sick)
         Dim loadnew As Boolean
         If isloadedSickleave() Then
             If Not (Sickleave Is ob) Then
@@ -171,10 +171,10 @@ Namespace DD.Employee
         _Sickleave = ob
         If ob Is Nothing Then
             _sickleaveno = Nothing
-        ElseIf _sickleaveno = (CType(ob, Emp_Leave_Sick)).__primarykey Then
+        ElseIf _sickleaveno = (CType(ob, Global.melredor.Employee.Emp_Leave_Sick)).__primarykey Then
             loadnew = False
         Else
-            _sickleaveno = CType(ob, Emp_Leave_Sick).__primarykey
+            _sickleaveno = CType(ob, Global.melredor.Employee.Emp_Leave_Sick).__primarykey
             loadnew = True
         End If
         If loadnew Then : PropertyHasChanged("sickleaveno") : End If

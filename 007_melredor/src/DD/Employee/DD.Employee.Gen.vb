@@ -148,7 +148,7 @@ Namespace DD.Employee
                 If _Unpaidleave IsNot Nothing Then
                     ' The reload is skipped only when reload is False and the cached object still
                     ' carries the current key. Any other case goes back to the context.
-                    If reload = False AndAlso _Unpaidleave IsNot Nothing AndAlso CType(_Unpaidleave, Emp_Leave_Unpaid).__primarykey = _unpaidleaveno Then
+                    If reload = False AndAlso _Unpaidleave IsNot Nothing AndAlso CType(_Unpaidleave, Global.melredor.Employee.Emp_Leave_Unpaid).__primarykey = _unpaidleaveno Then
                         Return
                     End If
                 End If
@@ -180,10 +180,10 @@ Namespace DD.Employee
             Else
                 ' Change is decided by key alone: a different object with the same primary key
                 ' raises no change notice, though the cached reference is still replaced.
-                If _unpaidleaveno IsNot Nothing AndAlso _unpaidleaveno = CType(ob, Emp_Leave_Unpaid).__primarykey Then
+                If _unpaidleaveno IsNot Nothing AndAlso _unpaidleaveno = CType(ob, Global.melredor.Employee.Emp_Leave_Unpaid).__primarykey Then
                     haschanged = False
                 Else
-                    _unpaidleaveno = Convert.ToInt32(CType(ob, Emp_Leave_Unpaid).__primarykey)
+                    _unpaidleaveno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Leave_Unpaid).__primarykey)
                     haschanged = True
                 End If
             End If

@@ -89,7 +89,7 @@ Namespace DD.Employee
 					' The lookup runs only when a context is attached, a key is present, the
 					' context is not loading and __checkForeignExists is set. It throws before any
 					' field changes, so a rejected key leaves the old one in place.
-					If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Employees)(value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Emp_Fingerprint_Template]", value))
+					If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Emp_Fingerprint_Template]", value))
                     ' The loaded employee is dropped so the next access fetches the new key
                     ' instead of returning the previous employee.
                     _Employee = Nothing
@@ -103,11 +103,11 @@ Namespace DD.Employee
 		''' <summary>
 		''' Left out of JSON and DataContract output, so serialized records carry only employeeno.
 		''' </summary>
-		Private _Employee As Employees = Nothing
+		Private _Employee As Global.melredor.Employee.Employees = Nothing
 		<Newtonsoft.Json.JsonIgnore()>
 		<Browsable(True)>
 		<IgnoreDataMember()>
-		Public Overridable ReadOnly Property Employee() As Employees
+		Public Overridable ReadOnly Property Employee() As Global.melredor.Employee.Employees
 			Get
                 ' With no key the getter returns Nothing. If the employee is not yet loaded, it
                 ' loads when __AutoLoad is set and throws otherwise. With __AutoLoad set but no
@@ -158,9 +158,9 @@ Namespace DD.Employee
 				_Employee = Nothing
 			ElseIf _Employee Is Nothing OrElse reload OrElse (_Employee IsNot Nothing AndAlso _Employee.__primarykey <> _employeeno) Then
 				If cached Then
-					_Employee = ctx.LoadCached(Of Employees)(_employeeno)
+					_Employee = ctx.LoadCached(Of Global.melredor.Employee.Employees)(_employeeno)
 				Else
-					_Employee = ctx.Load(Of Employees)(_employeeno)
+					_Employee = ctx.Load(Of Global.melredor.Employee.Employees)(_employeeno)
 				End If
 			End If
 		End Sub
@@ -170,7 +170,7 @@ Namespace DD.Employee
 		''' and the existence check. The notification concerns employeeno, so swapping in a
 		''' different object with the same key raises none.
 		''' </summary>
-		Public Sub setEmployee(ByVal ob As Employees)
+		Public Sub setEmployee(ByVal ob As Global.melredor.Employee.Employees)
 			Dim changed As Boolean
 			If isloadedEmployee() Then
 				' Employee is already loaded here, so the getter returns _Employee without

@@ -97,7 +97,7 @@ public class Emp_Image
 				' object in place.
 				If Not Me._ddx is Nothing andalso value IsNot Nothing Then
 					If not me._ddx._loading And me.__checkForeignExists then
-						If Not Me._ddx.Exists(Of Employee.Employees)(value) Then
+						If Not Me._ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
 							Throw New DatabaseNotFoundException(string.Format("EMPLOYEES #{0} Does Not Exist In Database [Emp_Image]", value))
 						End If
 					End If
@@ -114,11 +114,11 @@ public class Emp_Image
 			
 	End Property
 	
-	Private _Employee As Employee.Employees = Nothing			
+	Private _Employee As Global.melredor.Employee.Employees = Nothing			
 	<JsonIgnore()> _
 	<System.Runtime.Serialization.IgnoreDataMember()> _
 	<Browsable(True)> _
-	Overridable ReadOnly Property Employee() As Employee.Employees
+	Overridable ReadOnly Property Employee() As Global.melredor.Employee.Employees
 		Get
 			if _employeeno Is Nothing Then
 				return Nothing
@@ -184,15 +184,15 @@ public class Emp_Image
 			DO_LOAD:
 			
 			If cached then
-				Me._Employee = ctx.LoadCached(of Employee.Employees)(Me._employeeno)
+				Me._Employee = ctx.LoadCached(of Global.melredor.Employee.Employees)(Me._employeeno)
 			Else
-				Me._Employee = ctx.Load(of Employee.Employees)(Me._employeeno)
+				Me._Employee = ctx.Load(of Global.melredor.Employee.Employees)(Me._employeeno)
 			End If
 		End If
         
     End Sub
 	
-	Public Sub setEmployee(ByVal ob As Employee.Employees)
+	Public Sub setEmployee(ByVal ob As Global.melredor.Employee.Employees)
 		Dim OriginalObject AS Boolean
         If isloadedEmployee() Then
             If Not (Me.Employee Is ob) Then
@@ -247,7 +247,7 @@ public class Emp_Image
 			If changed Then
 				If Not Me._ddx is Nothing andalso value IsNot Nothing Then
 					If not me._ddx._loading And me.__checkForeignExists then
-						If Not Me._ddx.Exists(Of Common.C_Document_Image)(value) Then
+						If Not Me._ddx.Exists(Of Global.melredor.Common.C_Document_Image)(value) Then
 							Throw New DatabaseNotFoundException(string.Format("C_DOCUMENT_IMAGE #{0} Does Not Exist In Database [Emp_Image]", value))
 						End If
 					End If
@@ -263,11 +263,11 @@ public class Emp_Image
 			
 	End Property
 	
-	Private _Docimg as DD.Common.C_Document_Image = Nothing			
+	Private _Docimg as Global.melredor.Common.C_Document_Image = Nothing			
 	<JsonIgnore()> _
 	<System.Runtime.Serialization.IgnoreDataMember()> _
 	<Browsable(True)> _
-	Overridable ReadOnly Property Docimg() As DD.Common.C_Document_Image
+	Overridable ReadOnly Property Docimg() As Global.melredor.Common.C_Document_Image
 		Get
 			if _docimgno Is Nothing Then
 				return Nothing
@@ -328,15 +328,15 @@ public class Emp_Image
 			DO_LOAD:
 			
 			If cached then
-				Me._Docimg = ctx.LoadCached(of DD.Common.C_Document_Image)(Me._docimgno)
+				Me._Docimg = ctx.LoadCached(of Global.melredor.Common.C_Document_Image)(Me._docimgno)
 			Else
-				Me._Docimg = ctx.Load(of DD.Common.C_Document_Image)(Me._docimgno)
+				Me._Docimg = ctx.Load(of Global.melredor.Common.C_Document_Image)(Me._docimgno)
 			End If
 		End If
         
     End Sub
 	
-	Public Sub setDocimg(ByVal ob As DD.Common.C_Document_Image)
+	Public Sub setDocimg(ByVal ob As Global.melredor.Common.C_Document_Image)
 		Dim OriginalObject AS Boolean
         If isloadedDocimg() Then
             If Not (Me.Docimg Is ob) Then

@@ -156,7 +156,7 @@ Public Class Emp_Itemsissued
       End If
       If changing = True Then
         'ensure foreign exists \\
-        If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (NOT _ddx._loading and __checkForeignExists = TRUE) AndAlso NOT _ddx.Exists(Of Employees)(value) Then
+        If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (NOT _ddx._loading and __checkForeignExists = TRUE) AndAlso NOT _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
           Throw New DatabaseNotFoundException(String.Format( "EMPLOYEES #{0} Does Not Exist In Database [Emp_Itemsissued]", value))
         End If
         ' Drops the loaded employee so the next Emp access fetches the one matching the new key
@@ -169,9 +169,9 @@ Public Class Emp_Itemsissued
   End Property
 
   ' created one-to-one object properties \\
-  Private _Emp As Employees = Nothing
+  Private _Emp As Global.melredor.Employee.Employees = Nothing
 	<JsonIgnore(), Browsable(True), IgnoreDataMember()> _
-  Public Overridable ReadOnly Property Emp() As Employees
+  Public Overridable ReadOnly Property Emp() As Global.melredor.Employee.Employees
 		Get
 			' With no key, Emp returns Nothing without trying to load anything.
 			if _empno.HasValue = FALSE then
@@ -222,9 +222,9 @@ Public Class Emp_Itemsissued
 		  ' can change _empno without clearing _Emp.
 		  If _Emp is nothing OrElse reload= True OrElse _Emp.__primarykey <> _empno Then
 				if cached = TRUE then
-					_Emp = db.LoadCached(Of Employees)(_empno)
+					_Emp = db.LoadCached(Of Global.melredor.Employee.Employees)(_empno)
 				Else
-    			_Emp = db.Load(Of Employees)(_empno)
+    			_Emp = db.Load(Of Global.melredor.Employee.Employees)(_empno)
 				End If
 		  End If							
     End If
@@ -233,7 +233,7 @@ Public Class Emp_Itemsissued
   ''' Links an employee object directly. This skips PropertyModify and the existence check, and
   ''' reports any change under "empno". Passing Nothing clears the key.
   ''' </summary>
-  Public Sub setEmp(ByVal ob As Employees)
+  Public Sub setEmp(ByVal ob As Global.melredor.Employee.Employees)
     Dim changing As Boolean
     If isloadedEmp() Then
 			If Emp IsNot ob Then

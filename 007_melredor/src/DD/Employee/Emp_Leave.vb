@@ -25,7 +25,7 @@ Namespace DD.Employee
 		''' <summary>
 		''' Cached employee for _empno. The empno setter and setEmp keep it in step with the key.
 		''' </summary>
-		Dim _Emp As Employees = Nothing
+		Dim _Emp As Global.melredor.Employee.Employees = Nothing
 		Dim _leaveearned As Decimal
 		Dim _leavefrom As Date?
 		Dim _leavetaken As Decimal
@@ -37,7 +37,7 @@ Namespace DD.Employee
 		''' Cached employee for _usereditno. The usereditno setter and setUseredit keep it in step
 		''' with the key.
 		''' </summary>
-		Dim _Useredit As Employees = Nothing
+		Dim _Useredit As Global.melredor.Employee.Employees = Nothing
 		Dim _days As Decimal
 		#End Region ' Database Fields
 		#Region " PROPERTIES "
@@ -152,7 +152,7 @@ Namespace DD.Employee
 					' context not loading, and __checkForeignExists set. It throws before any
 					' field changes, so a rejected key leaves the old empno and loaded Emp in
 					' place.
-					If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Employees)(value) Then _
+					If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then _
 					  Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Emp_Leave]", value))
 					' The cached employee is dropped so the next Emp access loads the one matching
 					' the new key.
@@ -164,7 +164,7 @@ Namespace DD.Employee
 		End Property
 		
 		<JsonIgnore(), Browsable(True), IgnoreDataMember()> _
-		Public Overridable ReadOnly Property Emp() As Employees
+		Public Overridable ReadOnly Property Emp() As Global.melredor.Employee.Employees
 			Get
 				' With a null empno this returns Nothing without loading. Otherwise the employee
 				' is auto-loaded when __AutoLoad is set, else access throws until loadEmp has been
@@ -207,14 +207,14 @@ Namespace DD.Employee
 			End If
 			' An already loaded employee with the same key is kept unless reload is requested.
 			If Me._Emp IsNot Nothing AndAlso Not reload AndAlso Me._Emp.__primarykey = _empno Then Exit Sub
-			If cached Then _Emp = ddx.LoadCached(Of Employees)(_empno) Else _Emp = ddx.Load(Of Employees)(_empno)
+			If cached Then _Emp = ddx.LoadCached(Of Global.melredor.Employee.Employees)(_empno) Else _Emp = ddx.Load(Of Global.melredor.Employee.Employees)(_empno)
 		End Sub
 		''' <summary>
 		''' This sets _empno directly, bypassing PropertyModify and the existence check. When ob is
 		''' given, only a differing key raises the change. When clearing, the change is raised
 		''' unless no employee was loaded before.
 		''' </summary>
-		Public Sub setEmp(ob As Employees)
+		Public Sub setEmp(ob As Global.melredor.Employee.Employees)
 			Dim mp As Boolean
 			If isloadedEmp Then
 				mp = (Not Me.Emp Is ob)
@@ -388,7 +388,7 @@ Namespace DD.Employee
 					' context not loading, and __checkForeignExists set. It throws before any
 					' field changes, so a rejected key leaves the old usereditno and loaded
 					' Useredit in place.
-					If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Employees)(value) Then _
+					If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then _
 					  Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Emp_Leave]", value))
 					_Useredit = Nothing
 					Me._usereditno = value
@@ -398,7 +398,7 @@ Namespace DD.Employee
 		End Property
 		
 		<JsonIgnore(), Browsable(True), IgnoreDataMember()> _
-		Public Overridable ReadOnly Property Useredit() As Employees
+		Public Overridable ReadOnly Property Useredit() As Global.melredor.Employee.Employees
 			Get
 				' With a null usereditno this returns Nothing. Otherwise the user is auto-loaded
 				' when __AutoLoad is set, else access throws until loadUseredit has been called.
@@ -437,13 +437,13 @@ Namespace DD.Employee
 				Exit Sub
 			End If
 			If Me._Useredit IsNot Nothing AndAlso Not reload AndAlso Me._Useredit.__primarykey = _usereditno Then Exit Sub
-			If cached Then _Useredit = ddx.LoadCached(Of Employees)(_usereditno) Else _Useredit = ddx.Load(Of Employees)(_usereditno)
+			If cached Then _Useredit = ddx.LoadCached(Of Global.melredor.Employee.Employees)(_usereditno) Else _Useredit = ddx.Load(Of Global.melredor.Employee.Employees)(_usereditno)
 		End Sub
 		''' <summary>
 		''' This sets _usereditno directly, bypassing PropertyModify and the existence check. Change
 		''' events follow the same rules as setEmp.
 		''' </summary>
-		Public Sub setUseredit(ob As Employees)
+		Public Sub setUseredit(ob As Global.melredor.Employee.Employees)
 			Dim mp As Boolean
 			If isloadedUseredit Then
 				mp = (Not Me.Useredit Is ob)

@@ -8,7 +8,7 @@ Public Class Emp_Leave_Image
 
     Private _leaveimageno As Integer
     Private _leaveno As Nullable(Of Integer)
-    Private _Leave As Emp_Leave = Nothing
+    Private _Leave As Global.melredor.Employee.Emp_Leave = Nothing
     Private _docimgno As Nullable(Of Integer)
     Private _Docimg As C_Document_Image = Nothing
 
@@ -86,7 +86,7 @@ Public Class Emp_Leave_Image
                 ' The existence check is skipped when there is no context, while the context is
                 ' loading, or when __checkForeignExists is off. It throws before any field is
                 ' written, so a failed set keeps the old key and the old cached Leave.
-                If _ddx IsNot Nothing AndAlso value.HasValue AndAlso ((Not _ddx._loading) And __checkForeignExists) AndAlso Not _ddx.Exists(Of Emp_Leave)(value) Then
+                If _ddx IsNot Nothing AndAlso value.HasValue AndAlso ((Not _ddx._loading) And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Employee.Emp_Leave)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("EMP_LEAVE #{0} Does Not Exist In Database [Emp_Leave_Image]", value))
                 End If
                 ' Clears the cached object so the next read of Leave loads the record for the new
@@ -101,7 +101,7 @@ Public Class Emp_Leave_Image
     <Newtonsoft.Json.JsonIgnore()> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Leave As Emp_Leave
+    Public Overridable ReadOnly Property Leave As Global.melredor.Employee.Emp_Leave
         Get
             If (Not _leaveno.HasValue) Then Return Nothing
             If _Leave Is Nothing Then
@@ -153,14 +153,14 @@ Public Class Emp_Leave_Image
             ' Don't reload
         Else
             If cached Then
-                _Leave = ddx.LoadCached(Of Emp_Leave)(_leaveno)
+                _Leave = ddx.LoadCached(Of Global.melredor.Employee.Emp_Leave)(_leaveno)
             Else
-                _Leave = ddx.Load(Of Emp_Leave)(_leaveno)
+                _Leave = ddx.Load(Of Global.melredor.Employee.Emp_Leave)(_leaveno)
             End If
         End If
     End Sub
 
-    Public Sub setLeave(ob As Emp_Leave)
+    Public Sub setLeave(ob As Global.melredor.Employee.Emp_Leave)
         Dim haschanged As Boolean
         If isloadedLeave() Then
             ' Leave is already loaded here, so this read does not trigger a load.

@@ -19,7 +19,7 @@ Namespace DD.Employee
 	<Serializable()> _
 	<DataContract()> _
 	Public Class Emp_Normal_Fringebenefit
-		Inherits melredor.DD.DDbase
+		Inherits DDbase
 
 #Region "Variable Declarations"
 		Private _pkno As Integer
@@ -28,13 +28,13 @@ Namespace DD.Employee
 		''' Each related object is a cache of its key field beside it. Nothing means not loaded, and
 		''' the key is what gets stored and serialized.
 		''' </summary>
-		Private _Employee As Employees = Nothing
+		Private _Employee As Global.melredor.Employee.Employees = Nothing
 		Private _taxcodeno As Nullable(Of Integer)
-		Private _Taxcode As Emp_Taxincomecodes = Nothing
+		Private _Taxcode As Global.melredor.Employee.Emp_Taxincomecodes = Nothing
 		Private _glaccno As Nullable(Of Integer)
-		Private _Glacc As GL.Glaccount = Nothing
+		Private _Glacc As Global.melredor.GL.Glaccount = Nothing
 		Private _payment_glaccno As Nullable(Of Integer)
-		Private _Payment_Glacc As GL.Glaccount = Nothing
+		Private _Payment_Glacc As Global.melredor.GL.Glaccount = Nothing
 		Private _description As String
 		Private _amount As Decimal
 #End Region
@@ -125,7 +125,7 @@ Namespace DD.Employee
 					' progress and __checkForeignExists set. It throws before any field changes,
 					' so a rejected key leaves the old key and the loaded Employee in place.
 					If _ddx IsNot Nothing AndAlso value.HasValue AndAlso Not _ddx._loading And __checkForeignExists Then
-						If Not _ddx.Exists(Of melredor.DD.Employee.Employees)(value) Then
+						If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
 							Throw New DatabaseNotFoundException("EMPLOYEES #" & CStr(value) & " Does Not Exist In Database [Emp_Normal_Fringebenefit]")
 						End If
 					End If
@@ -141,7 +141,7 @@ Namespace DD.Employee
 		<JsonIgnore()> _
 		<IgnoreDataMember()> _
 		<System.ComponentModel.Browsable(True)> _
-		Public Overridable ReadOnly Property Employee() As melredor.DD.Employee.Employees
+		Public Overridable ReadOnly Property Employee() As Global.melredor.Employee.Employees
 			Get
 				If Not _employeeno.HasValue Then Return Nothing ' Foreign key is null, so return null for object as well
 				' A non-null key with nothing loaded either loads on demand or throws, depending
@@ -187,7 +187,7 @@ Namespace DD.Employee
 			' _employeeno. Otherwise the code falls through and loads again.
 			If _Employee IsNot Nothing Then
 				If Not reload Then
-					If _Employee Is Nothing OrElse CType(_Employee, Employees).__primarykey <> _employeeno Then
+					If _Employee Is Nothing OrElse CType(_Employee, Global.melredor.Employee.Employees).__primarykey <> _employeeno Then
 					Else
 						Exit Sub
 					End If
@@ -195,9 +195,9 @@ Namespace DD.Employee
 			End If
 			' cached picks LoadCached over Load. Both replace whatever object was held before.
 			If cached Then
-				_Employee = ddx.LoadCached(Of Employees)(_employeeno)
+				_Employee = ddx.LoadCached(Of Global.melredor.Employee.Employees)(_employeeno)
 			Else
-				_Employee = ddx.Load(Of Employees)(_employeeno)
+				_Employee = ddx.Load(Of Global.melredor.Employee.Employees)(_employeeno)
 			End If
 
 		End Sub
@@ -205,7 +205,7 @@ Namespace DD.Employee
 		''' Sets object and key together without going through PropertyModify or the existence
 		''' check, so an unsaved object can be linked as long as its key converts to Integer.
 		''' </summary>
-		Public Sub setEmployee(ob As melredor.DD.Employee.Employees)
+		Public Sub setEmployee(ob As Global.melredor.Employee.Employees)
 			Dim triggered As Boolean
 			If isloadedEmployee() Then
 				If Employee IsNot ob Then
@@ -222,10 +222,10 @@ Namespace DD.Employee
 			Else
 				' Only the keys are compared here. Passing a different instance with the same key
 				' stores that instance but raises no change notification.
-				If _employeeno.HasValue AndAlso _employeeno = CType(ob, Employees).__primarykey Then
+				If _employeeno.HasValue AndAlso _employeeno = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
 					triggered = False
 				Else
-					_employeeno = Convert.ToInt32(CType(ob, Employees).__primarykey)
+					_employeeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
 					triggered = True
 				End If
 			End If
@@ -260,7 +260,7 @@ Namespace DD.Employee
 				End If
 				If triggered Then
 					If _ddx IsNot Nothing AndAlso value.HasValue AndAlso Not _ddx._loading And __checkForeignExists Then
-						If Not _ddx.Exists(Of melredor.DD.Employee.Emp_Taxincomecodes)(value) Then
+						If Not _ddx.Exists(Of Global.melredor.Employee.Emp_Taxincomecodes)(value) Then
 							Throw New DatabaseNotFoundException("EMP_TAXINCOMECODES #" & CStr(value) & " Does Not Exist In Database [Emp_Normal_Fringebenefit]")
 						End If
 					End If
@@ -274,7 +274,7 @@ Namespace DD.Employee
 		<IgnoreDataMember()> _
 		<System.ComponentModel.Browsable(True)> _
 		<JsonIgnore()> _
-		Public Overridable ReadOnly Property Taxcode() As melredor.DD.Employee.Emp_Taxincomecodes
+		Public Overridable ReadOnly Property Taxcode() As Global.melredor.Employee.Emp_Taxincomecodes
 			Get
 				If Not _taxcodeno.HasValue Then Return Nothing ' Foreign key is null, so return null for object as well
 				If _Taxcode Is Nothing Then
@@ -313,20 +313,20 @@ Namespace DD.Employee
 
 			If _Taxcode IsNot Nothing Then
 				If Not reload Then
-					If _Taxcode Is Nothing OrElse CType(_Taxcode, Emp_Taxincomecodes).__primarykey <> _taxcodeno Then
+					If _Taxcode Is Nothing OrElse CType(_Taxcode, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey <> _taxcodeno Then
 					Else
 						Exit Sub
 					End If
 				End If
 			End If
 			If cached Then
-				_Taxcode = ddx.LoadCached(Of Emp_Taxincomecodes)(_taxcodeno)
+				_Taxcode = ddx.LoadCached(Of Global.melredor.Employee.Emp_Taxincomecodes)(_taxcodeno)
 			Else
-				_Taxcode = ddx.Load(Of Emp_Taxincomecodes)(_taxcodeno)
+				_Taxcode = ddx.Load(Of Global.melredor.Employee.Emp_Taxincomecodes)(_taxcodeno)
 			End If
 
 		End Sub
-		Public Sub setTaxcode(ob As melredor.DD.Employee.Emp_Taxincomecodes)
+		Public Sub setTaxcode(ob As Global.melredor.Employee.Emp_Taxincomecodes)
 			Dim triggered As Boolean
 			If isloadedTaxcode() Then
 				If Taxcode IsNot ob Then
@@ -341,10 +341,10 @@ Namespace DD.Employee
 			If ob Is Nothing Then
 				_taxcodeno = Nothing
 			Else
-				If _taxcodeno.HasValue AndAlso _taxcodeno = CType(ob, Emp_Taxincomecodes).__primarykey Then
+				If _taxcodeno.HasValue AndAlso _taxcodeno = CType(ob, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey Then
 					triggered = False
 				Else
-					_taxcodeno = Convert.ToInt32(CType(ob, Emp_Taxincomecodes).__primarykey)
+					_taxcodeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey)
 					triggered = True
 				End If
 			End If
@@ -377,7 +377,7 @@ Namespace DD.Employee
 				End If
 				If triggered Then
 					If _ddx IsNot Nothing AndAlso value.HasValue AndAlso Not _ddx._loading And __checkForeignExists Then
-						If Not _ddx.Exists(Of melredor.DD.GL.Glaccount)(value) Then
+						If Not _ddx.Exists(Of Global.melredor.GL.Glaccount)(value) Then
 							Throw New DatabaseNotFoundException("GLACCOUNT #" & CStr(value) & " Does Not Exist In Database [Emp_Normal_Fringebenefit]")
 						End If
 					End If
@@ -391,7 +391,7 @@ Namespace DD.Employee
 		<System.ComponentModel.Browsable(True)> _
 		<JsonIgnore()> _
 		<IgnoreDataMember()> _
-		Public Overridable ReadOnly Property Glacc() As melredor.DD.GL.Glaccount
+		Public Overridable ReadOnly Property Glacc() As Global.melredor.GL.Glaccount
 			Get
 				If Not _glaccno.HasValue Then Return Nothing ' Foreign key is null, so return null for object as well
 				If _Glacc Is Nothing Then
@@ -430,20 +430,20 @@ Namespace DD.Employee
 
 			If _Glacc IsNot Nothing Then
 				If Not reload Then
-					If _Glacc Is Nothing OrElse CType(_Glacc, melredor.DD.GL.Glaccount).__primarykey <> _glaccno Then
+					If _Glacc Is Nothing OrElse CType(_Glacc, Global.melredor.GL.Glaccount).__primarykey <> _glaccno Then
 					Else
 						Exit Sub
 					End If
 				End If
 			End If
 			If cached Then
-				_Glacc = ddx.LoadCached(Of melredor.DD.GL.Glaccount)(_glaccno)
+				_Glacc = ddx.LoadCached(Of Global.melredor.GL.Glaccount)(_glaccno)
 			Else
-				_Glacc = ddx.Load(Of melredor.DD.GL.Glaccount)(_glaccno)
+				_Glacc = ddx.Load(Of Global.melredor.GL.Glaccount)(_glaccno)
 			End If
 
 		End Sub
-		Public Sub setGlacc(ob As melredor.DD.GL.Glaccount)
+		Public Sub setGlacc(ob As Global.melredor.GL.Glaccount)
 			Dim triggered As Boolean
 			If isloadedGlacc() Then
 				If Glacc IsNot ob Then
@@ -458,10 +458,10 @@ Namespace DD.Employee
 			If ob Is Nothing Then
 				_glaccno = Nothing
 			Else
-				If _glaccno.HasValue AndAlso _glaccno = CType(ob, melredor.DD.GL.Glaccount).__primarykey Then
+				If _glaccno.HasValue AndAlso _glaccno = CType(ob, Global.melredor.GL.Glaccount).__primarykey Then
 					triggered = False
 				Else
-					_glaccno = Convert.ToInt32(CType(ob, melredor.DD.GL.Glaccount).__primarykey)
+					_glaccno = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
 					triggered = True
 				End If
 			End If
@@ -496,7 +496,7 @@ Namespace DD.Employee
 					' payment_glaccno is checked against the same Glaccount table as glaccno. The
 					' two may point at the same account.
 					If _ddx IsNot Nothing AndAlso value.HasValue AndAlso Not _ddx._loading And __checkForeignExists Then
-						If Not _ddx.Exists(Of melredor.DD.GL.Glaccount)(value) Then
+						If Not _ddx.Exists(Of Global.melredor.GL.Glaccount)(value) Then
 							Throw New DatabaseNotFoundException("GLACCOUNT #" & CStr(value) & " Does Not Exist In Database [Emp_Normal_Fringebenefit]")
 						End If
 					End If
@@ -510,7 +510,7 @@ Namespace DD.Employee
 		<System.ComponentModel.Browsable(True)> _
 		<JsonIgnore()> _
 		<IgnoreDataMember()> _
-		Public Overridable ReadOnly Property Payment_Glacc() As melredor.DD.GL.Glaccount
+		Public Overridable ReadOnly Property Payment_Glacc() As Global.melredor.GL.Glaccount
 			Get
 				If Not _payment_glaccno.HasValue Then Return Nothing ' Foreign key is null, so return null for object as well
 				If _Payment_Glacc Is Nothing Then
@@ -549,20 +549,20 @@ Namespace DD.Employee
 
 			If _Payment_Glacc IsNot Nothing Then
 				If Not reload Then
-					If _Payment_Glacc Is Nothing OrElse CType(_Payment_Glacc, melredor.DD.GL.Glaccount).__primarykey <> _payment_glaccno Then
+					If _Payment_Glacc Is Nothing OrElse CType(_Payment_Glacc, Global.melredor.GL.Glaccount).__primarykey <> _payment_glaccno Then
 					Else
 						Exit Sub
 					End If
 				End If
 			End If
 			If cached Then
-				_Payment_Glacc = ddx.LoadCached(Of melredor.DD.GL.Glaccount)(_payment_glaccno)
+				_Payment_Glacc = ddx.LoadCached(Of Global.melredor.GL.Glaccount)(_payment_glaccno)
 			Else
-				_Payment_Glacc = ddx.Load(Of melredor.DD.GL.Glaccount)(_payment_glaccno)
+				_Payment_Glacc = ddx.Load(Of Global.melredor.GL.Glaccount)(_payment_glaccno)
 			End If
 
 		End Sub
-		Public Sub setPayment_Glacc(ob As melredor.DD.GL.Glaccount)
+		Public Sub setPayment_Glacc(ob As Global.melredor.GL.Glaccount)
 			Dim triggered As Boolean
 			If isloadedPayment_Glacc() Then
 				If Payment_Glacc IsNot ob Then
@@ -577,10 +577,10 @@ Namespace DD.Employee
 			If ob Is Nothing Then
 				_payment_glaccno = Nothing
 			Else
-				If _payment_glaccno.HasValue AndAlso _payment_glaccno = CType(ob, melredor.DD.GL.Glaccount).__primarykey Then
+				If _payment_glaccno.HasValue AndAlso _payment_glaccno = CType(ob, Global.melredor.GL.Glaccount).__primarykey Then
 					triggered = False
 				Else
-					_payment_glaccno = Convert.ToInt32(CType(ob, melredor.DD.GL.Glaccount).__primarykey)
+					_payment_glaccno = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
 					triggered = True
 				End If
 			End If

@@ -17,11 +17,11 @@ Namespace DD.Employee
 #Region "Private Members"
         Private _pkno As Integer
         Private _employeeno As Nullable(Of Integer)
-        Private _Employee As Employees = Nothing
+        Private _Employee As Global.melredor.Employee.Employees = Nothing
         Private _taxcodeno As Nullable(Of Integer)
-        Private _Taxcode As Emp_Taxincomecodes = Nothing
+        Private _Taxcode As Global.melredor.Employee.Emp_Taxincomecodes = Nothing
         Private _glaccno As Nullable(Of Integer)
-        Private _Glacc As GL.Glaccount = Nothing
+        Private _Glacc As Global.melredor.GL.Glaccount = Nothing
         Private _description As String
         Private _amount As Decimal
 #End Region
@@ -106,7 +106,7 @@ Namespace DD.Employee
 
                     'Do foreign exists
                     If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                        If Not _ddx.Exists(Of Employees)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
                             Throw New DatabaseNotFoundException($"EMPLOYEES #{value} Does Not Exist In Database [Emp_Normal_Deductions]")
                         End If
                     End If
@@ -123,7 +123,7 @@ Namespace DD.Employee
         ''' Returns Nothing when there is no key. With __AutoLoad off, the record must be loaded
         ''' with loadEmployee or setEmployee first, or this throws.
         ''' </summary>
-        <JsonIgnore(), IgnoreDataMember(), Browsable(True)> Public Overridable ReadOnly Property Employee() As Employees
+        <JsonIgnore(), IgnoreDataMember(), Browsable(True)> Public Overridable ReadOnly Property Employee() As Global.melredor.Employee.Employees
             Get
                 If Not _employeeno.HasValue Then Return Nothing
                 If _Employee Is Nothing Then
@@ -166,9 +166,9 @@ Namespace DD.Employee
                 ' stale linked record is reloaded instead of returned.
                 If _Employee Is Nothing OrElse reload OrElse (_Employee IsNot Nothing AndAlso (_Employee.__primarykey <> _employeeno)) Then
                     If cached Then
-                        _Employee = _dbx.LoadCached(Of Employees)(_employeeno)
+                        _Employee = _dbx.LoadCached(Of Global.melredor.Employee.Employees)(_employeeno)
                     Else
-                        _Employee = _dbx.Load(Of Employees)(_employeeno)
+                        _Employee = _dbx.Load(Of Global.melredor.Employee.Employees)(_employeeno)
                     End If
                 End If
             End If
@@ -177,7 +177,7 @@ Namespace DD.Employee
         ''' Sets the object and key together, bypassing PropertyModify and the existence check. For
         ''' a non-null object the change is raised only when its key differs from the current key.
         ''' </summary>
-        Public Sub setEmployee(ob As Employees)
+        Public Sub setEmployee(ob As Global.melredor.Employee.Employees)
             Dim _doupd As Boolean
             If isloadedEmployee() Then
                 If Employee IsNot ob Then _doupd = True Else _doupd = False
@@ -221,7 +221,7 @@ Namespace DD.Employee
 
                     'Do foreign exists
                     If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                        If Not _ddx.Exists(Of Emp_Taxincomecodes)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Employee.Emp_Taxincomecodes)(value) Then
                             Throw New DatabaseNotFoundException($"EMP_TAXINCOMECODES #{value} Does Not Exist In Database [Emp_Normal_Deductions]")
                         End If
                     End If
@@ -232,7 +232,7 @@ Namespace DD.Employee
                 End If
             End Set
         End Property
-        <IgnoreDataMember(), JsonIgnore(), Browsable(True)> Public Overridable ReadOnly Property Taxcode() As Emp_Taxincomecodes
+        <IgnoreDataMember(), JsonIgnore(), Browsable(True)> Public Overridable ReadOnly Property Taxcode() As Global.melredor.Employee.Emp_Taxincomecodes
             Get
                 If Not _taxcodeno.HasValue Then Return Nothing
                 If _Taxcode Is Nothing Then
@@ -270,9 +270,9 @@ Namespace DD.Employee
                 ' Also reloads when a cached Taxcode no longer matches taxcodeno.
                 If _Taxcode Is Nothing OrElse reload OrElse (_Taxcode IsNot Nothing AndAlso (_Taxcode.__primarykey <> _taxcodeno)) Then
                     If cached Then
-                        _Taxcode = _dbx.LoadCached(Of Emp_Taxincomecodes)(_taxcodeno)
+                        _Taxcode = _dbx.LoadCached(Of Global.melredor.Employee.Emp_Taxincomecodes)(_taxcodeno)
                     Else
-                        _Taxcode = _dbx.Load(Of Emp_Taxincomecodes)(_taxcodeno)
+                        _Taxcode = _dbx.Load(Of Global.melredor.Employee.Emp_Taxincomecodes)(_taxcodeno)
                     End If
                 End If
             End If
@@ -281,7 +281,7 @@ Namespace DD.Employee
         ''' Bypasses PropertyModify and the existence check, and a key of 0 from the object is
         ''' stored as is.
         ''' </summary>
-        Public Sub setTaxcode(ob As Emp_Taxincomecodes)
+        Public Sub setTaxcode(ob As Global.melredor.Employee.Emp_Taxincomecodes)
             Dim _doupd As Boolean
             If isloadedTaxcode() Then
                 If Taxcode IsNot ob Then _doupd = True Else _doupd = False
@@ -323,7 +323,7 @@ Namespace DD.Employee
 
                     'Do foreign exists
                     If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                        If Not _ddx.Exists(Of GL.Glaccount)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.GL.Glaccount)(value) Then
                             Throw New DatabaseNotFoundException($"GLACCOUNT #{value} Does Not Exist In Database [Emp_Normal_Deductions]")
                         End If
                     End If
@@ -334,7 +334,7 @@ Namespace DD.Employee
                 End If
             End Set
         End Property
-        <IgnoreDataMember(), JsonIgnore(), Browsable(True)> Public Overridable ReadOnly Property Glacc() As DD.GL.Glaccount
+        <IgnoreDataMember(), JsonIgnore(), Browsable(True)> Public Overridable ReadOnly Property Glacc() As Global.melredor.GL.Glaccount
             Get
                 If Not _glaccno.HasValue Then Return Nothing
                 If _Glacc Is Nothing Then
@@ -372,9 +372,9 @@ Namespace DD.Employee
                 ' Also reloads when a cached Glacc no longer matches glaccno.
                 If _Glacc Is Nothing OrElse reload OrElse (_Glacc IsNot Nothing AndAlso (_Glacc.__primarykey <> _glaccno)) Then
                     If cached Then
-                        _Glacc = _dbx.LoadCached(Of GL.Glaccount)(_glaccno)
+                        _Glacc = _dbx.LoadCached(Of Global.melredor.GL.Glaccount)(_glaccno)
                     Else
-                        _Glacc = _dbx.Load(Of GL.Glaccount)(_glaccno)
+                        _Glacc = _dbx.Load(Of Global.melredor.GL.Glaccount)(_glaccno)
                     End If
                 End If
             End If
@@ -383,7 +383,7 @@ Namespace DD.Employee
         ''' Bypasses PropertyModify and the existence check, and a key of 0 from the object is
         ''' stored as is.
         ''' </summary>
-        Public Sub setGlacc(ob As GL.Glaccount)
+        Public Sub setGlacc(ob As Global.melredor.GL.Glaccount)
             Dim _doupd As Boolean
             If isloadedGlacc() Then
                 If Glacc IsNot ob Then _doupd = True Else _doupd = False

@@ -392,7 +392,7 @@ Namespace DD.Employee
 					' is stored, so a rejected key leaves the old key and any loaded object in
 					' place.
 					If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (_ddx._loading = False And __checkForeignExists) Then
-						If _ddx.Exists(Of Emp_Pay_Frequency)(value) = False Then Throw New DatabaseNotFoundException(String.Format("EMP_PAY_FREQUENCY #{0} Does Not Exist In Database [Employees]", value))
+						If _ddx.Exists(Of Global.melredor.Employee.Emp_Pay_Frequency)(value) = False Then Throw New DatabaseNotFoundException(String.Format("EMP_PAY_FREQUENCY #{0} Does Not Exist In Database [Employees]", value))
 					End If
 
 					' A loaded object belongs to the old key. Clearing it makes the next
@@ -411,7 +411,7 @@ Namespace DD.Employee
 		<JsonIgnore()>
 		<Browsable(True)>
 		<IgnoreDataMember()>
-		Public Overridable ReadOnly Property Payfrequenco() As Emp_Pay_Frequency
+		Public Overridable ReadOnly Property Payfrequenco() As Global.melredor.Employee.Emp_Pay_Frequency
 			Get
 				If _payfrequencono Is Nothing Then Return Nothing
 				If _Payfrequenco Is Nothing Then
@@ -471,9 +471,9 @@ Namespace DD.Employee
 			End If
 
 			If cached = True Then
-				_Payfrequenco = ddx.LoadCached(Of Emp_Pay_Frequency)(_payfrequencono)
+				_Payfrequenco = ddx.LoadCached(Of Global.melredor.Employee.Emp_Pay_Frequency)(_payfrequencono)
 			Else
-				_Payfrequenco = ddx.Load(Of Emp_Pay_Frequency)(_payfrequencono)
+				_Payfrequenco = ddx.Load(Of Global.melredor.Employee.Emp_Pay_Frequency)(_payfrequencono)
 			End If
 		End Sub
 		''' <summary>
@@ -482,7 +482,7 @@ Namespace DD.Employee
 		''' one, the object is stored but no change is reported. Passing Nothing clears the key and
 		''' always reports a change.
 		''' </summary>
-		Public Sub setPayfrequenco(ob As Emp_Pay_Frequency)
+		Public Sub setPayfrequenco(ob As Global.melredor.Employee.Emp_Pay_Frequency)
 			Dim _changed As Boolean
 			If isloadedPayfrequenco() = True Then
 				' isloadedPayfrequenco is true here, so reading Payfrequenco cannot trigger a
@@ -500,10 +500,10 @@ Namespace DD.Employee
 			_Payfrequenco = ob
 			If ob Is Nothing Then
 				_payfrequencono = Nothing
-			ElseIf _payfrequencono IsNot Nothing AndAlso _payfrequencono = CType(ob, Emp_Pay_Frequency).__primarykey Then
+			ElseIf _payfrequencono IsNot Nothing AndAlso _payfrequencono = CType(ob, Global.melredor.Employee.Emp_Pay_Frequency).__primarykey Then
 				_changed = False
 			Else
-				_payfrequencono = Convert.ToInt32(CType(ob, Emp_Pay_Frequency).__primarykey)
+				_payfrequencono = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Pay_Frequency).__primarykey)
 				_changed = True
 			End If
 
@@ -537,7 +537,7 @@ Namespace DD.Employee
 					' set and a non-empty key. It throws before the key or the loaded object is
 					' touched.
 					If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (_ddx._loading = False And __checkForeignExists) Then
-						If _ddx.Exists(Of Emp_Paymethod)(value) = False Then Throw New DatabaseNotFoundException(String.Format("EMP_PAYMETHOD #{0} Does Not Exist In Database [Employees]", value))
+						If _ddx.Exists(Of Global.melredor.Employee.Emp_Paymethod)(value) = False Then Throw New DatabaseNotFoundException(String.Format("EMP_PAYMETHOD #{0} Does Not Exist In Database [Employees]", value))
 					End If
 
 					_Paymethod = Nothing
@@ -553,7 +553,7 @@ Namespace DD.Employee
 		<IgnoreDataMember()>
 		<JsonIgnore()>
 		<Browsable(True)>
-		Public Overridable ReadOnly Property Paymethod() As Emp_Paymethod
+		Public Overridable ReadOnly Property Paymethod() As Global.melredor.Employee.Emp_Paymethod
 			Get
 				If _paymethodno Is Nothing Then Return Nothing
 				If _Paymethod Is Nothing Then
@@ -606,16 +606,16 @@ Namespace DD.Employee
 			End If
 
 			If cached = True Then
-				_Paymethod = ddx.LoadCached(Of Emp_Paymethod)(_paymethodno)
+				_Paymethod = ddx.LoadCached(Of Global.melredor.Employee.Emp_Paymethod)(_paymethodno)
 			Else
-				_Paymethod = ddx.Load(Of Emp_Paymethod)(_paymethodno)
+				_Paymethod = ddx.Load(Of Global.melredor.Employee.Emp_Paymethod)(_paymethodno)
 			End If
 		End Sub
 		''' <summary>
 		''' Same rules as setPayfrequenco: it skips PropertyModify and the existence check, reports
 		''' a change only when the key differs, and always reports one when ob is Nothing.
 		''' </summary>
-		Public Sub setPaymethod(ob As Emp_Paymethod)
+		Public Sub setPaymethod(ob As Global.melredor.Employee.Emp_Paymethod)
 			Dim _changed As Boolean
 			If isloadedPaymethod() = True Then
 				If Paymethod IsNot ob Then
@@ -631,10 +631,10 @@ Namespace DD.Employee
 			_Paymethod = ob
 			If ob Is Nothing Then
 				_paymethodno = Nothing
-			ElseIf _paymethodno IsNot Nothing AndAlso _paymethodno = CType(ob, Emp_Paymethod).__primarykey Then
+			ElseIf _paymethodno IsNot Nothing AndAlso _paymethodno = CType(ob, Global.melredor.Employee.Emp_Paymethod).__primarykey Then
 				_changed = False
 			Else
-				_paymethodno = Convert.ToInt32(CType(ob, Emp_Paymethod).__primarykey)
+				_paymethodno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Paymethod).__primarykey)
 				_changed = True
 			End If
 
@@ -795,7 +795,7 @@ Namespace DD.Employee
 					' set and a non-empty key. A failed check throws and leaves the old province
 					' in place.
 					If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (_ddx._loading = False And __checkForeignExists) Then
-						If _ddx.Exists(Of C_Province)(value) = False Then Throw New DatabaseNotFoundException(String.Format("C_PROVINCE #{0} Does Not Exist In Database [Employees]", value))
+						If _ddx.Exists(Of Global.melredor.Common.C_Province)(value) = False Then Throw New DatabaseNotFoundException(String.Format("C_PROVINCE #{0} Does Not Exist In Database [Employees]", value))
 					End If
 
 					' Dropping the loaded province forces the next Province access to fetch the
@@ -813,7 +813,7 @@ Namespace DD.Employee
 		<JsonIgnore()>
 		<Browsable(True)>
 		<IgnoreDataMember()>
-		Public Overridable ReadOnly Property Province() As C_Province
+		Public Overridable ReadOnly Property Province() As Global.melredor.Common.C_Province
 			Get
 				If _provinceno Is Nothing Then Return Nothing
 				If _Province Is Nothing Then
@@ -866,16 +866,16 @@ Namespace DD.Employee
 			End If
 
 			If cached = True Then
-				_Province = ddx.LoadCached(Of C_Province)(_provinceno)
+				_Province = ddx.LoadCached(Of Global.melredor.Common.C_Province)(_provinceno)
 			Else
-				_Province = ddx.Load(Of C_Province)(_provinceno)
+				_Province = ddx.Load(Of Global.melredor.Common.C_Province)(_provinceno)
 			End If
 		End Sub
 		''' <summary>
 		''' Same rules as setPayfrequenco. It stores the object even when its key matches, but
 		''' reports a change only when provinceno actually changes or ob is Nothing.
 		''' </summary>
-		Public Sub setProvince(ob As C_Province)
+		Public Sub setProvince(ob As Global.melredor.Common.C_Province)
 			Dim _changed As Boolean
 			If isloadedProvince() = True Then
 				If Province IsNot ob Then
@@ -891,10 +891,10 @@ Namespace DD.Employee
 			_Province = ob
 			If ob Is Nothing Then
 				_provinceno = Nothing
-			ElseIf _provinceno IsNot Nothing AndAlso _provinceno = CType(ob, C_Province).__primarykey Then
+			ElseIf _provinceno IsNot Nothing AndAlso _provinceno = CType(ob, Global.melredor.Common.C_Province).__primarykey Then
 				_changed = False
 			Else
-				_provinceno = Convert.ToInt32(CType(ob, C_Province).__primarykey)
+				_provinceno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Province).__primarykey)
 				_changed = True
 			End If
 

@@ -7,7 +7,7 @@ Imports melredor.DD
 
 Namespace DD.Employee
 Partial Public Class Employees
-    Inherits melredor.DD.DDbase
+    Inherits DDbase
 
 #Region "Member Variables"
 

@@ -14,7 +14,7 @@ Namespace DD.Employee
 <Serializable()>
 <DataContract()>
 Partial Public Class Employees
-    Inherits DD.DDbase
+    Inherits DDbase
 
 #Region "Primary Key info ++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++"
     <IgnoreDataMember()>

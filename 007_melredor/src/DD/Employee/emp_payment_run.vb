@@ -165,7 +165,7 @@ Public Class Emp_Payment_Run
                     ' clearing the link never queries the database.
                     If _ddx IsNot Nothing AndAlso value.HasValue AndAlso _
 				Not _ddx._loading And __checkForeignExists AndAlso _
-				Not _ddx.Exists(Of GL.Gl_Adjustmentjournal)(value) Then
+				Not _ddx.Exists(Of Global.melredor.GL.Gl_Adjustmentjournal)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("GL_ADJUSTMENTJOURNAL #{0} Does Not Exist In Database [Emp_Payment_Run]", value))
                     End If
                     ' The cached journal is dropped before the new number is stored, so Aj cannot
@@ -177,11 +177,11 @@ Public Class Emp_Payment_Run
                 End If
             End Set
         End Property
-        Private _Aj As GL.Gl_Adjustmentjournal = Nothing
+        Private _Aj As Global.melredor.GL.Gl_Adjustmentjournal = Nothing
         <JsonIgnore()> _
         <Browsable(True)> _
         <IgnoreDataMember()> _
-        Public Overridable ReadOnly Property Aj() As GL.Gl_Adjustmentjournal
+        Public Overridable ReadOnly Property Aj() As Global.melredor.GL.Gl_Adjustmentjournal
             Get
                 ' An empty number returns Nothing even with __AutoLoad off, so this never throws
                 ' for an unlinked run.
@@ -241,9 +241,9 @@ Public Class Emp_Payment_Run
             ' longer matches the stored number.
             If _Aj Is Nothing OrElse reload OrElse _Aj.__primarykey <> _ajno Then
                 If cached Then
-                    _Aj = mydc.LoadCached(Of GL.Gl_Adjustmentjournal)(_ajno)
+                    _Aj = mydc.LoadCached(Of Global.melredor.GL.Gl_Adjustmentjournal)(_ajno)
                 Else
-                    _Aj = mydc.Load(Of GL.Gl_Adjustmentjournal)(_ajno)
+                    _Aj = mydc.Load(Of Global.melredor.GL.Gl_Adjustmentjournal)(_ajno)
                 End If
             End If
         End Sub
@@ -251,7 +251,7 @@ Public Class Emp_Payment_Run
         ''' Sets the object and its number together, bypassing PropertyModify and the existence
         ''' check. PropertyHasChanged fires only when the stored number actually moves.
         ''' </summary>
-        Public Sub setAj(ob As GL.Gl_Adjustmentjournal)
+        Public Sub setAj(ob As Global.melredor.GL.Gl_Adjustmentjournal)
             Dim changed As Boolean
             If isloadedAj() Then
                 changed = If([Aj] Is ob, False, True)
@@ -267,11 +267,11 @@ Public Class Emp_Payment_Run
                 ' When ob is not Nothing, the key decides the change flag. A different object
                 ' carrying the same key counts as no change, which overrides the identity test
                 ' above.
-                If _ajno IsNot Nothing AndAlso _ajno = DirectCast(ob, GL.Gl_Adjustmentjournal).__primarykey Then
+                If _ajno IsNot Nothing AndAlso _ajno = DirectCast(ob, Global.melredor.GL.Gl_Adjustmentjournal).__primarykey Then
                     changed = False
                 Else
                     ' Convert.ToInt32 stores the key whatever numeric type it is boxed as.
-                    _ajno = Convert.ToInt32(DirectCast(ob, GL.Gl_Adjustmentjournal).__primarykey)
+                    _ajno = Convert.ToInt32(DirectCast(ob, Global.melredor.GL.Gl_Adjustmentjournal).__primarykey)
                     changed = True
                 End If
             End If
@@ -305,7 +305,7 @@ Public Class Emp_Payment_Run
                     ' loading or the check is off.
                     If _ddx IsNot Nothing AndAlso value.HasValue AndAlso _
 				Not _ddx._loading And __checkForeignExists AndAlso _
-				Not _ddx.Exists(Of GL.Glaccount)(value) Then
+				Not _ddx.Exists(Of Global.melredor.GL.Glaccount)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("GLACCOUNT #{0} Does Not Exist In Database [Emp_Payment_Run]", value))
                     End If
                     ' Drops the cached account before storing the new number, so Payglacc cannot
@@ -316,11 +316,11 @@ Public Class Emp_Payment_Run
                 End If
             End Set
         End Property
-        Private _Payglacc As GL.Glaccount = Nothing
+        Private _Payglacc As Global.melredor.GL.Glaccount = Nothing
         <IgnoreDataMember> _
         <JsonIgnore()> _
         <Browsable(True)> _
-        Public Overridable ReadOnly Property Payglacc() As GL.Glaccount
+        Public Overridable ReadOnly Property Payglacc() As Global.melredor.GL.Glaccount
             Get
                 If _payglaccno Is Nothing Then
                     Return Nothing
@@ -369,9 +369,9 @@ Public Class Emp_Payment_Run
             ' differs from payglaccno.
             If _Payglacc Is Nothing OrElse reload OrElse _Payglacc.__primarykey <> _payglaccno Then
                 If cached Then
-                    _Payglacc = mydc.LoadCached(Of GL.Glaccount)(_payglaccno)
+                    _Payglacc = mydc.LoadCached(Of Global.melredor.GL.Glaccount)(_payglaccno)
                 Else
-                    _Payglacc = mydc.Load(Of GL.Glaccount)(_payglaccno)
+                    _Payglacc = mydc.Load(Of Global.melredor.GL.Glaccount)(_payglaccno)
                 End If
             End If
         End Sub
@@ -379,7 +379,7 @@ Public Class Emp_Payment_Run
         ''' Sets the account and its number together with no existence check. As with setAj, the key
         ''' comparison decides whether PropertyHasChanged fires.
         ''' </summary>
-        Public Sub setPayglacc(ob As GL.Glaccount)
+        Public Sub setPayglacc(ob As Global.melredor.GL.Glaccount)
             Dim changed As Boolean
             If isloadedPayglacc() Then
                 changed = If([Payglacc] Is ob, False, True)
@@ -390,10 +390,10 @@ Public Class Emp_Payment_Run
             If ob Is Nothing Then
                 _payglaccno = Nothing
             Else
-                If _payglaccno IsNot Nothing AndAlso _payglaccno = DirectCast(ob, GL.Glaccount).__primarykey Then
+                If _payglaccno IsNot Nothing AndAlso _payglaccno = DirectCast(ob, Global.melredor.GL.Glaccount).__primarykey Then
                     changed = False
                 Else
-                    _payglaccno = Convert.ToInt32(DirectCast(ob, GL.Glaccount).__primarykey)
+                    _payglaccno = Convert.ToInt32(DirectCast(ob, Global.melredor.GL.Glaccount).__primarykey)
                     changed = True
                 End If
             End If

@@ -187,7 +187,7 @@ Public ReadOnly Property branchno_NiceID() As string
       ' An empty id also clears any loaded object, so a stale branch cannot outlive its id.
       If _branchno Is nothing then _Branch = Nothing : Exit Sub
       If _Branch Is Nothing OrElse (reload OrElse _Branch IsNot Nothing AndAlso _
-      (CType(_Branch, Common.C_Branches).__primarykey <> _branchno)) Then
+      (CType(_Branch, Global.melredor.Common.C_Branches).__primarykey <> _branchno)) Then
         If cached Then
             _Branch = ddx.LoadCached(Of C_Branches)(_branchno)
         Else
@@ -223,11 +223,11 @@ Public ReadOnly Property branchno_NiceID() As string
       _Branch = ob
       If ob Is Nothing Then
             _branchno = Nothing
-      ElseIf _branchno IsNot Nothing AndAlso _branchno = CType(ob, Common.C_Branches).__primarykey Then
+      ElseIf _branchno IsNot Nothing AndAlso _branchno = CType(ob, Global.melredor.Common.C_Branches).__primarykey Then
             haschanged = False
       Else
             ' Convert.ToInt32 throws if the object's key cannot be converted to Integer.
-            _branchno = Convert.ToInt32(CType(ob, Common.C_Branches).__primarykey)
+            _branchno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Branches).__primarykey)
             haschanged = True
       End If
         If haschanged Then PropertyHasChanged("branchno")
@@ -439,7 +439,7 @@ Public ReadOnly Property glaccountno_NiceID() As string
       ' An empty id also clears any loaded account.
       If _glaccountno Is nothing then _Glaccount = Nothing : Exit Sub
       If _Glaccount Is Nothing OrElse (reload OrElse _Glaccount IsNot Nothing AndAlso _
-      (CType(_Glaccount, GL.Glaccount).__primarykey <> _glaccountno)) Then
+      (CType(_Glaccount, Global.melredor.GL.Glaccount).__primarykey <> _glaccountno)) Then
         If cached Then
             _Glaccount = ddx.LoadCached(Of melredor.GL.Glaccount)(_glaccountno)
         Else
@@ -467,10 +467,10 @@ Public ReadOnly Property glaccountno_NiceID() As string
       _Glaccount = ob
       If ob Is Nothing Then
             _glaccountno = Nothing
-      ElseIf _glaccountno IsNot Nothing AndAlso _glaccountno = CType(ob, GL.Glaccount).__primarykey Then
+      ElseIf _glaccountno IsNot Nothing AndAlso _glaccountno = CType(ob, Global.melredor.GL.Glaccount).__primarykey Then
             haschanged = False
       Else
-            _glaccountno = Convert.ToInt32(CType(ob, GL.Glaccount).__primarykey)
+            _glaccountno = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
             haschanged = True
       End If
         If haschanged Then PropertyHasChanged("glaccountno")
@@ -603,7 +603,7 @@ Public ReadOnly Property projectno_NiceID() As string
       End If
       If _projectno Is nothing then _Project = Nothing : Exit Sub
       If _Project Is Nothing OrElse (reload OrElse _Project IsNot Nothing AndAlso _
-      (CType(_Project, Common.C_Projects).__primarykey <> _projectno)) Then
+      (CType(_Project, Global.melredor.Common.C_Projects).__primarykey <> _projectno)) Then
         If cached Then
             _Project = ddx.LoadCached(Of C_Projects)(_projectno)
         Else
@@ -631,10 +631,10 @@ Public ReadOnly Property projectno_NiceID() As string
       _Project = ob
       If ob Is Nothing Then
             _projectno = Nothing
-      ElseIf _projectno IsNot Nothing AndAlso _projectno = CType(ob, Common.C_Projects).__primarykey Then
+      ElseIf _projectno IsNot Nothing AndAlso _projectno = CType(ob, Global.melredor.Common.C_Projects).__primarykey Then
             haschanged = False
       Else
-            _projectno = Convert.ToInt32(CType(ob, Common.C_Projects).__primarykey)
+            _projectno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Projects).__primarykey)
             haschanged = True
       End If
         If haschanged Then PropertyHasChanged("projectno")

@@ -79,7 +79,7 @@ Public Class Gl_Bank
                 ' checks are on, and never for a cleared link. If it throws, the old number and
                 ' any loaded account stay as they were.
                 If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of Glaccount)(value) Then Throw New DatabaseNotFoundException(String.Format("GLACCOUNT #{0} Does Not Exist In Database [Gl_Bank]", value))
+                    If Not _ddx.Exists(Of Global.melredor.GL.Glaccount)(value) Then Throw New DatabaseNotFoundException(String.Format("GLACCOUNT #{0} Does Not Exist In Database [Gl_Bank]", value))
                 End If
                 ' Drops the loaded account so the next read fetches the one for the new number
                 ' rather than returning the old object.
@@ -101,7 +101,7 @@ Public Class Gl_Bank
     <Newtonsoft.Json.JsonIgnore()>
     <IgnoreDataMember()>
     <System.ComponentModel.Browsable(True)>
-    Overridable ReadOnly Property Glaccount As Glaccount
+    Overridable ReadOnly Property Glaccount As Global.melredor.GL.Glaccount
         Get
             If Not _glaccountno.HasValue Then Return Nothing
             If _Glaccount Is Nothing Then
@@ -116,7 +116,7 @@ Public Class Gl_Bank
             Return _Glaccount
         End Get
     End Property
-    Private _Glaccount As Glaccount = Nothing
+    Private _Glaccount As Global.melredor.GL.Glaccount = Nothing
 
     Public ReadOnly Property glaccountno_NiceID As String
         Get
@@ -152,12 +152,12 @@ Public Class Gl_Bank
             End If
         End If
         If cached Then
-            _Glaccount = ctx.LoadCached(Of Glaccount)(_glaccountno)
+            _Glaccount = ctx.LoadCached(Of Global.melredor.GL.Glaccount)(_glaccountno)
         Else
-            _Glaccount = ctx.Load(Of Glaccount)(_glaccountno)
+            _Glaccount = ctx.Load(Of Global.melredor.GL.Glaccount)(_glaccountno)
         End If
     End Sub
-    Sub setGlaccount(ob As Glaccount)
+    Sub setGlaccount(ob As Global.melredor.GL.Glaccount)
         Dim setForeignPK As Boolean
         If isloadedGlaccount() Then
             If Not Glaccount Is ob Then setForeignPK = True Else setForeignPK = False

@@ -156,7 +156,7 @@ Namespace DD.GL
                 ' The existence check runs only when there is a context, the value is not Nothing,
                 ' the context is not loading and __checkForeignExists is on. It throws before any
                 ' field is touched, so a failed set keeps both the old id and the loaded Gl_Bank.
-                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists ANdAlso Not _ddx.Exists(Of GL.Gl_Bank)(value) Then Throw New DatabaseNotFoundException(String.Format("GL_BANK #{0} Does Not Exist In Database [Gl_Bank_Matchrule]", value))
+                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists ANdAlso Not _ddx.Exists(Of Global.melredor.GL.Gl_Bank)(value) Then Throw New DatabaseNotFoundException(String.Format("GL_BANK #{0} Does Not Exist In Database [Gl_Bank_Matchrule]", value))
 
                 ' Drops the loaded Gl_Bank so the next Match_Bank access loads the row for the new
                 ' id instead of returning the old one.
@@ -167,8 +167,8 @@ Namespace DD.GL
         End Set
     End Property
 
-    Private _Match_Bank As GL.Gl_Bank = Nothing
-    <Newtonsoft.Json.JsonIgnore()> <System.ComponentModel.Browsable(True)> <System.Runtime.Serialization.IgnoreDataMember> Public Overridable ReadOnly Property [Match_Bank] As GL.Gl_Bank
+    Private _Match_Bank As Global.melredor.GL.Gl_Bank = Nothing
+    <Newtonsoft.Json.JsonIgnore()> <System.ComponentModel.Browsable(True)> <System.Runtime.Serialization.IgnoreDataMember> Public Overridable ReadOnly Property [Match_Bank] As Global.melredor.GL.Gl_Bank
         Get
             ' With no id this returns Nothing without touching the context.
             If Not _match_bankno.HasValue Then Return Nothing
@@ -227,9 +227,9 @@ Namespace DD.GL
             End If
         End If
         If cached Then
-            _Match_Bank = db.LoadCached(Of GL.Gl_Bank)(_match_bankno)
+            _Match_Bank = db.LoadCached(Of Global.melredor.GL.Gl_Bank)(_match_bankno)
         Else
-            _Match_Bank = db.Load(Of GL.Gl_Bank)(_match_bankno)
+            _Match_Bank = db.Load(Of Global.melredor.GL.Gl_Bank)(_match_bankno)
         End If
     End Sub
     ''' <summary>
@@ -237,7 +237,7 @@ Namespace DD.GL
     ''' non-null ob raises PropertyHasChanged only when its key differs from the current id. Passing
     ''' Nothing clears the id and always raises it, even if the id was already empty.
     ''' </summary>
-    Public Sub setMatch_Bank(ByVal ob As GL.Gl_Bank)
+    Public Sub setMatch_Bank(ByVal ob As Global.melredor.GL.Gl_Bank)
         Dim chg As Boolean
         If isloadedMatch_Bank() Then
             If Not ob Is Match_Bank Then chg = True Else chg = False
@@ -295,7 +295,7 @@ Namespace DD.GL
             If __changed Then
                 ' Checked against DBMASTER under the same conditions as the bank check. A throw
                 ' leaves the old id and the loaded Customer in place.
-                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists ANdAlso Not _ddx.Exists(Of Customer.Dbmaster)(value) Then Throw New DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [Gl_Bank_Matchrule]", value))
+                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists ANdAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbmaster)(value) Then Throw New DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [Gl_Bank_Matchrule]", value))
 
                 _Customer = Nothing
                 _customerno = value
@@ -304,8 +304,8 @@ Namespace DD.GL
         End Set
     End Property
 
-    Private _Customer As Customer.Dbmaster = Nothing
-    <System.ComponentModel.Browsable(True)> <Newtonsoft.Json.JsonIgnore()> <System.Runtime.Serialization.IgnoreDataMember> Public Overridable ReadOnly Property [Customer] As Customer.Dbmaster
+    Private _Customer As Global.melredor.Customer.Dbmaster = Nothing
+    <System.ComponentModel.Browsable(True)> <Newtonsoft.Json.JsonIgnore()> <System.Runtime.Serialization.IgnoreDataMember> Public Overridable ReadOnly Property [Customer] As Global.melredor.Customer.Dbmaster
         Get
             If Not _customerno.HasValue Then Return Nothing
 
@@ -353,16 +353,16 @@ Namespace DD.GL
             End If
         End If
         If cached Then
-            _Customer = db.LoadCached(Of Customer.Dbmaster)(_customerno)
+            _Customer = db.LoadCached(Of Global.melredor.Customer.Dbmaster)(_customerno)
         Else
-            _Customer = db.Load(Of Customer.Dbmaster)(_customerno)
+            _Customer = db.Load(Of Global.melredor.Customer.Dbmaster)(_customerno)
         End If
     End Sub
     ''' <summary>
     ''' Same notification rules as setMatch_Bank. A non-null customer raises the change only for a
     ''' new key, and Nothing always raises it.
     ''' </summary>
-    Public Sub setCustomer(ByVal ob As Customer.Dbmaster)
+    Public Sub setCustomer(ByVal ob As Global.melredor.Customer.Dbmaster)
         Dim chg As Boolean
         If isloadedCustomer() Then
             If Not ob Is Customer Then chg = True Else chg = False
@@ -418,7 +418,7 @@ Namespace DD.GL
             If __changed Then
                 ' Checked against CRMASTER under the same conditions. A throw leaves the old id
                 ' and the loaded Supplier in place.
-                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists ANdAlso Not _ddx.Exists(Of Supplier.Crmaster)(value) Then Throw New DatabaseNotFoundException(String.Format("CRMASTER #{0} Does Not Exist In Database [Gl_Bank_Matchrule]", value))
+                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists ANdAlso Not _ddx.Exists(Of Global.melredor.Supplier.Crmaster)(value) Then Throw New DatabaseNotFoundException(String.Format("CRMASTER #{0} Does Not Exist In Database [Gl_Bank_Matchrule]", value))
 
                 _Supplier = Nothing
                 _supplierno = value
@@ -427,8 +427,8 @@ Namespace DD.GL
         End Set
     End Property
 
-    Private _Supplier As Supplier.Crmaster = Nothing
-    <Newtonsoft.Json.JsonIgnore()> <System.Runtime.Serialization.IgnoreDataMember> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property [Supplier] As Supplier.Crmaster
+    Private _Supplier As Global.melredor.Supplier.Crmaster = Nothing
+    <Newtonsoft.Json.JsonIgnore()> <System.Runtime.Serialization.IgnoreDataMember> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property [Supplier] As Global.melredor.Supplier.Crmaster
         Get
             If Not _supplierno.HasValue Then Return Nothing
 
@@ -476,15 +476,15 @@ Namespace DD.GL
             End If
         End If
         If cached Then
-            _Supplier = db.LoadCached(Of Supplier.Crmaster)(_supplierno)
+            _Supplier = db.LoadCached(Of Global.melredor.Supplier.Crmaster)(_supplierno)
         Else
-            _Supplier = db.Load(Of Supplier.Crmaster)(_supplierno)
+            _Supplier = db.Load(Of Global.melredor.Supplier.Crmaster)(_supplierno)
         End If
     End Sub
     ''' <summary>
     ''' Same notification rules as setMatch_Bank, keyed on supplierno.
     ''' </summary>
-    Public Sub setSupplier(ByVal ob As Supplier.Crmaster)
+    Public Sub setSupplier(ByVal ob As Global.melredor.Supplier.Crmaster)
         Dim chg As Boolean
         If isloadedSupplier() Then
             If Not ob Is Supplier Then chg = True Else chg = False
@@ -540,7 +540,7 @@ Namespace DD.GL
             If __changed Then
                 ' Checked against GLACCOUNT under the same conditions. A throw leaves the old id
                 ' and the loaded Glaccount in place.
-                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists ANdAlso Not _ddx.Exists(Of GL.Glaccount)(value) Then Throw New DatabaseNotFoundException(String.Format("GLACCOUNT #{0} Does Not Exist In Database [Gl_Bank_Matchrule]", value))
+                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists ANdAlso Not _ddx.Exists(Of Global.melredor.GL.Glaccount)(value) Then Throw New DatabaseNotFoundException(String.Format("GLACCOUNT #{0} Does Not Exist In Database [Gl_Bank_Matchrule]", value))
 
                 _Glaccount = Nothing
                 _glaccountno = value
@@ -549,8 +549,8 @@ Namespace DD.GL
         End Set
     End Property
 
-    Private _Glaccount As GL.Glaccount = Nothing
-    <System.Runtime.Serialization.IgnoreDataMember> <Newtonsoft.Json.JsonIgnore()> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property [Glaccount] As GL.Glaccount
+    Private _Glaccount As Global.melredor.GL.Glaccount = Nothing
+    <System.Runtime.Serialization.IgnoreDataMember> <Newtonsoft.Json.JsonIgnore()> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property [Glaccount] As Global.melredor.GL.Glaccount
         Get
             If Not _glaccountno.HasValue Then Return Nothing
 
@@ -598,15 +598,15 @@ Namespace DD.GL
             End If
         End If
         If cached Then
-            _Glaccount = db.LoadCached(Of GL.Glaccount)(_glaccountno)
+            _Glaccount = db.LoadCached(Of Global.melredor.GL.Glaccount)(_glaccountno)
         Else
-            _Glaccount = db.Load(Of GL.Glaccount)(_glaccountno)
+            _Glaccount = db.Load(Of Global.melredor.GL.Glaccount)(_glaccountno)
         End If
     End Sub
     ''' <summary>
     ''' Same notification rules as setMatch_Bank, keyed on glaccountno.
     ''' </summary>
-    Public Sub setGlaccount(ByVal ob As GL.Glaccount)
+    Public Sub setGlaccount(ByVal ob As Global.melredor.GL.Glaccount)
         Dim chg As Boolean
         If isloadedGlaccount() Then
             If Not ob Is Glaccount Then chg = True Else chg = False
@@ -744,7 +744,7 @@ Namespace DD.GL
             If __changed Then
                 ' Checked against C_BRANCHES under the same conditions. A throw leaves the old id
                 ' and the loaded Branch in place.
-                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists ANdAlso Not _ddx.Exists(Of Common.C_Branches)(value) Then Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [Gl_Bank_Matchrule]", value))
+                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists ANdAlso Not _ddx.Exists(Of Global.melredor.Common.C_Branches)(value) Then Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [Gl_Bank_Matchrule]", value))
 
                 _Branch = Nothing
                 _branchno = value
@@ -753,8 +753,8 @@ Namespace DD.GL
         End Set
     End Property
 
-    Private _Branch As Common.C_Branches = Nothing
-    <System.Runtime.Serialization.IgnoreDataMember> <System.ComponentModel.Browsable(True)> <Newtonsoft.Json.JsonIgnore()> Public Overridable ReadOnly Property [Branch] As Common.C_Branches
+    Private _Branch As Global.melredor.Common.C_Branches = Nothing
+    <System.Runtime.Serialization.IgnoreDataMember> <System.ComponentModel.Browsable(True)> <Newtonsoft.Json.JsonIgnore()> Public Overridable ReadOnly Property [Branch] As Global.melredor.Common.C_Branches
         Get
             If Not _branchno.HasValue Then Return Nothing
 
@@ -802,15 +802,15 @@ Namespace DD.GL
             End If
         End If
         If cached Then
-            _Branch = db.LoadCached(Of Common.C_Branches)(_branchno)
+            _Branch = db.LoadCached(Of Global.melredor.Common.C_Branches)(_branchno)
         Else
-            _Branch = db.Load(Of Common.C_Branches)(_branchno)
+            _Branch = db.Load(Of Global.melredor.Common.C_Branches)(_branchno)
         End If
     End Sub
     ''' <summary>
     ''' Same notification rules as setMatch_Bank, keyed on branchno.
     ''' </summary>
-    Public Sub setBranch(ByVal ob As Common.C_Branches)
+    Public Sub setBranch(ByVal ob As Global.melredor.Common.C_Branches)
         Dim chg As Boolean
         If isloadedBranch() Then
             If Not ob Is Branch Then chg = True Else chg = False
@@ -866,7 +866,7 @@ Namespace DD.GL
             If __changed Then
                 ' Checked against C_PROJECTS under the same conditions. A throw leaves the old id
                 ' and the loaded Project in place.
-                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists ANdAlso Not _ddx.Exists(Of Common.C_Projects)(value) Then Throw New DatabaseNotFoundException(String.Format("C_PROJECTS #{0} Does Not Exist In Database [Gl_Bank_Matchrule]", value))
+                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists ANdAlso Not _ddx.Exists(Of Global.melredor.Common.C_Projects)(value) Then Throw New DatabaseNotFoundException(String.Format("C_PROJECTS #{0} Does Not Exist In Database [Gl_Bank_Matchrule]", value))
 
                 _Project = Nothing
                 _projectno = value
@@ -875,8 +875,8 @@ Namespace DD.GL
         End Set
     End Property
 
-    Private _Project As Common.C_Projects = Nothing
-    <System.Runtime.Serialization.IgnoreDataMember> <Newtonsoft.Json.JsonIgnore()> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property [Project] As Common.C_Projects
+    Private _Project As Global.melredor.Common.C_Projects = Nothing
+    <System.Runtime.Serialization.IgnoreDataMember> <Newtonsoft.Json.JsonIgnore()> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property [Project] As Global.melredor.Common.C_Projects
         Get
             If Not _projectno.HasValue Then Return Nothing
 
@@ -924,15 +924,15 @@ Namespace DD.GL
             End If
         End If
         If cached Then
-            _Project = db.LoadCached(Of Common.C_Projects)(_projectno)
+            _Project = db.LoadCached(Of Global.melredor.Common.C_Projects)(_projectno)
         Else
-            _Project = db.Load(Of Common.C_Projects)(_projectno)
+            _Project = db.Load(Of Global.melredor.Common.C_Projects)(_projectno)
         End If
     End Sub
     ''' <summary>
     ''' Same notification rules as setMatch_Bank, keyed on projectno.
     ''' </summary>
-    Public Sub setProject(ByVal ob As Common.C_Projects)
+    Public Sub setProject(ByVal ob As Global.melredor.Common.C_Projects)
         Dim chg As Boolean
         If isloadedProject() Then
             If Not ob Is Project Then chg = True Else chg = False
@@ -988,7 +988,7 @@ Namespace DD.GL
             If __changed Then
                 ' Checked against C_VATTABLE under the same conditions. A throw leaves the old id
                 ' and the loaded Vattype in place.
-                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists ANdAlso Not _ddx.Exists(Of Common.C_Vattable)(value) Then Throw New DatabaseNotFoundException(String.Format("C_VATTABLE #{0} Does Not Exist In Database [Gl_Bank_Matchrule]", value))
+                If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists ANdAlso Not _ddx.Exists(Of Global.melredor.Common.C_Vattable)(value) Then Throw New DatabaseNotFoundException(String.Format("C_VATTABLE #{0} Does Not Exist In Database [Gl_Bank_Matchrule]", value))
 
                 _Vattype = Nothing
                 _vattypeno = value
@@ -997,8 +997,8 @@ Namespace DD.GL
         End Set
     End Property
 
-    Private _Vattype As Common.C_Vattable = Nothing
-    <System.ComponentModel.Browsable(True)> <Newtonsoft.Json.JsonIgnore()> <System.Runtime.Serialization.IgnoreDataMember> Public Overridable ReadOnly Property [Vattype] As Common.C_Vattable
+    Private _Vattype As Global.melredor.Common.C_Vattable = Nothing
+    <System.ComponentModel.Browsable(True)> <Newtonsoft.Json.JsonIgnore()> <System.Runtime.Serialization.IgnoreDataMember> Public Overridable ReadOnly Property [Vattype] As Global.melredor.Common.C_Vattable
         Get
             If Not _vattypeno.HasValue Then Return Nothing
 
@@ -1046,15 +1046,15 @@ Namespace DD.GL
             End If
         End If
         If cached Then
-            _Vattype = db.LoadCached(Of Common.C_Vattable)(_vattypeno)
+            _Vattype = db.LoadCached(Of Global.melredor.Common.C_Vattable)(_vattypeno)
         Else
-            _Vattype = db.Load(Of Common.C_Vattable)(_vattypeno)
+            _Vattype = db.Load(Of Global.melredor.Common.C_Vattable)(_vattypeno)
         End If
     End Sub
     ''' <summary>
     ''' Same notification rules as setMatch_Bank, keyed on vattypeno.
     ''' </summary>
-    Public Sub setVattype(ByVal ob As Common.C_Vattable)
+    Public Sub setVattype(ByVal ob As Global.melredor.Common.C_Vattable)
         Dim chg As Boolean
         If isloadedVattype() Then
             If Not ob Is Vattype Then chg = True Else chg = False

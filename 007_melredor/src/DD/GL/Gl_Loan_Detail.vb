@@ -124,7 +124,7 @@ Public Class Gl_Loan_Detail
 				' progress and __checkForeignExists on. It throws before any field is touched, so
 				' a failed set leaves the object unchanged.
 				If Not _ddx Is Nothing AndAlso Value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-					If Not _ddx.Exists(Of GL.Gl_Loan)(Value) Then
+					If Not _ddx.Exists(Of Global.melredor.GL.Gl_Loan)(Value) Then
 						Throw New DatabaseNotFoundException(String.Format("GL_LOAN #{0} Does Not Exist In Database [Gl_Loan_Detail]", Value))
 					End If
 				End If
@@ -139,7 +139,7 @@ Public Class Gl_Loan_Detail
 	Private _loanno As Integer?
 
 	<JsonIgnore(), Browsable(True), IgnoreDataMember()> _
-	Public Overridable ReadOnly Property Loan() As GL.Gl_Loan
+	Public Overridable ReadOnly Property Loan() As Global.melredor.GL.Gl_Loan
 		Get
 			' Without a key this returns Nothing without loading. With AutoLoad on but no context,
 			' loadLoan exits early and Nothing is returned too.
@@ -157,7 +157,7 @@ Public Class Gl_Loan_Detail
 			Return _Loan
 		End Get
 	End Property
-	Private _Loan As GL.Gl_Loan = Nothing
+	Private _Loan As Global.melredor.GL.Gl_Loan = Nothing
 
     ''' <summary>
     ''' Nice Foreignkey for display
@@ -207,9 +207,9 @@ Public Class Gl_Loan_Detail
         End If
         ' cached chooses LoadCached over Load for the same key.
         If cached Then
-            _Loan = ddx.LoadCached(Of GL.Gl_Loan)(_loanno)
+            _Loan = ddx.LoadCached(Of Global.melredor.GL.Gl_Loan)(_loanno)
         Else
-            _Loan = ddx.Load(Of GL.Gl_Loan)(_loanno)
+            _Loan = ddx.Load(Of Global.melredor.GL.Gl_Loan)(_loanno)
         End If
     End Sub
 
@@ -218,7 +218,7 @@ Public Class Gl_Loan_Detail
     ''' Passing Nothing clears the key and always raises a change for loanno, even when the key was
     ''' already empty.
     ''' </summary>
-    Public Sub setLoan(ob As GL.Gl_Loan)
+    Public Sub setLoan(ob As Global.melredor.GL.Gl_Loan)
         Dim _chg As Boolean
         If isloadedLoan() Then
             ' The getter returns _Loan without loading here, because isloadedLoan is True.
@@ -268,7 +268,7 @@ Public Class Gl_Loan_Detail
 
 			If _chg Then
 				If Not _ddx Is Nothing AndAlso Value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-					If Not _ddx.Exists(Of Common.C_Audit_Trail)(Value) Then
+					If Not _ddx.Exists(Of Global.melredor.Common.C_Audit_Trail)(Value) Then
 						Throw New DatabaseNotFoundException(String.Format("C_AUDIT_TRAIL #{0} Does Not Exist In Database [Gl_Loan_Detail]", Value))
 					End If
 				End If
@@ -283,7 +283,7 @@ Public Class Gl_Loan_Detail
 	Private _auditno As Integer?
 
 	<JsonIgnore(), Browsable(True), IgnoreDataMember()> _
-	Public Overridable ReadOnly Property Audit() As Common.C_Audit_Trail
+	Public Overridable ReadOnly Property Audit() As Global.melredor.Common.C_Audit_Trail
 		Get
 			If Not _auditno.HasValue Then
 				Return Nothing
@@ -298,7 +298,7 @@ Public Class Gl_Loan_Detail
 			Return _Audit
 		End Get
 	End Property
-	Private _Audit As Common.C_Audit_Trail = Nothing
+	Private _Audit As Global.melredor.Common.C_Audit_Trail = Nothing
 
     ''' <summary>
     ''' Nice Foreignkey for display
@@ -343,13 +343,13 @@ Public Class Gl_Loan_Detail
             End If
         End If
         If cached Then
-            _Audit = ddx.LoadCached(Of Common.C_Audit_Trail)(_auditno)
+            _Audit = ddx.LoadCached(Of Global.melredor.Common.C_Audit_Trail)(_auditno)
         Else
-            _Audit = ddx.Load(Of Common.C_Audit_Trail)(_auditno)
+            _Audit = ddx.Load(Of Global.melredor.Common.C_Audit_Trail)(_auditno)
         End If
     End Sub
 
-    Public Sub setAudit(ob As Common.C_Audit_Trail)
+    Public Sub setAudit(ob As Global.melredor.Common.C_Audit_Trail)
         Dim _chg As Boolean
         ' As in setLoan, passing Nothing always raises a change for auditno.
         If isloadedAudit() Then
@@ -456,7 +456,7 @@ Public Class Gl_Loan_Detail
 
 			If _chg Then
 				If Not _ddx Is Nothing AndAlso Value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-					If Not _ddx.Exists(Of Employee.Employees)(Value) Then
+					If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(Value) Then
 						Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Gl_Loan_Detail]", Value))
 					End If
 				End If
@@ -471,7 +471,7 @@ Public Class Gl_Loan_Detail
 	Private _edit_userno As Integer?
 
 	<Browsable(True), IgnoreDataMember(), JsonIgnore()> _
-	Public Overridable ReadOnly Property Edit_User() As Employee.Employees
+	Public Overridable ReadOnly Property Edit_User() As Global.melredor.Employee.Employees
 		Get
 			If Not _edit_userno.HasValue Then
 				Return Nothing
@@ -486,7 +486,7 @@ Public Class Gl_Loan_Detail
 			Return _Edit_User
 		End Get
 	End Property
-	Private _Edit_User As Employee.Employees = Nothing
+	Private _Edit_User As Global.melredor.Employee.Employees = Nothing
 
     ''' <summary>
     ''' Nice Foreignkey for display
@@ -531,16 +531,16 @@ Public Class Gl_Loan_Detail
             End If
         End If
         If cached Then
-            _Edit_User = ddx.LoadCached(Of Employee.Employees)(_edit_userno)
+            _Edit_User = ddx.LoadCached(Of Global.melredor.Employee.Employees)(_edit_userno)
         Else
-            _Edit_User = ddx.Load(Of Employee.Employees)(_edit_userno)
+            _Edit_User = ddx.Load(Of Global.melredor.Employee.Employees)(_edit_userno)
         End If
     End Sub
 
     ''' <summary>
     ''' As in setLoan, passing Nothing always raises a change for edit_userno.
     ''' </summary>
-    Public Sub setEdit_User(ob As Employee.Employees)
+    Public Sub setEdit_User(ob As Global.melredor.Employee.Employees)
         Dim _chg As Boolean
         If isloadedEdit_User() Then
             If Not Me.Edit_User Is ob Then

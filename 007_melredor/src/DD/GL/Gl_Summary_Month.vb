@@ -6,7 +6,7 @@ Namespace DD.GL
 <Serializable>
 <System.Runtime.Serialization.DataContract()>
 Public Class Gl_Summary_Month
-    Inherits melredor.DD.DDbase
+    Inherits DDbase
 
 
 #Region " base methods "

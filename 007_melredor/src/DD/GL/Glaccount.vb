@@ -22,20 +22,20 @@ Namespace DD.GL
         ''' </summary>
         Private _accountno As Integer
         Private _acctypeno As String
-        Private _Acctype As GL.Glacctype = Nothing
+        Private _Acctype As Global.melredor.GL.Glacctype = Nothing
         Private _allowpost As Boolean
         Private _c_path As String
         Private _description As String
         Private _locked As Boolean
         Private _parentaccno As Integer?
-        Private _Parentacc As GL.Glaccount = Nothing
+        Private _Parentacc As Global.melredor.GL.Glaccount = Nothing
         Private _reconcilable As Boolean
         Private _sorter As Integer
         Private _vatdefaultno As Integer?
-        Private _Vatdefault As Common.C_Vattable = Nothing
+        Private _Vatdefault As Global.melredor.Common.C_Vattable = Nothing
         Private _accountcode As String
         Private _restrict_to_securitygroupno As Integer?
-        Private _Restrict_To_Securitygroup As Common.C_Security_Group = Nothing
+        Private _Restrict_To_Securitygroup As Global.melredor.Common.C_Security_Group = Nothing
 
 
         <IgnoreDataMember()>
@@ -133,7 +133,7 @@ Namespace DD.GL
                     ' Nothing, no load is in progress and __checkForeignExists is on. It throws
                     ' before any field is touched, so a rejected value leaves the old key and
                     ' cached record in place.
-                    If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Glacctype)(value) Then
+                    If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.GL.Glacctype)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("GLACCTYPE #{0} Does Not Exist In Database [Glaccount]", value))
                     End If
                     ' Drop the cached record before storing the new key, so the Acctype getter
@@ -151,7 +151,7 @@ Namespace DD.GL
         <IgnoreDataMember()>
         <Browsable(True)>
         <JsonIgnore()>
-        Public Overridable ReadOnly Property Acctype() As Glacctype
+        Public Overridable ReadOnly Property Acctype() As Global.melredor.GL.Glacctype
             Get
                 ' A Nothing key yields Nothing without needing a context or a load.
                 If _acctypeno Is Nothing Then
@@ -209,11 +209,11 @@ Namespace DD.GL
             End If
             ' Load again when reload is passed, and also when the held record's key no longer
             ' matches the stored key.
-            If _Acctype Is Nothing OrElse reload OrElse (_Acctype IsNot Nothing AndAlso CType(_Acctype, Glacctype).__primarykey <> _acctypeno) Then
+            If _Acctype Is Nothing OrElse reload OrElse (_Acctype IsNot Nothing AndAlso CType(_Acctype, Global.melredor.GL.Glacctype).__primarykey <> _acctypeno) Then
                 If cached Then
-                    _Acctype = dd.LoadCached(Of Glacctype)(_acctypeno)
+                    _Acctype = dd.LoadCached(Of Global.melredor.GL.Glacctype)(_acctypeno)
                 Else
-                    _Acctype = dd.Load(Of Glacctype)(_acctypeno)
+                    _Acctype = dd.Load(Of Global.melredor.GL.Glacctype)(_acctypeno)
                 End If
             End If
         End Sub
@@ -221,7 +221,7 @@ Namespace DD.GL
         ''' Sets the linked record and its key together. This bypasses the acctypeno setter, so
         ''' there is no truncation, no PropertyModify call and no existence check here.
         ''' </summary>
-        Public Sub setAcctype(ob As Glacctype)
+        Public Sub setAcctype(ob As Global.melredor.GL.Glacctype)
             Dim changed As Boolean
             If isloadedAcctype() Then
                 If Acctype IsNot ob Then
@@ -393,7 +393,7 @@ Namespace DD.GL
                 If changed Then
                     ' The parent is checked against this same GLACCOUNT table, under the same
                     ' conditions as acctypeno.
-                    If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Glaccount)(value) Then
+                    If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.GL.Glaccount)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("GLACCOUNT #{0} Does Not Exist In Database [Glaccount]", value))
                     End If
                     ' Drop the cached parent before storing the new key, so Parentacc cannot
@@ -407,7 +407,7 @@ Namespace DD.GL
         <IgnoreDataMember()>
         <JsonIgnore()>
         <Browsable(True)>
-        Public Overridable ReadOnly Property Parentacc() As Glaccount
+        Public Overridable ReadOnly Property Parentacc() As Global.melredor.GL.Glaccount
             Get
                 ' No parent key gives Nothing without a load. Without AutoLoad, loadParentacc must
                 ' be called first.
@@ -459,11 +459,11 @@ Namespace DD.GL
                 Exit Sub
             End If
             ' Load again when asked, or when the held parent's key differs from parentaccno.
-            If _Parentacc Is Nothing OrElse reload OrElse (_Parentacc IsNot Nothing AndAlso CType(_Parentacc, Glaccount).__primarykey <> _parentaccno) Then
+            If _Parentacc Is Nothing OrElse reload OrElse (_Parentacc IsNot Nothing AndAlso CType(_Parentacc, Global.melredor.GL.Glaccount).__primarykey <> _parentaccno) Then
                 If cached Then
-                    _Parentacc = dd.LoadCached(Of Glaccount)(_parentaccno)
+                    _Parentacc = dd.LoadCached(Of Global.melredor.GL.Glaccount)(_parentaccno)
                 Else
-                    _Parentacc = dd.Load(Of Glaccount)(_parentaccno)
+                    _Parentacc = dd.Load(Of Global.melredor.GL.Glaccount)(_parentaccno)
                 End If
             End If
         End Sub
@@ -471,7 +471,7 @@ Namespace DD.GL
         ''' Sets the parent record and key together, bypassing the parentaccno setter and its
         ''' existence check.
         ''' </summary>
-        Public Sub setParentacc(ob As Glaccount)
+        Public Sub setParentacc(ob As Global.melredor.GL.Glaccount)
             Dim changed As Boolean
             If isloadedParentacc() Then
                 If Parentacc IsNot ob Then
@@ -488,10 +488,10 @@ Namespace DD.GL
             Else
                 ' A different instance with the same key raises no change. A new key, or clearing
                 ' with Nothing, always does.
-                If _parentaccno IsNot Nothing AndAlso _parentaccno = CType(ob, Glaccount).__primarykey Then
+                If _parentaccno IsNot Nothing AndAlso _parentaccno = CType(ob, Global.melredor.GL.Glaccount).__primarykey Then
                     changed = False
                 Else
-                    _parentaccno = Convert.ToInt32(CType(ob, Glaccount).__primarykey)
+                    _parentaccno = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
                     changed = True
                 End If
             End If
@@ -570,7 +570,7 @@ Namespace DD.GL
                     ' The VAT code is checked against C_VATTABLE only with a context attached,
                     ' outside loading and with __checkForeignExists on. A failed check leaves the
                     ' old value.
-                    If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Common.C_Vattable)(value) Then
+                    If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Vattable)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("C_VATTABLE #{0} Does Not Exist In Database [Glaccount]", value))
                     End If
                     ' Drop the cached VAT record before storing the new key, so Vatdefault cannot
@@ -587,7 +587,7 @@ Namespace DD.GL
         <Browsable(True)>
         <IgnoreDataMember()>
         <JsonIgnore()>
-        Public Overridable ReadOnly Property Vatdefault() As Common.C_Vattable
+        Public Overridable ReadOnly Property Vatdefault() As Global.melredor.Common.C_Vattable
             Get
                 If _vatdefaultno Is Nothing Then
                     Return Nothing
@@ -635,11 +635,11 @@ Namespace DD.GL
                 Exit Sub
             End If
             ' Load again when asked, or when the held VAT record's key differs from vatdefaultno.
-            If _Vatdefault Is Nothing OrElse reload OrElse (_Vatdefault IsNot Nothing AndAlso CType(_Vatdefault, melredor.DD.Common.C_Vattable).__primarykey <> _vatdefaultno) Then
+            If _Vatdefault Is Nothing OrElse reload OrElse (_Vatdefault IsNot Nothing AndAlso CType(_Vatdefault, Global.melredor.Common.C_Vattable).__primarykey <> _vatdefaultno) Then
                 If cached Then
-                    _Vatdefault = dd.LoadCached(Of C_Vattable)(_vatdefaultno)
+                    _Vatdefault = dd.LoadCached(Of Global.melredor.Common.C_Vattable)(_vatdefaultno)
                 Else
-                    _Vatdefault = dd.Load(Of C_Vattable)(_vatdefaultno)
+                    _Vatdefault = dd.Load(Of Global.melredor.Common.C_Vattable)(_vatdefaultno)
                 End If
             End If
         End Sub
@@ -647,7 +647,7 @@ Namespace DD.GL
         ''' Sets the VAT record and key together, bypassing the vatdefaultno setter, its zero
         ''' mapping and its existence check.
         ''' </summary>
-        Public Sub setVatdefault(ob As Common.C_Vattable)
+        Public Sub setVatdefault(ob As Global.melredor.Common.C_Vattable)
             Dim changed As Boolean
             If isloadedVatdefault() Then
                 If Vatdefault IsNot ob Then
@@ -663,10 +663,10 @@ Namespace DD.GL
                 _vatdefaultno = Nothing
             Else
                 ' Same key means no change notification, even for a different instance.
-                If _vatdefaultno IsNot Nothing AndAlso _vatdefaultno = CType(ob, Common.C_Vattable).__primarykey Then
+                If _vatdefaultno IsNot Nothing AndAlso _vatdefaultno = CType(ob, Global.melredor.Common.C_Vattable).__primarykey Then
                     changed = False
                 Else
-                    _vatdefaultno = Convert.ToInt32(CType(ob, Common.C_Vattable).__primarykey)
+                    _vatdefaultno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Vattable).__primarykey)
                     changed = True
                 End If
             End If
@@ -737,7 +737,7 @@ Namespace DD.GL
                 If changed Then
                     ' The group is checked against C_SECURITY_GROUP under the same conditions as
                     ' the other links. A failed check leaves the old value.
-                    If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Common.C_Security_Group)(value) Then
+                    If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Security_Group)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("C_SECURITY_GROUP #{0} Does Not Exist In Database [Glaccount]", value))
                     End If
                     ' Drop the cached group before storing the new key, so
@@ -751,7 +751,7 @@ Namespace DD.GL
         <Browsable(True)>
         <IgnoreDataMember()>
         <JsonIgnore()>
-        Public Overridable ReadOnly Property Restrict_To_Securitygroup() As Common.C_Security_Group
+        Public Overridable ReadOnly Property Restrict_To_Securitygroup() As Global.melredor.Common.C_Security_Group
             Get
                 If _restrict_to_securitygroupno Is Nothing Then
                     Return Nothing
@@ -800,11 +800,11 @@ Namespace DD.GL
             End If
             ' Load again when asked, or when the held group's key differs from
             ' restrict_to_securitygroupno.
-            If _Restrict_To_Securitygroup Is Nothing OrElse reload OrElse (_Restrict_To_Securitygroup IsNot Nothing AndAlso CType(_Restrict_To_Securitygroup, melredor.DD.Common.C_Security_Group).__primarykey <> _restrict_to_securitygroupno) Then
+            If _Restrict_To_Securitygroup Is Nothing OrElse reload OrElse (_Restrict_To_Securitygroup IsNot Nothing AndAlso CType(_Restrict_To_Securitygroup, Global.melredor.Common.C_Security_Group).__primarykey <> _restrict_to_securitygroupno) Then
                 If cached Then
-                    _Restrict_To_Securitygroup = dd.LoadCached(Of C_Security_Group)(_restrict_to_securitygroupno)
+                    _Restrict_To_Securitygroup = dd.LoadCached(Of Global.melredor.Common.C_Security_Group)(_restrict_to_securitygroupno)
                 Else
-                    _Restrict_To_Securitygroup = dd.Load(Of C_Security_Group)(_restrict_to_securitygroupno)
+                    _Restrict_To_Securitygroup = dd.Load(Of Global.melredor.Common.C_Security_Group)(_restrict_to_securitygroupno)
                 End If
             End If
         End Sub
@@ -812,7 +812,7 @@ Namespace DD.GL
         ''' Sets the group record and key together, bypassing the setter, its zero mapping and its
         ''' existence check.
         ''' </summary>
-        Public Sub setRestrict_To_Securitygroup(ob As Common.C_Security_Group)
+        Public Sub setRestrict_To_Securitygroup(ob As Global.melredor.Common.C_Security_Group)
             Dim changed As Boolean
             If isloadedRestrict_To_Securitygroup() Then
                 If Restrict_To_Securitygroup IsNot ob Then
@@ -829,10 +829,10 @@ Namespace DD.GL
             Else
                 ' Same key means no change notification. A new key, or clearing with Nothing,
                 ' always raises one.
-                If _restrict_to_securitygroupno IsNot Nothing AndAlso _restrict_to_securitygroupno = CType(ob, melredor.DD.Common.C_Security_Group).__primarykey Then
+                If _restrict_to_securitygroupno IsNot Nothing AndAlso _restrict_to_securitygroupno = CType(ob, Global.melredor.Common.C_Security_Group).__primarykey Then
                     changed = False
                 Else
-                    _restrict_to_securitygroupno = Convert.ToInt32(CType(ob, melredor.DD.Common.C_Security_Group).__primarykey)
+                    _restrict_to_securitygroupno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Security_Group).__primarykey)
                     changed = True
                 End If
             End If

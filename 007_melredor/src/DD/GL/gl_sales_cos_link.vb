@@ -72,7 +72,7 @@ Public Class Gl_Sales_Cos_Link
                     ' context that is not loading and has foreign checks enabled. Otherwise any
                     ' number is accepted.
                     If Value IsNot Nothing AndAlso _ddx._loading = False And __checkForeignExists = True Then
-                        If Not _ddx.Exists(Of Glaccount)(Value) Then
+                        If Not _ddx.Exists(Of Global.melredor.GL.Glaccount)(Value) Then
                             Throw New DatabaseNotFoundException(String.Format("GLACCOUNT #{0} Does Not Exist In Database [Gl_Sales_Cos_Link]", Value))
                         End If
                     End If
@@ -95,7 +95,7 @@ Public Class Gl_Sales_Cos_Link
     <System.ComponentModel.Browsable(True)> _
     <Newtonsoft.Json.JsonIgnore()> _
     <IgnoreDataMember()> _
-   Public Overridable ReadOnly Property Cosaccount() As Glaccount
+   Public Overridable ReadOnly Property Cosaccount() As Global.melredor.GL.Glaccount
         Get
             If Not _cosaccountno.HasValue Then Return Nothing
             If _Cosaccount Is Nothing Then
@@ -109,7 +109,7 @@ Public Class Gl_Sales_Cos_Link
             Return _Cosaccount
         End Get
     End Property
-    Private _Cosaccount As Glaccount = Nothing
+    Private _Cosaccount As Global.melredor.GL.Glaccount = Nothing
     Function isloadedCosaccount() As Boolean
         If _Cosaccount Is Nothing Then Return False
         Return True
@@ -143,9 +143,9 @@ Public Class Gl_Sales_Cos_Link
             End If
         End If
         If cached Then
-            _Cosaccount = ddx.LoadCached(Of Glaccount)(_cosaccountno)
+            _Cosaccount = ddx.LoadCached(Of Global.melredor.GL.Glaccount)(_cosaccountno)
         Else
-            _Cosaccount = ddx.Load(Of Glaccount)(_cosaccountno)
+            _Cosaccount = ddx.Load(Of Global.melredor.GL.Glaccount)(_cosaccountno)
         End If
     End Sub
 
@@ -153,7 +153,7 @@ Public Class Gl_Sales_Cos_Link
    ''' This bypasses PropertyModify and the existence check, and keeps the key in step with the
    ''' given object.
    ''' </summary>
-   Sub setCosaccount(ByVal ob As Glaccount)
+   Sub setCosaccount(ByVal ob As Global.melredor.GL.Glaccount)
         Dim hadchange As Boolean
         If isloadedCosaccount() Then
             If Cosaccount IsNot ob Then hadchange = True Else hadchange = False
@@ -216,7 +216,7 @@ Public Class Gl_Sales_Cos_Link
             If hadchange Then
                 If _ddx IsNot Nothing Then
                     If Value IsNot Nothing AndAlso _ddx._loading = False And __checkForeignExists = True Then
-                        If Not _ddx.Exists(Of Glaccount)(Value) Then
+                        If Not _ddx.Exists(Of Global.melredor.GL.Glaccount)(Value) Then
                             Throw New DatabaseNotFoundException(String.Format("GLACCOUNT #{0} Does Not Exist In Database [Gl_Sales_Cos_Link]", Value))
                         End If
                     End If
@@ -238,7 +238,7 @@ Public Class Gl_Sales_Cos_Link
     <Newtonsoft.Json.JsonIgnore()> _
     <System.ComponentModel.Browsable(True)> _
     <IgnoreDataMember()> _
-   Public Overridable ReadOnly Property Salesaccount() As Glaccount
+   Public Overridable ReadOnly Property Salesaccount() As Global.melredor.GL.Glaccount
         Get
             If Not _salesaccountno.HasValue Then Return Nothing
             If _Salesaccount Is Nothing Then
@@ -251,7 +251,7 @@ Public Class Gl_Sales_Cos_Link
             Return _Salesaccount
         End Get
     End Property
-    Private _Salesaccount As Glaccount = Nothing
+    Private _Salesaccount As Global.melredor.GL.Glaccount = Nothing
     Function isloadedSalesaccount() As Boolean
         If _Salesaccount Is Nothing Then Return False
         Return True
@@ -283,9 +283,9 @@ Public Class Gl_Sales_Cos_Link
             End If
         End If
         If cached Then
-            _Salesaccount = ddx.LoadCached(Of Glaccount)(_salesaccountno)
+            _Salesaccount = ddx.LoadCached(Of Global.melredor.GL.Glaccount)(_salesaccountno)
         Else
-            _Salesaccount = ddx.Load(Of Glaccount)(_salesaccountno)
+            _Salesaccount = ddx.Load(Of Global.melredor.GL.Glaccount)(_salesaccountno)
         End If
     End Sub
 
@@ -293,7 +293,7 @@ Public Class Gl_Sales_Cos_Link
    ''' This bypasses PropertyModify and the existence check, and keeps the key in step with the
    ''' given object.
    ''' </summary>
-   Sub setSalesaccount(ByVal ob As Glaccount)
+   Sub setSalesaccount(ByVal ob As Global.melredor.GL.Glaccount)
         Dim hadchange As Boolean
         If isloadedSalesaccount() Then
             If Salesaccount IsNot ob Then hadchange = True Else hadchange = False

@@ -17,7 +17,7 @@ Public Class Inv_Cashup_Contra
  Dim _Account As Glaccount = Nothing
  Dim _amount As Decimal
  Dim _cashup_no As Integer?
- Dim _Cashup_ As Inv_Cashup_Main = Nothing
+ Dim _Cashup_ As Global.melredor.Invoice.Inv_Cashup_Main = Nothing
  Dim _description As String
  Dim _vatno As Integer?
  Dim _Vat As C_Vattable = Nothing
@@ -228,7 +228,7 @@ Public Class Inv_Cashup_Contra
    End If
    If wplc Then
     ' Same existence rule as accountno, checked against INV_CASHUP_MAIN.
-    If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Inv_Cashup_Main)(value) Then
+    If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Invoice.Inv_Cashup_Main)(value) Then
      Throw New DatabaseNotFoundException($"INV_CASHUP_MAIN #{value} Does Not Exist In Database [Inv_Cashup_Contra]")
     End If
     _Cashup_ = Nothing
@@ -240,7 +240,7 @@ Public Class Inv_Cashup_Contra
 
  <IgnoreDataMember()> <JsonIgnore()> _
  <ComponentModel.Browsable(True)> _
- Public Overridable ReadOnly Property Cashup_() As Inv_Cashup_Main
+ Public Overridable ReadOnly Property Cashup_() As Global.melredor.Invoice.Inv_Cashup_Main
   Get
    If _cashup_no Is Nothing Then Return Nothing
    If _Cashup_ Is Nothing Then
@@ -272,8 +272,8 @@ Public Class Inv_Cashup_Contra
    _Cashup_ = Nothing
   Else
    ' Same stale-key check as loadAccount.
-   If _Cashup_ Is Nothing OrElse reload OrElse (_Cashup_ IsNot Nothing AndAlso CType(_Cashup_, Inv_Cashup_Main).__primarykey <> Me._cashup_no) Then
-    If cached Then _Cashup_ = db.LoadCached(Of Inv_Cashup_Main)(_cashup_no) Else _Cashup_ = db.Load(Of Inv_Cashup_Main)(_cashup_no)
+   If _Cashup_ Is Nothing OrElse reload OrElse (_Cashup_ IsNot Nothing AndAlso CType(_Cashup_, Global.melredor.Invoice.Inv_Cashup_Main).__primarykey <> Me._cashup_no) Then
+    If cached Then _Cashup_ = db.LoadCached(Of Global.melredor.Invoice.Inv_Cashup_Main)(_cashup_no) Else _Cashup_ = db.Load(Of Global.melredor.Invoice.Inv_Cashup_Main)(_cashup_no)
    End If
   End If
  End Sub
@@ -281,7 +281,7 @@ Public Class Inv_Cashup_Contra
  ''' <summary>
  ''' Same change rules as setAccount.
  ''' </summary>
- Public Sub setCashup_(ob As Inv_Cashup_Main)
+ Public Sub setCashup_(ob As Global.melredor.Invoice.Inv_Cashup_Main)
   Dim wp As Boolean
   If Me.isloadedCashup_() Then
    If Me.Cashup_ IsNot ob Then wp = True Else wp = False
@@ -292,10 +292,10 @@ Public Class Inv_Cashup_Contra
   If ob Is Nothing Then
    Me._cashup_no = Nothing
   Else
-   If Me._cashup_no IsNot Nothing AndAlso Me._cashup_no = CType(ob, Inv_Cashup_Main).__primarykey Then
+   If Me._cashup_no IsNot Nothing AndAlso Me._cashup_no = CType(ob, Global.melredor.Invoice.Inv_Cashup_Main).__primarykey Then
     wp = False
    Else
-    Me._cashup_no = Convert.ToInt32(CType(ob, Inv_Cashup_Main).__primarykey)
+    Me._cashup_no = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_Cashup_Main).__primarykey)
     wp = True
    End If
   End If

@@ -99,7 +99,7 @@ Public Class Inv_Cashup_Till
 				If Not _ddx Is Nothing _
 				AndAlso value.HasValue _
 				AndAlso (Not _ddx._loading And __checkForeignExists) _
-				AndAlso Not _ddx.Exists(Of Invoice.Inv_Cashup_Main)(value) Then Throw New DatabaseNotFoundException(String.Format("INV_CASHUP_MAIN #{0} Does Not Exist In Database [Inv_Cashup_Till]", value))
+				AndAlso Not _ddx.Exists(Of Global.melredor.Invoice.Inv_Cashup_Main)(value) Then Throw New DatabaseNotFoundException(String.Format("INV_CASHUP_MAIN #{0} Does Not Exist In Database [Inv_Cashup_Till]", value))
 				' The cached object is dropped before the key changes, so Cashup_ never returns
 				' the record of the previous key. The next access loads the record for the new
 				' key.
@@ -126,14 +126,14 @@ Public Class Inv_Cashup_Till
 	''' Binary serialization under &lt;Serializable&gt; still writes this cache field, because it
 	''' has no NonSerialized mark.
 	''' </summary>
-	Private _Cashup_ As Invoice.Inv_Cashup_Main = Nothing
+	Private _Cashup_ As Global.melredor.Invoice.Inv_Cashup_Main = Nothing
 	''' <summary>
 	''' JsonIgnore and IgnoreDataMember keep the linked object out of serialized output, so only
 	''' cashup_no is written. Browsable(True) keeps it visible in property grids.
 	''' </summary>
 	<ComponentModel.Browsable(True)> _
 	<Newtonsoft.Json.JsonIgnore()> <Runtime.Serialization.IgnoreDataMember> _
-	Public ReadOnly Overridable Property Cashup_() As Invoice.Inv_Cashup_Main
+	Public ReadOnly Overridable Property Cashup_() As Global.melredor.Invoice.Inv_Cashup_Main
 		Get
 			' A null key returns Nothing at once, without touching the context or the __AutoLoad
 			' setting.
@@ -194,9 +194,9 @@ Public Class Inv_Cashup_Till
 			End If
 		End If
 		If cached Then
-			Me._Cashup_ = c.LoadCached(Of Invoice.Inv_Cashup_Main)(Me._cashup_no)
+			Me._Cashup_ = c.LoadCached(Of Global.melredor.Invoice.Inv_Cashup_Main)(Me._cashup_no)
 		Else
-			Me._Cashup_ = c.Load(Of Invoice.Inv_Cashup_Main)(Me._cashup_no)
+			Me._Cashup_ = c.Load(Of Global.melredor.Invoice.Inv_Cashup_Main)(Me._cashup_no)
 		End If
 	End Sub
 	''' <summary>
@@ -204,7 +204,7 @@ Public Class Inv_Cashup_Till
 	''' bypasses the cashup_no setter, so there is no zero-to-null step, no PropertyModify call and
 	''' no existence check. A key of 0 on ob is stored as 0.
 	''' </summary>
-	Public Sub setCashup_(ByVal ob As Invoice.Inv_Cashup_Main)
+	Public Sub setCashup_(ByVal ob As Global.melredor.Invoice.Inv_Cashup_Main)
 		Dim nv As Boolean
 		' isloadedCashup_ has already confirmed that an object is cached, so reading Cashup_ here
 		' cannot start a load.
@@ -221,12 +221,12 @@ Public Class Inv_Cashup_Till
 		Else
 			' A matching key suppresses the change notification even when ob is a different
 			' instance from the cached one. The new instance still replaces the cache.
-			If Me._cashup_no.HasValue AndAlso Me._cashup_no = CType(ob, Invoice.Inv_Cashup_Main).__primarykey Then
+			If Me._cashup_no.HasValue AndAlso Me._cashup_no = CType(ob, Global.melredor.Invoice.Inv_Cashup_Main).__primarykey Then
 				nv = False
 			Else
 				' Convert.ToInt32 throws if ob's primary key cannot become an Integer. By then the
 				' cache already holds ob while cashup_no still has its old value.
-				Me._cashup_no = Convert.ToInt32(CType(ob, Invoice.Inv_Cashup_Main).__primarykey)
+				Me._cashup_no = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_Cashup_Main).__primarykey)
 				nv = True
 			End If
 		End If
@@ -375,7 +375,7 @@ Public Class Inv_Cashup_Till
 				If Not _ddx Is Nothing _
 				AndAlso value.HasValue _
 				AndAlso (Not _ddx._loading And __checkForeignExists) _
-				AndAlso Not _ddx.Exists(Of C_Branches)(value) Then Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [Inv_Cashup_Till]", value))
+				AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Branches)(value) Then Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [Inv_Cashup_Till]", value))
 				' Cleared before the key moves, so Branch reloads for the new key on the next
 				' access.
 				Me._Branch = Nothing
@@ -394,10 +394,10 @@ Public Class Inv_Cashup_Till
 			End If
 		End Get
 	End Property
-	Private _Branch As Common.C_Branches = Nothing
+	Private _Branch As Global.melredor.Common.C_Branches = Nothing
 	<ComponentModel.Browsable(True)> _
 	<Newtonsoft.Json.JsonIgnore()> <Runtime.Serialization.IgnoreDataMember> _
-	Public ReadOnly Overridable Property Branch() As Common.C_Branches
+	Public ReadOnly Overridable Property Branch() As Global.melredor.Common.C_Branches
 		Get
 			If Not _branchno.HasValue Then Return Nothing
 			If Me._Branch Is Nothing Then
@@ -438,16 +438,16 @@ Public Class Inv_Cashup_Till
 			End If
 		End If
 		If cached Then
-			Me._Branch = c.LoadCached(Of Common.C_Branches)(Me._branchno)
+			Me._Branch = c.LoadCached(Of Global.melredor.Common.C_Branches)(Me._branchno)
 		Else
-			Me._Branch = c.Load(Of Common.C_Branches)(Me._branchno)
+			Me._Branch = c.Load(Of Global.melredor.Common.C_Branches)(Me._branchno)
 		End If
 	End Sub
 	''' <summary>
 	''' Does not pass through the branchno setter, so neither PropertyModify nor the existence check
 	''' runs. A branch whose key is 0 is stored as 0.
 	''' </summary>
-	Public Sub setBranch(ByVal ob As Common.C_Branches)
+	Public Sub setBranch(ByVal ob As Global.melredor.Common.C_Branches)
 		Dim nv As Boolean
 		If Me.isloadedBranch Then
 			nv = Not ((Me.Branch Is ob))
@@ -458,10 +458,10 @@ Public Class Inv_Cashup_Till
 		If ob Is Nothing Then
 			Me._branchno = Nothing
 		Else
-			If Me._branchno.HasValue AndAlso Me._branchno = CType(ob, Common.C_Branches).__primarykey Then
+			If Me._branchno.HasValue AndAlso Me._branchno = CType(ob, Global.melredor.Common.C_Branches).__primarykey Then
 				nv = False
 			Else
-				Me._branchno = Convert.ToInt32(CType(ob, Common.C_Branches).__primarykey)
+				Me._branchno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Branches).__primarykey)
 				nv = True
 			End If
 		End If
@@ -689,7 +689,7 @@ Public Class Inv_Cashup_Till
 				If Not _ddx Is Nothing _
 				AndAlso value.HasValue _
 				AndAlso (Not _ddx._loading And __checkForeignExists) _
-				AndAlso Not _ddx.Exists(Of Employee.Employees)(value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Inv_Cashup_Till]", value))
+				AndAlso Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Inv_Cashup_Till]", value))
 				' Cleared before the key changes, so Edit_User reloads for the new employee.
 				Me._Edit_User = Nothing
 				Me._edit_userno = value
@@ -698,10 +698,10 @@ Public Class Inv_Cashup_Till
 		End Set
 	End Property
 
-	Private _Edit_User As Employee.Employees = Nothing
+	Private _Edit_User As Global.melredor.Employee.Employees = Nothing
 	<ComponentModel.Browsable(True)> _
 	<Newtonsoft.Json.JsonIgnore()> <Runtime.Serialization.IgnoreDataMember> _
-	Public ReadOnly Overridable Property Edit_User() As Employee.Employees
+	Public ReadOnly Overridable Property Edit_User() As Global.melredor.Employee.Employees
 		Get
 			If Not _edit_userno.HasValue Then Return Nothing
 			If Me._Edit_User Is Nothing Then
@@ -751,16 +751,16 @@ Public Class Inv_Cashup_Till
 			End If
 		End If
 		If cached Then
-			Me._Edit_User = c.LoadCached(Of Employee.Employees)(Me._edit_userno)
+			Me._Edit_User = c.LoadCached(Of Global.melredor.Employee.Employees)(Me._edit_userno)
 		Else
-			Me._Edit_User = c.Load(Of Employee.Employees)(Me._edit_userno)
+			Me._Edit_User = c.Load(Of Global.melredor.Employee.Employees)(Me._edit_userno)
 		End If
 	End Sub
 	''' <summary>
 	''' Sets the link without the setter's zero mapping, PropertyModify call or existence check. It
 	''' also leaves edit_datetime as it is.
 	''' </summary>
-	Public Sub setEdit_User(ByVal ob As Employee.Employees)
+	Public Sub setEdit_User(ByVal ob As Global.melredor.Employee.Employees)
 		Dim nv As Boolean
 		If Me.isloadedEdit_User Then
 			nv = Not ((Me.Edit_User Is ob))
@@ -771,10 +771,10 @@ Public Class Inv_Cashup_Till
 		If ob Is Nothing Then
 			Me._edit_userno = Nothing
 		Else
-			If Me._edit_userno.HasValue AndAlso Me._edit_userno = CType(ob, Employee.Employees).__primarykey Then
+			If Me._edit_userno.HasValue AndAlso Me._edit_userno = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
 				nv = False
 			Else
-				Me._edit_userno = Convert.ToInt32(CType(ob, Employee.Employees).__primarykey)
+				Me._edit_userno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
 				nv = True
 			End If
 		End If

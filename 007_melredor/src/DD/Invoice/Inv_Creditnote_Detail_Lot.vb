@@ -99,7 +99,7 @@ Public Class Inv_Creditnote_Detail_Lot
             	' The lookup is skipped while the context is loading, when __checkForeignExists is
             	' off, or when no context is attached. It runs before any field is touched, so a
             	' missing row throws and leaves the old key and object in place.
-            	If value.HasValue AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of INV_CREDITNOTE_DETAIL)(value) Then 
+            	If value.HasValue AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Invoice.Inv_Creditnote_Detail)(value) Then 
         			Throw New DatabaseNotFoundException(String.Format("INV_CREDITNOTE_DETAIL #{0} Does Not Exist In Database [Inv_Creditnote_Detail_Lot]",value))
     			End If
     		End If
@@ -115,13 +115,13 @@ Public Class Inv_Creditnote_Detail_Lot
         End Set
     End Property
     
-	Private _Creditnotedetail As INV_CREDITNOTE_DETAIL = Nothing
+	Private _Creditnotedetail As Global.melredor.Invoice.Inv_Creditnote_Detail = Nothing
 	''' <summary>
 	''' Not serialized. Only creditnotedetailno travels through JSON or data contracts.
 	''' </summary>
 	<System.ComponentModel.Browsable(True)>
     <IgnoreDataMember(), Newtonsoft.Json.JsonIgnore()>
-    Public Overridable ReadOnly Property Creditnotedetail As INV_CREDITNOTE_DETAIL
+    Public Overridable ReadOnly Property Creditnotedetail As Global.melredor.Invoice.Inv_Creditnote_Detail
         Get
         	' Without a key there is no lookup. Nothing is returned without touching the context.
         	If Not _creditnotedetailno.HasValue Then Return Nothing 'default value
@@ -185,16 +185,16 @@ Public Class Inv_Creditnote_Detail_Lot
     		If _Creditnotedetail IsNot Nothing AndAlso Not reload AndAlso _Creditnotedetail.__primarykey = _creditnotedetailno Then Exit Sub
 		End If
 		If cached Then 
-        			_Creditnotedetail = ddx.LoadCached(of INV_CREDITNOTE_DETAIL)(_creditnotedetailno)
+        			_Creditnotedetail = ddx.LoadCached(of Global.melredor.Invoice.Inv_Creditnote_Detail)(_creditnotedetailno)
 		Else
-        			_Creditnotedetail = ddx.Load(of INV_CREDITNOTE_DETAIL)(_creditnotedetailno)
+        			_Creditnotedetail = ddx.Load(of Global.melredor.Invoice.Inv_Creditnote_Detail)(_creditnotedetailno)
 		End If
     End Sub
 
     ''' <summary>
     ''' Set the value of Creditnotedetail
     ''' </summary>
-	Public Sub setCreditnotedetail(ob As INV_CREDITNOTE_DETAIL)
+	Public Sub setCreditnotedetail(ob As Global.melredor.Invoice.Inv_Creditnote_Detail)
 		' Sets object and key together, bypassing PropertyModify and the existence check. Passing
 		' Nothing clears both and always raises a change. Passing an object whose key equals the
 		' stored one raises none, even if the object differs.

@@ -90,7 +90,7 @@ Public Class Inv_Creditnote_Detail_Serial
             If _ddx IsNot Nothing
             	' Skipped while loading, with __checkForeignExists off, or without a context. A
             	' missing row throws before the key or loaded object changes.
-            	If value.HasValue AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of INV_CREDITNOTE_DETAIL)(value) Then 
+            	If value.HasValue AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Invoice.Inv_Creditnote_Detail)(value) Then 
         			Throw New DatabaseNotFoundException(String.Format("INV_CREDITNOTE_DETAIL #{0} Does Not Exist In Database [Inv_Creditnote_Detail_Serial]",value))
     			End If
     		End If
@@ -105,10 +105,10 @@ Public Class Inv_Creditnote_Detail_Serial
         End Set
     End Property
     
-	Private _Creditnotedetail As INV_CREDITNOTE_DETAIL = Nothing
+	Private _Creditnotedetail As Global.melredor.Invoice.Inv_Creditnote_Detail = Nothing
 	<System.ComponentModel.Browsable(True)>
     <IgnoreDataMember(), Newtonsoft.Json.JsonIgnore()>
-    Public Overridable ReadOnly Property Creditnotedetail As INV_CREDITNOTE_DETAIL
+    Public Overridable ReadOnly Property Creditnotedetail As Global.melredor.Invoice.Inv_Creditnote_Detail
         Get
         	If Not _creditnotedetailno.HasValue Then Return Nothing 'default value
             
@@ -163,16 +163,16 @@ Public Class Inv_Creditnote_Detail_Serial
     		If _Creditnotedetail IsNot Nothing AndAlso Not reload AndAlso _Creditnotedetail.__primarykey = _creditnotedetailno Then Exit Sub
 		End If
 		If cached Then 
-        			_Creditnotedetail = ddx.LoadCached(of INV_CREDITNOTE_DETAIL)(_creditnotedetailno)
+        			_Creditnotedetail = ddx.LoadCached(of Global.melredor.Invoice.Inv_Creditnote_Detail)(_creditnotedetailno)
 		Else
-        			_Creditnotedetail = ddx.Load(of INV_CREDITNOTE_DETAIL)(_creditnotedetailno)
+        			_Creditnotedetail = ddx.Load(of Global.melredor.Invoice.Inv_Creditnote_Detail)(_creditnotedetailno)
 		End If
     End Sub
 
     ''' <summary>
     ''' Set the value of Creditnotedetail
     ''' </summary>
-	Public Sub setCreditnotedetail(ob As INV_CREDITNOTE_DETAIL)
+	Public Sub setCreditnotedetail(ob As Global.melredor.Invoice.Inv_Creditnote_Detail)
 		' Bypasses PropertyModify and the existence check. Passing Nothing clears object and key
 		' and always raises a change. Passing an object with the current key raises none.
 		Dim changed As Boolean

@@ -21,12 +21,12 @@ Namespace DD.Invoice
         Private _replication_modified As Date?
         Private _giftvouchertransno As Long
         Private _invoiceno As Integer?
-        Private _Invoice As Inv_Invoice = Nothing
+        Private _Invoice As Global.melredor.Invoice.Inv_Invoice = Nothing
         Private _creditnoteno As Integer?
-        Private _Creditnote As Inv_Creditnote = Nothing
+        Private _Creditnote As Global.melredor.Invoice.Inv_Creditnote = Nothing
         Private _amount As Decimal
         Private _giftvoucherno As Long?
-        Private _Giftvoucher As Inv_Gift_Voucher = Nothing
+        Private _Giftvoucher As Global.melredor.Invoice.Inv_Gift_Voucher = Nothing
 
 #Region " Constants "
 
@@ -229,7 +229,7 @@ Namespace DD.Invoice
                     ' there is no context, when the number is null, while the context is loading
                     ' rows, or when __checkForeignExists is off.
                     If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                        If Not _ddx.Exists(Of Inv_Invoice)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Invoice.Inv_Invoice)(value) Then
                             Throw New DatabaseNotFoundException(String.Format("INV_INVOICE #{0} Does Not Exist In Database [Inv_Gift_Voucher_Transaction]", value))
                         End If
                     End If
@@ -249,7 +249,7 @@ Namespace DD.Invoice
 #Region " Properties Foreign Objects "
         <JsonIgnore(), Browsable(True)> _
         <IgnoreDataMember()> _
-        Public Overridable ReadOnly Property Invoice() As Inv_Invoice
+        Public Overridable ReadOnly Property Invoice() As Global.melredor.Invoice.Inv_Invoice
             Get
                 If Not _invoiceno.HasValue Then
                     Return Nothing
@@ -317,9 +317,9 @@ Namespace DD.Invoice
             ' Either way the result replaces any cached object, even when the record was not
             ' found.
             If cached Then
-                _Invoice = ddx.LoadCached(Of Inv_Invoice)(_invoiceno)
+                _Invoice = ddx.LoadCached(Of Global.melredor.Invoice.Inv_Invoice)(_invoiceno)
             Else
-                _Invoice = ddx.Load(Of Inv_Invoice)(_invoiceno)
+                _Invoice = ddx.Load(Of Global.melredor.Invoice.Inv_Invoice)(_invoiceno)
             End If
         End Sub
 
@@ -328,7 +328,7 @@ Namespace DD.Invoice
         ''' tracked, so the change event is raised for "invoiceno". Passing Nothing clears both the
         ''' object and the number.
         ''' </summary>
-        Public Sub setInvoice(ByVal ob As Inv_Invoice)
+        Public Sub setInvoice(ByVal ob As Global.melredor.Invoice.Inv_Invoice)
             'no need to try and load because in unloaded the _invoiceno will be set or nothing
             Dim changed As Boolean
             If isloadedInvoice() Then
@@ -385,7 +385,7 @@ Namespace DD.Invoice
                     ' Same existence-check rule as invoiceno. A failure throws before anything
                     ' changes.
                     If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                        If Not _ddx.Exists(Of Inv_Creditnote)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Invoice.Inv_Creditnote)(value) Then
                             Throw New DatabaseNotFoundException(String.Format("INV_CREDITNOTE #{0} Does Not Exist In Database [Inv_Gift_Voucher_Transaction]", value))
                         End If
                     End If
@@ -404,7 +404,7 @@ Namespace DD.Invoice
         <IgnoreDataMember()> _
         <Browsable(True)> _
         <JsonIgnore()> _
-        Public Overridable ReadOnly Property Creditnote() As Inv_Creditnote
+        Public Overridable ReadOnly Property Creditnote() As Global.melredor.Invoice.Inv_Creditnote
             Get
                 If Not _creditnoteno.HasValue Then
                     Return Nothing
@@ -454,13 +454,13 @@ Namespace DD.Invoice
                 Exit Sub
             End If
             If cached Then
-                _Creditnote = ddx.LoadCached(Of Inv_Creditnote)(_creditnoteno)
+                _Creditnote = ddx.LoadCached(Of Global.melredor.Invoice.Inv_Creditnote)(_creditnoteno)
             Else
-                _Creditnote = ddx.Load(Of Inv_Creditnote)(_creditnoteno)
+                _Creditnote = ddx.Load(Of Global.melredor.Invoice.Inv_Creditnote)(_creditnoteno)
             End If
         End Sub
 
-        Public Sub setCreditnote(ByVal ob As Inv_Creditnote)
+        Public Sub setCreditnote(ByVal ob As Global.melredor.Invoice.Inv_Creditnote)
             'no need to try and load because in unloaded the _creditnoteno will be set or nothing
             Dim changed As Boolean
             If isloadedCreditnote() Then
@@ -550,7 +550,7 @@ Namespace DD.Invoice
                     ' Same existence-check rule as invoiceno. A failure throws before anything
                     ' changes.
                     If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                        If Not _ddx.Exists(Of Inv_Gift_Voucher)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Invoice.Inv_Gift_Voucher)(value) Then
                             Throw New DatabaseNotFoundException(String.Format("INV_GIFT_VOUCHER #{0} Does Not Exist In Database [Inv_Gift_Voucher_Transaction]", value))
                         End If
                     End If
@@ -568,7 +568,7 @@ Namespace DD.Invoice
 #Region " Properties Foreign Objects "
         <JsonIgnore(), Browsable(True)> _
         <IgnoreDataMember()> _
-        Public Overridable ReadOnly Property Giftvoucher() As Inv_Gift_Voucher
+        Public Overridable ReadOnly Property Giftvoucher() As Global.melredor.Invoice.Inv_Gift_Voucher
             Get
                 If Not _giftvoucherno.HasValue Then
                     Return Nothing
@@ -618,13 +618,13 @@ Namespace DD.Invoice
                 Exit Sub
             End If
             If cached Then
-                _Giftvoucher = ddx.LoadCached(Of Inv_Gift_Voucher)(_giftvoucherno)
+                _Giftvoucher = ddx.LoadCached(Of Global.melredor.Invoice.Inv_Gift_Voucher)(_giftvoucherno)
             Else
-                _Giftvoucher = ddx.Load(Of Inv_Gift_Voucher)(_giftvoucherno)
+                _Giftvoucher = ddx.Load(Of Global.melredor.Invoice.Inv_Gift_Voucher)(_giftvoucherno)
             End If
         End Sub
 
-        Public Sub setGiftvoucher(ByVal ob As Inv_Gift_Voucher)
+        Public Sub setGiftvoucher(ByVal ob As Global.melredor.Invoice.Inv_Gift_Voucher)
             'no need to try and load because in unloaded the _giftvoucherno will be set or nothing
             Dim changed As Boolean
             If isloadedGiftvoucher() Then

@@ -54,9 +54,9 @@ Partial Public Class Inv_Invoice
             ' cached picks LoadCached over Load. Either result replaces _Cust, even when the load
             ' returns Nothing.
             If cached Then
-                _Cust = ddx.LoadCached(Of Customer.Dbmaster)(_custno)
+                _Cust = ddx.LoadCached(Of Global.melredor.Customer.Dbmaster)(_custno)
             Else
-                _Cust = ddx.Load(Of Customer.Dbmaster)(_custno)
+                _Cust = ddx.Load(Of Global.melredor.Customer.Dbmaster)(_custno)
             End If
         Else
             _Cust = Nothing
@@ -70,7 +70,7 @@ Partial Public Class Inv_Invoice
     ''' raises it, even if _custno was already empty. This path does not go through PropertyModify
     ''' or any existence check.
     ''' </summary>
-    Public Sub setCust(ByVal ob As Customer.Dbmaster)
+    Public Sub setCust(ByVal ob As Global.melredor.Customer.Dbmaster)
         Dim _saveObchange As Boolean
         If isloadedCust() Then
             If Cust IsNot ob Then
@@ -469,7 +469,7 @@ Partial Public Class Inv_Invoice
                 ' The existence check runs only with a context that is not loading and with
                 ' __checkForeignExists set. It runs before any field is touched, so a missing job
                 ' card throws DatabaseNotFoundException and leaves the old link in place.
-                If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Jobcard_.Jobcard)(Value) Then Throw New DatabaseNotFoundException(String.Format("JOBCARD #{0} Does Not Exist In Database [Inv_Invoice]", Value))
+                If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Jobcard_.Jobcard)(Value) Then Throw New DatabaseNotFoundException(String.Format("JOBCARD #{0} Does Not Exist In Database [Inv_Invoice]", Value))
                 ' Drop the held job card so the next Jobcard access loads the record for the new
                 ' key instead of returning the old one.
                 _Jobcard = Nothing
@@ -483,7 +483,7 @@ Partial Public Class Inv_Invoice
     ''' __AutoLoad off, reading this before loadJobcard throws. With it on, the first read loads the
     ''' record. With no context it returns Nothing even though jobcardno is set.
     ''' </summary>
-    <IgnoreDataMember()> <JsonIgnore()> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property Jobcard() As Jobcard_.Jobcard
+    <IgnoreDataMember()> <JsonIgnore()> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property Jobcard() As Global.melredor.Jobcard_.Jobcard
         Get
             If Not _jobcardno Is Nothing Then
                 If _Jobcard Is Nothing Then
@@ -544,9 +544,9 @@ Partial Public Class Inv_Invoice
                 End If
             End If
             If cached Then
-                _Jobcard = ddx.LoadCached(Of Jobcard_.Jobcard)(_jobcardno)
+                _Jobcard = ddx.LoadCached(Of Global.melredor.Jobcard_.Jobcard)(_jobcardno)
             Else
-                _Jobcard = ddx.Load(Of Jobcard_.Jobcard)(_jobcardno)
+                _Jobcard = ddx.Load(Of Global.melredor.Jobcard_.Jobcard)(_jobcardno)
             End If
         Else
             _Jobcard = Nothing
@@ -558,7 +558,7 @@ Partial Public Class Inv_Invoice
     ''' Same rules as setCust: jobcardno notifies only on a real key change or on clearing. This
     ''' bypasses the existence check done in the jobcardno setter.
     ''' </summary>
-    Public Sub setJobcard(ByVal ob As Jobcard_.Jobcard)
+    Public Sub setJobcard(ByVal ob As Global.melredor.Jobcard_.Jobcard)
         Dim _saveObchange As Boolean
         If isloadedJobcard() Then
             ' The property getter is safe here because isloadedJobcard has just shown _Jobcard is
@@ -731,7 +731,7 @@ Partial Public Class Inv_Invoice
             If _saveObchange Then
                 ' Checked against the Employees table only under the same conditions as jobcardno.
                 ' A failure throws before _Rep or _repno change.
-                If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Employee.Employees)(Value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Inv_Invoice]", Value))
+                If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.Employee.Employees)(Value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Inv_Invoice]", Value))
                 ' Clear the held employee so Rep reloads for the new key.
                 _Rep = Nothing
                 _repno = Value
@@ -743,7 +743,7 @@ Partial Public Class Inv_Invoice
     ''' Excluded from serialization so that writing an invoice does not load employees. Access
     ''' before loadRep throws unless __AutoLoad is on.
     ''' </summary>
-    <JsonIgnore()> <System.ComponentModel.Browsable(True)> <IgnoreDataMember()> Public Overridable ReadOnly Property Rep() As Employee.Employees
+    <JsonIgnore()> <System.ComponentModel.Browsable(True)> <IgnoreDataMember()> Public Overridable ReadOnly Property Rep() As melredor.Employee.Employees
         Get
             If Not _repno Is Nothing Then
                 If _Rep Is Nothing Then
@@ -802,9 +802,9 @@ Partial Public Class Inv_Invoice
                 End If
             End If
             If cached Then
-                _Rep = ddx.LoadCached(Of Employee.Employees)(_repno)
+                _Rep = ddx.LoadCached(Of melredor.Employee.Employees)(_repno)
             Else
-                _Rep = ddx.Load(Of Employee.Employees)(_repno)
+                _Rep = ddx.Load(Of melredor.Employee.Employees)(_repno)
             End If
         Else
             _Rep = Nothing
@@ -816,7 +816,7 @@ Partial Public Class Inv_Invoice
     ''' Only a real change of repno, or clearing, raises a change event. There is no existence check
     ''' on this path.
     ''' </summary>
-    Public Sub setRep(ByVal ob As Employee.Employees)
+    Public Sub setRep(ByVal ob As melredor.Employee.Employees)
         Dim _saveObchange As Boolean
         If isloadedRep() Then
             If Rep IsNot ob Then
@@ -867,7 +867,7 @@ Partial Public Class Inv_Invoice
             If _saveObchange Then
                 ' The second rep is checked against the same Employees table as the first. Nothing
                 ' stops both reps holding the same key.
-                If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Employee.Employees)(Value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Inv_Invoice]", Value))
+                If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.Employee.Employees)(Value) Then Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Inv_Invoice]", Value))
                 ' Clear the held second rep so Rep2 loads the new key.
                 _Rep2 = Nothing
                 _rep2no = Value
@@ -878,7 +878,7 @@ Partial Public Class Inv_Invoice
     ''' <summary>
     ''' Excluded from serialization. Reading it before loadRep2 throws unless __AutoLoad is on.
     ''' </summary>
-    <IgnoreDataMember()> <JsonIgnore()> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property Rep2() As Employee.Employees
+    <IgnoreDataMember()> <JsonIgnore()> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property Rep2() As melredor.Employee.Employees
         Get
             If Not _rep2no Is Nothing Then
                 If _Rep2 Is Nothing Then
@@ -936,9 +936,9 @@ Partial Public Class Inv_Invoice
                 End If
             End If
             If cached Then
-                _Rep2 = ddx.LoadCached(Of Employee.Employees)(_rep2no)
+                _Rep2 = ddx.LoadCached(Of melredor.Employee.Employees)(_rep2no)
             Else
-                _Rep2 = ddx.Load(Of Employee.Employees)(_rep2no)
+                _Rep2 = ddx.Load(Of melredor.Employee.Employees)(_rep2no)
             End If
         Else
             _Rep2 = Nothing
@@ -949,7 +949,7 @@ Partial Public Class Inv_Invoice
     ''' <summary>
     ''' Mirrors setRep for the second rep slot and raises rep2no, not repno.
     ''' </summary>
-    Public Sub setRep2(ByVal ob As Employee.Employees)
+    Public Sub setRep2(ByVal ob As melredor.Employee.Employees)
         Dim _saveObchange As Boolean
         If isloadedRep2() Then
             If Rep2 IsNot ob Then

@@ -531,7 +531,7 @@ Partial Public Class Inv_Invoice
             End If
 
             If changed Then
-                If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then If _ddx.Exists(Of Inv_Recur_Invoice)(Value) = False Then Throw New DatabaseNotFoundException(String.Format("INV_RECUR_INVOICE #{0} Does Not Exist In Database [Inv_Invoice]", Value))
+                If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then If _ddx.Exists(Of Global.melredor.Invoice.Inv_Recur_Invoice)(Value) = False Then Throw New DatabaseNotFoundException(String.Format("INV_RECUR_INVOICE #{0} Does Not Exist In Database [Inv_Invoice]", Value))
                 _Recurinvoice = Nothing
                 _recurinvoiceno = Value
                 PropertyHasChanged("recurinvoiceno")
@@ -542,7 +542,7 @@ Partial Public Class Inv_Invoice
     <Browsable(True)>
     <Newtonsoft.Json.JsonIgnore()>
     <IgnoreDataMemberAttribute()>
-    Public Overridable ReadOnly Property Recurinvoice As Inv_Recur_Invoice
+    Public Overridable ReadOnly Property Recurinvoice As Global.melredor.Invoice.Inv_Recur_Invoice
         Get
             If _recurinvoiceno Is Nothing Then Return Nothing
             If _Recurinvoice Is Nothing Then
@@ -588,12 +588,12 @@ Partial Public Class Inv_Invoice
             Exit Sub
         End If
         If _Recurinvoice IsNot Nothing Then
-            If reload = False AndAlso ((_Recurinvoice Is Nothing OrElse CType(_Recurinvoice, Inv_Recur_Invoice).__primarykey = _recurinvoiceno)) Then Exit Sub
+            If reload = False AndAlso ((_Recurinvoice Is Nothing OrElse CType(_Recurinvoice, Global.melredor.Invoice.Inv_Recur_Invoice).__primarykey = _recurinvoiceno)) Then Exit Sub
         End If
         If cached Then
-            _Recurinvoice = ddx.LoadCached(Of Inv_Recur_Invoice)(_recurinvoiceno)
+            _Recurinvoice = ddx.LoadCached(Of Global.melredor.Invoice.Inv_Recur_Invoice)(_recurinvoiceno)
         Else
-            _Recurinvoice = ddx.Load(Of Inv_Recur_Invoice)(_recurinvoiceno)
+            _Recurinvoice = ddx.Load(Of Global.melredor.Invoice.Inv_Recur_Invoice)(_recurinvoiceno)
         End If
     End Sub
 
@@ -601,7 +601,7 @@ Partial Public Class Inv_Invoice
     ''' Same rules as setTill. Clearing always notifies, and an object with the current key raises
     ''' nothing.
     ''' </summary>
-    Public Sub setRecurinvoice(ByVal ob As Inv_Recur_Invoice)
+    Public Sub setRecurinvoice(ByVal ob As Global.melredor.Invoice.Inv_Recur_Invoice)
         Dim changed As Boolean
         If isloadedRecurinvoice() Then
             If Recurinvoice Is ob Then
@@ -618,10 +618,10 @@ Partial Public Class Inv_Invoice
         If ob Is Nothing Then
             _recurinvoiceno = Nothing
         Else
-            If _recurinvoiceno IsNot Nothing AndAlso _recurinvoiceno = CType(ob, Inv_Recur_Invoice).__primarykey Then
+            If _recurinvoiceno IsNot Nothing AndAlso _recurinvoiceno = CType(ob, Global.melredor.Invoice.Inv_Recur_Invoice).__primarykey Then
                 changed = False
             Else
-                _recurinvoiceno = Convert.ToInt32(CType(ob, Inv_Recur_Invoice).__primarykey)
+                _recurinvoiceno = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_Recur_Invoice).__primarykey)
                 changed = True
             End If
         End If
@@ -705,7 +705,7 @@ Partial Public Class Inv_Invoice
             End If
 
             If changed Then
-                If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then If _ddx.Exists(Of Quote)(Value) = False Then Throw New DatabaseNotFoundException(String.Format("QUOTE #{0} Does Not Exist In Database [Inv_Invoice]", Value))
+                If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then If _ddx.Exists(Of melredor.Quote.Quote)(Value) = False Then Throw New DatabaseNotFoundException(String.Format("QUOTE #{0} Does Not Exist In Database [Inv_Invoice]", Value))
                 _Quote = Nothing
                 _quoteno = Value
                 PropertyHasChanged("quoteno")
@@ -716,7 +716,7 @@ Partial Public Class Inv_Invoice
     <Newtonsoft.Json.JsonIgnore()>
     <IgnoreDataMemberAttribute()>
     <Browsable(True)>
-    Public Overridable ReadOnly Property Quote As Quote
+    Public Overridable ReadOnly Property Quote As melredor.Quote.Quote
         Get
             If _quoteno Is Nothing Then Return Nothing
             If _Quote Is Nothing Then
@@ -762,19 +762,19 @@ Partial Public Class Inv_Invoice
             Exit Sub
         End If
         If _Quote IsNot Nothing Then
-            If reload = False AndAlso ((_Quote Is Nothing OrElse CType(_Quote, Quote).__primarykey = _quoteno)) Then Exit Sub
+            If reload = False AndAlso ((_Quote Is Nothing OrElse CType(_Quote, melredor.Quote.Quote).__primarykey = _quoteno)) Then Exit Sub
         End If
         If cached Then
-            _Quote = ddx.LoadCached(Of Quote)(_quoteno)
+            _Quote = ddx.LoadCached(Of melredor.Quote.Quote)(_quoteno)
         Else
-            _Quote = ddx.Load(Of Quote)(_quoteno)
+            _Quote = ddx.Load(Of melredor.Quote.Quote)(_quoteno)
         End If
     End Sub
 
     ''' <summary>
     ''' Same rules as setTill, raising "quoteno" only when the key actually differs.
     ''' </summary>
-    Public Sub setQuote(ByVal ob As Quote)
+    Public Sub setQuote(ByVal ob As melredor.Quote.Quote)
         Dim changed As Boolean
         If isloadedQuote() Then
             If Quote Is ob Then
@@ -791,10 +791,10 @@ Partial Public Class Inv_Invoice
         If ob Is Nothing Then
             _quoteno = Nothing
         Else
-            If _quoteno IsNot Nothing AndAlso _quoteno = CType(ob, Quote).__primarykey Then
+            If _quoteno IsNot Nothing AndAlso _quoteno = CType(ob, melredor.Quote.Quote).__primarykey Then
                 changed = False
             Else
-                _quoteno = Convert.ToInt32(CType(ob, Quote).__primarykey)
+                _quoteno = Convert.ToInt32(CType(ob, melredor.Quote.Quote).__primarykey)
                 changed = True
             End If
         End If

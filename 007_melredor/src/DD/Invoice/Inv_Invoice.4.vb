@@ -58,14 +58,14 @@ Namespace DD.Invoice
             ' cached selects the context's LoadCached path instead of a fresh Load. Both are keyed
             ' by the current number.
             If cached Then
-                _Salesorder = ddx.LoadCached(Of melredor.DD.Quote.Qu_Sales_Order)(_salesorderno)
+                _Salesorder = ddx.LoadCached(Of Global.melredor.Quote.Qu_Sales_Order)(_salesorderno)
             Else
-                _Salesorder = ddx.Load(Of melredor.DD.Quote.Qu_Sales_Order)(_salesorderno)
+                _Salesorder = ddx.Load(Of Global.melredor.Quote.Qu_Sales_Order)(_salesorderno)
             End If
  
 		End Sub
  
-		Public Sub setSalesorder(ob As melredor.DD.Quote.Qu_Sales_Order)
+		Public Sub setSalesorder(ob As Global.melredor.Quote.Qu_Sales_Order)
             Dim changed As Boolean
             If isloadedSalesorder() Then
                 If Salesorder Is ob Then
@@ -372,7 +372,7 @@ Namespace DD.Invoice
                         ' The existence check runs only with a context, a non-empty key, the
                         ' context not loading and __checkForeignExists set. It runs before any
                         ' field changes, so the throw leaves the record untouched.
-                        If Not _ddx Is Nothing AndAlso  Not value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.GL.Glaccount)(value) Then
+                        If Not _ddx Is Nothing AndAlso  Not value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.GL.Glaccount)(value) Then
                             throw New DatabaseNotFoundException(string.Format("GLACCOUNT #{0} Does Not Exist In Database [Inv_Invoice]", value))
                         End If
                         ' The cached account is dropped so the next read loads the record for the
@@ -389,7 +389,7 @@ Namespace DD.Invoice
 		''' The linked object is kept out of JSON and data contract output. Only the key number
 		''' travels, and the object is rebuilt by loading.
 		''' </summary>
-		<System.ComponentModel.Browsable(True)> <System.Runtime.Serialization.IgnoreDataMember> <Newtonsoft.Json.JsonIgnore> Public Overridable ReadOnly Property Directbank_Bankglacc() As melredor.DD.GL.Glaccount
+		<System.ComponentModel.Browsable(True)> <System.Runtime.Serialization.IgnoreDataMember> <Newtonsoft.Json.JsonIgnore> Public Overridable ReadOnly Property Directbank_Bankglacc() As Global.melredor.GL.Glaccount
 			Get		
 				' An empty key returns Nothing without touching the context or the autoload rule.
 				If _directbank_bankglaccno is Nothing Then Return Nothing
@@ -452,15 +452,15 @@ Namespace DD.Invoice
                    End If
             End If
             If cached Then
-                _Directbank_Bankglacc = ddx.LoadCached(Of melredor.DD.GL.Glaccount)(_directbank_bankglaccno)
+                _Directbank_Bankglacc = ddx.LoadCached(Of Global.melredor.GL.Glaccount)(_directbank_bankglaccno)
             Else
-                _Directbank_Bankglacc = ddx.Load(Of melredor.DD.GL.Glaccount)(_directbank_bankglaccno)
+                _Directbank_Bankglacc = ddx.Load(Of Global.melredor.GL.Glaccount)(_directbank_bankglaccno)
             End If
             Exit Sub 
 		End Sub
 		
 		
-		Public Sub setDirectbank_Bankglacc(ob As melredor.DD.GL.Glaccount)
+		Public Sub setDirectbank_Bankglacc(ob As Global.melredor.GL.Glaccount)
 			Dim changed As Boolean 
 			If isloadedDirectbank_Bankglacc() Then
 				' This reads the property only when the object is already loaded, so the
@@ -511,7 +511,7 @@ Namespace DD.Invoice
                 If changed Then
                         ' A nonexistent tax system number throws here, before the cache or key is
                         ' touched.
-                        If Not _ddx Is Nothing AndAlso  Not value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Common.C_Tax_System)(value) Then
+                        If Not _ddx Is Nothing AndAlso  Not value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Tax_System)(value) Then
                             throw New DatabaseNotFoundException(string.Format("C_TAX_SYSTEM #{0} Does Not Exist In Database [Inv_Invoice]", value))
                         End If
                         ' The old object is dropped so Taxsystem reloads for the new number.
@@ -523,7 +523,7 @@ Namespace DD.Invoice
 		End Property
 		
 	
-		<NewtonSoft.Json.JsonIgnore()> <System.Runtime.Serialization.IgnoreDataMember> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property Taxsystem() As melredor.DD.Common.C_Tax_System
+		<NewtonSoft.Json.JsonIgnore()> <System.Runtime.Serialization.IgnoreDataMember> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property Taxsystem() As Global.melredor.Common.C_Tax_System
 			Get		
 				If _taxsystemno is Nothing Then Return Nothing
 				If _Taxsystem Is Nothing Then
@@ -577,15 +577,15 @@ Namespace DD.Invoice
                    End If
             End If
             If cached Then
-                _Taxsystem = ddx.LoadCached(Of melredor.DD.Common.C_Tax_System)(_taxsystemno)
+                _Taxsystem = ddx.LoadCached(Of Global.melredor.Common.C_Tax_System)(_taxsystemno)
             Else
-                _Taxsystem = ddx.Load(Of melredor.DD.Common.C_Tax_System)(_taxsystemno)
+                _Taxsystem = ddx.Load(Of Global.melredor.Common.C_Tax_System)(_taxsystemno)
             End If
             Exit Sub 
 		End Sub
 		
 		
-		Public Sub setTaxsystem(ob As melredor.DD.Common.C_Tax_System)
+		Public Sub setTaxsystem(ob As Global.melredor.Common.C_Tax_System)
 			Dim changed As Boolean 
 			If isloadedTaxsystem() Then
 				' This reads Taxsystem only when it is already loaded, so no autoload happens
@@ -676,7 +676,7 @@ Namespace DD.Invoice
 
                 If Not _sending_warehouseno.Equals(Value) Then changed = True
                 If changed Then
-                        If Not _ddx Is Nothing AndAlso  Not value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Stock.Stock_Warehouse)(value) Then
+                        If Not _ddx Is Nothing AndAlso  Not value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stock_Warehouse)(value) Then
                             throw New DatabaseNotFoundException(string.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [Inv_Invoice]", value))
                         End If
                         ' The cached warehouse is cleared so the next read matches the new key.
@@ -688,7 +688,7 @@ Namespace DD.Invoice
 		End Property
 		
 	
-		<System.Runtime.Serialization.IgnoreDataMember> <System.ComponentModel.Browsable(True)> <NewtonSoft.Json.JsonIgnore()> Public Overridable ReadOnly Property Sending_Warehouse() As melredor.DD.Stock.Stock_Warehouse
+		<System.Runtime.Serialization.IgnoreDataMember> <System.ComponentModel.Browsable(True)> <NewtonSoft.Json.JsonIgnore()> Public Overridable ReadOnly Property Sending_Warehouse() As Global.melredor.Stock.Stock_Warehouse
 			Get		
 				If _sending_warehouseno is Nothing Then Return Nothing
 				If _Sending_Warehouse Is Nothing Then
@@ -742,15 +742,15 @@ Namespace DD.Invoice
                    End If
             End If
             If cached Then
-                _Sending_Warehouse = ddx.LoadCached(Of melredor.DD.Stock.Stock_Warehouse)(_sending_warehouseno)
+                _Sending_Warehouse = ddx.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(_sending_warehouseno)
             Else
-                _Sending_Warehouse = ddx.Load(Of melredor.DD.Stock.Stock_Warehouse)(_sending_warehouseno)
+                _Sending_Warehouse = ddx.Load(Of Global.melredor.Stock.Stock_Warehouse)(_sending_warehouseno)
             End If
             Exit Sub 
 		End Sub
 		
 		
-		Public Sub setSending_Warehouse(ob As melredor.DD.Stock.Stock_Warehouse)
+		Public Sub setSending_Warehouse(ob As Global.melredor.Stock.Stock_Warehouse)
 			Dim changed As Boolean 
 			If isloadedSending_Warehouse() Then
 				' This comparison reads only an already loaded object, so it cannot trigger a
@@ -797,7 +797,7 @@ Namespace DD.Invoice
 
                 If Not _projectno.Equals(Value) Then changed = True
                 If changed Then
-                        If Not _ddx Is Nothing AndAlso  Not value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of melredor.DD.Common.C_Projects)(value) Then
+                        If Not _ddx Is Nothing AndAlso  Not value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Projects)(value) Then
                             throw New DatabaseNotFoundException(string.Format("C_PROJECTS #{0} Does Not Exist In Database [Inv_Invoice]", value))
                         End If
                         ' The cached project is discarded so Project reloads for the new number.
@@ -809,7 +809,7 @@ Namespace DD.Invoice
 		End Property
 		
 	
-		<NewtonSoft.Json.JsonIgnore()> <System.Runtime.Serialization.IgnoreDataMember> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property Project() As melredor.DD.Common.C_Projects
+		<NewtonSoft.Json.JsonIgnore()> <System.Runtime.Serialization.IgnoreDataMember> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property Project() As Global.melredor.Common.C_Projects
 			Get		
 				' An empty project key returns Nothing before any load is tried.
 				If _projectno is Nothing Then Return Nothing

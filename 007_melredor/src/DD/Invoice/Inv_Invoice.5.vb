@@ -24,18 +24,18 @@ Namespace DD.Invoice
                 Else
                     ' Loads when nothing is loaded, when reload is requested, or when the loaded
                     ' project's key differs from _projectno.
-                    If _Project Is Nothing OrElse reload OrElse Not (CType(_Project, C_Projects).__primarykey = _projectno) Then
+                    If _Project Is Nothing OrElse reload OrElse Not (CType(_Project, Global.melredor.Common.C_Projects).__primarykey = _projectno) Then
                         If cached Then
-                            _Project = CType(_tmpctx.LoadCached(Of C_Projects)(_projectno), C_Projects)
+                            _Project = CType(_tmpctx.LoadCached(Of Global.melredor.Common.C_Projects)(_projectno), C_Projects)
                         Else
-                            _Project = CType(_tmpctx.Load(Of C_Projects)(_projectno), C_Projects)
+                            _Project = CType(_tmpctx.Load(Of Global.melredor.Common.C_Projects)(_projectno), C_Projects)
                         End If
                     End If
                 End If
             End If
         End Sub
 
-        Public Sub setProject(ByVal ob As C_Projects)
+        Public Sub setProject(ByVal ob As Global.melredor.Common.C_Projects)
             Dim _ischanged As Boolean
             If isloadedProject() Then
                 If Not (Me.Project Is ob) Then
@@ -54,12 +54,12 @@ Namespace DD.Invoice
             Else
                 ' Both sides are compared as Object, so the equality is resolved at run time
                 ' against the key's actual type.
-                If _projectno IsNot Nothing AndAlso CType(_projectno, Object) = CType(ob, C_Projects).__primarykey Then
+                If _projectno IsNot Nothing AndAlso CType(_projectno, Object) = CType(ob, Global.melredor.Common.C_Projects).__primarykey Then
                     _ischanged = False
                 Else
                     ' Convert.ToInt32 throws when the project's key is not numeric or exceeds the
                     ' Integer range.
-                    _projectno = Convert.ToInt32(CType(ob, C_Projects).__primarykey)
+                    _projectno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Projects).__primarykey)
                     _ischanged = True
                 End If
             End If
@@ -150,7 +150,7 @@ Namespace DD.Invoice
                             ' before any field is touched, so the old id and any loaded currency
                             ' stay as they were.
                             If Not _ddx._loading And __checkForeignExists Then
-                                If Not _ddx.Exists(Of C_Currency)(value) Then Throw New DatabaseNotFoundException(String.Format("C_CURRENCY #{0} Does Not Exist In Database [Inv_Invoice]", value))
+                                If Not _ddx.Exists(Of Global.melredor.Common.C_Currency)(value) Then Throw New DatabaseNotFoundException(String.Format("C_CURRENCY #{0} Does Not Exist In Database [Inv_Invoice]", value))
                             End If
                         End If
                     End If
@@ -167,7 +167,7 @@ Namespace DD.Invoice
         <IgnoreDataMember()> _
         <JsonIgnore()> _
         <Browsable(True)> _
-        Public Overridable ReadOnly Property Currency() As C_Currency
+        Public Overridable ReadOnly Property Currency() As Global.melredor.Common.C_Currency
             Get
                 ' Without an id there is no currency, and the context is not consulted.
                 If _currencyno Is Nothing Then Return Nothing
@@ -219,11 +219,11 @@ Namespace DD.Invoice
                 Else
                     ' Loads when nothing is loaded, when reload is requested, or when the loaded
                     ' object's key no longer matches currencyno.
-                    If _Currency Is Nothing OrElse reload OrElse Not (CType(_Currency, C_Currency).__primarykey = _currencyno) Then
+                    If _Currency Is Nothing OrElse reload OrElse Not (CType(_Currency, Global.melredor.Common.C_Currency).__primarykey = _currencyno) Then
                         If cached Then
-                            _Currency = CType(_tmpctx.LoadCached(Of C_Currency)(_currencyno), C_Currency)
+                            _Currency = CType(_tmpctx.LoadCached(Of Global.melredor.Common.C_Currency)(_currencyno), C_Currency)
                         Else
-                            _Currency = CType(_tmpctx.Load(Of C_Currency)(_currencyno), C_Currency)
+                            _Currency = CType(_tmpctx.Load(Of Global.melredor.Common.C_Currency)(_currencyno), C_Currency)
                         End If
                     End If
                 End If
@@ -234,7 +234,7 @@ Namespace DD.Invoice
         ''' Links a currency object directly. Unlike the currencyno setter, this skips
         ''' PropertyModify, the zero rule and the existence check.
         ''' </summary>
-        Public Sub setCurrency(ByVal ob As C_Currency)
+        Public Sub setCurrency(ByVal ob As Global.melredor.Common.C_Currency)
             Dim _ischanged As Boolean
             If isloadedCurrency() Then
                 ' Me.Currency is read only when an object is already loaded, so the getter returns
@@ -256,12 +256,12 @@ Namespace DD.Invoice
                 ' A matching id clears the change flag even when ob is a different instance.
                 ' Swapping in another object for the same record therefore raises no notification.
                 ' Passing Nothing always notifies, even when no id was set.
-                If _currencyno IsNot Nothing AndAlso CType(_currencyno, Object) = CType(ob, C_Currency).__primarykey Then
+                If _currencyno IsNot Nothing AndAlso CType(_currencyno, Object) = CType(ob, Global.melredor.Common.C_Currency).__primarykey Then
                     _ischanged = False
                 Else
                     ' Convert.ToInt32 throws when the primary key is not numeric or does not fit
                     ' in an Integer.
-                    _currencyno = Convert.ToInt32(CType(ob, C_Currency).__primarykey)
+                    _currencyno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Currency).__primarykey)
                     _ischanged = True
                 End If
             End If
@@ -314,7 +314,7 @@ Namespace DD.Invoice
                             ' __checkForeignExists is on. A missing record throws before any field
                             ' changes.
                             If Not _ddx._loading And __checkForeignExists Then
-                                If Not _ddx.Exists(Of Inv_3Rdparty_Finance)(value) Then Throw New DatabaseNotFoundException(String.Format("INV_3RDPARTY_FINANCE #{0} Does Not Exist In Database [Inv_Invoice]", value))
+                                If Not _ddx.Exists(Of Global.melredor.Invoice.Inv_3Rdparty_Finance)(value) Then Throw New DatabaseNotFoundException(String.Format("INV_3RDPARTY_FINANCE #{0} Does Not Exist In Database [Inv_Invoice]", value))
                             End If
                         End If
                     End If
@@ -330,7 +330,7 @@ Namespace DD.Invoice
         <IgnoreDataMember()> _
         <Browsable(True)> _
         <JsonIgnore()> _
-        Public Overridable ReadOnly Property Inv_3Rdparty_Finance() As Inv_3Rdparty_Finance
+        Public Overridable ReadOnly Property Inv_3Rdparty_Finance() As Global.melredor.Invoice.Inv_3Rdparty_Finance
             Get
                 If _inv_3rdparty_financeno Is Nothing Then Return Nothing
                 If _Inv_3Rdparty_Finance Is Nothing Then
@@ -375,18 +375,18 @@ Namespace DD.Invoice
                 Else
                     ' Reloads when nothing is loaded, when reload is requested, or when the loaded
                     ' key no longer matches the id.
-                    If _Inv_3Rdparty_Finance Is Nothing OrElse reload OrElse Not (CType(_Inv_3Rdparty_Finance, Inv_3Rdparty_Finance).__primarykey = _inv_3rdparty_financeno) Then
+                    If _Inv_3Rdparty_Finance Is Nothing OrElse reload OrElse Not (CType(_Inv_3Rdparty_Finance, Global.melredor.Invoice.Inv_3Rdparty_Finance).__primarykey = _inv_3rdparty_financeno) Then
                         If cached Then
-                            _Inv_3Rdparty_Finance = CType(_tmpctx.LoadCached(Of Inv_3Rdparty_Finance)(_inv_3rdparty_financeno), Inv_3Rdparty_Finance)
+                            _Inv_3Rdparty_Finance = CType(_tmpctx.LoadCached(Of Global.melredor.Invoice.Inv_3Rdparty_Finance)(_inv_3rdparty_financeno), Inv_3Rdparty_Finance)
                         Else
-                            _Inv_3Rdparty_Finance = CType(_tmpctx.Load(Of Inv_3Rdparty_Finance)(_inv_3rdparty_financeno), Inv_3Rdparty_Finance)
+                            _Inv_3Rdparty_Finance = CType(_tmpctx.Load(Of Global.melredor.Invoice.Inv_3Rdparty_Finance)(_inv_3rdparty_financeno), Inv_3Rdparty_Finance)
                         End If
                     End If
                 End If
             End If
         End Sub
 
-        Public Sub setInv_3Rdparty_Finance(ByVal ob As Inv_3Rdparty_Finance)
+        Public Sub setInv_3Rdparty_Finance(ByVal ob As Global.melredor.Invoice.Inv_3Rdparty_Finance)
             Dim _ischanged As Boolean
             If isloadedInv_3Rdparty_Finance() Then
                 If Not (Me.Inv_3Rdparty_Finance Is ob) Then
@@ -405,10 +405,10 @@ Namespace DD.Invoice
             Else
                 ' An equal id cancels the notification even for a different instance. Clearing
                 ' with Nothing always notifies.
-                If _inv_3rdparty_financeno IsNot Nothing AndAlso CType(_inv_3rdparty_financeno, Object) = CType(ob, Inv_3Rdparty_Finance).__primarykey Then
+                If _inv_3rdparty_financeno IsNot Nothing AndAlso CType(_inv_3rdparty_financeno, Object) = CType(ob, Global.melredor.Invoice.Inv_3Rdparty_Finance).__primarykey Then
                     _ischanged = False
                 Else
-                    _inv_3rdparty_financeno = Convert.ToInt32(CType(ob, Inv_3Rdparty_Finance).__primarykey)
+                    _inv_3rdparty_financeno = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_3Rdparty_Finance).__primarykey)
                     _ischanged = True
                 End If
             End If
@@ -454,7 +454,7 @@ Namespace DD.Invoice
                             ' loading, or __checkForeignExists is off. The throw leaves the old id
                             ' in place.
                             If Not _ddx._loading And __checkForeignExists Then
-                                If Not _ddx.Exists(Of Dbmaster)(value) Then Throw New DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [Inv_Invoice]", value))
+                                If Not _ddx.Exists(Of Global.melredor.Customer.Dbmaster)(value) Then Throw New DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [Inv_Invoice]", value))
                             End If
                         End If
                     End If
@@ -470,7 +470,7 @@ Namespace DD.Invoice
         <IgnoreDataMember()> _
         <JsonIgnore()> _
         <Browsable(True)> _
-        Public Overridable ReadOnly Property Paidby() As Dbmaster
+        Public Overridable ReadOnly Property Paidby() As Global.melredor.Customer.Dbmaster
             Get
                 If _paidbyno Is Nothing Then Return Nothing
                 If _Paidby Is Nothing Then
@@ -513,18 +513,18 @@ Namespace DD.Invoice
                 Else
                     ' Reloads when nothing is loaded, when reload is requested, or when the loaded
                     ' payer's key differs from _paidbyno.
-                    If _Paidby Is Nothing OrElse reload OrElse Not (CType(_Paidby, Dbmaster).__primarykey = _paidbyno) Then
+                    If _Paidby Is Nothing OrElse reload OrElse Not (CType(_Paidby, Global.melredor.Customer.Dbmaster).__primarykey = _paidbyno) Then
                         If cached Then
-                            _Paidby = CType(_tmpctx.LoadCached(Of Dbmaster)(_paidbyno), Dbmaster)
+                            _Paidby = CType(_tmpctx.LoadCached(Of Global.melredor.Customer.Dbmaster)(_paidbyno), Dbmaster)
                         Else
-                            _Paidby = CType(_tmpctx.Load(Of Dbmaster)(_paidbyno), Dbmaster)
+                            _Paidby = CType(_tmpctx.Load(Of Global.melredor.Customer.Dbmaster)(_paidbyno), Dbmaster)
                         End If
                     End If
                 End If
             End If
         End Sub
 
-        Public Sub setPaidby(ByVal ob As Dbmaster)
+        Public Sub setPaidby(ByVal ob As Global.melredor.Customer.Dbmaster)
             Dim _ischanged As Boolean
             If isloadedPaidby() Then
                 If Not (Me.Paidby Is ob) Then
@@ -543,10 +543,10 @@ Namespace DD.Invoice
             Else
                 ' An equal id cancels the notification even for a different instance. Clearing
                 ' with Nothing always notifies.
-                If _paidbyno IsNot Nothing AndAlso CType(_paidbyno, Object) = CType(ob, Dbmaster).__primarykey Then
+                If _paidbyno IsNot Nothing AndAlso CType(_paidbyno, Object) = CType(ob, Global.melredor.Customer.Dbmaster).__primarykey Then
                     _ischanged = False
                 Else
-                    _paidbyno = Convert.ToInt32(CType(ob, Dbmaster).__primarykey)
+                    _paidbyno = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbmaster).__primarykey)
                     _ischanged = True
                 End If
             End If
@@ -664,7 +664,7 @@ Namespace DD.Invoice
                             ' loading, or __checkForeignExists is off. A failure throws before any
                             ' field changes.
                             If Not _ddx._loading And __checkForeignExists Then
-                                If Not _ddx.Exists(Of Dbmasteraddress)(value) Then Throw New DatabaseNotFoundException(String.Format("DBMASTERADDRESS #{0} Does Not Exist In Database [Inv_Invoice]", value))
+                                If Not _ddx.Exists(Of Global.melredor.Customer.Dbmasteraddress)(value) Then Throw New DatabaseNotFoundException(String.Format("DBMASTERADDRESS #{0} Does Not Exist In Database [Inv_Invoice]", value))
                             End If
                         End If
                     End If
@@ -680,7 +680,7 @@ Namespace DD.Invoice
         <IgnoreDataMember()> _
         <JsonIgnore()> _
         <Browsable(True)> _
-        Public Overridable ReadOnly Property Customer_Billing_Address() As Dbmasteraddress
+        Public Overridable ReadOnly Property Customer_Billing_Address() As Global.melredor.Customer.Dbmasteraddress
             Get
                 If _customer_billing_addressno Is Nothing Then Return Nothing
                 If _Customer_Billing_Address Is Nothing Then
@@ -722,18 +722,18 @@ Namespace DD.Invoice
                 Else
                     ' Reloads when nothing is loaded, when reload is requested, or when the loaded
                     ' address's key differs from the id.
-                    If _Customer_Billing_Address Is Nothing OrElse reload OrElse Not (CType(_Customer_Billing_Address, Dbmasteraddress).__primarykey = _customer_billing_addressno) Then
+                    If _Customer_Billing_Address Is Nothing OrElse reload OrElse Not (CType(_Customer_Billing_Address, Global.melredor.Customer.Dbmasteraddress).__primarykey = _customer_billing_addressno) Then
                         If cached Then
-                            _Customer_Billing_Address = CType(_tmpctx.LoadCached(Of Dbmasteraddress)(_customer_billing_addressno), Dbmasteraddress)
+                            _Customer_Billing_Address = CType(_tmpctx.LoadCached(Of Global.melredor.Customer.Dbmasteraddress)(_customer_billing_addressno), Dbmasteraddress)
                         Else
-                            _Customer_Billing_Address = CType(_tmpctx.Load(Of Dbmasteraddress)(_customer_billing_addressno), Dbmasteraddress)
+                            _Customer_Billing_Address = CType(_tmpctx.Load(Of Global.melredor.Customer.Dbmasteraddress)(_customer_billing_addressno), Dbmasteraddress)
                         End If
                     End If
                 End If
             End If
         End Sub
 
-        Public Sub setCustomer_Billing_Address(ByVal ob As Dbmasteraddress)
+        Public Sub setCustomer_Billing_Address(ByVal ob As Global.melredor.Customer.Dbmasteraddress)
             Dim _ischanged As Boolean
             If isloadedCustomer_Billing_Address() Then
                 If Not (Me.Customer_Billing_Address Is ob) Then
@@ -752,10 +752,10 @@ Namespace DD.Invoice
             Else
                 ' An equal id cancels the notification even for another instance. Clearing with
                 ' Nothing always notifies.
-                If _customer_billing_addressno IsNot Nothing AndAlso CType(_customer_billing_addressno, Object) = CType(ob, Dbmasteraddress).__primarykey Then
+                If _customer_billing_addressno IsNot Nothing AndAlso CType(_customer_billing_addressno, Object) = CType(ob, Global.melredor.Customer.Dbmasteraddress).__primarykey Then
                     _ischanged = False
                 Else
-                    _customer_billing_addressno = Convert.ToInt32(CType(ob, Dbmasteraddress).__primarykey)
+                    _customer_billing_addressno = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbmasteraddress).__primarykey)
                     _ischanged = True
                 End If
             End If
@@ -785,7 +785,7 @@ Namespace DD.Invoice
                             ' The delivery address is checked under the same conditions as the
                             ' billing address. A failure throws before any field changes.
                             If Not _ddx._loading And __checkForeignExists Then
-                                If Not _ddx.Exists(Of Dbmasteraddress)(value) Then Throw New DatabaseNotFoundException(String.Format("DBMASTERADDRESS #{0} Does Not Exist In Database [Inv_Invoice]", value))
+                                If Not _ddx.Exists(Of Global.melredor.Customer.Dbmasteraddress)(value) Then Throw New DatabaseNotFoundException(String.Format("DBMASTERADDRESS #{0} Does Not Exist In Database [Inv_Invoice]", value))
                             End If
                         End If
                     End If
@@ -801,7 +801,7 @@ Namespace DD.Invoice
         <JsonIgnore()> _
         <Browsable(True)> _
         <IgnoreDataMember()> _
-        Public Overridable ReadOnly Property Customer_Delivery_Address_Object() As Dbmasteraddress
+        Public Overridable ReadOnly Property Customer_Delivery_Address_Object() As Global.melredor.Customer.Dbmasteraddress
             Get
                 If _customer_delivery_addressno Is Nothing Then Return Nothing
                 If _Customer_Delivery_Address_Object Is Nothing Then

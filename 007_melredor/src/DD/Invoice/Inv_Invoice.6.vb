@@ -33,14 +33,14 @@ Partial Public Class Inv_Invoice
 			End If
 			LoadIt:
 			If cached Then
-				_Customer_Delivery_Address_Object = ddx.LoadCached(Of Customer.Dbmasteraddress)(_customer_delivery_addressno)
+				_Customer_Delivery_Address_Object = ddx.LoadCached(Of Global.melredor.Customer.Dbmasteraddress)(_customer_delivery_addressno)
 			Else
-				_Customer_Delivery_Address_Object = ddx.Load(Of Customer.Dbmasteraddress)(_customer_delivery_addressno)
+				_Customer_Delivery_Address_Object = ddx.Load(Of Global.melredor.Customer.Dbmasteraddress)(_customer_delivery_addressno)
 			End If
 		End If
 	End Sub
 
-	Public Sub setCustomer_Delivery_Address_Object(ob As Customer.Dbmasteraddress)
+	Public Sub setCustomer_Delivery_Address_Object(ob As Global.melredor.Customer.Dbmasteraddress)
 		Dim hasChanged As Boolean
 		If isloadedCustomer_Delivery_Address_Object() Then
 			If Me.Customer_Delivery_Address_Object IsNot ob Then
@@ -55,10 +55,10 @@ Partial Public Class Inv_Invoice
 		If ob Is Nothing
 			_customer_delivery_addressno = Nothing
 		Else
-			If _customer_delivery_addressno.HasValue AndAlso _customer_delivery_addressno = DirectCast(ob, Customer.Dbmasteraddress).__primarykey Then 
+			If _customer_delivery_addressno.HasValue AndAlso _customer_delivery_addressno = DirectCast(ob, Global.melredor.Customer.Dbmasteraddress).__primarykey Then 
 				hasChanged = False
 			Else
-				_customer_delivery_addressno = Convert.ToInt32(DirectCast(ob, Customer.Dbmasteraddress).__primarykey)
+				_customer_delivery_addressno = Convert.ToInt32(DirectCast(ob, Global.melredor.Customer.Dbmasteraddress).__primarykey)
 				hasChanged = True
 			End If
 		End If

@@ -65,9 +65,9 @@ Namespace DD.Invoice
         Dim _orderno As String
         Dim _reference As String
         Dim _repno As Nullable(Of Integer)
-        Dim _Rep As Employees = Nothing
+        Dim _Rep As melredor.Employee.Employees = Nothing
         Dim _rep2no As Nullable(Of Integer)
-        Dim _Rep2 As Employees = Nothing
+        Dim _Rep2 As melredor.Employee.Employees = Nothing
         Dim _rounding As Decimal
         Dim _serverno As Integer
         Dim _taxtotal As Decimal
@@ -514,7 +514,7 @@ Namespace DD.Invoice
                     ' id is not Nothing, the context is not loading, and __checkForeignExists is
                     ' on. It throws before any field is written, so a missing C_AUDIT_TRAIL row
                     ' leaves both the id and the loaded object unchanged.
-                    If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of C_Audit_Trail)(Value) Then Throw New Utils.DatabaseNotFoundException(String.Format("C_AUDIT_TRAIL #{0} Does Not Exist In Database [Inv_Invoice]", Value))
+                    If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of C_Audit_Trail)(Value) Then Throw New DatabaseNotFoundException(String.Format("C_AUDIT_TRAIL #{0} Does Not Exist In Database [Inv_Invoice]", Value))
                     ' Drop the loaded object so the next read of Audit loads the row for the new
                     ' id instead of returning the old one.
                     Me._Audit = Nothing
@@ -598,7 +598,7 @@ Namespace DD.Invoice
             If Me._Audit IsNot Nothing Then
                 ' A held object whose key already matches auditno is kept unless reload is True.
                 ' An object with a different key is always replaced.
-                If reload = False AndAlso Me._Audit IsNot Nothing AndAlso ((DirectCast(Me._Audit, melredor.DD.Common.C_Audit_Trail)).__primarykey = Me._auditno) Then
+                If reload = False AndAlso Me._Audit IsNot Nothing AndAlso ((DirectCast(Me._Audit, Global.melredor.Common.C_Audit_Trail)).__primarykey = Me._auditno) Then
                     Exit Sub
                 End If
             End If
@@ -636,12 +636,12 @@ Namespace DD.Invoice
             ElseIf Me._auditno Is Nothing Then
                 ' The id is taken from the key of ob through Convert.ToInt32, so that key must
                 ' convert to Integer or this throws.
-                Me._auditno = Convert.ToInt32((DirectCast(ob, melredor.DD.Common.C_Audit_Trail)).__primarykey)
+                Me._auditno = Convert.ToInt32((DirectCast(ob, Global.melredor.Common.C_Audit_Trail)).__primarykey)
                 changed = True
-            ElseIf Me._auditno = (DirectCast(ob, melredor.DD.Common.C_Audit_Trail)).__primarykey Then
+            ElseIf Me._auditno = (DirectCast(ob, Global.melredor.Common.C_Audit_Trail)).__primarykey Then
                 changed = False
             Else
-                Me._auditno = Convert.ToInt32((DirectCast(ob, melredor.DD.Common.C_Audit_Trail)).__primarykey)
+                Me._auditno = Convert.ToInt32((DirectCast(ob, Global.melredor.Common.C_Audit_Trail)).__primarykey)
                 changed = True
             End If
             If changed Then
@@ -710,7 +710,7 @@ Namespace DD.Invoice
                 If changed Then
                     ' Same guard as auditno. A missing C_BRANCHES row throws before anything is
                     ' written.
-                    If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of C_Branches)(Value) Then Throw New Utils.DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [Inv_Invoice]", Value))
+                    If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of C_Branches)(Value) Then Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [Inv_Invoice]", Value))
                     ' Clear the held branch so Branch cannot return the object for the previous
                     ' id.
                     Me._Branch = Nothing
@@ -779,7 +779,7 @@ Namespace DD.Invoice
                 Exit Sub
             End If
             If Me._Branch IsNot Nothing Then
-                If reload = False AndAlso Me._Branch IsNot Nothing AndAlso ((DirectCast(Me._Branch, melredor.DD.Common.C_Branches)).__primarykey = Me._branchno) Then
+                If reload = False AndAlso Me._Branch IsNot Nothing AndAlso ((DirectCast(Me._Branch, Global.melredor.Common.C_Branches)).__primarykey = Me._branchno) Then
                     Exit Sub
                 End If
             End If
@@ -810,12 +810,12 @@ Namespace DD.Invoice
             If ob Is Nothing Then
                 Me._branchno = Nothing
             ElseIf Me._branchno Is Nothing Then
-                Me._branchno = Convert.ToInt32((DirectCast(ob, melredor.DD.Common.C_Branches)).__primarykey)
+                Me._branchno = Convert.ToInt32((DirectCast(ob, Global.melredor.Common.C_Branches)).__primarykey)
                 changed = True
-            ElseIf Me._branchno = (DirectCast(ob, melredor.DD.Common.C_Branches)).__primarykey Then
+            ElseIf Me._branchno = (DirectCast(ob, Global.melredor.Common.C_Branches)).__primarykey Then
                 changed = False
             Else
-                Me._branchno = Convert.ToInt32((DirectCast(ob, melredor.DD.Common.C_Branches)).__primarykey)
+                Me._branchno = Convert.ToInt32((DirectCast(ob, Global.melredor.Common.C_Branches)).__primarykey)
                 changed = True
             End If
             If changed Then
@@ -910,7 +910,7 @@ Namespace DD.Invoice
                 If changed Then
                     ' Same guard as the other links. A missing DBMASTER row throws before anything
                     ' is written.
-                    If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Dbmaster)(Value) Then Throw New Utils.DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [Inv_Invoice]", Value))
+                    If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Dbmaster)(Value) Then Throw New DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [Inv_Invoice]", Value))
                     ' Clear the held customer so Cust reloads for the new id.
                     Me._Cust = Nothing
                     Me._custno = Value

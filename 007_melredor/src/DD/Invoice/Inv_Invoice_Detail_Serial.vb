@@ -93,7 +93,7 @@ Public Class Inv_Invoice_Detail_Serial
                 ' The existence check runs only with a context, a non-null key, outside loading
                 ' and with __checkForeignExists set. Throwing here leaves the old key and the
                 ' cached row as they were.
-                If Me._ddx IsNot Nothing AndAlso (value IsNot Nothing) AndAlso (Me._ddx._loading = False And Me.__checkForeignExists) AndAlso Not Me._ddx.Exists(Of Inv_Invoice_Detail)(value) Then Throw New DatabaseNotFoundException(String.Format("INV_INVOICE_DETAIL #{0} Does Not Exist In Database [Inv_Invoice_Detail_Serial]", value))
+                If Me._ddx IsNot Nothing AndAlso (value IsNot Nothing) AndAlso (Me._ddx._loading = False And Me.__checkForeignExists) AndAlso Not Me._ddx.Exists(Of Global.melredor.Invoice.Inv_Invoice_Detail)(value) Then Throw New DatabaseNotFoundException(String.Format("INV_INVOICE_DETAIL #{0} Does Not Exist In Database [Inv_Invoice_Detail_Serial]", value))
                 ' Drops the cached row so the next access loads the one for the new key.
                 _Inv_Invoice_Detail = Nothing
                 _inv_invoice_detailno = value
@@ -102,12 +102,12 @@ Public Class Inv_Invoice_Detail_Serial
         End Set
     End Property
 
-    Dim _Inv_Invoice_Detail As Inv_Invoice_Detail = Nothing
+    Dim _Inv_Invoice_Detail As Global.melredor.Invoice.Inv_Invoice_Detail = Nothing
     ''' <summary>
     '''  [INV_INVOICE_DETAIL_SERIAL.INV_INVOICE_DETAILNO] ([Inv_Invoice_Detail])
     ''' </summary>
     <Browsable(True), JsonIgnore(), IgnoreDataMember()>
-    Public Overridable ReadOnly Property Inv_Invoice_Detail() As Inv_Invoice_Detail
+    Public Overridable ReadOnly Property Inv_Invoice_Detail() As Global.melredor.Invoice.Inv_Invoice_Detail
         Get
             ' With no key there is no row to load.
             If _inv_invoice_detailno Is Nothing Then Return Nothing
@@ -144,13 +144,13 @@ Public Class Inv_Invoice_Detail_Serial
             Exit Sub
         End If
         If _Inv_Invoice_Detail IsNot Nothing AndAlso reload = False AndAlso _Inv_Invoice_Detail.__primarykey <> _inv_invoice_detailno Then Exit Sub 'we have this item already loaded
-        If cached Then _Inv_Invoice_Detail = __ddcontext.LoadCached(Of Inv_Invoice_Detail)(_inv_invoice_detailno) Else _Inv_Invoice_Detail = __ddcontext.Load(Of Inv_Invoice_Detail)(_inv_invoice_detailno)
+        If cached Then _Inv_Invoice_Detail = __ddcontext.LoadCached(Of Global.melredor.Invoice.Inv_Invoice_Detail)(_inv_invoice_detailno) Else _Inv_Invoice_Detail = __ddcontext.Load(Of Global.melredor.Invoice.Inv_Invoice_Detail)(_inv_invoice_detailno)
     End Sub
     ''' <summary>
     ''' Links an already loaded row. Passing Nothing clears the key and always raises a change. A
     ''' row whose key equals the current one is cached without a change event.
     ''' </summary>
-    Sub setInv_Invoice_Detail(ob As Inv_Invoice_Detail)
+    Sub setInv_Invoice_Detail(ob As Global.melredor.Invoice.Inv_Invoice_Detail)
         Dim changed As Boolean
         If Me.isloadedInv_Invoice_Detail Then
             ' A row is already cached here, so reading the property does not trigger a load.

@@ -92,7 +92,7 @@ Public Class Inv_Invoice_Detaillot
                 ' Checked only with a context, a non-null key, outside loading and with
                 ' __checkForeignExists set. Throwing leaves the old key and the cached row as they
                 ' were.
-                If Me._ddx IsNot Nothing AndAlso (value IsNot Nothing) AndAlso (Me._ddx._loading = False And Me.__checkForeignExists) AndAlso Not Me._ddx.Exists(Of Inv_Invoice_Detail)(value) Then Throw New DatabaseNotFoundException(String.Format("INV_INVOICE_DETAIL #{0} Does Not Exist In Database [Inv_Invoice_Detaillot]", value))
+                If Me._ddx IsNot Nothing AndAlso (value IsNot Nothing) AndAlso (Me._ddx._loading = False And Me.__checkForeignExists) AndAlso Not Me._ddx.Exists(Of Global.melredor.Invoice.Inv_Invoice_Detail)(value) Then Throw New DatabaseNotFoundException(String.Format("INV_INVOICE_DETAIL #{0} Does Not Exist In Database [Inv_Invoice_Detaillot]", value))
                 ' Drops the cached row so the next access loads the one for the new key.
                 _Invoicedetail = Nothing
                 _invoicedetailno = value
@@ -101,12 +101,12 @@ Public Class Inv_Invoice_Detaillot
         End Set
     End Property
 
-    Dim _Invoicedetail As Inv_Invoice_Detail = Nothing
+    Dim _Invoicedetail As Global.melredor.Invoice.Inv_Invoice_Detail = Nothing
     ''' <summary>
     '''  [INV_INVOICE_DETAILLOT.INVOICEDETAILNO] ([Inv_Invoice_Detail])
     ''' </summary>
     <JsonIgnore(), Browsable(True), IgnoreDataMember()>
-    Public Overridable ReadOnly Property Invoicedetail() As Inv_Invoice_Detail
+    Public Overridable ReadOnly Property Invoicedetail() As Global.melredor.Invoice.Inv_Invoice_Detail
         Get
             ' With no key there is no row to load.
             If _invoicedetailno Is Nothing Then Return Nothing
@@ -143,13 +143,13 @@ Public Class Inv_Invoice_Detaillot
             Exit Sub
         End If
         If _Invoicedetail IsNot Nothing AndAlso reload = False AndAlso _Invoicedetail.__primarykey <> _invoicedetailno Then Exit Sub 'we have this item already loaded
-        If cached Then _Invoicedetail = __ddcontext.LoadCached(Of Inv_Invoice_Detail)(_invoicedetailno) Else _Invoicedetail = __ddcontext.Load(Of Inv_Invoice_Detail)(_invoicedetailno)
+        If cached Then _Invoicedetail = __ddcontext.LoadCached(Of Global.melredor.Invoice.Inv_Invoice_Detail)(_invoicedetailno) Else _Invoicedetail = __ddcontext.Load(Of Global.melredor.Invoice.Inv_Invoice_Detail)(_invoicedetailno)
     End Sub
     ''' <summary>
     ''' Passing Nothing clears the key and always raises a change. A row whose key equals the
     ''' current one is cached without a change event.
     ''' </summary>
-    Sub setInvoicedetail(ob As Inv_Invoice_Detail)
+    Sub setInvoicedetail(ob As Global.melredor.Invoice.Inv_Invoice_Detail)
         Dim changed As Boolean
         If Me.isloadedInvoicedetail Then
             ' A row is already cached, so this read does not trigger a load.

@@ -81,7 +81,7 @@ Public Class Inv_Invoice_Image
                         If Not _ddx._loading And __checkForeignExists Then
                             ' This throws before any field changes, so a missing invoice leaves
                             ' the old key and the loaded Invoice as they were.
-                            If Not _ddx.Exists(Of Inv_Invoice)(value) Then Throw New DatabaseNotFoundException(String.Format("INV_INVOICE #{0} Does Not Exist In Database [Inv_Invoice_Image]", value))
+                            If Not _ddx.Exists(Of Global.melredor.Invoice.Inv_Invoice)(value) Then Throw New DatabaseNotFoundException(String.Format("INV_INVOICE #{0} Does Not Exist In Database [Inv_Invoice_Image]", value))
                         End If
                     End If
                 End If
@@ -94,7 +94,7 @@ Public Class Inv_Invoice_Image
         End Set
     End Property
     <JsonIgnore, Browsable(True), Runtime.Serialization.IgnoreDataMember>
-    Public Overridable ReadOnly Property Invoice As Inv_Invoice
+    Public Overridable ReadOnly Property Invoice As Global.melredor.Invoice.Inv_Invoice
         Get
             ' With no key this returns Nothing without loading, even when __AutoLoad is off.
             If Not _invoiceno.HasValue Then Return Nothing
@@ -114,7 +114,7 @@ Public Class Inv_Invoice_Image
             Return invoiceno.ToString
         End Get
     End Property
-    Dim _Invoice As Inv_Invoice = Nothing
+    Dim _Invoice As Global.melredor.Invoice.Inv_Invoice = Nothing
     Public Function isloadedInvoice() As Boolean
         If _Invoice Is Nothing Then Return False
         Return True
@@ -142,9 +142,9 @@ Public Class Inv_Invoice_Image
         ' reload set.
         If (_Invoice Is Nothing) OrElse reload OrElse (_Invoice IsNot Nothing AndAlso _Invoice.__primarykey <> _invoiceno) Then
             If cached Then
-                _Invoice = _ddx.LoadCached(Of Inv_Invoice)(_invoiceno)
+                _Invoice = _ddx.LoadCached(Of Global.melredor.Invoice.Inv_Invoice)(_invoiceno)
             Else
-                _Invoice = _ddx.Load(Of Inv_Invoice)(_invoiceno)
+                _Invoice = _ddx.Load(Of Global.melredor.Invoice.Inv_Invoice)(_invoiceno)
             End If
         End If
     End Sub
@@ -152,7 +152,7 @@ Public Class Inv_Invoice_Image
     ''' This writes the backing fields directly. It skips the zero-to-Nothing rule, PropertyModify
     ''' and the existence check, and keeps the loaded object and the key in step.
     ''' </summary>
-    Public Sub setInvoice(ByVal ob As Inv_Invoice)
+    Public Sub setInvoice(ByVal ob As Global.melredor.Invoice.Inv_Invoice)
         Dim changeit As Boolean
         If isloadedInvoice() Then
             ' isloadedInvoice is True here, so reading Invoice returns the loaded object without
@@ -201,7 +201,7 @@ Public Class Inv_Invoice_Image
                 If _ddx IsNot Nothing Then
                     If value IsNot Nothing Then
                         If Not _ddx._loading And __checkForeignExists Then
-                            If Not _ddx.Exists(Of C_Document_Image)(value) Then Throw New DatabaseNotFoundException(String.Format("C_DOCUMENT_IMAGE #{0} Does Not Exist In Database [Inv_Invoice_Image]", value))
+                            If Not _ddx.Exists(Of Global.melredor.Common.C_Document_Image)(value) Then Throw New DatabaseNotFoundException(String.Format("C_DOCUMENT_IMAGE #{0} Does Not Exist In Database [Inv_Invoice_Image]", value))
                         End If
                     End If
                 End If
@@ -212,7 +212,7 @@ Public Class Inv_Invoice_Image
         End Set
     End Property
     <Browsable(True), Runtime.Serialization.IgnoreDataMember, JsonIgnore>
-    Public Overridable ReadOnly Property Docimg As C_Document_Image
+    Public Overridable ReadOnly Property Docimg As Global.melredor.Common.C_Document_Image
         Get
             If Not _docimgno.HasValue Then Return Nothing
             If _Docimg Is Nothing Then
@@ -231,7 +231,7 @@ Public Class Inv_Invoice_Image
             Return docimgno.ToString
         End Get
     End Property
-    Dim _Docimg As C_Document_Image = Nothing
+    Dim _Docimg As Global.melredor.Common.C_Document_Image = Nothing
     Public Function isloadedDocimg() As Boolean
         If _Docimg Is Nothing Then Return False
         Return True
@@ -255,13 +255,13 @@ Public Class Inv_Invoice_Image
 
         If (_Docimg Is Nothing) OrElse reload OrElse (_Docimg IsNot Nothing AndAlso _Docimg.__primarykey <> _docimgno) Then
             If cached Then
-                _Docimg = _ddx.LoadCached(Of C_Document_Image)(_docimgno)
+                _Docimg = _ddx.LoadCached(Of Global.melredor.Common.C_Document_Image)(_docimgno)
             Else
-                _Docimg = _ddx.Load(Of C_Document_Image)(_docimgno)
+                _Docimg = _ddx.Load(Of Global.melredor.Common.C_Document_Image)(_docimgno)
             End If
         End If
     End Sub
-    Public Sub setDocimg(ByVal ob As C_Document_Image)
+    Public Sub setDocimg(ByVal ob As Global.melredor.Common.C_Document_Image)
         Dim changeit As Boolean
         If isloadedDocimg() Then
             If Not (Docimg Is ob) Then changeit = True Else changeit = False

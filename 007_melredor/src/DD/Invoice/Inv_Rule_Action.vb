@@ -173,7 +173,7 @@ Namespace DD.Invoice
                 If Not reload Then
                     ' Skips the fetch only when the cached object's key still matches _ruleno. A
                     ' stale object is refetched even without reload.
-                    If Not Me._Rule Is Nothing AndAlso CType(Me._Rule, Inv_Rule).__primarykey = Me._ruleno Then
+                    If Not Me._Rule Is Nothing AndAlso CType(Me._Rule, Global.melredor.Invoice.Inv_Rule).__primarykey = Me._ruleno Then
                         Return
                     End If
                 End If
@@ -204,10 +204,10 @@ Namespace DD.Invoice
             Else
                 ' If the new object's key equals the stored key, no notification is raised even
                 ' when a different instance was passed.
-                If Me._ruleno.HasValue AndAlso (Me._ruleno = CType(ob, Inv_Rule).__primarykey) Then
+                If Me._ruleno.HasValue AndAlso (Me._ruleno = CType(ob, Global.melredor.Invoice.Inv_Rule).__primarykey) Then
                     changed = False
                 Else
-                    Me._ruleno = Convert.ToInt32(CType(ob, Inv_Rule).__primarykey)
+                    Me._ruleno = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_Rule).__primarykey)
                     changed = True
                 End If
             End If
@@ -303,7 +303,7 @@ Namespace DD.Invoice
             End If
             If (Not Me._Add_Stock Is Nothing) Then
                 If Not reload Then
-                    If Not Me._Add_Stock Is Nothing AndAlso CType(Me._Add_Stock, melredor.DD.Stock.Stmaster).__primarykey = Me._add_stockno Then
+                    If Not Me._Add_Stock Is Nothing AndAlso CType(Me._Add_Stock, Global.melredor.Stock.Stmaster).__primarykey = Me._add_stockno Then
                         Return
                     End If
                 End If
@@ -329,10 +329,10 @@ Namespace DD.Invoice
                 Me._add_stockno = Nothing
             Else
                 ' The same key means no notification, even for a different Stmaster instance.
-                If Me._add_stockno.HasValue AndAlso (Me._add_stockno = CType(ob, melredor.DD.Stock.Stmaster).__primarykey) Then
+                If Me._add_stockno.HasValue AndAlso (Me._add_stockno = CType(ob, Global.melredor.Stock.Stmaster).__primarykey) Then
                     changed = False
                 Else
-                    Me._add_stockno = Convert.ToInt32(CType(ob, melredor.DD.Stock.Stmaster).__primarykey)
+                    Me._add_stockno = Convert.ToInt32(CType(ob, Global.melredor.Stock.Stmaster).__primarykey)
                     changed = True
                 End If
             End If

@@ -88,7 +88,7 @@ Namespace DD.Invoice
                 ' The existence lookup runs only with a context, a non-null value, the check
                 ' switch on and no load in progress. It throws before any field changes, so the
                 ' old key and loaded object stay.
-                If Not _ddx Is Nothing AndAlso Not Value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Invoice.Inv_Rule)(Value) Then
+                If Not _ddx Is Nothing AndAlso Not Value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Invoice.Inv_Rule)(Value) Then
                     ' if the value is not null , and inst in the db , then throw a db error.
                     Throw New DatabaseNotFoundException(String.Format("INV_RULE #{0} Does Not Exist In Database [Inv_Rule_Check]", Value))
                 End If
@@ -108,7 +108,7 @@ Namespace DD.Invoice
         End Get
     End Property
 
-    Dim _Rule As Invoice.Inv_Rule = Nothing
+    Dim _Rule As Global.melredor.Invoice.Inv_Rule = Nothing
     ''' <summary>
     ''' Kept out of JSON and data-contract output; only ruleno travels, and the object is loaded
     ''' again on demand.
@@ -116,7 +116,7 @@ Namespace DD.Invoice
     <Newtonsoft.Json.JsonIgnore()> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Rule() As Invoice.Inv_Rule
+    Public Overridable ReadOnly Property Rule() As Global.melredor.Invoice.Inv_Rule
         Get
             ' No key means no linked record: Nothing is returned without loading or throwing, even
             ' with AutoLoad off.
@@ -160,9 +160,9 @@ Namespace DD.Invoice
             If Not _Rule Is Nothing AndAlso _Rule.__primarykey = _ruleno Then Exit Sub
         End If
         If cached Then
-            _Rule = _ddcx.LoadCached(Of Invoice.Inv_Rule)(_ruleno)
+            _Rule = _ddcx.LoadCached(Of Global.melredor.Invoice.Inv_Rule)(_ruleno)
         Else
-            _Rule = _ddcx.Load(Of Invoice.Inv_Rule)(_ruleno)
+            _Rule = _ddcx.Load(Of Global.melredor.Invoice.Inv_Rule)(_ruleno)
         End If
         Exit Sub
     End Sub
@@ -171,7 +171,7 @@ Namespace DD.Invoice
     ''' raised only when the key changes, or when the object is cleared and no identical instance
     ''' was loaded.
     ''' </summary>
-    Public Sub setRule(ByVal ob As Invoice.Inv_Rule)
+    Public Sub setRule(ByVal ob As Global.melredor.Invoice.Inv_Rule)
         Dim dummy As Boolean = isloadedRule
         If isloadedRule Then
             If Not Rule Is ob Then
@@ -217,7 +217,7 @@ Namespace DD.Invoice
                 dummy = True
             End If
             If dummy Then
-                If Not _ddx Is Nothing AndAlso Not Value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Stock.Stgroups)(Value) Then
+                If Not _ddx Is Nothing AndAlso Not Value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stgroups)(Value) Then
                     ' if the value is not null , and inst in the db , then throw a db error.
                     Throw New DatabaseNotFoundException(String.Format("STGROUPS #{0} Does Not Exist In Database [Inv_Rule_Check]", Value))
                 End If
@@ -235,11 +235,11 @@ Namespace DD.Invoice
         End Get
     End Property
 
-    Dim _Group As Stock.Stgroups = Nothing
+    Dim _Group As Global.melredor.Stock.Stgroups = Nothing
     <Newtonsoft.Json.JsonIgnore()> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Group() As Stock.Stgroups
+    Public Overridable ReadOnly Property Group() As Global.melredor.Stock.Stgroups
         Get
             If _groupno Is Nothing Then Return Nothing
             If _Group Is Nothing Then
@@ -274,9 +274,9 @@ Namespace DD.Invoice
             If Not _Group Is Nothing AndAlso _Group.__primarykey = _groupno Then Exit Sub
         End If
         If cached Then
-            _Group = _ddcx.LoadCached(Of Stock.Stgroups)(_groupno)
+            _Group = _ddcx.LoadCached(Of Global.melredor.Stock.Stgroups)(_groupno)
         Else
-            _Group = _ddcx.Load(Of Stock.Stgroups)(_groupno)
+            _Group = _ddcx.Load(Of Global.melredor.Stock.Stgroups)(_groupno)
         End If
         Exit Sub
     End Sub
@@ -284,7 +284,7 @@ Namespace DD.Invoice
     ''' Same rules as setRule: no existence check, and a notice only when the key changes or the
     ''' object is cleared.
     ''' </summary>
-    Public Sub setGroup(ByVal ob As Stock.Stgroups)
+    Public Sub setGroup(ByVal ob As Global.melredor.Stock.Stgroups)
         Dim dummy As Boolean = isloadedGroup
         If isloadedGroup Then
             If Not Group Is ob Then
@@ -327,7 +327,7 @@ Namespace DD.Invoice
                 dummy = True
             End If
             If dummy Then
-                If Not _ddx Is Nothing AndAlso Not Value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Stock.Stmaster)(Value) Then
+                If Not _ddx Is Nothing AndAlso Not Value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stmaster)(Value) Then
                     ' if the value is not null , and inst in the db , then throw a db error.
                     Throw New DatabaseNotFoundException(String.Format("STMASTER #{0} Does Not Exist In Database [Inv_Rule_Check]", Value))
                 End If
@@ -345,11 +345,11 @@ Namespace DD.Invoice
         End Get
     End Property
 
-    Dim _Stock As Stock.Stmaster = Nothing
+    Dim _Stock As Global.melredor.Stock.Stmaster = Nothing
     <Newtonsoft.Json.JsonIgnore()> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Stock() As Stock.Stmaster
+    Public Overridable ReadOnly Property Stock() As Global.melredor.Stock.Stmaster
         Get
             If _stockno Is Nothing Then Return Nothing
             If _Stock Is Nothing Then
@@ -384,9 +384,9 @@ Namespace DD.Invoice
             If Not _Stock Is Nothing AndAlso _Stock.__primarykey = _stockno Then Exit Sub
         End If
         If cached Then
-            _Stock = _ddcx.LoadCached(Of Stock.Stmaster)(_stockno)
+            _Stock = _ddcx.LoadCached(Of Global.melredor.Stock.Stmaster)(_stockno)
         Else
-            _Stock = _ddcx.Load(Of Stock.Stmaster)(_stockno)
+            _Stock = _ddcx.Load(Of Global.melredor.Stock.Stmaster)(_stockno)
         End If
         Exit Sub
     End Sub
@@ -394,7 +394,7 @@ Namespace DD.Invoice
     ''' Same rules as setRule: no existence check, and a notice only when the key changes or the
     ''' object is cleared.
     ''' </summary>
-    Public Sub setStock(ByVal ob As Stock.Stmaster)
+    Public Sub setStock(ByVal ob As Global.melredor.Stock.Stmaster)
         Dim dummy As Boolean = isloadedStock
         If isloadedStock Then
             If Not Stock Is ob Then

@@ -262,7 +262,7 @@ Public Overridable Property employeeno() As Integer?
             ' EMPLOYEES must contain the value unless loading, without a context, with a Nothing
             ' value or with __checkForeignExists off.
             If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso
-                Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Employees)(value) Then
+                Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Inv_Till_Employee]", value))
             End If
 
@@ -276,12 +276,12 @@ Public Overridable Property employeeno() As Integer?
 
 End Property
 
-Private _Employee As Employees = Nothing
+Private _Employee As Global.melredor.Employee.Employees = Nothing
 
 	<System.Runtime.Serialization.IgnoreDataMember()> _
     <JsonIgnore()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Employee() As Employees
+    Public Overridable ReadOnly Property Employee() As Global.melredor.Employee.Employees
 		Get
 			' Nothing when no employee is linked. Without __AutoLoad, loadEmployee must be called
 			' first or this throws.
@@ -333,12 +333,12 @@ Private _Employee As Employees = Nothing
         If Not _employeeno Is Nothing Then
 
             ' Keeps the loaded Employee while its key equals _employeeno and reload is False.
-            If Not Me._Employee Is Nothing AndAlso Not reload AndAlso Me._Employee IsNot Nothing AndAlso CType(Me._Employee, Employees).__primarykey = _employeeno Then Exit Sub
+            If Not Me._Employee Is Nothing AndAlso Not reload AndAlso Me._Employee IsNot Nothing AndAlso CType(Me._Employee, Global.melredor.Employee.Employees).__primarykey = _employeeno Then Exit Sub
 
             If cached Then
-                Me._Employee = xdb.LoadCached(Of Employees)(_employeeno)
+                Me._Employee = xdb.LoadCached(Of Global.melredor.Employee.Employees)(_employeeno)
             Else
-                Me._Employee = xdb.Load(Of Employees)(_employeeno)
+                Me._Employee = xdb.Load(Of Global.melredor.Employee.Employees)(_employeeno)
             End If
 
         Else
@@ -347,7 +347,7 @@ Private _Employee As Employees = Nothing
 
     End Sub
 
-    Public Sub setEmployee(ByVal ob As Employees)
+    Public Sub setEmployee(ByVal ob As Global.melredor.Employee.Employees)
 
       Dim changed As Boolean
       
@@ -370,10 +370,10 @@ Private _Employee As Employees = Nothing
           _employeeno = Nothing
       Else
           ' Same key, no event. For example, swapping in another copy of employee 12 stays silent.
-          If _employeeno IsNot Nothing AndAlso _employeeno = CType(ob, Employees).__primarykey Then
+          If _employeeno IsNot Nothing AndAlso _employeeno = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
           changed = False
         Else
-            _employeeno = Convert.ToInt32(CType(ob, Employees).__primarykey)
+            _employeeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
         changed = True
       End If
     End If 

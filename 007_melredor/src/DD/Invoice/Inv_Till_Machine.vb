@@ -269,7 +269,7 @@ Public Overridable Property machineno() As Integer?
             ' Same skip rules as the till check: loading, no context, Nothing value, or
             ' __checkForeignExists off.
             If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso
-                Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of C_Computerclients)(value) Then
+                Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Computerclients)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("C_COMPUTERCLIENTS #{0} Does Not Exist In Database [Inv_Till_Machine]", value))
             End If
 
@@ -283,12 +283,12 @@ Public Overridable Property machineno() As Integer?
 
 End Property
 
-Private _Machine As C_Computerclients = Nothing
+Private _Machine As Global.melredor.Common.C_Computerclients = Nothing
 
 	<System.ComponentModel.Browsable(True)> _
 	<System.Runtime.Serialization.IgnoreDataMember()> _
     <JsonIgnore()> _
-    Public Overridable ReadOnly Property Machine() As C_Computerclients
+    Public Overridable ReadOnly Property Machine() As Global.melredor.Common.C_Computerclients
 		Get
 			' Nothing when no machine is linked. Without __AutoLoad the object must be loaded
 			' first, or this throws.
@@ -340,12 +340,12 @@ Private _Machine As C_Computerclients = Nothing
         If Not _machineno Is Nothing Then
 
             ' Reuses the loaded Machine only while its key equals _machineno and reload is False.
-            If Not Me._Machine Is Nothing AndAlso Not reload AndAlso Me._Machine IsNot Nothing AndAlso CType(Me._Machine, C_Computerclients).__primarykey = _machineno Then Exit Sub
+            If Not Me._Machine Is Nothing AndAlso Not reload AndAlso Me._Machine IsNot Nothing AndAlso CType(Me._Machine, Global.melredor.Common.C_Computerclients).__primarykey = _machineno Then Exit Sub
 
             If cached Then
-                Me._Machine = xdb.LoadCached(Of C_Computerclients)(_machineno)
+                Me._Machine = xdb.LoadCached(Of Global.melredor.Common.C_Computerclients)(_machineno)
             Else
-                Me._Machine = xdb.Load(Of C_Computerclients)(_machineno)
+                Me._Machine = xdb.Load(Of Global.melredor.Common.C_Computerclients)(_machineno)
             End If
 
         Else
@@ -354,7 +354,7 @@ Private _Machine As C_Computerclients = Nothing
 
     End Sub
 
-    Public Sub setMachine(ByVal ob As C_Computerclients)
+    Public Sub setMachine(ByVal ob As Global.melredor.Common.C_Computerclients)
 
       Dim changed As Boolean
       
@@ -377,10 +377,10 @@ Private _Machine As C_Computerclients = Nothing
       If ob Is Nothing Then
           _machineno = Nothing
       Else
-          If _machineno IsNot Nothing AndAlso _machineno = CType(ob, C_Computerclients).__primarykey Then
+          If _machineno IsNot Nothing AndAlso _machineno = CType(ob, Global.melredor.Common.C_Computerclients).__primarykey Then
           changed = False
         Else
-            _machineno = Convert.ToInt32(CType(ob, C_Computerclients).__primarykey)
+            _machineno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Computerclients).__primarykey)
         changed = True
       End If
     End If 

@@ -559,7 +559,7 @@ Partial Public Class Jobcard : Inherits DDbase
                 If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
                     ' This throws before any field is touched, so on failure the old key and
                     ' cached bin stay in place.
-                    If Not _ddx.Exists(Of Stock.Stbinlocations)(Value) Then Throw New DatabaseNotFoundException(String.Format("STBINLOCATIONS #{0} Does Not Exist In Database [Jobcard]", Value))
+                    If Not _ddx.Exists(Of Global.melredor.Stock.Stbinlocations)(Value) Then Throw New DatabaseNotFoundException(String.Format("STBINLOCATIONS #{0} Does Not Exist In Database [Jobcard]", Value))
                 End If
                 ' The cached bin is dropped before the key changes, so Bin never returns the
                 ' object for the previous id.
@@ -577,7 +577,7 @@ Partial Public Class Jobcard : Inherits DDbase
     <Browsable(True)>
     <IgnoreDataMember()>
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Bin As Stock.Stbinlocations
+    Public Overridable ReadOnly Property Bin As Global.melredor.Stock.Stbinlocations
         Get
             ' With no key this returns Nothing and no load is attempted.
             If Not _binno.HasValue Then Return Nothing
@@ -647,16 +647,16 @@ Partial Public Class Jobcard : Inherits DDbase
             End If
         End If
         If cached Then
-            _Bin = ddx.LoadCached(Of Stock.Stbinlocations)(_binno)
+            _Bin = ddx.LoadCached(Of Global.melredor.Stock.Stbinlocations)(_binno)
         Else
-            _Bin = ddx.Load(Of Stock.Stbinlocations)(_binno)
+            _Bin = ddx.Load(Of Global.melredor.Stock.Stbinlocations)(_binno)
         End If
     End Sub
     ''' <summary>
     ''' This sets the object and the key together. It bypasses PropertyModify and the existence
     ''' check, and takes the key from ob.__primarykey.
     ''' </summary>
-    Public Sub setBin(ob As Stock.Stbinlocations)
+    Public Sub setBin(ob As Global.melredor.Stock.Stbinlocations)
         Dim changing As Boolean
         ' When a bin is cached, change starts as reference inequality; otherwise it is assumed.
         If isloadedBin() Then
@@ -726,7 +726,7 @@ Partial Public Class Jobcard : Inherits DDbase
             If changing Then
                 If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
                     ' This throws before any field changes, leaving the old link intact.
-                    If Not _ddx.Exists(Of Jobcard_.Jobcard)(Value) Then Throw New DatabaseNotFoundException(String.Format("JOBCARD #{0} Does Not Exist In Database [Jobcard]", Value))
+                    If Not _ddx.Exists(Of Global.melredor.Jobcard_.Jobcard)(Value) Then Throw New DatabaseNotFoundException(String.Format("JOBCARD #{0} Does Not Exist In Database [Jobcard]", Value))
                 End If
                 ' The cached job card is dropped before the key changes so it cannot point at the
                 ' old id.
@@ -744,7 +744,7 @@ Partial Public Class Jobcard : Inherits DDbase
     <Browsable(True)>
     <JsonIgnore()>
     <IgnoreDataMember()>
-    Public Overridable ReadOnly Property Comeback_Of As Jobcard_.Jobcard
+    Public Overridable ReadOnly Property Comeback_Of As Global.melredor.Jobcard_.Jobcard
         Get
             If Not _comeback_ofno.HasValue Then Return Nothing
             If _Comeback_Of Is Nothing Then ' not already loaded
@@ -804,16 +804,16 @@ Partial Public Class Jobcard : Inherits DDbase
             End If
         End If
         If cached Then
-            _Comeback_Of = ddx.LoadCached(Of Jobcard_.Jobcard)(_comeback_ofno)
+            _Comeback_Of = ddx.LoadCached(Of Global.melredor.Jobcard_.Jobcard)(_comeback_ofno)
         Else
-            _Comeback_Of = ddx.Load(Of Jobcard_.Jobcard)(_comeback_ofno)
+            _Comeback_Of = ddx.Load(Of Global.melredor.Jobcard_.Jobcard)(_comeback_ofno)
         End If
     End Sub
     ''' <summary>
     ''' Same rules as setBin. It bypasses PropertyModify and the existence check, and an unchanged
     ''' key raises no notification.
     ''' </summary>
-    Public Sub setComeback_Of(ob As Jobcard_.Jobcard)
+    Public Sub setComeback_Of(ob As Global.melredor.Jobcard_.Jobcard)
         Dim changing As Boolean
         If isloadedComeback_Of() Then
             changing = (Comeback_Of IsNot ob)
@@ -857,7 +857,7 @@ Partial Public Class Jobcard : Inherits DDbase
             If changing Then
                 If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
                     ' This throws before any field changes, leaving the old account link intact.
-                    If Not _ddx.Exists(Of GL.Glaccount)(Value) Then Throw New DatabaseNotFoundException(String.Format("GLACCOUNT #{0} Does Not Exist In Database [Jobcard]", Value))
+                    If Not _ddx.Exists(Of Global.melredor.GL.Glaccount)(Value) Then Throw New DatabaseNotFoundException(String.Format("GLACCOUNT #{0} Does Not Exist In Database [Jobcard]", Value))
                 End If
                 ' The cached account is dropped before the key changes.
                 _Directbank_Bankglacc = Nothing 'clear _ob
@@ -874,7 +874,7 @@ Partial Public Class Jobcard : Inherits DDbase
     <Browsable(True)>
     <IgnoreDataMember()>
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Directbank_Bankglacc As GL.Glaccount
+    Public Overridable ReadOnly Property Directbank_Bankglacc As Global.melredor.GL.Glaccount
         Get
             If Not _directbank_bankglaccno.HasValue Then Return Nothing
             If _Directbank_Bankglacc Is Nothing Then ' not already loaded
@@ -933,9 +933,9 @@ Partial Public Class Jobcard : Inherits DDbase
             End If
         End If
         If cached Then
-            _Directbank_Bankglacc = ddx.LoadCached(Of GL.Glaccount)(_directbank_bankglaccno)
+            _Directbank_Bankglacc = ddx.LoadCached(Of Global.melredor.GL.Glaccount)(_directbank_bankglaccno)
         Else
-            _Directbank_Bankglacc = ddx.Load(Of GL.Glaccount)(_directbank_bankglaccno)
+            _Directbank_Bankglacc = ddx.Load(Of Global.melredor.GL.Glaccount)(_directbank_bankglaccno)
         End If
     End Sub
 #End Region

@@ -5,7 +5,7 @@ Imports melredor.DD.Invoice
 
 Namespace DD.Jobcard_
     Partial Public Class Jobcard
-        Inherits DD.DDbase
+        Inherits DDbase
 
         ''' <summary>
         ''' Navigation objects are excluded from both DataContract and Json serialization. Only the

@@ -25,7 +25,7 @@ Inherits DDbase
 ''' Links a Glaccount as the direct bank account and keeps _directbank_bankglaccno equal to its
 ''' primary key.
 ''' </summary>
-Public Sub setDirectbank_Bankglacc(ob As Glaccount)
+Public Sub setDirectbank_Bankglacc(ob As Global.melredor.GL.Glaccount)
     Dim _changed As Boolean
     If isloadedDirectbank_Bankglacc() Then
         ' Objects are compared by reference. A separate but equal object counts as a change here
@@ -127,7 +127,7 @@ Public Overridable Property taxsystemno () As System.Nullable(Of Integer)
             If Not _ddx Is Nothing Then
                 ' The lookup runs only for a new non-empty key, outside loading, with
                 ' __checkForeignExists set. While loading, unknown keys are accepted.
-                If Not value Is Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of C_Tax_System)(value) Then
+                If Not value Is Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Tax_System)(value) Then
                     ' Thrown before any field is touched, so a rejected key leaves the key and the
                     ' cached object as they were.
                     Throw New DatabaseNotFoundException(String.Format("C_TAX_SYSTEM #{0} Does Not Exist In Database [Jobcard]", value))
@@ -154,7 +154,7 @@ End Property
 <Browsable(True)>
 <JsonIgnore()>
 <IgnoreDataMember()>
-Public Overridable ReadOnly Property Taxsystem() As C_Tax_System
+Public Overridable ReadOnly Property Taxsystem() As Global.melredor.Common.C_Tax_System
 	Get
         ' An empty key returns Nothing without touching the context, even when auto-load is off.
         If Not _taxsystemno.HasValue Then Return Nothing
@@ -212,9 +212,9 @@ Public Sub loadTaxsystem(Optional ByVal reload As Boolean = False, Optional cach
     If _Taxsystem Is Nothing OrElse reload OrElse _Taxsystem.__primarykey <> _taxsystemno Then
         ' When both reload and cached are True, the record still comes from LoadCached.
         If cached Then
-			_Taxsystem = _tmp_ddx.LoadCached(Of C_Tax_System)(_taxsystemno)
+			_Taxsystem = _tmp_ddx.LoadCached(Of Global.melredor.Common.C_Tax_System)(_taxsystemno)
 		Else
-			_Taxsystem = _tmp_ddx.Load(Of C_Tax_System)(_taxsystemno)
+			_Taxsystem = _tmp_ddx.Load(Of Global.melredor.Common.C_Tax_System)(_taxsystemno)
 		End If
     End If
 End Sub
@@ -223,7 +223,7 @@ End Sub
 ''' Same rules as setDirectbank_Bankglacc: reference comparison first, then no change is reported
 ''' when the key already matches.
 ''' </summary>
-Public Sub setTaxsystem(ob As C_Tax_System)
+Public Sub setTaxsystem(ob As Global.melredor.Common.C_Tax_System)
     Dim _changed As Boolean
     If isloadedTaxsystem() Then
         If Me.Taxsystem IsNot ob Then _changed = True Else _changed = False
@@ -334,7 +334,7 @@ Public Overridable Property sending_warehouseno () As System.Nullable(Of Integer
             If Not _ddx Is Nothing Then
                 ' Skipped while loading or when __checkForeignExists is off, so a missing
                 ' warehouse is accepted then.
-                If Not value Is Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Stock_Warehouse)(value) Then
+                If Not value Is Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stock_Warehouse)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [Jobcard]", value))
                 End If
             End If
@@ -353,7 +353,7 @@ End Property
 <Browsable(True)>
 <JsonIgnore()>
 <IgnoreDataMember()>
-Public Overridable ReadOnly Property Sending_Warehouse() As Stock_Warehouse
+Public Overridable ReadOnly Property Sending_Warehouse() As Global.melredor.Stock.Stock_Warehouse
 	Get
         ' Same read rules as Taxsystem: an empty key gives Nothing, and an unloaded object throws
         ' unless auto-load is on.
@@ -398,9 +398,9 @@ Public Sub loadSending_Warehouse(Optional ByVal reload As Boolean = False, Optio
     ' another key.
     If _Sending_Warehouse Is Nothing OrElse reload OrElse _Sending_Warehouse.__primarykey <> _sending_warehouseno Then
         If cached Then
-			_Sending_Warehouse = _tmp_ddx.LoadCached(Of Stock_Warehouse)(_sending_warehouseno)
+			_Sending_Warehouse = _tmp_ddx.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(_sending_warehouseno)
 		Else
-			_Sending_Warehouse = _tmp_ddx.Load(Of Stock_Warehouse)(_sending_warehouseno)
+			_Sending_Warehouse = _tmp_ddx.Load(Of Global.melredor.Stock.Stock_Warehouse)(_sending_warehouseno)
 		End If
     End If
 End Sub
@@ -408,7 +408,7 @@ End Sub
 ''' <summary>
 ''' Reference comparison first; no change is reported when the key already equals ob's primary key.
 ''' </summary>
-Public Sub setSending_Warehouse(ob As Stock_Warehouse)
+Public Sub setSending_Warehouse(ob As Global.melredor.Stock.Stock_Warehouse)
     Dim _changed As Boolean
     If isloadedSending_Warehouse() Then
         If Me.Sending_Warehouse IsNot ob Then _changed = True Else _changed = False
@@ -662,7 +662,7 @@ Public Overridable Property auditno () As System.Nullable(Of Integer)
             If Not _ddx Is Nothing Then
                 ' Skipped while loading or when __checkForeignExists is off. Otherwise an unknown
                 ' C_AUDIT_TRAIL key throws before any field changes.
-                If Not value Is Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of C_Audit_Trail)(value) Then
+                If Not value Is Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Audit_Trail)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("C_AUDIT_TRAIL #{0} Does Not Exist In Database [Jobcard]", value))
                 End If
             End If
@@ -681,7 +681,7 @@ End Property
 <Browsable(True)>
 <JsonIgnore()>
 <IgnoreDataMember()>
-Public Overridable ReadOnly Property Audit() As C_Audit_Trail
+Public Overridable ReadOnly Property Audit() As Global.melredor.Common.C_Audit_Trail
 	Get
         ' An empty key gives Nothing. A set key with nothing loaded throws unless auto-load is on.
         If Not _auditno.HasValue Then Return Nothing
@@ -725,9 +725,9 @@ Public Sub loadAudit(Optional ByVal reload As Boolean = False, Optional cached A
     ' key.
     If _Audit Is Nothing OrElse reload OrElse _Audit.__primarykey <> _auditno Then
         If cached Then
-			_Audit = _tmp_ddx.LoadCached(Of C_Audit_Trail)(_auditno)
+			_Audit = _tmp_ddx.LoadCached(Of Global.melredor.Common.C_Audit_Trail)(_auditno)
 		Else
-			_Audit = _tmp_ddx.Load(Of C_Audit_Trail)(_auditno)
+			_Audit = _tmp_ddx.Load(Of Global.melredor.Common.C_Audit_Trail)(_auditno)
 		End If
     End If
 End Sub
@@ -735,7 +735,7 @@ End Sub
 ''' <summary>
 ''' Same rules as setTaxsystem: no change is reported when the key already matches ob's primary key.
 ''' </summary>
-Public Sub setAudit(ob As C_Audit_Trail)
+Public Sub setAudit(ob As Global.melredor.Common.C_Audit_Trail)
     Dim _changed As Boolean
     If isloadedAudit() Then
         If Me.Audit IsNot ob Then _changed = True Else _changed = False
@@ -788,7 +788,7 @@ Public Overridable Property internal_glaccno () As System.Nullable(Of Integer)
             If Not _ddx Is Nothing Then
                 ' Checked against GLACCOUNT only outside loading and with __checkForeignExists
                 ' set.
-                If Not value Is Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Glaccount)(value) Then
+                If Not value Is Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.GL.Glaccount)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("GLACCOUNT #{0} Does Not Exist In Database [Jobcard]", value))
                 End If
             End If
@@ -807,7 +807,7 @@ End Property
 <Browsable(True)>
 <JsonIgnore()>
 <IgnoreDataMember()>
-Public Overridable ReadOnly Property Internal_Glacc() As Glaccount
+Public Overridable ReadOnly Property Internal_Glacc() As Global.melredor.GL.Glaccount
 	Get
         ' An empty key gives Nothing. A set key with nothing loaded throws unless auto-load is on.
         If Not _internal_glaccno.HasValue Then Return Nothing
@@ -851,9 +851,9 @@ Public Sub loadInternal_Glacc(Optional ByVal reload As Boolean = False, Optional
     ' key.
     If _Internal_Glacc Is Nothing OrElse reload OrElse _Internal_Glacc.__primarykey <> _internal_glaccno Then
         If cached Then
-			_Internal_Glacc = _tmp_ddx.LoadCached(Of Glaccount)(_internal_glaccno)
+			_Internal_Glacc = _tmp_ddx.LoadCached(Of Global.melredor.GL.Glaccount)(_internal_glaccno)
 		Else
-			_Internal_Glacc = _tmp_ddx.Load(Of Glaccount)(_internal_glaccno)
+			_Internal_Glacc = _tmp_ddx.Load(Of Global.melredor.GL.Glaccount)(_internal_glaccno)
 		End If
     End If
 End Sub
@@ -861,7 +861,7 @@ End Sub
 ''' <summary>
 ''' Same rules as setTaxsystem: no change is reported when the key already matches ob's primary key.
 ''' </summary>
-Public Sub setInternal_Glacc(ob As Glaccount)
+Public Sub setInternal_Glacc(ob As Global.melredor.GL.Glaccount)
     Dim _changed As Boolean
     If isloadedInternal_Glacc() Then
         If Me.Internal_Glacc IsNot ob Then _changed = True Else _changed = False
@@ -968,7 +968,7 @@ Public Overridable Property inv_3rdparty_financeno () As System.Nullable(Of Inte
             If Not _ddx Is Nothing Then
                 ' Checked against INV_3RDPARTY_FINANCE only outside loading and with
                 ' __checkForeignExists set. A failure leaves the key unchanged.
-                If Not value Is Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Inv_3Rdparty_Finance)(value) Then
+                If Not value Is Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Invoice.Inv_3Rdparty_Finance)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("INV_3RDPARTY_FINANCE #{0} Does Not Exist In Database [Jobcard]", value))
                 End If
             End If

@@ -64,35 +64,35 @@ Partial Public Class Jobcard
     Private _amount_cash As Decimal
     Private _amountfixed As Decimal
     Private _branchno As System.Nullable(Of Int32)
-    Private _Branch As Common.C_Branches = Nothing
+    Private _Branch As Global.melredor.Common.C_Branches = Nothing
     Private _change As Decimal
     Private _checkbyno As System.Nullable(Of Int32)
-    Private _Checkby As Employee.Employees = Nothing
+    Private _Checkby As Global.melredor.Employee.Employees = Nothing
     Private _completed As Boolean
     Private _contact As String
     Private _contact_telno As String
     Private _contact_email As String
     Private _counterreading As Decimal
     Private _custno As System.Nullable(Of Int32)
-    Private _Cust As Customer.Dbmaster = Nothing
+    Private _Cust As Global.melredor.Customer.Dbmaster = Nothing
     Private _customer_address As String
     Private _customer_vatno As String
     Private _customer_name As String
     Private _customerserviceitemno As System.Nullable(Of Int32)
-    Private _Customerserviceitem As Customer.Db_Serviceitems = Nothing
+    Private _Customerserviceitem As Global.melredor.Customer.Db_Serviceitems = Nothing
     Private _dateclientfetch As System.Nullable(Of DateTime)
     Private _datecompleted As System.Nullable(Of DateTime)
     Private _datein As System.Nullable(Of DateTime)
     Private _datestart As System.Nullable(Of DateTime)
     Private _editdate As System.Nullable(Of DateTime)
     Private _employeeno As System.Nullable(Of Int32)
-    Private _Employee As Employee.Employees = Nothing
+    Private _Employee As Global.melredor.Employee.Employees = Nothing
     Private _exported As Int32
     Private _grvno As System.Nullable(Of Int32)
-    Private _Grv As Stock.St_Goods_Receiving = Nothing
+    Private _Grv As Global.melredor.Stock.St_Goods_Receiving = Nothing
     Private _internaljob As Boolean
     Private _invoiceno As System.Nullable(Of Int32)
-    Private _Invoice As Invoice.Inv_Invoice = Nothing
+    Private _Invoice As Global.melredor.Invoice.Inv_Invoice = Nothing
     Private _istemplate As Boolean
     Private _jobcardtype As String
     Private _memo As String
@@ -101,24 +101,24 @@ Partial Public Class Jobcard
     Private _note2 As String
     Private _orderclient As String
     Private _projectno As System.Nullable(Of Int32)
-    Private _Project As Common.C_Projects = Nothing
+    Private _Project As Global.melredor.Common.C_Projects = Nothing
     Private _quoteno As System.Nullable(Of Int32)
-    Private _Quote As Quote.Quote = Nothing
+    Private _Quote As Global.melredor.Quote.Quote = Nothing
     Private _serverno As Int32
     Private _serviceenquiry As Boolean
     Private _statusno As System.Nullable(Of Int32)
-    Private _Status As Jobcard_.Jobstatus = Nothing
+    Private _Status As Global.melredor.Jobcard_.Jobstatus = Nothing
     Private _technicianno As System.Nullable(Of Int32)
-    Private _Technician As Employee.Employees = Nothing
+    Private _Technician As Global.melredor.Employee.Employees = Nothing
     Private _timepromised As System.Nullable(Of DateTime)
     Private _timetableno As Int32
     Private _total_exc As Decimal
     Private _total_inc As Decimal
     Private _total_tax As Decimal
     Private _typeno As System.Nullable(Of Int32)
-    Private _Type As Jobcard_.Jobtypes = Nothing
+    Private _Type As Global.melredor.Jobcard_.Jobtypes = Nothing
     Private _usereditno As System.Nullable(Of Int32)
-    Private _Useredit As Employee.Employees = Nothing
+    Private _Useredit As Global.melredor.Employee.Employees = Nothing
     Private _amount_cheque As Decimal
     Private _amount_creditcard As Decimal
     Private _amount_debitcard As Decimal
@@ -136,19 +136,19 @@ Partial Public Class Jobcard
     Private _rounding As Decimal
     Private _cancelled As Boolean
     Private _binno As System.Nullable(Of Int32)
-    Private _Bin As Stock.Stbinlocations = Nothing
+    Private _Bin As Global.melredor.Stock.Stbinlocations = Nothing
     Private _is_ready_for_collection As Boolean
     Private _comeback_ofno As System.Nullable(Of Int32)
-    Private _Comeback_Of As Jobcard_.Jobcard = Nothing
+    Private _Comeback_Of As Global.melredor.Jobcard_.Jobcard = Nothing
     Private _directbank_bankglaccno As System.Nullable(Of Int32)
-    Private _Directbank_Bankglacc As GL.Glaccount = Nothing
+    Private _Directbank_Bankglacc As Global.melredor.GL.Glaccount = Nothing
     Private _estimated_hours_labour As Decimal
     Private _taxsystemno As System.Nullable(Of Int32)
-    Private _Taxsystem As Common.C_Tax_System = Nothing
+    Private _Taxsystem As Global.melredor.Common.C_Tax_System = Nothing
     Private _use_freehand_detail As Boolean
     Private _freehand_detail_description As String
     Private _sending_warehouseno As System.Nullable(Of Int32)
-    Private _Sending_Warehouse As Stock.Stock_Warehouse = Nothing
+    Private _Sending_Warehouse As Global.melredor.Stock.Stock_Warehouse = Nothing
     Private _custom_str_1 As String
     Private _custom_str_2 As String
     Private _custom_str_3 As String
@@ -156,26 +156,26 @@ Partial Public Class Jobcard
     Private _custom_bool_1 As Boolean
     Private _custom_bool_2 As Boolean
     Private _auditno As System.Nullable(Of Int32)
-    Private _Audit As Common.C_Audit_Trail = Nothing
+    Private _Audit As Global.melredor.Common.C_Audit_Trail = Nothing
     Private _internal_glaccno As System.Nullable(Of Int32)
-    Private _Internal_Glacc As GL.Glaccount = Nothing
+    Private _Internal_Glacc As Global.melredor.GL.Glaccount = Nothing
     Private _customer_delivery_address As String
     Private _is_deposit_paid As Boolean
     Private _inv_3rdparty_financeno As System.Nullable(Of Int32)
-    Private _Inv_3Rdparty_Finance As Invoice.Inv_3Rdparty_Finance = Nothing
+    Private _Inv_3Rdparty_Finance As Global.melredor.Invoice.Inv_3Rdparty_Finance = Nothing
     Private _signature_image As Byte()
     Private _signature_data As String
     Private _can_be_fulfilled As Boolean
     Private _paidbyno As System.Nullable(Of Int32)
-    Private _Paidby As Customer.Dbmaster = Nothing
+    Private _Paidby As Global.melredor.Customer.Dbmaster = Nothing
     Private _due_date As System.Nullable(Of DateTime)
     Private _allow_belowminstgroupmarkup As Boolean
     Private _customer_billing_addressno As System.Nullable(Of Int32)
-    Private _Customer_Billing_Address As Customer.Dbmasteraddress = Nothing
+    Private _Customer_Billing_Address As Global.melredor.Customer.Dbmasteraddress = Nothing
     Private _customer_delivery_addressno As System.Nullable(Of Int32)
-    Private _Customer_Delivery_Address_Object As Customer.Dbmasteraddress = Nothing
+    Private _Customer_Delivery_Address_Object As Global.melredor.Customer.Dbmasteraddress = Nothing
     Private _rep2no As System.Nullable(Of Int32)
-    Private _Rep2 As Employee.Employees = Nothing
+    Private _Rep2 As Global.melredor.Employee.Employees = Nothing
     Private _deposit_amount_paid As Decimal
     <DataMemberAttribute()> _
     Public Overridable Property jobno() As Integer
@@ -324,7 +324,7 @@ Partial Public Class Jobcard
                 ' to null is never checked.
                 If Not _ddx Is Nothing AndAlso Value.HasValue AndAlso Not _ddx._loading Then
                     'ensure foreign key exists
-                    If __checkForeignExists AndAlso Not _ddx.Exists(Of Common.C_Branches)(Value) Then
+                    If __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Branches)(Value) Then
                         ' The throw comes before any field is written, so a failed check leaves
                         ' the old key, the loaded branch and the change state as they were.
                         Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [Jobcard]", Value))
@@ -427,7 +427,7 @@ Partial Public Class Jobcard
     ''' zero-to-null rule, PropertyModify and the foreign key existence check, but it still reports
     ''' the change under the key name "branchno".
     ''' </summary>
-    Public Sub setBranch(ByVal ob As Common.C_Branches)
+    Public Sub setBranch(ByVal ob As Global.melredor.Common.C_Branches)
         Dim isChanged As Boolean
         ' A first guess at the change is made by object identity, and the key comparison below can
         ' override it. Passing Nothing always reports a change, even when the key was already
@@ -520,7 +520,7 @@ Partial Public Class Jobcard
                 ' and a failure leaves the stored key untouched.
                 If Not _ddx Is Nothing AndAlso Value.HasValue AndAlso Not _ddx._loading Then
                     'ensure foreign key exists
-                    If __checkForeignExists AndAlso Not _ddx.Exists(Of Employee.Employees)(Value) Then
+                    If __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Employee.Employees)(Value) Then
                         Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Jobcard]", Value))
                     End If
                 End If
@@ -611,7 +611,7 @@ Partial Public Class Jobcard
     ''' This sets the object and key without the existence check or PropertyModify, and it raises
     ''' the change as "checkbyno". The same key on a different instance raises no change.
     ''' </summary>
-    Public Sub setCheckby(ByVal ob As Employee.Employees)
+    Public Sub setCheckby(ByVal ob As Global.melredor.Employee.Employees)
         Dim isChanged As Boolean
         If isloadedCheckby() Then
             If Not Object.ReferenceEquals(Checkby, ob) Then
@@ -821,7 +821,7 @@ Partial Public Class Jobcard
                 ' and __checkForeignExists on. A failure throws before _custno changes.
                 If Not _ddx Is Nothing AndAlso Value.HasValue AndAlso Not _ddx._loading Then
                     'ensure foreign key exists
-                    If __checkForeignExists AndAlso Not _ddx.Exists(Of Customer.Dbmaster)(Value) Then
+                    If __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Customer.Dbmaster)(Value) Then
                         Throw New DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [Jobcard]", Value))
                     End If
                 End If
@@ -912,7 +912,7 @@ Partial Public Class Jobcard
     ''' This sets the customer object and key without the existence check. It does not refresh
     ''' customer_name, customer_address or customer_vatno, which keep their own values.
     ''' </summary>
-    Public Sub setCust(ByVal ob As Customer.Dbmaster)
+    Public Sub setCust(ByVal ob As Global.melredor.Customer.Dbmaster)
         Dim isChanged As Boolean
         If isloadedCust() Then
             If Not Object.ReferenceEquals(Cust, ob) Then

@@ -83,7 +83,7 @@ Public Class Jobcard_Image
                 ' The existence check runs only when a data context is attached, the key is not
                 ' Nothing, no load is in progress and __checkForeignExists is on. It throws before
                 ' any field changes, so the old key and the loaded Jobcard both stay.
-                If Not _ddx Is Nothing AndAlso Value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Jobcard)(Value) Then Throw New DatabaseNotFoundException(String.Format("JOBCARD #{0} Does Not Exist In Database [Jobcard_Image]", Value))
+                If Not _ddx Is Nothing AndAlso Value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Jobcard_.Jobcard)(Value) Then Throw New DatabaseNotFoundException(String.Format("JOBCARD #{0} Does Not Exist In Database [Jobcard_Image]", Value))
                 ' Drop the loaded Jobcard so the getter can't return the record for the old key.
                 _Jobcard = Nothing
                 _jobcardno = Value
@@ -96,7 +96,7 @@ Public Class Jobcard_Image
     <System.ComponentModel.Browsable(True)> _
     <IgnoreDataMember()> _
     <JsonIgnore()> _
-    Public Overridable ReadOnly Property Jobcard() As Jobcard
+    Public Overridable ReadOnly Property Jobcard() As Global.melredor.Jobcard_.Jobcard
         Get
             ' With no key this returns Nothing. With a key but nothing loaded, it loads when
             ' __AutoLoad is on and throws otherwise.
@@ -156,9 +156,9 @@ Public Class Jobcard_Image
                 End If
 reload:
                 If cached Then
-                    _Jobcard = .LoadCached(Of Jobcard)(_jobcardno)
+                    _Jobcard = .LoadCached(Of Global.melredor.Jobcard_.Jobcard)(_jobcardno)
                 Else
-                    _Jobcard = .Load(Of Jobcard)(_jobcardno)
+                    _Jobcard = .Load(Of Global.melredor.Jobcard_.Jobcard)(_jobcardno)
                 End If
             End If
         End With
@@ -168,7 +168,7 @@ reload:
     ''' PropertyModify or existence check runs. A change is raised for a new key, but another
     ''' instance with the same key raises none.
     ''' </summary>
-    Public Sub setJobcard(ByVal ob As Jobcard)
+    Public Sub setJobcard(ByVal ob As Global.melredor.Jobcard_.Jobcard)
         Dim __IsChanged As Boolean
         If isloadedJobcard() Then
             If Jobcard IsNot ob Then __IsChanged = True Else __IsChanged = False
@@ -208,7 +208,7 @@ reload:
             If __IsChanged Then
                 ' The image is checked under the same conditions as jobcardno. A failure leaves
                 ' the old key and the loaded Docimg in place.
-                If Not _ddx Is Nothing AndAlso Value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of C_Document_Image)(Value) Then Throw New DatabaseNotFoundException(String.Format("C_DOCUMENT_IMAGE #{0} Does Not Exist In Database [Jobcard_Image]", Value))
+                If Not _ddx Is Nothing AndAlso Value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Document_Image)(Value) Then Throw New DatabaseNotFoundException(String.Format("C_DOCUMENT_IMAGE #{0} Does Not Exist In Database [Jobcard_Image]", Value))
                 _Docimg = Nothing
                 _docimgno = Value
                 PropertyHasChanged("docimgno")
@@ -220,7 +220,7 @@ reload:
     <System.ComponentModel.Browsable(True)> _
     <IgnoreDataMember()> _
     <JsonIgnore()> _
-    Public Overridable ReadOnly Property Docimg() As C_Document_Image
+    Public Overridable ReadOnly Property Docimg() As Global.melredor.Common.C_Document_Image
         Get
             If Not _docimgno Is Nothing Then
                 If _Docimg Is Nothing Then
@@ -275,9 +275,9 @@ reload:
                 End If
 reload:
                 If cached Then
-                    _Docimg = .LoadCached(Of C_Document_Image)(_docimgno)
+                    _Docimg = .LoadCached(Of Global.melredor.Common.C_Document_Image)(_docimgno)
                 Else
-                    _Docimg = .Load(Of C_Document_Image)(_docimgno)
+                    _Docimg = .Load(Of Global.melredor.Common.C_Document_Image)(_docimgno)
                 End If
             End If
         End With
@@ -286,7 +286,7 @@ reload:
     ''' Same rules as setJobcard: there is no existence check, and no change is raised when ob
     ''' carries the current key.
     ''' </summary>
-    Public Sub setDocimg(ByVal ob As C_Document_Image)
+    Public Sub setDocimg(ByVal ob As Global.melredor.Common.C_Document_Image)
         Dim __IsChanged As Boolean
         If isloadedDocimg() Then
             If Docimg IsNot ob Then __IsChanged = True Else __IsChanged = False

@@ -260,7 +260,7 @@ Namespace DD.Jobcard_
 	End Property
 
 	' FK to JOBCARD
-	Private _Job As Jobcard = Nothing
+	Private _Job As Global.melredor.Jobcard_.Jobcard = Nothing
 
     Private _jobno As Integer? ' int
     <DataMember> Public Overridable Property jobno As Integer?
@@ -291,7 +291,7 @@ Namespace DD.Jobcard_
 				' It is skipped during loading, without a context, when the key is cleared, or
 				' when __checkForeignExists is off.
 				If (Me._ddx IsNot Nothing) AndAlso value.HasValue AndAlso Not Me._ddx._loading And Me.__checkForeignExists Then
-						If Not _ddx.Exists(Of Jobcard)(value) Then
+						If Not _ddx.Exists(Of Global.melredor.Jobcard_.Jobcard)(value) Then
 							Throw New DatabaseNotFoundException(String.Format("JOBCARD #{0} Does Not Exist In Database [Jobdetails]", value))
 						End If
 					End If
@@ -308,7 +308,7 @@ Namespace DD.Jobcard_
     ''' Lazy navigation to the Jobcard. It returns Nothing when jobno is empty. It is left out of
     ''' JSON and data-contract output; only jobno is serialised.
     ''' </summary>
-    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Job As Jobcard
+    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Job As Global.melredor.Jobcard_.Jobcard
 	  Get
 			If Not _jobno.HasValue Then
 				Return Nothing
@@ -392,9 +392,9 @@ Namespace DD.Jobcard_
 	  	If cached Then
 	  		' Whatever LoadCached or Load returns is stored, including Nothing, so a missing row
 	  		' leaves Job as Nothing.
-	  		_Job = _db.LoadCached(Of Jobcard)(_jobno)
+	  		_Job = _db.LoadCached(Of Global.melredor.Jobcard_.Jobcard)(_jobno)
 	  	Else
-	  		_Job = _db.Load(Of Jobcard)(_jobno)
+	  		_Job = _db.Load(Of Global.melredor.Jobcard_.Jobcard)(_jobno)
 	  	End If
 
     End Sub
@@ -404,7 +404,7 @@ Namespace DD.Jobcard_
     ''' bypasses the jobno setter. So there is no PropertyModify call, no existence check and no
     ''' 0-to-Nothing normalisation.
     ''' </summary>
-    Public Sub setJob(ByVal ob As Jobcard)
+    Public Sub setJob(ByVal ob As Global.melredor.Jobcard_.Jobcard)
 	  Dim changed As Boolean
 	  		' First guess at "changed": true unless the same instance is already cached. The key
 	  		' comparison below can override it.
@@ -591,7 +591,7 @@ Namespace DD.Jobcard_
 	End Property
 
 	' FK to STOCK_UNIT_PRICE
-	Private _Stock_Unit As Stock.Stock_Unit_Price = Nothing
+	Private _Stock_Unit As Global.melredor.Stock.Stock_Unit_Price = Nothing
 
     ''' <summary>
     ''' Foreign key to STOCK_UNIT_PRICE. The property is named stock_unitno, but its dictionary and
@@ -624,7 +624,7 @@ Namespace DD.Jobcard_
 				' Throws DatabaseNotFoundException before storing, leaving the old key and cached
 				' object in place.
 				If (Me._ddx IsNot Nothing) AndAlso value.HasValue AndAlso Not Me._ddx._loading And Me.__checkForeignExists Then
-						If Not _ddx.Exists(Of Stock.Stock_Unit_Price)(value) Then
+						If Not _ddx.Exists(Of Global.melredor.Stock.Stock_Unit_Price)(value) Then
 							Throw New DatabaseNotFoundException(String.Format("STOCK_UNIT_PRICE #{0} Does Not Exist In Database [Jobdetails]", value))
 						End If
 					End If
@@ -639,7 +639,7 @@ Namespace DD.Jobcard_
     ''' Lazy navigation with the same rules as Job: Nothing for an empty key, auto-load or throw
     ''' when not cached.
     ''' </summary>
-    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Stock_Unit As Stock.Stock_Unit_Price
+    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Stock_Unit As Global.melredor.Stock.Stock_Unit_Price
 	  Get
 			If Not _stock_unitno.HasValue Then
 				Return Nothing
@@ -703,9 +703,9 @@ Namespace DD.Jobcard_
 	  		End If
 	  	End If
 	  	If cached Then
-	  		_Stock_Unit = _db.LoadCached(Of Stock.Stock_Unit_Price)(_stock_unitno)
+	  		_Stock_Unit = _db.LoadCached(Of Global.melredor.Stock.Stock_Unit_Price)(_stock_unitno)
 	  	Else
-	  		_Stock_Unit = _db.Load(Of Stock.Stock_Unit_Price)(_stock_unitno)
+	  		_Stock_Unit = _db.Load(Of Global.melredor.Stock.Stock_Unit_Price)(_stock_unitno)
 	  	End If
 
     End Sub
@@ -713,7 +713,7 @@ Namespace DD.Jobcard_
     ''' <summary>
     ''' Same rules as setJob: direct field writes, no existence check, key taken from the object.
     ''' </summary>
-    Public Sub setStock_Unit(ByVal ob As Stock.Stock_Unit_Price)
+    Public Sub setStock_Unit(ByVal ob As Global.melredor.Stock.Stock_Unit_Price)
 	  Dim changed As Boolean
 	  		If isloadedStock_Unit Then
 			If Not Me.Stock_Unit Is ob Then
@@ -742,7 +742,7 @@ Namespace DD.Jobcard_
 
 
 	' FK to STMASTER
-	Private _Stock As Stock.Stmaster = Nothing
+	Private _Stock As Global.melredor.Stock.Stmaster = Nothing
 
     ''' <summary>
     ''' Foreign key to STMASTER, with the same 0-to-Nothing and existence-check rules as jobno.
@@ -770,7 +770,7 @@ Namespace DD.Jobcard_
 
 			If __changed Then
 				If (Me._ddx IsNot Nothing) AndAlso value.HasValue AndAlso Not Me._ddx._loading And Me.__checkForeignExists Then
-						If Not _ddx.Exists(Of Stock.Stmaster)(value) Then
+						If Not _ddx.Exists(Of Global.melredor.Stock.Stmaster)(value) Then
 							Throw New DatabaseNotFoundException(String.Format("STMASTER #{0} Does Not Exist In Database [Jobdetails]", value))
 						End If
 					End If
@@ -781,7 +781,7 @@ Namespace DD.Jobcard_
 		End Set
     End Property
 
-    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Stock As Stock.Stmaster
+    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Stock As Global.melredor.Stock.Stmaster
 	  Get
 			If Not _stockno.HasValue Then
 				Return Nothing
@@ -845,9 +845,9 @@ Namespace DD.Jobcard_
 	  		End If
 	  	End If
 	  	If cached Then
-	  		_Stock = _db.LoadCached(Of Stock.Stmaster)(_stockno)
+	  		_Stock = _db.LoadCached(Of Global.melredor.Stock.Stmaster)(_stockno)
 	  	Else
-	  		_Stock = _db.Load(Of Stock.Stmaster)(_stockno)
+	  		_Stock = _db.Load(Of Global.melredor.Stock.Stmaster)(_stockno)
 	  	End If
 
     End Sub
@@ -855,7 +855,7 @@ Namespace DD.Jobcard_
     ''' <summary>
     ''' Same rules as setJob: direct field writes, no existence check.
     ''' </summary>
-    Public Sub setStock(ByVal ob As Stock.Stmaster)
+    Public Sub setStock(ByVal ob As Global.melredor.Stock.Stmaster)
 	  Dim changed As Boolean
 	  		If isloadedStock Then
 			If Not Me.Stock Is ob Then
@@ -946,7 +946,7 @@ Namespace DD.Jobcard_
 	End Property
 
 	' FK to EMPLOYEES
-	Private _Useredit As Employee.Employees = Nothing
+	Private _Useredit As Global.melredor.Employee.Employees = Nothing
 
     ''' <summary>
     ''' Foreign key to EMPLOYEES. The property is usereditno, but its dictionary and reader column
@@ -975,7 +975,7 @@ Namespace DD.Jobcard_
 
 			If __changed Then
 				If (Me._ddx IsNot Nothing) AndAlso value.HasValue AndAlso Not Me._ddx._loading And Me.__checkForeignExists Then
-						If Not _ddx.Exists(Of Employee.Employees)(value) Then
+						If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
 							Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Jobdetails]", value))
 						End If
 					End If
@@ -986,7 +986,7 @@ Namespace DD.Jobcard_
 		End Set
     End Property
 
-    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Useredit As Employee.Employees
+    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Useredit As Global.melredor.Employee.Employees
 	  Get
 			If Not _usereditno.HasValue Then
 				Return Nothing
@@ -1050,9 +1050,9 @@ Namespace DD.Jobcard_
 	  		End If
 	  	End If
 	  	If cached Then
-	  		_Useredit = _db.LoadCached(Of Employee.Employees)(_usereditno)
+	  		_Useredit = _db.LoadCached(Of Global.melredor.Employee.Employees)(_usereditno)
 	  	Else
-	  		_Useredit = _db.Load(Of Employee.Employees)(_usereditno)
+	  		_Useredit = _db.Load(Of Global.melredor.Employee.Employees)(_usereditno)
 	  	End If
 
     End Sub
@@ -1060,7 +1060,7 @@ Namespace DD.Jobcard_
     ''' <summary>
     ''' Same rules as setJob, reporting under "usereditno".
     ''' </summary>
-    Public Sub setUseredit(ByVal ob As Employee.Employees)
+    Public Sub setUseredit(ByVal ob As Global.melredor.Employee.Employees)
 	  Dim changed As Boolean
 	  		If isloadedUseredit Then
 			If Not Me.Useredit Is ob Then
@@ -1120,7 +1120,7 @@ Namespace DD.Jobcard_
 	End Property
 
 	' FK to C_VATTABLE
-	Private _Vat As Common.C_Vattable = Nothing
+	Private _Vat As Global.melredor.Common.C_Vattable = Nothing
 
     ''' <summary>
     ''' Foreign key to C_VATTABLE, with the same key rules as jobno.
@@ -1148,7 +1148,7 @@ Namespace DD.Jobcard_
 
 			If __changed Then
 				If (Me._ddx IsNot Nothing) AndAlso value.HasValue AndAlso Not Me._ddx._loading And Me.__checkForeignExists Then
-						If Not _ddx.Exists(Of Common.C_Vattable)(value) Then
+						If Not _ddx.Exists(Of Global.melredor.Common.C_Vattable)(value) Then
 							Throw New DatabaseNotFoundException(String.Format("C_VATTABLE #{0} Does Not Exist In Database [Jobdetails]", value))
 						End If
 					End If
@@ -1159,7 +1159,7 @@ Namespace DD.Jobcard_
 		End Set
     End Property
 
-    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Vat As Common.C_Vattable
+    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Vat As Global.melredor.Common.C_Vattable
 	  Get
 			If Not _vatno.HasValue Then
 				Return Nothing
@@ -1223,9 +1223,9 @@ Namespace DD.Jobcard_
 	  		End If
 	  	End If
 	  	If cached Then
-	  		_Vat = _db.LoadCached(Of Common.C_Vattable)(_vatno)
+	  		_Vat = _db.LoadCached(Of Global.melredor.Common.C_Vattable)(_vatno)
 	  	Else
-	  		_Vat = _db.Load(Of Common.C_Vattable)(_vatno)
+	  		_Vat = _db.Load(Of Global.melredor.Common.C_Vattable)(_vatno)
 	  	End If
 
     End Sub
@@ -1233,7 +1233,7 @@ Namespace DD.Jobcard_
     ''' <summary>
     ''' Same rules as setJob: direct field writes, no existence check.
     ''' </summary>
-    Public Sub setVat(ByVal ob As Common.C_Vattable)
+    Public Sub setVat(ByVal ob As Global.melredor.Common.C_Vattable)
 	  Dim changed As Boolean
 	  		If isloadedVat Then
 			If Not Me.Vat Is ob Then
@@ -1358,7 +1358,7 @@ Namespace DD.Jobcard_
 	End Property
 
 	' FK to STOCK_WAREHOUSE
-	Private _Sending_Warehouse As Stock.Stock_Warehouse = Nothing
+	Private _Sending_Warehouse As Global.melredor.Stock.Stock_Warehouse = Nothing
 
     ''' <summary>
     ''' Foreign key to STOCK_WAREHOUSE, with the same key rules as jobno.
@@ -1386,7 +1386,7 @@ Namespace DD.Jobcard_
 
 			If __changed Then
 				If (Me._ddx IsNot Nothing) AndAlso value.HasValue AndAlso Not Me._ddx._loading And Me.__checkForeignExists Then
-						If Not _ddx.Exists(Of Stock.Stock_Warehouse)(value) Then
+						If Not _ddx.Exists(Of Global.melredor.Stock.Stock_Warehouse)(value) Then
 							Throw New DatabaseNotFoundException(String.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [Jobdetails]", value))
 						End If
 					End If
@@ -1397,7 +1397,7 @@ Namespace DD.Jobcard_
 		End Set
     End Property
 
-    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Sending_Warehouse As Stock.Stock_Warehouse
+    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Sending_Warehouse As Global.melredor.Stock.Stock_Warehouse
 	  Get
 			If Not _sending_warehouseno.HasValue Then
 				Return Nothing
@@ -1461,14 +1461,14 @@ Namespace DD.Jobcard_
 	  		End If
 	  	End If
 	  	If cached Then
-	  		_Sending_Warehouse = _db.LoadCached(Of Stock.Stock_Warehouse)(_sending_warehouseno)
+	  		_Sending_Warehouse = _db.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(_sending_warehouseno)
 	  	Else
-	  		_Sending_Warehouse = _db.Load(Of Stock.Stock_Warehouse)(_sending_warehouseno)
+	  		_Sending_Warehouse = _db.Load(Of Global.melredor.Stock.Stock_Warehouse)(_sending_warehouseno)
 	  	End If
 
     End Sub
 
-    Public Sub setSending_Warehouse(ByVal ob As Stock.Stock_Warehouse)
+    Public Sub setSending_Warehouse(ByVal ob As Global.melredor.Stock.Stock_Warehouse)
 	  Dim changed As Boolean
 	  		If isloadedSending_Warehouse Then
 			If Not Me.Sending_Warehouse Is ob Then
@@ -1497,7 +1497,7 @@ Namespace DD.Jobcard_
 
 
 	' FK to DB_SERVICEITEMS
-	Private _Customerequipment As Customer.Db_Serviceitems = Nothing
+	Private _Customerequipment As Global.melredor.Customer.Db_Serviceitems = Nothing
 
     ''' <summary>
     ''' Foreign key to DB_SERVICEITEMS, with the same key rules as jobno.
@@ -1525,7 +1525,7 @@ Namespace DD.Jobcard_
 
 			If __changed Then
 				If (Me._ddx IsNot Nothing) AndAlso value.HasValue AndAlso Not Me._ddx._loading And Me.__checkForeignExists Then
-						If Not _ddx.Exists(Of Customer.Db_Serviceitems)(value) Then
+						If Not _ddx.Exists(Of Global.melredor.Customer.Db_Serviceitems)(value) Then
 							Throw New DatabaseNotFoundException(String.Format("DB_SERVICEITEMS #{0} Does Not Exist In Database [Jobdetails]", value))
 						End If
 					End If
@@ -1536,7 +1536,7 @@ Namespace DD.Jobcard_
 		End Set
     End Property
 
-    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Customerequipment As Customer.Db_Serviceitems
+    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Customerequipment As Global.melredor.Customer.Db_Serviceitems
 	  Get
 			If Not _customerequipmentno.HasValue Then
 				Return Nothing
@@ -1600,14 +1600,14 @@ Namespace DD.Jobcard_
 	  		End If
 	  	End If
 	  	If cached Then
-	  		_Customerequipment = _db.LoadCached(Of Customer.Db_Serviceitems)(_customerequipmentno)
+	  		_Customerequipment = _db.LoadCached(Of Global.melredor.Customer.Db_Serviceitems)(_customerequipmentno)
 	  	Else
-	  		_Customerequipment = _db.Load(Of Customer.Db_Serviceitems)(_customerequipmentno)
+	  		_Customerequipment = _db.Load(Of Global.melredor.Customer.Db_Serviceitems)(_customerequipmentno)
 	  	End If
 
     End Sub
 
-    Public Sub setCustomerequipment(ByVal ob As Customer.Db_Serviceitems)
+    Public Sub setCustomerequipment(ByVal ob As Global.melredor.Customer.Db_Serviceitems)
 	  Dim changed As Boolean
 	  		If isloadedCustomerequipment Then
 			If Not Me.Customerequipment Is ob Then
@@ -1665,7 +1665,7 @@ Namespace DD.Jobcard_
 	End Property
 
 	' FK to STOCK_LOT
-	Private _Lot As Stock.Stock_Lot = Nothing
+	Private _Lot As Global.melredor.Stock.Stock_Lot = Nothing
 
     ''' <summary>
     ''' Foreign key to STOCK_LOT, with the same key rules as jobno. It is held apart from the
@@ -1694,7 +1694,7 @@ Namespace DD.Jobcard_
 
 			If __changed Then
 				If (Me._ddx IsNot Nothing) AndAlso value.HasValue AndAlso Not Me._ddx._loading And Me.__checkForeignExists Then
-						If Not _ddx.Exists(Of Stock.Stock_Lot)(value) Then
+						If Not _ddx.Exists(Of Global.melredor.Stock.Stock_Lot)(value) Then
 							Throw New DatabaseNotFoundException(String.Format("STOCK_LOT #{0} Does Not Exist In Database [Jobdetails]", value))
 						End If
 					End If
@@ -1705,7 +1705,7 @@ Namespace DD.Jobcard_
 		End Set
     End Property
 
-    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Lot As Stock.Stock_Lot
+    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Lot As Global.melredor.Stock.Stock_Lot
 	  Get
 			If Not _lotno.HasValue Then
 				Return Nothing
@@ -1769,14 +1769,14 @@ Namespace DD.Jobcard_
 	  		End If
 	  	End If
 	  	If cached Then
-	  		_Lot = _db.LoadCached(Of Stock.Stock_Lot)(_lotno)
+	  		_Lot = _db.LoadCached(Of Global.melredor.Stock.Stock_Lot)(_lotno)
 	  	Else
-	  		_Lot = _db.Load(Of Stock.Stock_Lot)(_lotno)
+	  		_Lot = _db.Load(Of Global.melredor.Stock.Stock_Lot)(_lotno)
 	  	End If
 
     End Sub
 
-    Public Sub setLot(ByVal ob As Stock.Stock_Lot)
+    Public Sub setLot(ByVal ob As Global.melredor.Stock.Stock_Lot)
 	  Dim changed As Boolean
 	  		If isloadedLot Then
 			If Not Me.Lot Is ob Then
@@ -1825,7 +1825,7 @@ Namespace DD.Jobcard_
 	End Property
 
 	' FK to INV_RULE_ACTION
-	Private _Inv_Rule_Action As Invoice.Inv_Rule_Action = Nothing
+	Private _Inv_Rule_Action As Global.melredor.Invoice.Inv_Rule_Action = Nothing
 
     ''' <summary>
     ''' Foreign key to INV_RULE_ACTION, with the same key rules as jobno.
@@ -1853,7 +1853,7 @@ Namespace DD.Jobcard_
 
 			If __changed Then
 				If (Me._ddx IsNot Nothing) AndAlso value.HasValue AndAlso Not Me._ddx._loading And Me.__checkForeignExists Then
-						If Not _ddx.Exists(Of Invoice.Inv_Rule_Action)(value) Then
+						If Not _ddx.Exists(Of Global.melredor.Invoice.Inv_Rule_Action)(value) Then
 							Throw New DatabaseNotFoundException(String.Format("INV_RULE_ACTION #{0} Does Not Exist In Database [Jobdetails]", value))
 						End If
 					End If
@@ -1864,7 +1864,7 @@ Namespace DD.Jobcard_
 		End Set
     End Property
 
-    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Inv_Rule_Action As Invoice.Inv_Rule_Action
+    <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore, IgnoreDataMember> Public Overridable ReadOnly Property Inv_Rule_Action As Global.melredor.Invoice.Inv_Rule_Action
 	  Get
 			If Not _inv_rule_actionno.HasValue Then
 				Return Nothing
@@ -1928,14 +1928,14 @@ Namespace DD.Jobcard_
 	  		End If
 	  	End If
 	  	If cached Then
-	  		_Inv_Rule_Action = _db.LoadCached(Of Invoice.Inv_Rule_Action)(_inv_rule_actionno)
+	  		_Inv_Rule_Action = _db.LoadCached(Of Global.melredor.Invoice.Inv_Rule_Action)(_inv_rule_actionno)
 	  	Else
-	  		_Inv_Rule_Action = _db.Load(Of Invoice.Inv_Rule_Action)(_inv_rule_actionno)
+	  		_Inv_Rule_Action = _db.Load(Of Global.melredor.Invoice.Inv_Rule_Action)(_inv_rule_actionno)
 	  	End If
 
     End Sub
 
-    Public Sub setInv_Rule_Action(ByVal ob As Invoice.Inv_Rule_Action)
+    Public Sub setInv_Rule_Action(ByVal ob As Global.melredor.Invoice.Inv_Rule_Action)
 	  Dim changed As Boolean
 	  		If isloadedInv_Rule_Action Then
 			If Not Me.Inv_Rule_Action Is ob Then
@@ -1984,7 +1984,7 @@ Namespace DD.Jobcard_
 	End Property
 
 	' FK to EMPLOYEES
-	Private _Added_By_Emp As Employee.Employees = Nothing
+	Private _Added_By_Emp As Global.melredor.Employee.Employees = Nothing
 
     ''' <summary>
     ''' A second foreign key to EMPLOYEES, with its own cache. It is independent of usereditno, even
@@ -2013,7 +2013,7 @@ Namespace DD.Jobcard_
 
 			If __changed Then
 				If (Me._ddx IsNot Nothing) AndAlso value.HasValue AndAlso Not Me._ddx._loading And Me.__checkForeignExists Then
-						If Not _ddx.Exists(Of Employee.Employees)(value) Then
+						If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
 							Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Jobdetails]", value))
 						End If
 					End If
@@ -2024,7 +2024,7 @@ Namespace DD.Jobcard_
 		End Set
     End Property
 
-    <System.ComponentModel.Browsable(True), System.Runtime.Serialization.IgnoreDataMember, Newtonsoft.Json.JsonIgnore> Public Overridable ReadOnly Property Added_By_Emp As Employee.Employees
+    <System.ComponentModel.Browsable(True), System.Runtime.Serialization.IgnoreDataMember, Newtonsoft.Json.JsonIgnore> Public Overridable ReadOnly Property Added_By_Emp As Global.melredor.Employee.Employees
 	  Get
 			If Not _added_by_empno.HasValue Then
 				Return Nothing
@@ -2088,14 +2088,14 @@ Namespace DD.Jobcard_
 	  		End If
 	  	End If
 	  	If cached Then
-	  		_Added_By_Emp = _db.LoadCached(Of Employee.Employees)(_added_by_empno)
+	  		_Added_By_Emp = _db.LoadCached(Of Global.melredor.Employee.Employees)(_added_by_empno)
 	  	Else
-	  		_Added_By_Emp = _db.Load(Of Employee.Employees)(_added_by_empno)
+	  		_Added_By_Emp = _db.Load(Of Global.melredor.Employee.Employees)(_added_by_empno)
 	  	End If
 
     End Sub
 
-    Public Sub setAdded_By_Emp(ByVal ob As Employee.Employees)
+    Public Sub setAdded_By_Emp(ByVal ob As Global.melredor.Employee.Employees)
 	  Dim changed As Boolean
 	  		If isloadedAdded_By_Emp Then
 			If Not Me.Added_By_Emp Is ob Then

@@ -142,7 +142,7 @@ Public Class Qu_Sales_Order
 			' failed check leaves the old number and the cached object untouched. During loading
 			' no lookup is made.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Customer.Dbmaster)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Customer.Dbmaster)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -169,7 +169,7 @@ Public Class Qu_Sales_Order
 	''' Cache for the customerno link. Only the customerno setter, setCustomer and the load and
 	''' unload methods keep it in step with the number.
 	''' </summary>
-	Private _Customer As melredor.DD.Customer.Dbmaster = Nothing
+	Private _Customer As Global.melredor.Customer.Dbmaster = Nothing
 
 	''' <summary>
     ''' Loads the related Customer object from database.
@@ -177,7 +177,7 @@ Public Class Qu_Sales_Order
 	<System.ComponentModel.Browsable(true)> _
 	<IgnoreDataMember> _
     <Newtonsoft.Json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Customer As melredor.DD.Customer.Dbmaster
+    Public Overridable ReadOnly Property Customer As Global.melredor.Customer.Dbmaster
 		Get
 			' Returns Nothing when customerno is empty, even if an object is cached. With
 			' __AutoLoad a missing object is loaded on first read; without it, reading before
@@ -232,9 +232,9 @@ Public Class Qu_Sales_Order
 		' an earlier number, for example after _FromDictionary changed the field, is replaced.
 		If not _Customer is nothing andalso not reload andalso _Customer.__primarykey=_customerno then Return
 		If cached then
-			_Customer = ctx.LoadCached(Of melredor.DD.Customer.Dbmaster)(_customerno)
+			_Customer = ctx.LoadCached(Of Global.melredor.Customer.Dbmaster)(_customerno)
 		Else
-			_Customer = ctx.Load(Of melredor.DD.Customer.Dbmaster)(_customerno)
+			_Customer = ctx.Load(Of Global.melredor.Customer.Dbmaster)(_customerno)
 		End If
 	End Sub
 
@@ -246,7 +246,7 @@ Public Class Qu_Sales_Order
 	''' object was cached, even if customerno was already empty. It is also raised when a cached
 	''' object was returned by the Customer getter.
 	''' </summary>
-	Public Sub setCustomer(ob as melredor.DD.Customer.Dbmaster)
+	Public Sub setCustomer(ob as Global.melredor.Customer.Dbmaster)
 		Dim haschanged As Boolean
 		if isloadedCustomer()  then
 			If Not Customer is ob Then 
@@ -358,7 +358,7 @@ Public Class Qu_Sales_Order
 			' Same existence rule as customerno, checked against EMPLOYEES before the number is
 			' stored.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Employee.Employees)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Employee.Employees)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -376,7 +376,7 @@ Public Class Qu_Sales_Order
 	 Return edit_userno.ToString
 	End Get
    End Property
-	Private _Edit_User As melredor.DD.Employee.Employees = Nothing
+	Private _Edit_User As Global.melredor.Employee.Employees = Nothing
 
 	''' <summary>
     ''' Loads the related Edit_User object from database.
@@ -384,7 +384,7 @@ Public Class Qu_Sales_Order
 	<IgnoreDataMember> _
     <Newtonsoft.Json.JsonIgnore()> _
 	<System.ComponentModel.Browsable(true)> _
-    Public Overridable ReadOnly Property Edit_User As melredor.DD.Employee.Employees
+    Public Overridable ReadOnly Property Edit_User As Global.melredor.Employee.Employees
 		Get
 			' Same lazy-load rules as Customer: Nothing for an empty number, a load under
 			' __AutoLoad, otherwise an exception if nothing is cached.
@@ -422,9 +422,9 @@ Public Class Qu_Sales_Order
 		' Reuses the cached employee only while its primary key equals edit_userno.
 		If not _Edit_User is nothing andalso not reload andalso _Edit_User.__primarykey=_edit_userno then Return
 		If cached then
-			_Edit_User = ctx.LoadCached(Of melredor.DD.Employee.Employees)(_edit_userno)
+			_Edit_User = ctx.LoadCached(Of Global.melredor.Employee.Employees)(_edit_userno)
 		Else
-			_Edit_User = ctx.Load(Of melredor.DD.Employee.Employees)(_edit_userno)
+			_Edit_User = ctx.Load(Of Global.melredor.Employee.Employees)(_edit_userno)
 		End If
 	End Sub
 
@@ -432,7 +432,7 @@ Public Class Qu_Sales_Order
 	''' Same rules as setCustomer: the number is written directly with no existence check, and a
 	''' change is raised only when it differs from ob's primary key.
 	''' </summary>
-	Public Sub setEdit_User(ob as melredor.DD.Employee.Employees)
+	Public Sub setEdit_User(ob as Global.melredor.Employee.Employees)
 		Dim haschanged As Boolean
 		if isloadedEdit_User()  then
 			If Not Edit_User is ob Then 
@@ -506,7 +506,7 @@ Public Class Qu_Sales_Order
 			' Checked against EMPLOYEES only outside loading and only when __checkForeignExists is
 			' on.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Employee.Employees)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Employee.Employees)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -524,7 +524,7 @@ Public Class Qu_Sales_Order
 	 Return repno.ToString
 	End Get
    End Property
-	Private _Rep As melredor.DD.Employee.Employees = Nothing
+	Private _Rep As Global.melredor.Employee.Employees = Nothing
 
 	''' <summary>
     ''' Loads the related Rep object from database.
@@ -532,7 +532,7 @@ Public Class Qu_Sales_Order
 	<IgnoreDataMember> _
 	<System.ComponentModel.Browsable(true)> _
     <Newtonsoft.Json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Rep As melredor.DD.Employee.Employees
+    Public Overridable ReadOnly Property Rep As Global.melredor.Employee.Employees
 		Get
 			' Lazy-load rules as for Customer.
 			If _repno.HasValue = False Then Return Nothing
@@ -569,16 +569,16 @@ Public Class Qu_Sales_Order
 		' A cached Rep with a different primary key is replaced.
 		If not _Rep is nothing andalso not reload andalso _Rep.__primarykey=_repno then Return
 		If cached then
-			_Rep = ctx.LoadCached(Of melredor.DD.Employee.Employees)(_repno)
+			_Rep = ctx.LoadCached(Of Global.melredor.Employee.Employees)(_repno)
 		Else
-			_Rep = ctx.Load(Of melredor.DD.Employee.Employees)(_repno)
+			_Rep = ctx.Load(Of Global.melredor.Employee.Employees)(_repno)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Bypasses the repno setter; see setCustomer for the change rules.
 	''' </summary>
-	Public Sub setRep(ob as melredor.DD.Employee.Employees)
+	Public Sub setRep(ob as Global.melredor.Employee.Employees)
 		Dim haschanged As Boolean
 		if isloadedRep()  then
 			If Not Rep is ob Then 
@@ -627,7 +627,7 @@ Public Class Qu_Sales_Order
 			' Checked against EMPLOYEES like repno. The two numbers may be equal; nothing here
 			' compares them.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Employee.Employees)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Employee.Employees)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -645,7 +645,7 @@ Public Class Qu_Sales_Order
 	 Return rep2no.ToString
 	End Get
    End Property
-	Private _Rep2 As melredor.DD.Employee.Employees = Nothing
+	Private _Rep2 As Global.melredor.Employee.Employees = Nothing
 
 	''' <summary>
     ''' Loads the related Rep2 object from database.
@@ -653,7 +653,7 @@ Public Class Qu_Sales_Order
 	<System.ComponentModel.Browsable(true)> _
 	<IgnoreDataMember> _
     <Newtonsoft.Json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Rep2 As melredor.DD.Employee.Employees
+    Public Overridable ReadOnly Property Rep2 As Global.melredor.Employee.Employees
 		Get
 			' Lazy-load rules as for Customer.
 			If _rep2no.HasValue = False Then Return Nothing
@@ -689,16 +689,16 @@ Public Class Qu_Sales_Order
 		End If
 		If not _Rep2 is nothing andalso not reload andalso _Rep2.__primarykey=_rep2no then Return
 		If cached then
-			_Rep2 = ctx.LoadCached(Of melredor.DD.Employee.Employees)(_rep2no)
+			_Rep2 = ctx.LoadCached(Of Global.melredor.Employee.Employees)(_rep2no)
 		Else
-			_Rep2 = ctx.Load(Of melredor.DD.Employee.Employees)(_rep2no)
+			_Rep2 = ctx.Load(Of Global.melredor.Employee.Employees)(_rep2no)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Bypasses the rep2no setter; see setCustomer for the change rules.
 	''' </summary>
-	Public Sub setRep2(ob as melredor.DD.Employee.Employees)
+	Public Sub setRep2(ob as Global.melredor.Employee.Employees)
 		Dim haschanged As Boolean
 		if isloadedRep2()  then
 			If Not Rep2 is ob Then 
@@ -744,7 +744,7 @@ Public Class Qu_Sales_Order
 			' Checked against EMPLOYEES only outside loading and only when __checkForeignExists is
 			' on.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Employee.Employees)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Employee.Employees)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -761,7 +761,7 @@ Public Class Qu_Sales_Order
 	 Return employeeno.ToString
 	End Get
    End Property
-	Private _Employee As melredor.DD.Employee.Employees = Nothing
+	Private _Employee As Global.melredor.Employee.Employees = Nothing
 
 	''' <summary>
     ''' Loads the related Employee object from database.
@@ -769,7 +769,7 @@ Public Class Qu_Sales_Order
 	<System.ComponentModel.Browsable(true)> _
 	<IgnoreDataMember> _
     <Newtonsoft.Json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Employee As melredor.DD.Employee.Employees
+    Public Overridable ReadOnly Property Employee As Global.melredor.Employee.Employees
 		Get
 			' Lazy-load rules as for Customer.
 			If _employeeno.HasValue = False Then Return Nothing
@@ -805,16 +805,16 @@ Public Class Qu_Sales_Order
 		End If
 		If not _Employee is nothing andalso not reload andalso _Employee.__primarykey=_employeeno then Return
 		If cached then
-			_Employee = ctx.LoadCached(Of melredor.DD.Employee.Employees)(_employeeno)
+			_Employee = ctx.LoadCached(Of Global.melredor.Employee.Employees)(_employeeno)
 		Else
-			_Employee = ctx.Load(Of melredor.DD.Employee.Employees)(_employeeno)
+			_Employee = ctx.Load(Of Global.melredor.Employee.Employees)(_employeeno)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Bypasses the employeeno setter; see setCustomer for the change rules.
 	''' </summary>
-	Public Sub setEmployee(ob as melredor.DD.Employee.Employees)
+	Public Sub setEmployee(ob as Global.melredor.Employee.Employees)
 		Dim haschanged As Boolean
 		if isloadedEmployee()  then
 			If Not Employee is ob Then 
@@ -906,7 +906,7 @@ Public Class Qu_Sales_Order
 		If haschanged then
 			' Checked against QU_SALES_ORDER_STATUS before the number is stored.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Quote.Qu_Sales_Order_Status)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Quote.Qu_Sales_Order_Status)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("QU_SALES_ORDER_STATUS #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -923,7 +923,7 @@ Public Class Qu_Sales_Order
 	 Return salesorderstatusno.ToString
 	End Get
    End Property
-	Private _Salesorderstatus As melredor.DD.Quote.Qu_Sales_Order_Status = Nothing
+	Private _Salesorderstatus As Global.melredor.Quote.Qu_Sales_Order_Status = Nothing
 
 	''' <summary>
     ''' Loads the related Salesorderstatus object from database.
@@ -931,7 +931,7 @@ Public Class Qu_Sales_Order
 	<System.ComponentModel.Browsable(true)> _
     <Newtonsoft.Json.JsonIgnore()> _
     <IgnoreDataMember> _
-    Public Overridable ReadOnly Property Salesorderstatus As melredor.DD.Quote.Qu_Sales_Order_Status
+    Public Overridable ReadOnly Property Salesorderstatus As Global.melredor.Quote.Qu_Sales_Order_Status
 		Get
 			' Lazy-load rules as for Customer.
 			If _salesorderstatusno.HasValue = False Then Return Nothing
@@ -967,16 +967,16 @@ Public Class Qu_Sales_Order
 		End If
 		If not _Salesorderstatus is nothing andalso not reload andalso _Salesorderstatus.__primarykey=_salesorderstatusno then Return
 		If cached then
-			_Salesorderstatus = ctx.LoadCached(Of melredor.DD.Quote.Qu_Sales_Order_Status)(_salesorderstatusno)
+			_Salesorderstatus = ctx.LoadCached(Of Global.melredor.Quote.Qu_Sales_Order_Status)(_salesorderstatusno)
 		Else
-			_Salesorderstatus = ctx.Load(Of melredor.DD.Quote.Qu_Sales_Order_Status)(_salesorderstatusno)
+			_Salesorderstatus = ctx.Load(Of Global.melredor.Quote.Qu_Sales_Order_Status)(_salesorderstatusno)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Bypasses the salesorderstatusno setter; see setCustomer for the change rules.
 	''' </summary>
-	Public Sub setSalesorderstatus(ob as melredor.DD.Quote.Qu_Sales_Order_Status)
+	Public Sub setSalesorderstatus(ob as Global.melredor.Quote.Qu_Sales_Order_Status)
 		Dim haschanged As Boolean
 		if isloadedSalesorderstatus()  then
 			If Not Salesorderstatus is ob Then 
@@ -1024,7 +1024,7 @@ Public Class Qu_Sales_Order
 		If haschanged then
 			' Checked against QU_SALES_ORDER_STATUS2, not QU_SALES_ORDER_STATUS.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Quote.Qu_Sales_Order_Status2)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Quote.Qu_Sales_Order_Status2)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("QU_SALES_ORDER_STATUS2 #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -1041,7 +1041,7 @@ Public Class Qu_Sales_Order
 	 Return status2no.ToString
 	End Get
    End Property
-	Private _Status2 As melredor.DD.Quote.Qu_Sales_Order_Status2 = Nothing
+	Private _Status2 As Global.melredor.Quote.Qu_Sales_Order_Status2 = Nothing
 
 	''' <summary>
     ''' Loads the related Status2 object from database.
@@ -1049,7 +1049,7 @@ Public Class Qu_Sales_Order
 	<System.ComponentModel.Browsable(true)> _
 	<IgnoreDataMember> _
     <Newtonsoft.Json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Status2 As melredor.DD.Quote.Qu_Sales_Order_Status2
+    Public Overridable ReadOnly Property Status2 As Global.melredor.Quote.Qu_Sales_Order_Status2
 		Get
 			' Lazy-load rules as for Customer.
 			If _status2no.HasValue = False Then Return Nothing
@@ -1085,16 +1085,16 @@ Public Class Qu_Sales_Order
 		End If
 		If not _Status2 is nothing andalso not reload andalso _Status2.__primarykey=_status2no then Return
 		If cached then
-			_Status2 = ctx.LoadCached(Of melredor.DD.Quote.Qu_Sales_Order_Status2)(_status2no)
+			_Status2 = ctx.LoadCached(Of Global.melredor.Quote.Qu_Sales_Order_Status2)(_status2no)
 		Else
-			_Status2 = ctx.Load(Of melredor.DD.Quote.Qu_Sales_Order_Status2)(_status2no)
+			_Status2 = ctx.Load(Of Global.melredor.Quote.Qu_Sales_Order_Status2)(_status2no)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Bypasses the status2no setter; see setCustomer for the change rules.
 	''' </summary>
-	Public Sub setStatus2(ob as melredor.DD.Quote.Qu_Sales_Order_Status2)
+	Public Sub setStatus2(ob as Global.melredor.Quote.Qu_Sales_Order_Status2)
 		Dim haschanged As Boolean
 		if isloadedStatus2()  then
 			If Not Status2 is ob Then 
@@ -1267,7 +1267,7 @@ Public Class Qu_Sales_Order
 		If haschanged then
 			' Checked against C_BRANCHES before the number is stored.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Common.C_Branches)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Common.C_Branches)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -1284,7 +1284,7 @@ Public Class Qu_Sales_Order
 	 Return branchno.ToString
 	End Get
    End Property
-	Private _Branch As melredor.DD.Common.C_Branches = Nothing
+	Private _Branch As Global.melredor.Common.C_Branches = Nothing
 
 	''' <summary>
     ''' Loads the related Branch object from database.
@@ -1292,7 +1292,7 @@ Public Class Qu_Sales_Order
 	<System.ComponentModel.Browsable(true)> _
     <Newtonsoft.Json.JsonIgnore()> _
     <IgnoreDataMember> _
-    Public Overridable ReadOnly Property Branch As melredor.DD.Common.C_Branches
+    Public Overridable ReadOnly Property Branch As Global.melredor.Common.C_Branches
 		Get
 			' Lazy-load rules as for Customer.
 			If _branchno.HasValue = False Then Return Nothing
@@ -1328,16 +1328,16 @@ Public Class Qu_Sales_Order
 		End If
 		If not _Branch is nothing andalso not reload andalso _Branch.__primarykey=_branchno then Return
 		If cached then
-			_Branch = ctx.LoadCached(Of melredor.DD.Common.C_Branches)(_branchno)
+			_Branch = ctx.LoadCached(Of Global.melredor.Common.C_Branches)(_branchno)
 		Else
-			_Branch = ctx.Load(Of melredor.DD.Common.C_Branches)(_branchno)
+			_Branch = ctx.Load(Of Global.melredor.Common.C_Branches)(_branchno)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Bypasses the branchno setter; see setCustomer for the change rules.
 	''' </summary>
-	Public Sub setBranch(ob as melredor.DD.Common.C_Branches)
+	Public Sub setBranch(ob as Global.melredor.Common.C_Branches)
 		Dim haschanged As Boolean
 		if isloadedBranch()  then
 			If Not Branch is ob Then 
@@ -1563,7 +1563,7 @@ Public Class Qu_Sales_Order
 		If haschanged then
 			' Checked against QUOTE before the number is stored.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Quote.Quote)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Quote.Quote)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("QUOTE #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -1580,7 +1580,7 @@ Public Class Qu_Sales_Order
 	 Return quoteno.ToString
 	End Get
    End Property
-	Private _Quote As melredor.DD.Quote.Quote = Nothing
+	Private _Quote As Global.melredor.Quote.Quote = Nothing
 
 	''' <summary>
     ''' Loads the related Quote object from database.
@@ -1588,7 +1588,7 @@ Public Class Qu_Sales_Order
 	<System.ComponentModel.Browsable(true)> _
     <Newtonsoft.Json.JsonIgnore()> _
     <IgnoreDataMember> _
-    Public Overridable ReadOnly Property Quote As melredor.DD.Quote.Quote
+    Public Overridable ReadOnly Property Quote As Global.melredor.Quote.Quote
 		Get
 			' Lazy-load rules as for Customer.
 			If _quoteno.HasValue = False Then Return Nothing
@@ -1624,16 +1624,16 @@ Public Class Qu_Sales_Order
 		End If
 		If not _Quote is nothing andalso not reload andalso _Quote.__primarykey=_quoteno then Return
 		If cached then
-			_Quote = ctx.LoadCached(Of melredor.DD.Quote.Quote)(_quoteno)
+			_Quote = ctx.LoadCached(Of Global.melredor.Quote.Quote)(_quoteno)
 		Else
-			_Quote = ctx.Load(Of melredor.DD.Quote.Quote)(_quoteno)
+			_Quote = ctx.Load(Of Global.melredor.Quote.Quote)(_quoteno)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Bypasses the quoteno setter; see setCustomer for the change rules.
 	''' </summary>
-	Public Sub setQuote(ob as melredor.DD.Quote.Quote)
+	Public Sub setQuote(ob as Global.melredor.Quote.Quote)
 		Dim haschanged As Boolean
 		if isloadedQuote()  then
 			If Not Quote is ob Then 
@@ -1745,7 +1745,7 @@ Public Class Qu_Sales_Order
 		If haschanged then
 			' Checked against C_TAX_SYSTEM before the number is stored.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Common.C_Tax_System)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Common.C_Tax_System)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("C_TAX_SYSTEM #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -1762,7 +1762,7 @@ Public Class Qu_Sales_Order
 	 Return taxsystemno.ToString
 	End Get
    End Property
-	Private _Taxsystem As melredor.DD.Common.C_Tax_System = Nothing
+	Private _Taxsystem As Global.melredor.Common.C_Tax_System = Nothing
 
 	''' <summary>
     ''' Loads the related Taxsystem object from database.
@@ -1770,7 +1770,7 @@ Public Class Qu_Sales_Order
 	<System.ComponentModel.Browsable(true)> _
     <Newtonsoft.Json.JsonIgnore()> _
     <IgnoreDataMember> _
-    Public Overridable ReadOnly Property Taxsystem As melredor.DD.Common.C_Tax_System
+    Public Overridable ReadOnly Property Taxsystem As Global.melredor.Common.C_Tax_System
 		Get
 			' Lazy-load rules as for Customer.
 			If _taxsystemno.HasValue = False Then Return Nothing
@@ -1806,16 +1806,16 @@ Public Class Qu_Sales_Order
 		End If
 		If not _Taxsystem is nothing andalso not reload andalso _Taxsystem.__primarykey=_taxsystemno then Return
 		If cached then
-			_Taxsystem = ctx.LoadCached(Of melredor.DD.Common.C_Tax_System)(_taxsystemno)
+			_Taxsystem = ctx.LoadCached(Of Global.melredor.Common.C_Tax_System)(_taxsystemno)
 		Else
-			_Taxsystem = ctx.Load(Of melredor.DD.Common.C_Tax_System)(_taxsystemno)
+			_Taxsystem = ctx.Load(Of Global.melredor.Common.C_Tax_System)(_taxsystemno)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Bypasses the taxsystemno setter; see setCustomer for the change rules.
 	''' </summary>
-	Public Sub setTaxsystem(ob as melredor.DD.Common.C_Tax_System)
+	Public Sub setTaxsystem(ob as Global.melredor.Common.C_Tax_System)
 		Dim haschanged As Boolean
 		if isloadedTaxsystem()  then
 			If Not Taxsystem is ob Then 
@@ -2018,7 +2018,7 @@ Public Class Qu_Sales_Order
 			' Checked against STOCK_WAREHOUSE before the number is stored. It may equal
 			' packing_warehouseno.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Stock.Stock_Warehouse)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Stock.Stock_Warehouse)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -2035,7 +2035,7 @@ Public Class Qu_Sales_Order
 	 Return sending_warehouseno.ToString
 	End Get
    End Property
-	Private _Sending_Warehouse As melredor.DD.Stock.Stock_Warehouse = Nothing
+	Private _Sending_Warehouse As Global.melredor.Stock.Stock_Warehouse = Nothing
 
 	''' <summary>
     ''' Loads the related Sending_Warehouse object from database.
@@ -2043,7 +2043,7 @@ Public Class Qu_Sales_Order
 	<IgnoreDataMember> _
     <Newtonsoft.Json.JsonIgnore()> _
 	<System.ComponentModel.Browsable(true)> _
-    Public Overridable ReadOnly Property Sending_Warehouse As melredor.DD.Stock.Stock_Warehouse
+    Public Overridable ReadOnly Property Sending_Warehouse As Global.melredor.Stock.Stock_Warehouse
 		Get
 			' Lazy-load rules as for Customer.
 			If _sending_warehouseno.HasValue = False Then Return Nothing
@@ -2079,16 +2079,16 @@ Public Class Qu_Sales_Order
 		End If
 		If not _Sending_Warehouse is nothing andalso not reload andalso _Sending_Warehouse.__primarykey=_sending_warehouseno then Return
 		If cached then
-			_Sending_Warehouse = ctx.LoadCached(Of melredor.DD.Stock.Stock_Warehouse)(_sending_warehouseno)
+			_Sending_Warehouse = ctx.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(_sending_warehouseno)
 		Else
-			_Sending_Warehouse = ctx.Load(Of melredor.DD.Stock.Stock_Warehouse)(_sending_warehouseno)
+			_Sending_Warehouse = ctx.Load(Of Global.melredor.Stock.Stock_Warehouse)(_sending_warehouseno)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Bypasses the sending_warehouseno setter; see setCustomer for the change rules.
 	''' </summary>
-	Public Sub setSending_Warehouse(ob as melredor.DD.Stock.Stock_Warehouse)
+	Public Sub setSending_Warehouse(ob as Global.melredor.Stock.Stock_Warehouse)
 		Dim haschanged As Boolean
 		if isloadedSending_Warehouse()  then
 			If Not Sending_Warehouse is ob Then 
@@ -2136,7 +2136,7 @@ Public Class Qu_Sales_Order
 		If haschanged then
 			' Checked against STOCK_WAREHOUSE before the number is stored.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Stock.Stock_Warehouse)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Stock.Stock_Warehouse)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -2153,7 +2153,7 @@ Public Class Qu_Sales_Order
 	 Return packing_warehouseno.ToString
 	End Get
    End Property
-	Private _Packing_Warehouse As melredor.DD.Stock.Stock_Warehouse = Nothing
+	Private _Packing_Warehouse As Global.melredor.Stock.Stock_Warehouse = Nothing
 
 	''' <summary>
     ''' Loads the related Packing_Warehouse object from database.
@@ -2161,7 +2161,7 @@ Public Class Qu_Sales_Order
 	<IgnoreDataMember> _
     <Newtonsoft.Json.JsonIgnore()> _
 	<System.ComponentModel.Browsable(true)> _
-    Public Overridable ReadOnly Property Packing_Warehouse As melredor.DD.Stock.Stock_Warehouse
+    Public Overridable ReadOnly Property Packing_Warehouse As Global.melredor.Stock.Stock_Warehouse
 		Get
 			' Lazy-load rules as for Customer.
 			If _packing_warehouseno.HasValue = False Then Return Nothing
@@ -2197,16 +2197,16 @@ Public Class Qu_Sales_Order
 		End If
 		If not _Packing_Warehouse is nothing andalso not reload andalso _Packing_Warehouse.__primarykey=_packing_warehouseno then Return
 		If cached then
-			_Packing_Warehouse = ctx.LoadCached(Of melredor.DD.Stock.Stock_Warehouse)(_packing_warehouseno)
+			_Packing_Warehouse = ctx.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(_packing_warehouseno)
 		Else
-			_Packing_Warehouse = ctx.Load(Of melredor.DD.Stock.Stock_Warehouse)(_packing_warehouseno)
+			_Packing_Warehouse = ctx.Load(Of Global.melredor.Stock.Stock_Warehouse)(_packing_warehouseno)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Bypasses the packing_warehouseno setter; see setCustomer for the change rules.
 	''' </summary>
-	Public Sub setPacking_Warehouse(ob as melredor.DD.Stock.Stock_Warehouse)
+	Public Sub setPacking_Warehouse(ob as Global.melredor.Stock.Stock_Warehouse)
 		Dim haschanged As Boolean
 		if isloadedPacking_Warehouse()  then
 			If Not Packing_Warehouse is ob Then 
@@ -2251,7 +2251,7 @@ Public Class Qu_Sales_Order
 		If haschanged then
 			' Checked against C_PROJECTS before the number is stored.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Common.C_Projects)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Common.C_Projects)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("C_PROJECTS #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -2268,7 +2268,7 @@ Public Class Qu_Sales_Order
 	 Return projectno.ToString
 	End Get
    End Property
-	Private _Project As melredor.DD.Common.C_Projects = Nothing
+	Private _Project As Global.melredor.Common.C_Projects = Nothing
 
 	''' <summary>
     ''' Loads the related Project object from database.
@@ -2276,7 +2276,7 @@ Public Class Qu_Sales_Order
 	<IgnoreDataMember> _
 	<System.ComponentModel.Browsable(true)> _
     <Newtonsoft.Json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Project As melredor.DD.Common.C_Projects
+    Public Overridable ReadOnly Property Project As Global.melredor.Common.C_Projects
 		Get
 			' Lazy-load rules as for Customer.
 			If _projectno.HasValue = False Then Return Nothing
@@ -2312,16 +2312,16 @@ Public Class Qu_Sales_Order
 		End If
 		If not _Project is nothing andalso not reload andalso _Project.__primarykey=_projectno then Return
 		If cached then
-			_Project = ctx.LoadCached(Of melredor.DD.Common.C_Projects)(_projectno)
+			_Project = ctx.LoadCached(Of Global.melredor.Common.C_Projects)(_projectno)
 		Else
-			_Project = ctx.Load(Of melredor.DD.Common.C_Projects)(_projectno)
+			_Project = ctx.Load(Of Global.melredor.Common.C_Projects)(_projectno)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Bypasses the projectno setter; see setCustomer for the change rules.
 	''' </summary>
-	Public Sub setProject(ob as melredor.DD.Common.C_Projects)
+	Public Sub setProject(ob as Global.melredor.Common.C_Projects)
 		Dim haschanged As Boolean
 		if isloadedProject()  then
 			If Not Project is ob Then 
@@ -2420,7 +2420,7 @@ Public Class Qu_Sales_Order
 		If haschanged then
 			' Checked against C_CURRENCY before the number is stored.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Common.C_Currency)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Common.C_Currency)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("C_CURRENCY #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -2437,7 +2437,7 @@ Public Class Qu_Sales_Order
 	 Return currencyno.ToString
 	End Get
    End Property
-	Private _Currency As melredor.DD.Common.C_Currency = Nothing
+	Private _Currency As Global.melredor.Common.C_Currency = Nothing
 
 	''' <summary>
     ''' Loads the related Currency object from database.
@@ -2445,7 +2445,7 @@ Public Class Qu_Sales_Order
 	<IgnoreDataMember> _
 	<System.ComponentModel.Browsable(true)> _
     <Newtonsoft.Json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Currency As melredor.DD.Common.C_Currency
+    Public Overridable ReadOnly Property Currency As Global.melredor.Common.C_Currency
 		Get
 			' Lazy-load rules as for Customer.
 			If _currencyno.HasValue = False Then Return Nothing
@@ -2481,16 +2481,16 @@ Public Class Qu_Sales_Order
 		End If
 		If not _Currency is nothing andalso not reload andalso _Currency.__primarykey=_currencyno then Return
 		If cached then
-			_Currency = ctx.LoadCached(Of melredor.DD.Common.C_Currency)(_currencyno)
+			_Currency = ctx.LoadCached(Of Global.melredor.Common.C_Currency)(_currencyno)
 		Else
-			_Currency = ctx.Load(Of melredor.DD.Common.C_Currency)(_currencyno)
+			_Currency = ctx.Load(Of Global.melredor.Common.C_Currency)(_currencyno)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Bypasses the currencyno setter; see setCustomer for the change rules.
 	''' </summary>
-	Public Sub setCurrency(ob as melredor.DD.Common.C_Currency)
+	Public Sub setCurrency(ob as Global.melredor.Common.C_Currency)
 		Dim haschanged As Boolean
 		if isloadedCurrency()  then
 			If Not Currency is ob Then 
@@ -2784,7 +2784,7 @@ Public Class Qu_Sales_Order
 			' The lookup uses the address number alone; it does not compare the address with
 			' customerno.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Customer.Dbmasteraddress)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Customer.Dbmasteraddress)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("DBMASTERADDRESS #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -2801,7 +2801,7 @@ Public Class Qu_Sales_Order
 	 Return customer_billing_addressno.ToString
 	End Get
    End Property
-	Private _Customer_Billing_Address As melredor.DD.Customer.Dbmasteraddress = Nothing
+	Private _Customer_Billing_Address As Global.melredor.Customer.Dbmasteraddress = Nothing
 
 	''' <summary>
     ''' Loads the related Customer_Billing_Address object from database.
@@ -2809,7 +2809,7 @@ Public Class Qu_Sales_Order
 	<IgnoreDataMember> _
 	<System.ComponentModel.Browsable(true)> _
     <Newtonsoft.Json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Customer_Billing_Address As melredor.DD.Customer.Dbmasteraddress
+    Public Overridable ReadOnly Property Customer_Billing_Address As Global.melredor.Customer.Dbmasteraddress
 		Get
 			' Lazy-load rules as for Customer.
 			If _customer_billing_addressno.HasValue = False Then Return Nothing
@@ -2845,16 +2845,16 @@ Public Class Qu_Sales_Order
 		End If
 		If not _Customer_Billing_Address is nothing andalso not reload andalso _Customer_Billing_Address.__primarykey=_customer_billing_addressno then Return
 		If cached then
-			_Customer_Billing_Address = ctx.LoadCached(Of melredor.DD.Customer.Dbmasteraddress)(_customer_billing_addressno)
+			_Customer_Billing_Address = ctx.LoadCached(Of Global.melredor.Customer.Dbmasteraddress)(_customer_billing_addressno)
 		Else
-			_Customer_Billing_Address = ctx.Load(Of melredor.DD.Customer.Dbmasteraddress)(_customer_billing_addressno)
+			_Customer_Billing_Address = ctx.Load(Of Global.melredor.Customer.Dbmasteraddress)(_customer_billing_addressno)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Bypasses the customer_billing_addressno setter; see setCustomer for the change rules.
 	''' </summary>
-	Public Sub setCustomer_Billing_Address(ob as melredor.DD.Customer.Dbmasteraddress)
+	Public Sub setCustomer_Billing_Address(ob as Global.melredor.Customer.Dbmasteraddress)
 		Dim haschanged As Boolean
 		if isloadedCustomer_Billing_Address()  then
 			If Not Customer_Billing_Address is ob Then 
@@ -2903,7 +2903,7 @@ Public Class Qu_Sales_Order
 		If haschanged then
 			' The lookup uses the address number alone, as for the billing address.
 			if not _ddx is nothing andalso Value.HasValue andalso (_ddx._loading = false And __checkForeignExists) Then
-				if Not _ddx.Exists(Of melredor.DD.Customer.Dbmasteraddress)(Value) Then
+				if Not _ddx.Exists(Of Global.melredor.Customer.Dbmasteraddress)(Value) Then
 					Throw New DatabaseNotFoundException(String.Format("DBMASTERADDRESS #{0} Does Not Exist In Database [Qu_Sales_Order]", Value))
 				End If
 			End If
@@ -2925,7 +2925,7 @@ Public Class Qu_Sales_Order
 	''' Customer_Delivery_Address without clashing with the customer_delivery_address string
 	''' property.
 	''' </summary>
-	Private _Customer_Delivery_Address_Object As melredor.DD.Customer.Dbmasteraddress = Nothing
+	Private _Customer_Delivery_Address_Object As Global.melredor.Customer.Dbmasteraddress = Nothing
 
 	''' <summary>
     ''' Loads the related Customer_Delivery_Address_Object object from database.
@@ -2933,7 +2933,7 @@ Public Class Qu_Sales_Order
 	<IgnoreDataMember> _
 	<System.ComponentModel.Browsable(true)> _
     <Newtonsoft.Json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Customer_Delivery_Address_Object As melredor.DD.Customer.Dbmasteraddress
+    Public Overridable ReadOnly Property Customer_Delivery_Address_Object As Global.melredor.Customer.Dbmasteraddress
 		Get
 			' Lazy-load rules as for Customer.
 			If _customer_delivery_addressno.HasValue = False Then Return Nothing
@@ -2969,16 +2969,16 @@ Public Class Qu_Sales_Order
 		End If
 		If not _Customer_Delivery_Address_Object is nothing andalso not reload andalso _Customer_Delivery_Address_Object.__primarykey=_customer_delivery_addressno then Return
 		If cached then
-			_Customer_Delivery_Address_Object = ctx.LoadCached(Of melredor.DD.Customer.Dbmasteraddress)(_customer_delivery_addressno)
+			_Customer_Delivery_Address_Object = ctx.LoadCached(Of Global.melredor.Customer.Dbmasteraddress)(_customer_delivery_addressno)
 		Else
-			_Customer_Delivery_Address_Object = ctx.Load(Of melredor.DD.Customer.Dbmasteraddress)(_customer_delivery_addressno)
+			_Customer_Delivery_Address_Object = ctx.Load(Of Global.melredor.Customer.Dbmasteraddress)(_customer_delivery_addressno)
 		End If
 	End Sub
 
 	''' <summary>
 	''' Bypasses the customer_delivery_addressno setter; see setCustomer for the change rules.
 	''' </summary>
-	Public Sub setCustomer_Delivery_Address_Object(ob as melredor.DD.Customer.Dbmasteraddress)
+	Public Sub setCustomer_Delivery_Address_Object(ob as Global.melredor.Customer.Dbmasteraddress)
 		Dim haschanged As Boolean
 		if isloadedCustomer_Delivery_Address_Object()  then
 			If Not Customer_Delivery_Address_Object is ob Then 

@@ -102,7 +102,7 @@ Inherits DDbase
       If chg = true Then
         ' The existence check runs only when a context is attached, the context is not loading,
         ' and __checkForeignExists is set. Clearing the link is never checked.
-        If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Qu_Sales_Order)(value) Then
+        If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Quote.Qu_Sales_Order)(value) Then
           Throw New DatabaseNotFoundException(string.format("QU_SALES_ORDER #{0} Does Not Exist In Database [Qu_Sales_Order_Image]", value))
         End If
         ' Drop the cached order so the next access loads the order for the new key and not the old
@@ -115,7 +115,7 @@ Inherits DDbase
   End Property
   
   <JsonIgnore, IgnoreDataMember, Browsable(true)> _  
-  Public Overridable ReadOnly Property Salesorder() As Qu_Sales_Order
+  Public Overridable ReadOnly Property Salesorder() As Global.melredor.Quote.Qu_Sales_Order
     Get 
       ' With __AutoLoad off, reading this before loadSalesorder throws instead of returning
       ' Nothing.
@@ -163,22 +163,22 @@ Inherits DDbase
     ' Also reload when the cached object's key no longer matches the stored key.
     If _Salesorder Is Nothing OrElse reload OrElse _Salesorder.__primarykey <> _salesorderno Then
       If cached Then
-        _Salesorder = ddx.LoadCached(Of Qu_Sales_Order)(_salesorderno)
+        _Salesorder = ddx.LoadCached(Of Global.melredor.Quote.Qu_Sales_Order)(_salesorderno)
       Else
-        _Salesorder = ddx.Load(Of Qu_Sales_Order)(_salesorderno)
+        _Salesorder = ddx.Load(Of Global.melredor.Quote.Qu_Sales_Order)(_salesorderno)
       End If
     End If
     
   End Sub
   
   
-  Private _Salesorder As Qu_Sales_Order = Nothing
+  Private _Salesorder As Global.melredor.Quote.Qu_Sales_Order = Nothing
   
   ''' <summary>
   ''' This bypasses PropertyModify and the existence check. No change is raised when the object's
   ''' key already equals the stored key.
   ''' </summary>
-  Public Sub setSalesorder(ob As Qu_Sales_Order)
+  Public Sub setSalesorder(ob As Global.melredor.Quote.Qu_Sales_Order)
     Dim chg As Boolean
     If isloadedSalesorder() Then
       ' isloadedSalesorder is true here, so reading Salesorder returns the cached object and
@@ -221,7 +221,7 @@ Inherits DDbase
         chg=True
       End If
       If chg = true Then
-        If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of C_Document_Image)(value) Then
+        If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Document_Image)(value) Then
           Throw New DatabaseNotFoundException(string.format("C_DOCUMENT_IMAGE #{0} Does Not Exist In Database [Qu_Sales_Order_Image]", value))
         End If
         _Docimg = Nothing
@@ -232,7 +232,7 @@ Inherits DDbase
   End Property
   
   <IgnoreDataMember, JsonIgnore, Browsable(true)> _  
-  Public Overridable ReadOnly Property Docimg() As C_Document_Image
+  Public Overridable ReadOnly Property Docimg() As Global.melredor.Common.C_Document_Image
     Get 
       If _docimgno Is Nothing Then Return Nothing
       If _Docimg Is Nothing Then
@@ -275,18 +275,18 @@ Inherits DDbase
     End If
     If _Docimg Is Nothing OrElse reload OrElse _Docimg.__primarykey <> _docimgno Then
       If cached Then
-        _Docimg = ddx.LoadCached(Of C_Document_Image)(_docimgno)
+        _Docimg = ddx.LoadCached(Of Global.melredor.Common.C_Document_Image)(_docimgno)
       Else
-        _Docimg = ddx.Load(Of C_Document_Image)(_docimgno)
+        _Docimg = ddx.Load(Of Global.melredor.Common.C_Document_Image)(_docimgno)
       End If
     End If
     
   End Sub
   
   
-  Private _Docimg As C_Document_Image = Nothing
+  Private _Docimg As Global.melredor.Common.C_Document_Image = Nothing
   
-  Public Sub setDocimg(ob As C_Document_Image)
+  Public Sub setDocimg(ob As Global.melredor.Common.C_Document_Image)
     Dim chg As Boolean
     If isloadedDocimg() Then
       chg = (Docimg IsNot ob)

@@ -20,10 +20,10 @@ Namespace DD.Quote
 
     Private _salesorderserialno As Integer
     Private _salesorderdetailno As Integer?
-    Private _Salesorderdetail As Qu_Sales_Order_Detail = Nothing
+    Private _Salesorderdetail As Global.melredor.Quote.Qu_Sales_Order_Detail = Nothing
     Private _serial As String
     Private _invoiceno As Integer?
-    Private _Invoice As Inv_Invoice = Nothing
+    Private _Invoice As Global.melredor.Invoice.Inv_Invoice = Nothing
 
     Public Sub New()
     End Sub
@@ -105,7 +105,7 @@ Namespace DD.Quote
                 ' cleared, while the context is loading, or when __checkForeignExists is off. An
                 ' unknown key throws here, before anything is stored, so the old key stays in
                 ' place.
-                If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso _ddx._loading = False AndAlso __checkForeignExists AndAlso Me._ddx.Exists(Of Qu_Sales_Order_Detail)(Value) = False Then
+                If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso _ddx._loading = False AndAlso __checkForeignExists AndAlso Me._ddx.Exists(Of Global.melredor.Quote.Qu_Sales_Order_Detail)(Value) = False Then
                     Throw New DatabaseNotFoundException(String.Format("QU_SALES_ORDER_DETAIL #{0} Does Not Exist In Database [Qu_Sales_Order_Serial]", Value))
                 End If
                 ' The cached detail is dropped so the next access loads the row for the new key
@@ -118,7 +118,7 @@ Namespace DD.Quote
     End Property
 
 
-    <JsonIgnore()> <IgnoreDataMember()> <Browsable(True)> Public Overridable ReadOnly Property Salesorderdetail() As Qu_Sales_Order_Detail
+    <JsonIgnore()> <IgnoreDataMember()> <Browsable(True)> Public Overridable ReadOnly Property Salesorderdetail() As Global.melredor.Quote.Qu_Sales_Order_Detail
 		Get
 			' With no key there is nothing to load, so this returns Nothing even when __AutoLoad
 			' is off.
@@ -177,9 +177,9 @@ Namespace DD.Quote
 		End If
 		
 		If cached Then
-			_Salesorderdetail = context.LoadCached(Of Qu_Sales_Order_Detail)(_salesorderdetailno)
+			_Salesorderdetail = context.LoadCached(Of Global.melredor.Quote.Qu_Sales_Order_Detail)(_salesorderdetailno)
 		Else
-			_Salesorderdetail = context.Load(Of Qu_Sales_Order_Detail)(_salesorderdetailno)
+			_Salesorderdetail = context.Load(Of Global.melredor.Quote.Qu_Sales_Order_Detail)(_salesorderdetailno)
 		End If
 
 	End Sub
@@ -188,7 +188,7 @@ Namespace DD.Quote
     ''' salesorderdetailno setter, no existence check runs here, and only "salesorderdetailno" is
     ''' notified.
     ''' </summary>
-    Public Sub setSalesorderdetail(ByVal ob As Qu_Sales_Order_Detail)
+    Public Sub setSalesorderdetail(ByVal ob As Global.melredor.Quote.Qu_Sales_Order_Detail)
         Dim ischanged = False
         If Me.isloadedSalesorderdetail Then
             ' it's a new object
@@ -272,7 +272,7 @@ Namespace DD.Quote
             If notifychange Then
                 ' Same guard conditions as the detail link. An unknown invoice throws before the
                 ' key changes.
-                If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso _ddx._loading = False AndAlso __checkForeignExists AndAlso Me._ddx.Exists(Of Inv_Invoice)(Value) = False Then
+                If _ddx IsNot Nothing AndAlso Value IsNot Nothing AndAlso _ddx._loading = False AndAlso __checkForeignExists AndAlso Me._ddx.Exists(Of Global.melredor.Invoice.Inv_Invoice)(Value) = False Then
                     Throw New DatabaseNotFoundException(String.Format("INV_INVOICE #{0} Does Not Exist In Database [Qu_Sales_Order_Serial]", Value))
                 End If
                 ' Clearing the cached invoice keeps the loaded object in step with the key.
@@ -284,7 +284,7 @@ Namespace DD.Quote
     End Property
 
 
-    <JsonIgnore()> <IgnoreDataMember()> <Browsable(True)> Public Overridable ReadOnly Property Invoice() As Inv_Invoice
+    <JsonIgnore()> <IgnoreDataMember()> <Browsable(True)> Public Overridable ReadOnly Property Invoice() As Global.melredor.Invoice.Inv_Invoice
 		Get
 			If _invoiceno Is Nothing Then Return Nothing
 			If _Invoice Is Nothing Then
@@ -331,16 +331,16 @@ Namespace DD.Quote
 		End If
 		
 		If cached Then
-			_Invoice = context.LoadCached(Of Inv_Invoice)(_invoiceno)
+			_Invoice = context.LoadCached(Of Global.melredor.Invoice.Inv_Invoice)(_invoiceno)
 		Else
-			_Invoice = context.Load(Of Inv_Invoice)(_invoiceno)
+			_Invoice = context.Load(Of Global.melredor.Invoice.Inv_Invoice)(_invoiceno)
 		End If
 
 	End Sub
     ''' <summary>
     ''' Mirrors setSalesorderdetail for the invoice link.
     ''' </summary>
-    Public Sub setInvoice(ByVal ob As Inv_Invoice)
+    Public Sub setInvoice(ByVal ob As Global.melredor.Invoice.Inv_Invoice)
         Dim ischanged = False
         If Me.isloadedInvoice Then
             ' it's a new object

@@ -217,7 +217,7 @@ Namespace DD.Quote
                 ' loaded Quote in place.
                 If Not Me._ddx Is Nothing AndAlso value IsNot Nothing AndAlso
                 (Not Me._ddx._loading And Me.__checkForeignExists) AndAlso
-                Not Me._ddx.Exists(Of Quote)(value) Then
+                Not Me._ddx.Exists(Of Global.melredor.Quote.Quote)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("QUOTE #{0} Does Not Exist In Database [Quote_Image]", value))
                 End If
 
@@ -237,9 +237,9 @@ Namespace DD.Quote
 #Region "Related Table Properties"
 
     '---------------------------
-    Private _Quote As Quote = Nothing
+    Private _Quote As Global.melredor.Quote.Quote = Nothing
     <Browsable(True), JsonIgnore(), System.Runtime.Serialization.IgnoreDataMember> _
-    Public Overridable ReadOnly Property Quote() As Quote
+    Public Overridable ReadOnly Property Quote() As Global.melredor.Quote.Quote
         Get
             ' A null key yields Nothing without touching the database.
             If Not Me._quoteno.HasValue Then
@@ -321,9 +321,9 @@ Namespace DD.Quote
 
             ' With cached set the record comes from LoadCached, otherwise Load is called again.
             If cached Then
-                Me._Quote = dc.LoadCached(Of Quote)(Me._quoteno)
+                Me._Quote = dc.LoadCached(Of Global.melredor.Quote.Quote)(Me._quoteno)
             Else
-                Me._Quote = dc.Load(Of Quote)(Me._quoteno)
+                Me._Quote = dc.Load(Of Global.melredor.Quote.Quote)(Me._quoteno)
             End If
 
 
@@ -332,7 +332,7 @@ Namespace DD.Quote
 
 
     '// Sets the foreign ob
-    Public Sub setQuote(ob As Quote)
+    Public Sub setQuote(ob As Global.melredor.Quote.Quote)
         ' Sets the object and the key directly, so unlike the quoteno setter this skips
         ' PropertyModify, the zero-to-null rule and the existence check. For a non-null object the
         ' key decides the flag: a matching key reports no change, a different one reports a
@@ -395,7 +395,7 @@ Namespace DD.Quote
                 ' quoteno. On failure the old key stays.
                 If Not Me._ddx Is Nothing AndAlso value IsNot Nothing AndAlso
                 (Not Me._ddx._loading And Me.__checkForeignExists) AndAlso
-                Not Me._ddx.Exists(Of melredor.DD.Common.C_Document_Image)(value) Then
+                Not Me._ddx.Exists(Of Global.melredor.Common.C_Document_Image)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("C_DOCUMENT_IMAGE #{0} Does Not Exist In Database [Quote_Image]", value))
                 End If
 
@@ -411,9 +411,9 @@ Namespace DD.Quote
     End Property
 
 
-    Private _Docimg As melredor.DD.Common.C_Document_Image = Nothing
+    Private _Docimg As Global.melredor.Common.C_Document_Image = Nothing
     <Browsable(True), JsonIgnore(), System.Runtime.Serialization.IgnoreDataMember> _
-    Public Overridable ReadOnly Property Docimg() As melredor.DD.Common.C_Document_Image
+    Public Overridable ReadOnly Property Docimg() As Global.melredor.Common.C_Document_Image
         Get
             If Not Me._docimgno.HasValue Then
                 Return Nothing
@@ -491,9 +491,9 @@ Namespace DD.Quote
             End If
 
             If cached Then
-                Me._Docimg = dc.LoadCached(Of melredor.DD.Common.C_Document_Image)(Me._docimgno)
+                Me._Docimg = dc.LoadCached(Of Global.melredor.Common.C_Document_Image)(Me._docimgno)
             Else
-                Me._Docimg = dc.Load(Of melredor.DD.Common.C_Document_Image)(Me._docimgno)
+                Me._Docimg = dc.Load(Of Global.melredor.Common.C_Document_Image)(Me._docimgno)
             End If
 
         End If
@@ -501,7 +501,7 @@ Namespace DD.Quote
 
 
     '// Sets the foreign ob
-    Public Sub setDocimg(ob As melredor.DD.Common.C_Document_Image)
+    Public Sub setDocimg(ob As Global.melredor.Common.C_Document_Image)
         Dim _propertyHasChanged As Boolean
         ' Like setQuote, this writes the key without the setter's checks. A non-null object with a
         ' matching key reports no change.

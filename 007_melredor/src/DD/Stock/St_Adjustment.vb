@@ -9,7 +9,7 @@ Namespace DD.Stock
 <Serializable()> _
 <System.Runtime.Serialization.DataContractAttribute()> _
 Public Class St_Adjustment
-    Inherits melredor.DD.DDbase
+    Inherits DDbase
 
 
 #Region " Table "
@@ -134,7 +134,7 @@ Public Class St_Adjustment
                 ' checked. The check comes before any field changes, so a missing record throws
                 ' and leaves the old id and cached object in place.
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                    If Not _ddx.Exists(Of Common.C_Audit_Trail)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Common.C_Audit_Trail)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("C_AUDIT_TRAIL #{0} Does Not Exist In Database [St_Adjustment]", value))
                     End If
                 End If
@@ -153,11 +153,11 @@ Public Class St_Adjustment
     ''' serialization, so after deserializing, only the id fields carry the links and the objects
     ''' must be loaded again.
     ''' </summary>
-    Private _Audit As Common.C_Audit_Trail = Nothing
+    Private _Audit As Global.melredor.Common.C_Audit_Trail = Nothing
     <Newtonsoft.Json.JsonIgnore()> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Audit As Common.C_Audit_Trail
+    Public Overridable ReadOnly Property Audit As Global.melredor.Common.C_Audit_Trail
         Get
             ' With no id this returns Nothing without touching the context. When nothing is
             ' cached, __AutoLoad decides between loading now and throwing. With __AutoLoad on and
@@ -224,9 +224,9 @@ Public Class St_Adjustment
         ' loaded again.
         If Not _Audit Is Nothing AndAlso reload = False AndAlso TryCast(_Audit, DDbase).__primarykey = _auditno Then Exit Sub
         If cached Then
-            _Audit = dd.LoadCached(Of Common.C_Audit_Trail)(_auditno)
+            _Audit = dd.LoadCached(Of Global.melredor.Common.C_Audit_Trail)(_auditno)
         Else
-            _Audit = dd.Load(Of Common.C_Audit_Trail)(_auditno)
+            _Audit = dd.Load(Of Global.melredor.Common.C_Audit_Trail)(_auditno)
         End If
     End Sub
 
@@ -236,7 +236,7 @@ Public Class St_Adjustment
     ''' if the key cannot become an Integer.
     ''' </summary>
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
-    Public Sub setAudit(ob As Common.C_Audit_Trail)
+    Public Sub setAudit(ob As Global.melredor.Common.C_Audit_Trail)
         Dim haschanged As Boolean
         ' Reading Me.Audit here cannot start a load, because an object is already cached.
         If Me.isloadedAudit Then
@@ -322,7 +322,7 @@ Public Class St_Adjustment
             End If
             If haschanged Then
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                    If Not _ddx.Exists(Of Employee.Employees)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [St_Adjustment]", value))
                     End If
                 End If
@@ -334,11 +334,11 @@ Public Class St_Adjustment
     End Property
 
 
-    Private _Edit_User As Employee.Employees = Nothing
+    Private _Edit_User As Global.melredor.Employee.Employees = Nothing
     <Newtonsoft.Json.JsonIgnore()> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Edit_User As Employee.Employees
+    Public Overridable ReadOnly Property Edit_User As Global.melredor.Employee.Employees
         Get
             ' Same behaviour as Audit: Nothing without an id, otherwise a load or an exception
             ' depending on __AutoLoad.
@@ -390,9 +390,9 @@ Public Class St_Adjustment
         End If
         If Not _Edit_User Is Nothing AndAlso reload = False AndAlso TryCast(_Edit_User, DDbase).__primarykey = _edit_userno Then Exit Sub
         If cached Then
-            _Edit_User = dd.LoadCached(Of Employee.Employees)(_edit_userno)
+            _Edit_User = dd.LoadCached(Of Global.melredor.Employee.Employees)(_edit_userno)
         Else
-            _Edit_User = dd.Load(Of Employee.Employees)(_edit_userno)
+            _Edit_User = dd.Load(Of Global.melredor.Employee.Employees)(_edit_userno)
         End If
     End Sub
 
@@ -400,7 +400,7 @@ Public Class St_Adjustment
     ''' Same rules as setAudit, applied to edit_userno.
     ''' </summary>
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
-    Public Sub setEdit_User(ob As Employee.Employees)
+    Public Sub setEdit_User(ob As Global.melredor.Employee.Employees)
         Dim haschanged As Boolean
         If Me.isloadedEdit_User Then
             If Not Me.Edit_User Is ob Then
@@ -447,7 +447,7 @@ Public Class St_Adjustment
             End If
             If haschanged Then
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                    If Not _ddx.Exists(Of Employee.Employees)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [St_Adjustment]", value))
                     End If
                 End If
@@ -459,11 +459,11 @@ Public Class St_Adjustment
     End Property
 
 
-    Private _Emp As Employee.Employees = Nothing
+    Private _Emp As Global.melredor.Employee.Employees = Nothing
     <Newtonsoft.Json.JsonIgnore()> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Emp As Employee.Employees
+    Public Overridable ReadOnly Property Emp As Global.melredor.Employee.Employees
         Get
             If Not _empno.HasValue Then Return Nothing
             If _Emp Is Nothing Then
@@ -510,9 +510,9 @@ Public Class St_Adjustment
         End If
         If Not _Emp Is Nothing AndAlso reload = False AndAlso TryCast(_Emp, DDbase).__primarykey = _empno Then Exit Sub
         If cached Then
-            _Emp = dd.LoadCached(Of Employee.Employees)(_empno)
+            _Emp = dd.LoadCached(Of Global.melredor.Employee.Employees)(_empno)
         Else
-            _Emp = dd.Load(Of Employee.Employees)(_empno)
+            _Emp = dd.Load(Of Global.melredor.Employee.Employees)(_empno)
         End If
     End Sub
 
@@ -520,7 +520,7 @@ Public Class St_Adjustment
     ''' Same rules as setAudit, applied to empno.
     ''' </summary>
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
-    Public Sub setEmp(ob As Employee.Employees)
+    Public Sub setEmp(ob As Global.melredor.Employee.Employees)
         Dim haschanged As Boolean
         If Me.isloadedEmp Then
             If Not Me.Emp Is ob Then
@@ -599,7 +599,7 @@ Public Class St_Adjustment
             End If
             If haschanged Then
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                    If Not _ddx.Exists(Of Common.C_Branches)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Common.C_Branches)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [St_Adjustment]", value))
                     End If
                 End If
@@ -611,11 +611,11 @@ Public Class St_Adjustment
     End Property
 
 
-    Private _Branch As Common.C_Branches = Nothing
+    Private _Branch As Global.melredor.Common.C_Branches = Nothing
     <Newtonsoft.Json.JsonIgnore()> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Branch As Common.C_Branches
+    Public Overridable ReadOnly Property Branch As Global.melredor.Common.C_Branches
         Get
             If Not _branchno.HasValue Then Return Nothing
             If _Branch Is Nothing Then
@@ -662,9 +662,9 @@ Public Class St_Adjustment
         End If
         If Not _Branch Is Nothing AndAlso reload = False AndAlso TryCast(_Branch, DDbase).__primarykey = _branchno Then Exit Sub
         If cached Then
-            _Branch = dd.LoadCached(Of Common.C_Branches)(_branchno)
+            _Branch = dd.LoadCached(Of Global.melredor.Common.C_Branches)(_branchno)
         Else
-            _Branch = dd.Load(Of Common.C_Branches)(_branchno)
+            _Branch = dd.Load(Of Global.melredor.Common.C_Branches)(_branchno)
         End If
     End Sub
 
@@ -672,7 +672,7 @@ Public Class St_Adjustment
     ''' Same rules as setAudit, applied to branchno.
     ''' </summary>
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
-    Public Sub setBranch(ob As Common.C_Branches)
+    Public Sub setBranch(ob As Global.melredor.Common.C_Branches)
         Dim haschanged As Boolean
         If Me.isloadedBranch Then
             If Not Me.Branch Is ob Then
@@ -718,7 +718,7 @@ Public Class St_Adjustment
             End If
             If haschanged Then
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                    If Not _ddx.Exists(Of GL.Glaccount)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.GL.Glaccount)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("GLACCOUNT #{0} Does Not Exist In Database [St_Adjustment]", value))
                     End If
                 End If
@@ -730,11 +730,11 @@ Public Class St_Adjustment
     End Property
 
 
-    Private _Account As GL.Glaccount = Nothing
+    Private _Account As Global.melredor.GL.Glaccount = Nothing
     <Newtonsoft.Json.JsonIgnore()> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Account As GL.Glaccount
+    Public Overridable ReadOnly Property Account As Global.melredor.GL.Glaccount
         Get
             If Not _accountno.HasValue Then Return Nothing
             If _Account Is Nothing Then
@@ -781,9 +781,9 @@ Public Class St_Adjustment
         End If
         If Not _Account Is Nothing AndAlso reload = False AndAlso TryCast(_Account, DDbase).__primarykey = _accountno Then Exit Sub
         If cached Then
-            _Account = dd.LoadCached(Of GL.Glaccount)(_accountno)
+            _Account = dd.LoadCached(Of Global.melredor.GL.Glaccount)(_accountno)
         Else
-            _Account = dd.Load(Of GL.Glaccount)(_accountno)
+            _Account = dd.Load(Of Global.melredor.GL.Glaccount)(_accountno)
         End If
     End Sub
 
@@ -791,7 +791,7 @@ Public Class St_Adjustment
     ''' Same rules as setAudit, applied to accountno.
     ''' </summary>
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
-    Public Sub setAccount(ob As GL.Glaccount)
+    Public Sub setAccount(ob As Global.melredor.GL.Glaccount)
         Dim haschanged As Boolean
         If Me.isloadedAccount Then
             If Not Me.Account Is ob Then
@@ -837,7 +837,7 @@ Public Class St_Adjustment
             End If
             If haschanged Then
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                    If Not _ddx.Exists(Of Stock.Stock_Warehouse)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Stock.Stock_Warehouse)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [St_Adjustment]", value))
                     End If
                 End If
@@ -849,11 +849,11 @@ Public Class St_Adjustment
     End Property
 
 
-    Private _Warehouse As Stock.Stock_Warehouse = Nothing
+    Private _Warehouse As Global.melredor.Stock.Stock_Warehouse = Nothing
     <Newtonsoft.Json.JsonIgnore()> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Warehouse As Stock.Stock_Warehouse
+    Public Overridable ReadOnly Property Warehouse As Global.melredor.Stock.Stock_Warehouse
         Get
             If Not _warehouseno.HasValue Then Return Nothing
             If _Warehouse Is Nothing Then
@@ -900,9 +900,9 @@ Public Class St_Adjustment
         End If
         If Not _Warehouse Is Nothing AndAlso reload = False AndAlso TryCast(_Warehouse, DDbase).__primarykey = _warehouseno Then Exit Sub
         If cached Then
-            _Warehouse = dd.LoadCached(Of Stock.Stock_Warehouse)(_warehouseno)
+            _Warehouse = dd.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(_warehouseno)
         Else
-            _Warehouse = dd.Load(Of Stock.Stock_Warehouse)(_warehouseno)
+            _Warehouse = dd.Load(Of Global.melredor.Stock.Stock_Warehouse)(_warehouseno)
         End If
     End Sub
 
@@ -910,7 +910,7 @@ Public Class St_Adjustment
     ''' Same rules as setAudit, applied to warehouseno.
     ''' </summary>
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
-    Public Sub setWarehouse(ob As Stock.Stock_Warehouse)
+    Public Sub setWarehouse(ob As Global.melredor.Stock.Stock_Warehouse)
         Dim haschanged As Boolean
         If Me.isloadedWarehouse Then
             If Not Me.Warehouse Is ob Then
@@ -956,7 +956,7 @@ Public Class St_Adjustment
             End If
             If haschanged Then
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                    If Not _ddx.Exists(Of Common.C_Projects)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Common.C_Projects)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("C_PROJECTS #{0} Does Not Exist In Database [St_Adjustment]", value))
                     End If
                 End If
@@ -968,11 +968,11 @@ Public Class St_Adjustment
     End Property
 
 
-    Private _Project As Common.C_Projects = Nothing
+    Private _Project As Global.melredor.Common.C_Projects = Nothing
     <Newtonsoft.Json.JsonIgnore()> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Project As Common.C_Projects
+    Public Overridable ReadOnly Property Project As Global.melredor.Common.C_Projects
         Get
             If Not _projectno.HasValue Then Return Nothing
             If _Project Is Nothing Then
@@ -1019,9 +1019,9 @@ Public Class St_Adjustment
         End If
         If Not _Project Is Nothing AndAlso reload = False AndAlso TryCast(_Project, DDbase).__primarykey = _projectno Then Exit Sub
         If cached Then
-            _Project = dd.LoadCached(Of Common.C_Projects)(_projectno)
+            _Project = dd.LoadCached(Of Global.melredor.Common.C_Projects)(_projectno)
         Else
-            _Project = dd.Load(Of Common.C_Projects)(_projectno)
+            _Project = dd.Load(Of Global.melredor.Common.C_Projects)(_projectno)
         End If
     End Sub
 
@@ -1029,7 +1029,7 @@ Public Class St_Adjustment
     ''' Same rules as setAudit, applied to projectno.
     ''' </summary>
     <System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
-    Public Sub setProject(ob As Common.C_Projects)
+    Public Sub setProject(ob As Global.melredor.Common.C_Projects)
         Dim haschanged As Boolean
         If Me.isloadedProject Then
             If Not Me.Project Is ob Then

@@ -307,8 +307,8 @@ Public Class St_Bill_Of_Material
 			' Outside loading, quantity is clamped to the (12, 2) bounds before PropertyModify
 			' sees it, so PropertyModify gets the clamped value. While the context is loading,
 			' out-of-range values are kept as given.
-			If value > melredor.DD.MaxValuePrecisionScale(12, 2) Then If _ddx Is Nothing OrElse Not _ddx._loading Then value = melredor.DD.MaxValuePrecisionScale(12, 2)
-			If value < melredor.DD.MinValuePrecisionScale(12, 2) Then If _ddx Is Nothing OrElse Not _ddx._loading Then value = melredor.DD.MinValuePrecisionScale(12, 2)
+			If value > melredor.Main.MaxValuePrecisionScale(12, 2) Then If _ddx Is Nothing OrElse Not _ddx._loading Then value = melredor.Main.MaxValuePrecisionScale(12, 2)
+			If value < melredor.Main.MinValuePrecisionScale(12, 2) Then If _ddx Is Nothing OrElse Not _ddx._loading Then value = melredor.Main.MinValuePrecisionScale(12, 2)
 			value = PropertyModify("quantity", value)
 			If _quantity <> value Then savenow = True
 			If savenow Then
@@ -577,7 +577,7 @@ Public Class St_Bill_Of_Material
 				_quantity = nothing
 			Else
 				' Only the upper bound is applied when reading from the database.
-				_quantity = Math.Min(CType(reader.GetDecimal(idx),Decimal),melredor.DD.MaxValuePrecisionScale(12, 2))
+				_quantity = Math.Min(CType(reader.GetDecimal(idx),Decimal),melredor.Main.MaxValuePrecisionScale(12, 2))
 			End If
 		End If
 		If colidx.TryGetValue("breakup_use_comp_costprice",idx) then

@@ -12,24 +12,24 @@ Public Class St_Bom_Production_Run
     Inherits DDbase
     Private _prodrunno As Integer
     Private _bomno As System.Nullable(Of Integer)
-    Private _Bom As St_Bill_Of_Material = Nothing
+    Private _Bom As Global.melredor.Stock.St_Bill_Of_Material = Nothing
     Private _stockno As System.Nullable(Of Integer)
-    Private _Stock As Stmaster = Nothing
+    Private _Stock As Global.melredor.Stock.Stmaster = Nothing
     Private _unitno As System.Nullable(Of Integer)
-    Private _Unit As Stock_Unit_Price = Nothing
+    Private _Unit As Global.melredor.Stock.Stock_Unit_Price = Nothing
     Private _description As String
     Private _mode As String
     Private _mode_description As String
     Private _quantity As Decimal
     Private _receiving_warehouseno As System.Nullable(Of Integer)
-    Private _Receiving_Warehouse As Stock_Warehouse = Nothing
+    Private _Receiving_Warehouse As Global.melredor.Stock.Stock_Warehouse = Nothing
     Private _branchno As System.Nullable(Of Integer)
-    Private _Branch As melredor.DD.Common.C_Branches = Nothing
+    Private _Branch As Global.melredor.Common.C_Branches = Nothing
     Private _is_complete As Boolean
     Private _production_date As System.Nullable(Of Date)
     Private _lot_reference As String
     Private _lotno As System.Nullable(Of Integer)
-    Private _Lot As Stock_Lot = Nothing
+    Private _Lot As Global.melredor.Stock.Stock_Lot = Nothing
     Private _auditno As System.Nullable(Of Integer)
     Private _Audit As C_Audit_Trail = Nothing
     Private _employeeno As System.Nullable(Of Integer)
@@ -131,7 +131,7 @@ Public Class St_Bom_Production_Run
                 ' queries. The throw comes before any field is touched, so a rejected key leaves
                 ' the old key and any loaded Bom in place.
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of St_Bill_Of_Material)(value) Then Throw New DatabaseNotFoundException(String.Format("ST_BILL_OF_MATERIAL #{0} Does Not Exist In Database [" & "St_Bom_Production_Run" & "]", value))
+                    If Not _ddx.Exists(Of Global.melredor.Stock.St_Bill_Of_Material)(value) Then Throw New DatabaseNotFoundException(String.Format("ST_BILL_OF_MATERIAL #{0} Does Not Exist In Database [" & "St_Bom_Production_Run" & "]", value))
                 End If
 
                 ' The loaded Bom is dropped before the key moves, so the Bom property cannot hand
@@ -151,7 +151,7 @@ Public Class St_Bom_Production_Run
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <Newtonsoft.Json.JsonIgnore()> _
     <ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Bom As St_Bill_Of_Material
+    Public Overridable ReadOnly Property Bom As Global.melredor.Stock.St_Bill_Of_Material
         Get
             ' With no key the getter returns Nothing without using the context. With a key but no
             ' loaded object, it loads through loadBom when __AutoLoad is on and throws otherwise,
@@ -219,9 +219,9 @@ Public Class St_Bom_Production_Run
             ' The cached flag only chooses LoadCached over Load. Both receive bomno converted to
             ' Integer, which has a value on this branch.
             If cached Then
-                _Bom = ddx.LoadCached(Of St_Bill_Of_Material)(CType(_bomno, Integer))
+                _Bom = ddx.LoadCached(Of Global.melredor.Stock.St_Bill_Of_Material)(CType(_bomno, Integer))
             Else
-                _Bom = ddx.Load(Of St_Bill_Of_Material)(CType(_bomno, Integer))
+                _Bom = ddx.Load(Of Global.melredor.Stock.St_Bill_Of_Material)(CType(_bomno, Integer))
             End If
 
         End If
@@ -232,7 +232,7 @@ Public Class St_Bom_Production_Run
     ''' that the bomno setter applies. __setLocked only silences the notification; the object and
     ''' key are still assigned.
     ''' </summary>
-    Public Sub setBom(ob As St_Bill_Of_Material)
+    Public Sub setBom(ob As Global.melredor.Stock.St_Bill_Of_Material)
 
 
         Dim _changed As Boolean = False
@@ -295,7 +295,7 @@ Public Class St_Bom_Production_Run
             End If
             If _changed = True Then
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of Stmaster)(value) Then Throw New DatabaseNotFoundException(String.Format("STMASTER #{0} Does Not Exist In Database [" & "St_Bom_Production_Run" & "]", value))
+                    If Not _ddx.Exists(Of Global.melredor.Stock.Stmaster)(value) Then Throw New DatabaseNotFoundException(String.Format("STMASTER #{0} Does Not Exist In Database [" & "St_Bom_Production_Run" & "]", value))
                 End If
 
                 ' This clears the held Stock before the key changes, as with Bom.
@@ -309,7 +309,7 @@ Public Class St_Bom_Production_Run
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <Newtonsoft.Json.JsonIgnore()> _
     <ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Stock As Stmaster
+    Public Overridable ReadOnly Property Stock As Global.melredor.Stock.Stmaster
         Get
             If Not _stockno.HasValue Then Return Nothing
             If _Stock Is Nothing Then
@@ -362,9 +362,9 @@ Public Class St_Bom_Production_Run
                 End If
             End If
             If cached Then
-                _Stock = ddx.LoadCached(Of Stmaster)(CType(_stockno, Integer))
+                _Stock = ddx.LoadCached(Of Global.melredor.Stock.Stmaster)(CType(_stockno, Integer))
             Else
-                _Stock = ddx.Load(Of Stmaster)(CType(_stockno, Integer))
+                _Stock = ddx.Load(Of Global.melredor.Stock.Stmaster)(CType(_stockno, Integer))
             End If
 
         End If
@@ -374,7 +374,7 @@ Public Class St_Bom_Production_Run
     ''' This follows setBom: no existence check, a report only when the key moves or the link is
     ''' cleared, and silence under __setLocked.
     ''' </summary>
-    Public Sub setStock(ob As Stmaster)
+    Public Sub setStock(ob As Global.melredor.Stock.Stmaster)
 
 
         Dim _changed As Boolean = False
@@ -425,7 +425,7 @@ Public Class St_Bom_Production_Run
             End If
             If _changed = True Then
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of Stock_Unit_Price)(value) Then Throw New DatabaseNotFoundException(String.Format("STOCK_UNIT_PRICE #{0} Does Not Exist In Database [" & "St_Bom_Production_Run" & "]", value))
+                    If Not _ddx.Exists(Of Global.melredor.Stock.Stock_Unit_Price)(value) Then Throw New DatabaseNotFoundException(String.Format("STOCK_UNIT_PRICE #{0} Does Not Exist In Database [" & "St_Bom_Production_Run" & "]", value))
                 End If
 
                 _Unit = Nothing
@@ -438,7 +438,7 @@ Public Class St_Bom_Production_Run
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <ComponentModel.Browsable(True)> _
     <Newtonsoft.Json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Unit As Stock_Unit_Price
+    Public Overridable ReadOnly Property Unit As Global.melredor.Stock.Stock_Unit_Price
         Get
             If Not _unitno.HasValue Then Return Nothing
             If _Unit Is Nothing Then
@@ -487,9 +487,9 @@ Public Class St_Bom_Production_Run
                 End If
             End If
             If cached Then
-                _Unit = ddx.LoadCached(Of Stock_Unit_Price)(CType(_unitno, Integer))
+                _Unit = ddx.LoadCached(Of Global.melredor.Stock.Stock_Unit_Price)(CType(_unitno, Integer))
             Else
-                _Unit = ddx.Load(Of Stock_Unit_Price)(CType(_unitno, Integer))
+                _Unit = ddx.Load(Of Global.melredor.Stock.Stock_Unit_Price)(CType(_unitno, Integer))
             End If
 
         End If
@@ -498,7 +498,7 @@ Public Class St_Bom_Production_Run
     ''' <summary>
     ''' This follows setBom; a Stock_Unit_Price with the same key is swapped in without a report.
     ''' </summary>
-    Public Sub setUnit(ob As Stock_Unit_Price)
+    Public Sub setUnit(ob As Global.melredor.Stock.Stock_Unit_Price)
 
 
         Dim _changed As Boolean = False
@@ -674,7 +674,7 @@ Public Class St_Bom_Production_Run
             End If
             If _changed = True Then
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of Stock_Warehouse)(value) Then Throw New DatabaseNotFoundException(String.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [" & "St_Bom_Production_Run" & "]", value))
+                    If Not _ddx.Exists(Of Global.melredor.Stock.Stock_Warehouse)(value) Then Throw New DatabaseNotFoundException(String.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [" & "St_Bom_Production_Run" & "]", value))
                 End If
 
                 _Receiving_Warehouse = Nothing
@@ -687,7 +687,7 @@ Public Class St_Bom_Production_Run
     <ComponentModel.Browsable(True)> _
     <Newtonsoft.Json.JsonIgnore()> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Receiving_Warehouse As Stock_Warehouse
+    Public Overridable ReadOnly Property Receiving_Warehouse As Global.melredor.Stock.Stock_Warehouse
         Get
             If Not _receiving_warehouseno.HasValue Then Return Nothing
             If _Receiving_Warehouse Is Nothing Then
@@ -736,9 +736,9 @@ Public Class St_Bom_Production_Run
                 End If
             End If
             If cached Then
-                _Receiving_Warehouse = ddx.LoadCached(Of Stock_Warehouse)(CType(_receiving_warehouseno, Integer))
+                _Receiving_Warehouse = ddx.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(CType(_receiving_warehouseno, Integer))
             Else
-                _Receiving_Warehouse = ddx.Load(Of Stock_Warehouse)(CType(_receiving_warehouseno, Integer))
+                _Receiving_Warehouse = ddx.Load(Of Global.melredor.Stock.Stock_Warehouse)(CType(_receiving_warehouseno, Integer))
             End If
 
         End If
@@ -747,7 +747,7 @@ Public Class St_Bom_Production_Run
     ''' <summary>
     ''' This follows setBom for the receiving warehouse.
     ''' </summary>
-    Public Sub setReceiving_Warehouse(ob As Stock_Warehouse)
+    Public Sub setReceiving_Warehouse(ob As Global.melredor.Stock.Stock_Warehouse)
 
 
         Dim _changed As Boolean = False
@@ -798,7 +798,7 @@ Public Class St_Bom_Production_Run
             End If
             If _changed = True Then
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of melredor.DD.Common.C_Branches)(value) Then Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [" & "St_Bom_Production_Run" & "]", value))
+                    If Not _ddx.Exists(Of Global.melredor.Common.C_Branches)(value) Then Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [" & "St_Bom_Production_Run" & "]", value))
                 End If
 
                 _Branch = Nothing
@@ -811,7 +811,7 @@ Public Class St_Bom_Production_Run
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <Newtonsoft.Json.JsonIgnore()> _
     <ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Branch As melredor.DD.Common.C_Branches
+    Public Overridable ReadOnly Property Branch As Global.melredor.Common.C_Branches
         Get
             If Not _branchno.HasValue Then Return Nothing
             If _Branch Is Nothing Then
@@ -860,15 +860,15 @@ Public Class St_Bom_Production_Run
                 End If
             End If
             If cached Then
-                _Branch = ddx.LoadCached(Of melredor.DD.Common.C_Branches)(CType(_branchno, Integer))
+                _Branch = ddx.LoadCached(Of Global.melredor.Common.C_Branches)(CType(_branchno, Integer))
             Else
-                _Branch = ddx.Load(Of melredor.DD.Common.C_Branches)(CType(_branchno, Integer))
+                _Branch = ddx.Load(Of Global.melredor.Common.C_Branches)(CType(_branchno, Integer))
             End If
 
         End If
 
     End Sub
-    Public Sub setBranch(ob As melredor.DD.Common.C_Branches)
+    Public Sub setBranch(ob As Global.melredor.Common.C_Branches)
 
 
         Dim _changed As Boolean = False
@@ -997,7 +997,7 @@ Public Class St_Bom_Production_Run
             End If
             If _changed = True Then
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of Stock_Lot)(value) Then Throw New DatabaseNotFoundException(String.Format("STOCK_LOT #{0} Does Not Exist In Database [" & "St_Bom_Production_Run" & "]", value))
+                    If Not _ddx.Exists(Of Global.melredor.Stock.Stock_Lot)(value) Then Throw New DatabaseNotFoundException(String.Format("STOCK_LOT #{0} Does Not Exist In Database [" & "St_Bom_Production_Run" & "]", value))
                 End If
 
                 _Lot = Nothing
@@ -1010,7 +1010,7 @@ Public Class St_Bom_Production_Run
     <ComponentModel.Browsable(True)> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <Newtonsoft.Json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Lot As Stock_Lot
+    Public Overridable ReadOnly Property Lot As Global.melredor.Stock.Stock_Lot
         Get
             If Not _lotno.HasValue Then Return Nothing
             If _Lot Is Nothing Then
@@ -1059,15 +1059,15 @@ Public Class St_Bom_Production_Run
                 End If
             End If
             If cached Then
-                _Lot = ddx.LoadCached(Of Stock_Lot)(CType(_lotno, Integer))
+                _Lot = ddx.LoadCached(Of Global.melredor.Stock.Stock_Lot)(CType(_lotno, Integer))
             Else
-                _Lot = ddx.Load(Of Stock_Lot)(CType(_lotno, Integer))
+                _Lot = ddx.Load(Of Global.melredor.Stock.Stock_Lot)(CType(_lotno, Integer))
             End If
 
         End If
 
     End Sub
-    Public Sub setLot(ob As Stock_Lot)
+    Public Sub setLot(ob As Global.melredor.Stock.Stock_Lot)
 
 
         Dim _changed As Boolean = False
@@ -1557,7 +1557,7 @@ Public Class St_Bom_Production_Run
             End If
             If _changed = True Then
                 If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of melredor.DD.Common.C_Projects)(value) Then Throw New DatabaseNotFoundException(String.Format("C_PROJECTS #{0} Does Not Exist In Database [" & "St_Bom_Production_Run" & "]", value))
+                    If Not _ddx.Exists(Of Global.melredor.Common.C_Projects)(value) Then Throw New DatabaseNotFoundException(String.Format("C_PROJECTS #{0} Does Not Exist In Database [" & "St_Bom_Production_Run" & "]", value))
                 End If
 
                 _Project = Nothing
@@ -1570,7 +1570,7 @@ Public Class St_Bom_Production_Run
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <ComponentModel.Browsable(True)> _
     <Newtonsoft.Json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Project As melredor.DD.Common.C_Projects
+    Public Overridable ReadOnly Property Project As Global.melredor.Common.C_Projects
         Get
             If Not _projectno.HasValue Then Return Nothing
             If _Project Is Nothing Then
@@ -1619,15 +1619,15 @@ Public Class St_Bom_Production_Run
                 End If
             End If
             If cached Then
-                _Project = ddx.LoadCached(Of melredor.DD.Common.C_Projects)(CType(_projectno, Integer))
+                _Project = ddx.LoadCached(Of Global.melredor.Common.C_Projects)(CType(_projectno, Integer))
             Else
-                _Project = ddx.Load(Of melredor.DD.Common.C_Projects)(CType(_projectno, Integer))
+                _Project = ddx.Load(Of Global.melredor.Common.C_Projects)(CType(_projectno, Integer))
             End If
 
         End If
 
     End Sub
-    Public Sub setProject(ob As melredor.DD.Common.C_Projects)
+    Public Sub setProject(ob As Global.melredor.Common.C_Projects)
 
 
         Dim _changed As Boolean = False

@@ -106,7 +106,7 @@ Namespace DD.Stock
                         ' __checkForeignExists is on, and AndAlso stops Exists from being called
                         ' otherwise. A missing row throws before any field changes, so the old key
                         ' and the loaded object survive the failure.
-                        If _ddx._loading = False And __checkForeignExists = True AndAlso _ddx.Exists(Of St_Bill_Of_Material)(value) = False Then
+                        If _ddx._loading = False And __checkForeignExists = True AndAlso _ddx.Exists(Of Global.melredor.Stock.St_Bill_Of_Material)(value) = False Then
                             Throw New DatabaseNotFoundException(String.Format("ST_BILL_OF_MATERIAL #{0} Does Not Exist In Database [St_Bom_Production_Run_Component]", value))
                         End If
                     End If
@@ -123,7 +123,7 @@ Namespace DD.Stock
         ''' <summary>
         ''' Retrieves the item that this child object links to. (FK_TO_PKEY)
         ''' </summary>
-        <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore(), IgnoreDataMember()> Public Overridable ReadOnly Property Bom As St_Bill_Of_Material
+        <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore(), IgnoreDataMember()> Public Overridable ReadOnly Property Bom As Global.melredor.Stock.St_Bill_Of_Material
             Get
                 If _bomno Is Nothing Then
                     Return Nothing
@@ -198,9 +198,9 @@ Namespace DD.Stock
             ' cached chooses LoadCached over Load. Either way the result replaces whatever was
             ' loaded before.
             If cached Then
-                _Bom = myctx.LoadCached(Of St_Bill_Of_Material)(_bomno)
+                _Bom = myctx.LoadCached(Of Global.melredor.Stock.St_Bill_Of_Material)(_bomno)
             Else
-                _Bom = myctx.Load(Of St_Bill_Of_Material)(_bomno)
+                _Bom = myctx.Load(Of Global.melredor.Stock.St_Bill_Of_Material)(_bomno)
             End If
         End Sub
 
@@ -208,7 +208,7 @@ Namespace DD.Stock
         ''' Sets the linked object and its key together. It skips PropertyModify and the existence
         ''' check, and takes the key straight from ob's __primarykey.
         ''' </summary>
-        Sub setBom(ob As St_Bill_Of_Material)
+        Sub setBom(ob As Global.melredor.Stock.St_Bill_Of_Material)
             Dim hc As Boolean
             ' isloadedBom is checked first, so reading Bom below never triggers a load or throws.
             If isloadedBom() Then
@@ -259,7 +259,7 @@ Namespace DD.Stock
                     If _ddx IsNot Nothing AndAlso value IsNot Nothing Then
                         ' Same existence check as bomno, against St_Bom_Production_Run. A missing
                         ' row throws before the key or the loaded object changes.
-                        If _ddx._loading = False And __checkForeignExists = True AndAlso _ddx.Exists(Of St_Bom_Production_Run)(value) = False Then
+                        If _ddx._loading = False And __checkForeignExists = True AndAlso _ddx.Exists(Of Global.melredor.Stock.St_Bom_Production_Run)(value) = False Then
                             Throw New DatabaseNotFoundException(String.Format("ST_BOM_PRODUCTION_RUN #{0} Does Not Exist In Database [St_Bom_Production_Run_Component]", value))
                         End If
                     End If
@@ -275,7 +275,7 @@ Namespace DD.Stock
         ''' <summary>
         ''' Retrieves the item that this child object links to. (FK_TO_PKEY)
         ''' </summary>
-        <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore(), IgnoreDataMember()> Public Overridable ReadOnly Property Prodrun As St_Bom_Production_Run
+        <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore(), IgnoreDataMember()> Public Overridable ReadOnly Property Prodrun As Global.melredor.Stock.St_Bom_Production_Run
             Get
                 If _prodrunno Is Nothing Then
                     Return Nothing
@@ -334,9 +334,9 @@ Namespace DD.Stock
                 End If
             End If
             If cached Then
-                _Prodrun = myctx.LoadCached(Of St_Bom_Production_Run)(_prodrunno)
+                _Prodrun = myctx.LoadCached(Of Global.melredor.Stock.St_Bom_Production_Run)(_prodrunno)
             Else
-                _Prodrun = myctx.Load(Of St_Bom_Production_Run)(_prodrunno)
+                _Prodrun = myctx.Load(Of Global.melredor.Stock.St_Bom_Production_Run)(_prodrunno)
             End If
         End Sub
 
@@ -344,7 +344,7 @@ Namespace DD.Stock
         ''' Same rules as setBom: no PropertyModify, no existence check, and Nothing always raises a
         ''' change for prodrunno.
         ''' </summary>
-        Sub setProdrun(ob As St_Bom_Production_Run)
+        Sub setProdrun(ob As Global.melredor.Stock.St_Bom_Production_Run)
             Dim hc As Boolean
             If isloadedProdrun() Then
                 hc = (Prodrun IsNot ob)
@@ -390,7 +390,7 @@ Namespace DD.Stock
                     If _ddx IsNot Nothing AndAlso value IsNot Nothing Then
                         ' Existence check against Stmaster, skipped while loading or when
                         ' __checkForeignExists is off.
-                        If _ddx._loading = False And __checkForeignExists = True AndAlso _ddx.Exists(Of Stmaster)(value) = False Then
+                        If _ddx._loading = False And __checkForeignExists = True AndAlso _ddx.Exists(Of Global.melredor.Stock.Stmaster)(value) = False Then
                             Throw New DatabaseNotFoundException(String.Format("STMASTER #{0} Does Not Exist In Database [St_Bom_Production_Run_Component]", value))
                         End If
                     End If
@@ -406,7 +406,7 @@ Namespace DD.Stock
         ''' <summary>
         ''' Retrieves the item that this child object links to. (FK_TO_PKEY)
         ''' </summary>
-        <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore(), IgnoreDataMember()> Public Overridable ReadOnly Property Stock As Stmaster
+        <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore(), IgnoreDataMember()> Public Overridable ReadOnly Property Stock As Global.melredor.Stock.Stmaster
             Get
                 If _stockno Is Nothing Then
                     Return Nothing
@@ -463,9 +463,9 @@ Namespace DD.Stock
                 End If
             End If
             If cached Then
-                _Stock = myctx.LoadCached(Of Stmaster)(_stockno)
+                _Stock = myctx.LoadCached(Of Global.melredor.Stock.Stmaster)(_stockno)
             Else
-                _Stock = myctx.Load(Of Stmaster)(_stockno)
+                _Stock = myctx.Load(Of Global.melredor.Stock.Stmaster)(_stockno)
             End If
         End Sub
 
@@ -473,7 +473,7 @@ Namespace DD.Stock
         ''' Same rules as setBom: no PropertyModify, no existence check, and Nothing always raises a
         ''' change for stockno.
         ''' </summary>
-        Sub setStock(ob As Stmaster)
+        Sub setStock(ob As Global.melredor.Stock.Stmaster)
             Dim hc As Boolean
             If isloadedStock() Then
                 hc = (Stock IsNot ob)
@@ -519,7 +519,7 @@ Namespace DD.Stock
                     If _ddx IsNot Nothing AndAlso value IsNot Nothing Then
                         ' Existence check against Stock_Unit_Price, skipped while loading or when
                         ' __checkForeignExists is off.
-                        If _ddx._loading = False And __checkForeignExists = True AndAlso _ddx.Exists(Of Stock_Unit_Price)(value) = False Then
+                        If _ddx._loading = False And __checkForeignExists = True AndAlso _ddx.Exists(Of Global.melredor.Stock.Stock_Unit_Price)(value) = False Then
                             Throw New DatabaseNotFoundException(String.Format("STOCK_UNIT_PRICE #{0} Does Not Exist In Database [St_Bom_Production_Run_Component]", value))
                         End If
                     End If
@@ -535,7 +535,7 @@ Namespace DD.Stock
         ''' <summary>
         ''' Retrieves the item that this child object links to. (FK_TO_PKEY)
         ''' </summary>
-        <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore(), IgnoreDataMember()> Public Overridable ReadOnly Property Unit As Stock_Unit_Price
+        <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore(), IgnoreDataMember()> Public Overridable ReadOnly Property Unit As Global.melredor.Stock.Stock_Unit_Price
             Get
                 If _unitno Is Nothing Then
                     Return Nothing
@@ -592,9 +592,9 @@ Namespace DD.Stock
                 End If
             End If
             If cached Then
-                _Unit = myctx.LoadCached(Of Stock_Unit_Price)(_unitno)
+                _Unit = myctx.LoadCached(Of Global.melredor.Stock.Stock_Unit_Price)(_unitno)
             Else
-                _Unit = myctx.Load(Of Stock_Unit_Price)(_unitno)
+                _Unit = myctx.Load(Of Global.melredor.Stock.Stock_Unit_Price)(_unitno)
             End If
         End Sub
 
@@ -602,7 +602,7 @@ Namespace DD.Stock
         ''' Same rules as setBom: no PropertyModify, no existence check, and Nothing always raises a
         ''' change for unitno.
         ''' </summary>
-        Sub setUnit(ob As Stock_Unit_Price)
+        Sub setUnit(ob As Global.melredor.Stock.Stock_Unit_Price)
             Dim hc As Boolean
             If isloadedUnit() Then
                 hc = (Unit IsNot ob)
@@ -783,7 +783,7 @@ Namespace DD.Stock
                     If _ddx IsNot Nothing AndAlso value IsNot Nothing Then
                         ' Existence check against Stock_Warehouse, skipped while loading or when
                         ' __checkForeignExists is off.
-                        If _ddx._loading = False And __checkForeignExists = True AndAlso _ddx.Exists(Of Stock_Warehouse)(value) = False Then
+                        If _ddx._loading = False And __checkForeignExists = True AndAlso _ddx.Exists(Of Global.melredor.Stock.Stock_Warehouse)(value) = False Then
                             Throw New DatabaseNotFoundException(String.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [St_Bom_Production_Run_Component]", value))
                         End If
                     End If
@@ -799,7 +799,7 @@ Namespace DD.Stock
         ''' <summary>
         ''' Retrieves the item that this child object links to. (FK_TO_PKEY)
         ''' </summary>
-        <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore(), IgnoreDataMember()> Public Overridable ReadOnly Property Warehouse As Stock_Warehouse
+        <System.ComponentModel.Browsable(True), Newtonsoft.Json.JsonIgnore(), IgnoreDataMember()> Public Overridable ReadOnly Property Warehouse As Global.melredor.Stock.Stock_Warehouse
             Get
                 If _warehouseno Is Nothing Then
                     Return Nothing
@@ -856,9 +856,9 @@ Namespace DD.Stock
                 End If
             End If
             If cached Then
-                _Warehouse = myctx.LoadCached(Of Stock_Warehouse)(_warehouseno)
+                _Warehouse = myctx.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(_warehouseno)
             Else
-                _Warehouse = myctx.Load(Of Stock_Warehouse)(_warehouseno)
+                _Warehouse = myctx.Load(Of Global.melredor.Stock.Stock_Warehouse)(_warehouseno)
             End If
         End Sub
 
@@ -866,7 +866,7 @@ Namespace DD.Stock
         ''' Same rules as setBom: no PropertyModify, no existence check, and Nothing always raises a
         ''' change for warehouseno.
         ''' </summary>
-        Sub setWarehouse(ob As Stock_Warehouse)
+        Sub setWarehouse(ob As Global.melredor.Stock.Stock_Warehouse)
             Dim hc As Boolean
             If isloadedWarehouse() Then
                 hc = (Warehouse IsNot ob)

@@ -142,7 +142,7 @@ Namespace DD.Stock
 					' The existence check runs only when a context is attached, it is not loading,
 					' and __checkForeignExists is set. It throws before any field is touched, so a
 					' rejected key leaves the old link in place.
-					If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And Me.__checkForeignExists) AndAlso Not (_ddx.Exists(Of Stmaster)(value)) Then
+					If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And Me.__checkForeignExists) AndAlso Not (_ddx.Exists(Of Global.melredor.Stock.Stmaster)(value)) Then
 						Throw New DatabaseNotFoundException(String.Format("STMASTER #{0} Does Not Exist In Database [St_Multiple_Barcode]", value))
 					End If
 
@@ -160,7 +160,7 @@ Namespace DD.Stock
 
 		Dim _Stock As Stmaster = Nothing
 		<Browsable(True), IgnoreDataMember(), Newtonsoft.Json.JsonIgnore()> _
-		Public Overridable ReadOnly Property Stock() As Stmaster
+		Public Overridable ReadOnly Property Stock() As Global.melredor.Stock.Stmaster
 			Get
 				If _stockno Is Nothing Then
 					Return Nothing
@@ -227,9 +227,9 @@ Namespace DD.Stock
 				Me._Stock = Nothing
 			ElseIf Me._Stock Is Nothing OrElse reload OrElse (Me._Stock IsNot Nothing AndAlso CType(Me._Stock, Stmaster).__primarykey <> Me._stockno) Then ' foreign load
 				If cached Then
-					Me._Stock = loadctx.LoadCached(Of Stmaster)(Me._stockno)
+					Me._Stock = loadctx.LoadCached(Of Global.melredor.Stock.Stmaster)(Me._stockno)
 				Else
-					Me._Stock = loadctx.Load(Of Stmaster)(Me._stockno)
+					Me._Stock = loadctx.Load(Of Global.melredor.Stock.Stmaster)(Me._stockno)
 				End If
 			End If
 
@@ -239,7 +239,7 @@ Namespace DD.Stock
 		''' Sets the object and key together without the stockno setter, so there is no
 		''' zero-to-Nothing step, no PropertyModify and no existence check.
 		''' </summary>
-		Public Sub setStock(ByVal ob As Stmaster)
+		Public Sub setStock(ByVal ob As Global.melredor.Stock.Stmaster)
 			Dim changed As Boolean
 
 			If isloadedStock() Then
@@ -299,7 +299,7 @@ Namespace DD.Stock
 				If changed Then
 					' Same conditions as the stockno check. A rejected key leaves the old unit
 					' link in place.
-					If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And Me.__checkForeignExists) AndAlso Not (_ddx.Exists(Of Stock_Unit_Price)(value)) Then
+					If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And Me.__checkForeignExists) AndAlso Not (_ddx.Exists(Of Global.melredor.Stock.Stock_Unit_Price)(value)) Then
 						Throw New DatabaseNotFoundException(String.Format("STOCK_UNIT_PRICE #{0} Does Not Exist In Database [St_Multiple_Barcode]", value))
 					End If
 
@@ -316,7 +316,7 @@ Namespace DD.Stock
 
 		Dim _Unit As Stock_Unit_Price = Nothing
 		<Browsable(True), IgnoreDataMember(), Newtonsoft.Json.JsonIgnore()> _
-		Public Overridable ReadOnly Property Unit() As Stock_Unit_Price
+		Public Overridable ReadOnly Property Unit() As Global.melredor.Stock.Stock_Unit_Price
 			Get
 				If _unitno Is Nothing Then
 					Return Nothing
@@ -373,9 +373,9 @@ Namespace DD.Stock
 				Me._Unit = Nothing
 			ElseIf Me._Unit Is Nothing OrElse reload OrElse (Me._Unit IsNot Nothing AndAlso CType(Me._Unit, Stock_Unit_Price).__primarykey <> Me._unitno) Then ' foreign load
 				If cached Then
-					Me._Unit = loadctx.LoadCached(Of Stock_Unit_Price)(Me._unitno)
+					Me._Unit = loadctx.LoadCached(Of Global.melredor.Stock.Stock_Unit_Price)(Me._unitno)
 				Else
-					Me._Unit = loadctx.Load(Of Stock_Unit_Price)(Me._unitno)
+					Me._Unit = loadctx.Load(Of Global.melredor.Stock.Stock_Unit_Price)(Me._unitno)
 				End If
 			End If
 
@@ -384,7 +384,7 @@ Namespace DD.Stock
 		''' <summary>
 		''' Works like setStock: it writes the key directly and skips the unitno setter's checks.
 		''' </summary>
-		Public Sub setUnit(ByVal ob As Stock_Unit_Price)
+		Public Sub setUnit(ByVal ob As Global.melredor.Stock.Stock_Unit_Price)
 			Dim changed As Boolean
 
 			If isloadedUnit() Then
@@ -478,7 +478,7 @@ Namespace DD.Stock
 
 				If changed Then
 					' Same conditions as the stockno check, against STOCK_LOT.
-					If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And Me.__checkForeignExists) AndAlso Not (_ddx.Exists(Of Stock_Lot)(value)) Then
+					If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And Me.__checkForeignExists) AndAlso Not (_ddx.Exists(Of Global.melredor.Stock.Stock_Lot)(value)) Then
 						Throw New DatabaseNotFoundException(String.Format("STOCK_LOT #{0} Does Not Exist In Database [St_Multiple_Barcode]", value))
 					End If
 
@@ -495,7 +495,7 @@ Namespace DD.Stock
 
 		Dim _Lot As Stock_Lot = Nothing
 		<Browsable(True), IgnoreDataMember(), Newtonsoft.Json.JsonIgnore()> _
-		Public Overridable ReadOnly Property Lot() As Stock_Lot
+		Public Overridable ReadOnly Property Lot() As Global.melredor.Stock.Stock_Lot
 			Get
 				If _lotno Is Nothing Then
 					Return Nothing
@@ -552,9 +552,9 @@ Namespace DD.Stock
 				Me._Lot = Nothing
 			ElseIf Me._Lot Is Nothing OrElse reload OrElse (Me._Lot IsNot Nothing AndAlso CType(Me._Lot, Stock_Lot).__primarykey <> Me._lotno) Then ' foreign load
 				If cached Then
-					Me._Lot = loadctx.LoadCached(Of Stock_Lot)(Me._lotno)
+					Me._Lot = loadctx.LoadCached(Of Global.melredor.Stock.Stock_Lot)(Me._lotno)
 				Else
-					Me._Lot = loadctx.Load(Of Stock_Lot)(Me._lotno)
+					Me._Lot = loadctx.Load(Of Global.melredor.Stock.Stock_Lot)(Me._lotno)
 				End If
 			End If
 
@@ -563,7 +563,7 @@ Namespace DD.Stock
 		''' <summary>
 		''' Works like setStock: it writes the key directly and skips the lotno setter's checks.
 		''' </summary>
-		Public Sub setLot(ByVal ob As Stock_Lot)
+		Public Sub setLot(ByVal ob As Global.melredor.Stock.Stock_Lot)
 			Dim changed As Boolean
 
 			If isloadedLot() Then

@@ -115,7 +115,7 @@ Public Class St_Order
                 ' DatabaseNotFoundException, the key and the loaded object stay unchanged. It
                 ' needs a context and a non-null value, so clearing a link never calls Exists.
                 If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of melredor.DD.Employee.Employees)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [St_Order]", value))
                     End If
                 End If
@@ -131,7 +131,7 @@ Public Class St_Order
     ''' <summary>
     ''' Contains the loaded instance of related object Employees as retrieved by Setter or Loader.
     ''' </summary>
-    Private _Edit_User As melredor.DD.Employee.Employees = Nothing
+    Private _Edit_User As Global.melredor.Employee.Employees = Nothing
 
     ''' <summary>
     ''' Object Getter/Loader for Employees.Employees To circumvent additional parameters, _ddx context is used. Not persisted.
@@ -139,7 +139,7 @@ Public Class St_Order
     <JsonIgnore()> _
     <Browsable(True)> _
     <IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Edit_User() As melredor.DD.Employee.Employees
+    Public Overridable ReadOnly Property Edit_User() As Global.melredor.Employee.Employees
         Get
             ' With no key this returns Nothing without touching the context.
             If _edit_userno Is Nothing Then
@@ -198,9 +198,9 @@ Public Class St_Order
             ' here. cached chooses ddx.LoadCached instead of ddx.Load.
             If _Edit_User Is Nothing OrElse reload = True OrElse (_Edit_User IsNot Nothing AndAlso _Edit_User.__primarykey <> _edit_userno) Then
                 If cached Then
-                    _Edit_User = ddx.LoadCached(Of melredor.DD.Employee.Employees)(_edit_userno)
+                    _Edit_User = ddx.LoadCached(Of Global.melredor.Employee.Employees)(_edit_userno)
                 Else
-                    _Edit_User = ddx.Load(Of melredor.DD.Employee.Employees)(_edit_userno)
+                    _Edit_User = ddx.Load(Of Global.melredor.Employee.Employees)(_edit_userno)
                 End If
             End If
         End If
@@ -228,7 +228,7 @@ Public Class St_Order
     ''' Sets related object Employees to _Edit_User and sets the value for edit_userno.
     ''' </summary>
     ''' <param name="ob">Employee object to assign, or Nothing to unassign</param>
-    Public Sub setEdit_User(ob As melredor.DD.Employee.Employees)
+    Public Sub setEdit_User(ob As Global.melredor.Employee.Employees)
         ' The change event fires only when the stored key actually changes, or when unassigning. A
         ' different instance with the same key sets propertychanged back to False below.
         Dim propertychanged As Boolean
@@ -288,7 +288,7 @@ Public Class St_Order
                 ' The check runs before any field changes, so a missing employee throws and leaves
                 ' empno and Emp untouched.
                 If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of melredor.DD.Employee.Employees)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [St_Order]", value))
                     End If
                 End If
@@ -303,7 +303,7 @@ Public Class St_Order
     ''' <summary>
     ''' Contains the loaded instance of related object Employees as retrieved by Setter or Loader.
     ''' </summary>
-    Private _Emp As melredor.DD.Employee.Employees = Nothing
+    Private _Emp As Global.melredor.Employee.Employees = Nothing
 
     ''' <summary>
     ''' Object Getter/Loader for Employees.Employees To circumvent additional parameters, _ddx context is used. Not persisted.
@@ -311,7 +311,7 @@ Public Class St_Order
     <JsonIgnore()> _
     <IgnoreDataMember()> _
     <Browsable(True)> _
-    Public Overridable ReadOnly Property Emp() As melredor.DD.Employee.Employees
+    Public Overridable ReadOnly Property Emp() As Global.melredor.Employee.Employees
         Get
             If _empno Is Nothing Then
                 Return Nothing
@@ -358,9 +358,9 @@ Public Class St_Order
             ' Reloads when asked or when the held employee's key no longer matches empno.
             If _Emp Is Nothing OrElse reload = True OrElse (_Emp IsNot Nothing AndAlso _Emp.__primarykey <> _empno) Then
                 If cached Then
-                    _Emp = ddx.LoadCached(Of melredor.DD.Employee.Employees)(_empno)
+                    _Emp = ddx.LoadCached(Of Global.melredor.Employee.Employees)(_empno)
                 Else
-                    _Emp = ddx.Load(Of melredor.DD.Employee.Employees)(_empno)
+                    _Emp = ddx.Load(Of Global.melredor.Employee.Employees)(_empno)
                 End If
             End If
         End If
@@ -381,7 +381,7 @@ Public Class St_Order
     ''' Sets related object Employees to _Emp and sets the value for empno.
     ''' </summary>
     ''' <param name="ob">Employee object to assign, or Nothing to unassign</param>
-    Public Sub setEmp(ob As melredor.DD.Employee.Employees)
+    Public Sub setEmp(ob As Global.melredor.Employee.Employees)
         Dim propertychanged As Boolean
         ' The event fires only when empno changes or on unassigning. A different instance with the
         ' same key raises nothing.
@@ -569,7 +569,7 @@ Public Class St_Order
             If Changed = True Then
                 ' A missing supplier throws before any field changes.
                 If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of melredor.DD.Supplier.Crmaster)(value) Then
+                    If Not _ddx.Exists(Of melredor.Supplier.Crmaster)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("CRMASTER #{0} Does Not Exist In Database [St_Order]", value))
                     End If
                 End If
@@ -584,7 +584,7 @@ Public Class St_Order
     ''' <summary>
     ''' Contains the loaded instance of related object Crmaster as retrieved by Setter or Loader.
     ''' </summary>
-    Private _Supplier As melredor.DD.Supplier.Crmaster = Nothing
+    Private _Supplier As melredor.Supplier.Crmaster = Nothing
 
     ''' <summary>
     ''' Object Getter/Loader for Supplier.Crmaster To circumvent additional parameters, _ddx context is used. Not persisted.
@@ -592,7 +592,7 @@ Public Class St_Order
     <IgnoreDataMember()> _
     <Browsable(True)> _
     <JsonIgnore()> _
-    Public Overridable ReadOnly Property Supplier() As melredor.DD.Supplier.Crmaster
+    Public Overridable ReadOnly Property Supplier() As melredor.Supplier.Crmaster
         Get
             If _supplierno Is Nothing Then
                 Return Nothing
@@ -639,9 +639,9 @@ Public Class St_Order
             ' Reloads when asked or when the held supplier's key differs from supplierno.
             If _Supplier Is Nothing OrElse reload = True OrElse (_Supplier IsNot Nothing AndAlso _Supplier.__primarykey <> _supplierno) Then
                 If cached Then
-                    _Supplier = ddx.LoadCached(Of melredor.DD.Supplier.Crmaster)(_supplierno)
+                    _Supplier = ddx.LoadCached(Of melredor.Supplier.Crmaster)(_supplierno)
                 Else
-                    _Supplier = ddx.Load(Of melredor.DD.Supplier.Crmaster)(_supplierno)
+                    _Supplier = ddx.Load(Of melredor.Supplier.Crmaster)(_supplierno)
                 End If
             End If
         End If
@@ -662,7 +662,7 @@ Public Class St_Order
     ''' Sets related object Crmaster to _Supplier and sets the value for supplierno.
     ''' </summary>
     ''' <param name="ob">Crmaster object to assign, or Nothing to unassign</param>
-    Public Sub setSupplier(ob As melredor.DD.Supplier.Crmaster)
+    Public Sub setSupplier(ob As melredor.Supplier.Crmaster)
         Dim propertychanged As Boolean
         If isloadedSupplier() Then
             ' The event fires only when supplierno changes or on unassigning.
@@ -820,7 +820,7 @@ Public Class St_Order
             If Changed = True Then
                 ' A missing branch throws before any field changes.
                 If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of melredor.DD.Common.C_Branches)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Common.C_Branches)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [St_Order]", value))
                     End If
                 End If
@@ -835,7 +835,7 @@ Public Class St_Order
     ''' <summary>
     ''' Contains the loaded instance of related object C_Branches as retrieved by Setter or Loader.
     ''' </summary>
-    Private _Branch As melredor.DD.Common.C_Branches = Nothing
+    Private _Branch As Global.melredor.Common.C_Branches = Nothing
 
     ''' <summary>
     ''' Object Getter/Loader for Common.C_Branches To circumvent additional parameters, _ddx context is used. Not persisted.
@@ -843,7 +843,7 @@ Public Class St_Order
     <Browsable(True)> _
     <JsonIgnore()> _
     <IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Branch() As melredor.DD.Common.C_Branches
+    Public Overridable ReadOnly Property Branch() As Global.melredor.Common.C_Branches
         Get
             If _branchno Is Nothing Then
                 Return Nothing
@@ -888,9 +888,9 @@ Public Class St_Order
             ' Reloads when asked or when the held branch's key differs from branchno.
             If _Branch Is Nothing OrElse reload = True OrElse (_Branch IsNot Nothing AndAlso _Branch.__primarykey <> _branchno) Then
                 If cached Then
-                    _Branch = ddx.LoadCached(Of melredor.DD.Common.C_Branches)(_branchno)
+                    _Branch = ddx.LoadCached(Of Global.melredor.Common.C_Branches)(_branchno)
                 Else
-                    _Branch = ddx.Load(Of melredor.DD.Common.C_Branches)(_branchno)
+                    _Branch = ddx.Load(Of Global.melredor.Common.C_Branches)(_branchno)
                 End If
             End If
         End If
@@ -911,7 +911,7 @@ Public Class St_Order
     ''' Sets related object C_Branches to _Branch and sets the value for branchno.
     ''' </summary>
     ''' <param name="ob">C_Branches object to assign, or Nothing to unassign</param>
-    Public Sub setBranch(ob As melredor.DD.Common.C_Branches)
+    Public Sub setBranch(ob As Global.melredor.Common.C_Branches)
         Dim propertychanged As Boolean
         If isloadedBranch() Then
             ' The event fires only when branchno changes or on unassigning.
@@ -1053,7 +1053,7 @@ Public Class St_Order
             If Changed = True Then
                 ' A missing project throws before any field changes.
                 If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of melredor.DD.Common.C_Projects)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Common.C_Projects)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("C_PROJECTS #{0} Does Not Exist In Database [St_Order]", value))
                     End If
                 End If
@@ -1068,7 +1068,7 @@ Public Class St_Order
     ''' <summary>
     ''' Contains the loaded instance of related object C_Projects as retrieved by Setter or Loader.
     ''' </summary>
-    Private _Project As melredor.DD.Common.C_Projects = Nothing
+    Private _Project As Global.melredor.Common.C_Projects = Nothing
 
     ''' <summary>
     ''' Object Getter/Loader for Common.C_Projects To circumvent additional parameters, _ddx context is used. Not persisted.
@@ -1076,7 +1076,7 @@ Public Class St_Order
     <JsonIgnore()> _
     <IgnoreDataMember()> _
     <Browsable(True)> _
-    Public Overridable ReadOnly Property Project() As melredor.DD.Common.C_Projects
+    Public Overridable ReadOnly Property Project() As Global.melredor.Common.C_Projects
         Get
             If _projectno Is Nothing Then
                 Return Nothing
@@ -1121,9 +1121,9 @@ Public Class St_Order
             ' Reloads when asked or when the held project's key differs from projectno.
             If _Project Is Nothing OrElse reload = True OrElse (_Project IsNot Nothing AndAlso _Project.__primarykey <> _projectno) Then
                 If cached Then
-                    _Project = ddx.LoadCached(Of melredor.DD.Common.C_Projects)(_projectno)
+                    _Project = ddx.LoadCached(Of Global.melredor.Common.C_Projects)(_projectno)
                 Else
-                    _Project = ddx.Load(Of melredor.DD.Common.C_Projects)(_projectno)
+                    _Project = ddx.Load(Of Global.melredor.Common.C_Projects)(_projectno)
                 End If
             End If
         End If
@@ -1144,7 +1144,7 @@ Public Class St_Order
     ''' Sets related object C_Projects to _Project and sets the value for projectno.
     ''' </summary>
     ''' <param name="ob">C_Projects object to assign, or Nothing to unassign</param>
-    Public Sub setProject(ob As melredor.DD.Common.C_Projects)
+    Public Sub setProject(ob As Global.melredor.Common.C_Projects)
         Dim propertychanged As Boolean
         If isloadedProject() Then
             ' The event fires only when projectno changes or on unassigning.
@@ -1316,7 +1316,7 @@ Public Class St_Order
             If Changed = True Then
                 ' A missing warehouse throws before any field changes.
                 If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of melredor.DD.Stock.Stock_Warehouse)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Stock.Stock_Warehouse)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [St_Order]", value))
                     End If
                 End If
@@ -1331,7 +1331,7 @@ Public Class St_Order
     ''' <summary>
     ''' Contains the loaded instance of related object Stock_Warehouse as retrieved by Setter or Loader.
     ''' </summary>
-    Private _Warehouse As melredor.DD.Stock.Stock_Warehouse = Nothing
+    Private _Warehouse As Global.melredor.Stock.Stock_Warehouse = Nothing
 
     ''' <summary>
     ''' Object Getter/Loader for Stock_Warehouse To circumvent additional parameters, _ddx context is used. Not persisted.
@@ -1339,7 +1339,7 @@ Public Class St_Order
     <Browsable(True)> _
     <IgnoreDataMember()> _
     <JsonIgnore()> _
-    Public Overridable ReadOnly Property Warehouse() As melredor.DD.Stock.Stock_Warehouse
+    Public Overridable ReadOnly Property Warehouse() As Global.melredor.Stock.Stock_Warehouse
         Get
             If _warehouseno Is Nothing Then
                 Return Nothing
@@ -1384,9 +1384,9 @@ Public Class St_Order
             ' Reloads when asked or when the held warehouse's key differs from warehouseno.
             If _Warehouse Is Nothing OrElse reload = True OrElse (_Warehouse IsNot Nothing AndAlso _Warehouse.__primarykey <> _warehouseno) Then
                 If cached Then
-                    _Warehouse = ddx.LoadCached(Of melredor.DD.Stock.Stock_Warehouse)(_warehouseno)
+                    _Warehouse = ddx.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(_warehouseno)
                 Else
-                    _Warehouse = ddx.Load(Of melredor.DD.Stock.Stock_Warehouse)(_warehouseno)
+                    _Warehouse = ddx.Load(Of Global.melredor.Stock.Stock_Warehouse)(_warehouseno)
                 End If
             End If
         End If
@@ -1407,7 +1407,7 @@ Public Class St_Order
     ''' Sets related object Stock_Warehouse to _Warehouse and sets the value for warehouseno.
     ''' </summary>
     ''' <param name="ob">Stock_Warehouse object to assign, or Nothing to unassign</param>
-    Public Sub setWarehouse(ob As melredor.DD.Stock.Stock_Warehouse)
+    Public Sub setWarehouse(ob As Global.melredor.Stock.Stock_Warehouse)
         Dim propertychanged As Boolean
         If isloadedWarehouse() Then
             ' The event fires only when warehouseno changes or on unassigning.
@@ -1483,7 +1483,7 @@ Public Class St_Order
             If Changed = True Then
                 ' A missing customer throws before any field changes.
                 If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of melredor.DD.Customer.Dbmaster)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Customer.Dbmaster)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("DBMASTER #{0} Does Not Exist In Database [St_Order]", value))
                     End If
                 End If
@@ -1498,7 +1498,7 @@ Public Class St_Order
     ''' <summary>
     ''' Contains the loaded instance of related object Dbmaster as retrieved by Setter or Loader.
     ''' </summary>
-    Private _Brisavex_Customer As melredor.DD.Customer.Dbmaster = Nothing
+    Private _Brisavex_Customer As Global.melredor.Customer.Dbmaster = Nothing
 
     ''' <summary>
     ''' Object Getter/Loader for Customer.Dbmaster To circumvent additional parameters, _ddx context is used. Not persisted.
@@ -1506,7 +1506,7 @@ Public Class St_Order
     <Browsable(True)> _
     <IgnoreDataMember()> _
     <JsonIgnore()> _
-    Public Overridable ReadOnly Property Brisavex_Customer() As melredor.DD.Customer.Dbmaster
+    Public Overridable ReadOnly Property Brisavex_Customer() As Global.melredor.Customer.Dbmaster
         Get
             If _brisavex_customerno Is Nothing Then
                 Return Nothing
@@ -1551,9 +1551,9 @@ Public Class St_Order
             ' Reloads when asked or when the held customer's key differs from brisavex_customerno.
             If _Brisavex_Customer Is Nothing OrElse reload = True OrElse (_Brisavex_Customer IsNot Nothing AndAlso _Brisavex_Customer.__primarykey <> _brisavex_customerno) Then
                 If cached Then
-                    _Brisavex_Customer = ddx.LoadCached(Of melredor.DD.Customer.Dbmaster)(_brisavex_customerno)
+                    _Brisavex_Customer = ddx.LoadCached(Of Global.melredor.Customer.Dbmaster)(_brisavex_customerno)
                 Else
-                    _Brisavex_Customer = ddx.Load(Of melredor.DD.Customer.Dbmaster)(_brisavex_customerno)
+                    _Brisavex_Customer = ddx.Load(Of Global.melredor.Customer.Dbmaster)(_brisavex_customerno)
                 End If
             End If
         End If
@@ -1574,7 +1574,7 @@ Public Class St_Order
     ''' Sets related object Dbmaster to _Brisavex_Customer and sets the value for brisavex_customerno.
     ''' </summary>
     ''' <param name="ob">Dbmaster object to assign, or Nothing to unassign</param>
-    Public Sub setBrisavex_Customer(ob As melredor.DD.Customer.Dbmaster)
+    Public Sub setBrisavex_Customer(ob As Global.melredor.Customer.Dbmaster)
         Dim propertychanged As Boolean
         If isloadedBrisavex_Customer() Then
             ' The event fires only when brisavex_customerno changes or on unassigning.
@@ -1646,7 +1646,7 @@ Public Class St_Order
             If Changed = True Then
                 ' A missing production run throws before any field changes.
                 If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of melredor.DD.Stock.St_Bom_Production_Run)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Stock.St_Bom_Production_Run)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("ST_BOM_PRODUCTION_RUN #{0} Does Not Exist In Database [St_Order]", value))
                     End If
                 End If
@@ -1661,7 +1661,7 @@ Public Class St_Order
     ''' <summary>
     ''' Contains the loaded instance of related object St_Bom_Production_Run as retrieved by Setter or Loader.
     ''' </summary>
-    Private _Prodrun As melredor.DD.Stock.St_Bom_Production_Run = Nothing
+    Private _Prodrun As Global.melredor.Stock.St_Bom_Production_Run = Nothing
 
     ''' <summary>
     ''' Object Getter/Loader for Stock.St_Bom_Production_Run To circumvent additional parameters, _ddx context is used. Not persisted.
@@ -1669,7 +1669,7 @@ Public Class St_Order
     <Browsable(True)> _
     <JsonIgnore()> _
     <IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Prodrun() As melredor.DD.Stock.St_Bom_Production_Run
+    Public Overridable ReadOnly Property Prodrun() As Global.melredor.Stock.St_Bom_Production_Run
         Get
             If _prodrunno Is Nothing Then
                 Return Nothing
@@ -1714,9 +1714,9 @@ Public Class St_Order
             ' Reloads when asked or when the held run's key differs from prodrunno.
             If _Prodrun Is Nothing OrElse reload = True OrElse (_Prodrun IsNot Nothing AndAlso _Prodrun.__primarykey <> _prodrunno) Then
                 If cached Then
-                    _Prodrun = ddx.LoadCached(Of melredor.DD.Stock.St_Bom_Production_Run)(_prodrunno)
+                    _Prodrun = ddx.LoadCached(Of Global.melredor.Stock.St_Bom_Production_Run)(_prodrunno)
                 Else
-                    _Prodrun = ddx.Load(Of melredor.DD.Stock.St_Bom_Production_Run)(_prodrunno)
+                    _Prodrun = ddx.Load(Of Global.melredor.Stock.St_Bom_Production_Run)(_prodrunno)
                 End If
             End If
         End If
@@ -1737,7 +1737,7 @@ Public Class St_Order
     ''' Sets related object St_Bom_Production_Run to _Prodrun and sets the value for prodrunno.
     ''' </summary>
     ''' <param name="ob">St_Bom_Production_Run object to assign, or Nothing to unassign</param>
-    Public Sub setProdrun(ob As melredor.DD.Stock.St_Bom_Production_Run)
+    Public Sub setProdrun(ob As Global.melredor.Stock.St_Bom_Production_Run)
         Dim propertychanged As Boolean
         If isloadedProdrun() Then
             ' The event fires only when prodrunno changes or on unassigning.
@@ -1787,7 +1787,7 @@ Public Class St_Order
             If Changed = True Then
                 ' A missing job card throws before any field changes.
                 If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of melredor.DD.Jobcard_.Jobcard)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Jobcard_.Jobcard)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("JOBCARD #{0} Does Not Exist In Database [St_Order]", value))
                     End If
                 End If
@@ -1802,7 +1802,7 @@ Public Class St_Order
     ''' <summary>
     ''' Contains the loaded instance of related object Jobcard as retrieved by Setter or Loader.
     ''' </summary>
-    Private _Jobcard As melredor.DD.Jobcard_.Jobcard = Nothing
+    Private _Jobcard As Global.melredor.Jobcard_.Jobcard = Nothing
 
     ''' <summary>
     ''' Object Getter/Loader for Jobcard_.Jobcard To circumvent additional parameters, _ddx context is used. Not persisted.
@@ -1810,7 +1810,7 @@ Public Class St_Order
     <IgnoreDataMember()> _
     <Browsable(True)> _
     <JsonIgnore()> _
-    Public Overridable ReadOnly Property Jobcard() As melredor.DD.Jobcard_.Jobcard
+    Public Overridable ReadOnly Property Jobcard() As Global.melredor.Jobcard_.Jobcard
         Get
             If _jobcardno Is Nothing Then
                 Return Nothing
@@ -1855,9 +1855,9 @@ Public Class St_Order
             ' Reloads when asked or when the held job card's key differs from jobcardno.
             If _Jobcard Is Nothing OrElse reload = True OrElse (_Jobcard IsNot Nothing AndAlso _Jobcard.__primarykey <> _jobcardno) Then
                 If cached Then
-                    _Jobcard = ddx.LoadCached(Of melredor.DD.Jobcard_.Jobcard)(_jobcardno)
+                    _Jobcard = ddx.LoadCached(Of Global.melredor.Jobcard_.Jobcard)(_jobcardno)
                 Else
-                    _Jobcard = ddx.Load(Of melredor.DD.Jobcard_.Jobcard)(_jobcardno)
+                    _Jobcard = ddx.Load(Of Global.melredor.Jobcard_.Jobcard)(_jobcardno)
                 End If
             End If
         End If
@@ -1878,7 +1878,7 @@ Public Class St_Order
     ''' Sets related object Jobcard to _Jobcard and sets the value for jobcardno.
     ''' </summary>
     ''' <param name="ob">Jobcard object to assign, or Nothing to unassign</param>
-    Public Sub setJobcard(ob As melredor.DD.Jobcard_.Jobcard)
+    Public Sub setJobcard(ob As Global.melredor.Jobcard_.Jobcard)
         Dim propertychanged As Boolean
         If isloadedJobcard() Then
             ' The event fires only when jobcardno changes or on unassigning.

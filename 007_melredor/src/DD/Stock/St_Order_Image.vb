@@ -321,13 +321,14 @@ Public Class St_Order_Image
     
     
     Private Shared Function _Fields() As Dictionary(Of String, Type)
-        _Fields = New Dictionary(Of String, Type)(3)
-        _Fields("orderimageno") = GetType(Int32)
-        _Fields("orderno") = GetType(Nullable(Of Int32))
+        Dim d As New Dictionary(Of String, Type)(3)
+        d("orderimageno") = GetType(Int32)
+        d("orderno") = GetType(Nullable(Of Int32))
         ' Order and Docimg are listed with the type of their key columns.
-        _Fields("Order") = GetType(Nullable(Of Int32))
-        _Fields("docimgno") = GetType(Nullable(Of Int32))
-        _Fields("Docimg") = GetType(Nullable(Of Int32))
+        d("Order") = GetType(Nullable(Of Int32))
+        d("docimgno") = GetType(Nullable(Of Int32))
+        d("Docimg") = GetType(Nullable(Of Int32))
+        Return d
     End Function
     
     Public Shared Function _SanitizeDictionary(ByVal dict As Dictionary(Of String, Object)) As Dictionary(Of String, Object)

@@ -20,34 +20,34 @@ Public Class St_Serial_Number
     ''' </summary>
     Private _serialnumno As Integer
     Private _creditnoteno As Integer?
-    Private _Creditnote As Invoice.Inv_Creditnote = Nothing
+    Private _Creditnote As Global.melredor.Invoice.Inv_Creditnote = Nothing
     Private _grvno As Integer?
-    Private _Grv As St_Goods_Receiving = Nothing
+    Private _Grv As Global.melredor.Stock.St_Goods_Receiving = Nothing
     Private _invoiceno As Integer?
-    Private _Invoice As Invoice.Inv_Invoice = Nothing
+    Private _Invoice As Global.melredor.Invoice.Inv_Invoice = Nothing
     Private _jobcardno As Integer?
-    Private _Jobcard As Jobcard_.Jobcard = Nothing
+    Private _Jobcard As Global.melredor.Jobcard_.Jobcard = Nothing
     Private _rtsno As Integer?
-    Private _Rts As St_Return_To_Supplier = Nothing
+    Private _Rts As Global.melredor.Stock.St_Return_To_Supplier = Nothing
     Private _serialno As String
     Private _stockno As Integer?
-    Private _Stock As Stmaster = Nothing
+    Private _Stock As Global.melredor.Stock.Stmaster = Nothing
     Private _memo As String
     Private _bom_prod_runno As Integer?
-    Private _Bom_Prod_Run As St_Bom_Production_Run = Nothing
+    Private _Bom_Prod_Run As Global.melredor.Stock.St_Bom_Production_Run = Nothing
     Private _bomno As Integer?
-    Private _Bom As St_Bill_Of_Material = Nothing
+    Private _Bom As Global.melredor.Stock.St_Bill_Of_Material = Nothing
     Private _stadjno As Integer?
-    Private _Stadj As St_Adjustment = Nothing
+    Private _Stadj As Global.melredor.Stock.St_Adjustment = Nothing
     Private _salesorderno As Integer?
-    Private _Salesorder As Quote.Qu_Sales_Order = Nothing
+    Private _Salesorder As Global.melredor.Quote.Qu_Sales_Order = Nothing
     Private _expiry_date As Date?
     Private _wh_transfer_orderno As Integer?
-    Private _Wh_Transfer_Order As Stock_Wh_Transfer_Order = Nothing
+    Private _Wh_Transfer_Order As Global.melredor.Stock.Stock_Wh_Transfer_Order = Nothing
     Private _warehouseno As Integer?
-    Private _Warehouse As Stock_Warehouse = Nothing
+    Private _Warehouse As Global.melredor.Stock.Stock_Warehouse = Nothing
     Private _takeno As Integer?
-    Private _Take As Stock_Take = Nothing
+    Private _Take As Global.melredor.Stock.Stock_Take = Nothing
     Private _is_lost As Boolean
     <IgnoreDataMember()> _
     Public Overrides ReadOnly Property __table As String
@@ -126,7 +126,7 @@ Public Class St_Serial_Number
             ' empty, the context is not loading, and __checkForeignExists is set. It throws before
             ' any field changes, so a missing record leaves the old key, the cached object and
             ' change tracking untouched.
-            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Invoice.Inv_Creditnote)(value) Then
+            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Invoice.Inv_Creditnote)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("INV_CREDITNOTE #{0} Does Not Exist In Database [St_Serial_Number]",value))
             End If
             ' The cached object belongs to the old key. Dropping it makes the next Creditnote
@@ -143,7 +143,7 @@ Public Class St_Serial_Number
     ''' first.
     ''' </summary>
     <Browsable(True), JsonIgnore(), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Creditnote As Invoice.Inv_Creditnote
+    Public Overridable ReadOnly Property Creditnote As Global.melredor.Invoice.Inv_Creditnote
     Get
         If Not _creditnoteno.HasValue Then Return Nothing
         If _Creditnote Is Nothing Then
@@ -198,9 +198,9 @@ Public Class St_Serial_Number
             ' triggers a fresh load.
             If Not (_Creditnote Is Nothing) AndAlso Not reload AndAlso Not (CType(_Creditnote,DD.Invoice.Inv_Creditnote).__primarykey <> _creditnoteno) Then Exit Sub
             If cached Then
-                _Creditnote = ddx.LoadCached(Of Invoice.Inv_Creditnote)(_creditnoteno)
+                _Creditnote = ddx.LoadCached(Of Global.melredor.Invoice.Inv_Creditnote)(_creditnoteno)
             Else
-                _Creditnote = ddx.Load(Of Invoice.Inv_Creditnote)(_creditnoteno)
+                _Creditnote = ddx.Load(Of Global.melredor.Invoice.Inv_Creditnote)(_creditnoteno)
             End If
         End If
     End Sub
@@ -209,7 +209,7 @@ Public Class St_Serial_Number
     ''' PropertyModify, zero folding and the database existence check that the creditnoteno setter
     ''' applies.
     ''' </summary>
-    Public Sub setCreditnote(ob As Invoice.Inv_Creditnote)
+    Public Sub setCreditnote(ob As Global.melredor.Invoice.Inv_Creditnote)
         Dim modified As Boolean
         ' This identity check settles the outcome only when ob is Nothing. For any other ob, the
         ' key comparison below overrides it.
@@ -258,7 +258,7 @@ Public Class St_Serial_Number
         If modified Then
             ' Checked against St_Goods_Receiving under the same conditions as creditnoteno; a
             ' failure leaves the old key in place.
-            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of St_Goods_Receiving)(value) Then
+            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.St_Goods_Receiving)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("ST_GOODS_RECEIVING #{0} Does Not Exist In Database [St_Serial_Number]",value))
             End If
             _Grv = Nothing
@@ -268,7 +268,7 @@ Public Class St_Serial_Number
     End Set
     End Property
     <Browsable(True), JsonIgnore(), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Grv As St_Goods_Receiving
+    Public Overridable ReadOnly Property Grv As Global.melredor.Stock.St_Goods_Receiving
     Get
         If Not _grvno.HasValue Then Return Nothing
         If _Grv Is Nothing Then
@@ -305,9 +305,9 @@ Public Class St_Serial_Number
         Else
             If Not (_Grv Is Nothing) AndAlso Not reload AndAlso Not (CType(_Grv,DD.Stock.St_Goods_Receiving).__primarykey <> _grvno) Then Exit Sub
             If cached Then
-                _Grv = ddx.LoadCached(Of St_Goods_Receiving)(_grvno)
+                _Grv = ddx.LoadCached(Of Global.melredor.Stock.St_Goods_Receiving)(_grvno)
             Else
-                _Grv = ddx.Load(Of St_Goods_Receiving)(_grvno)
+                _Grv = ddx.Load(Of Global.melredor.Stock.St_Goods_Receiving)(_grvno)
             End If
         End If
     End Sub
@@ -315,7 +315,7 @@ Public Class St_Serial_Number
     ''' Skips PropertyModify, zero folding and the existence check. Passing Nothing always raises
     ''' the change event.
     ''' </summary>
-    Public Sub setGrv(ob As St_Goods_Receiving)
+    Public Sub setGrv(ob As Global.melredor.Stock.St_Goods_Receiving)
         Dim modified As Boolean
         If isloadedGrv() Then
             If Me.Grv IsNot ob Then
@@ -355,7 +355,7 @@ Public Class St_Serial_Number
             modified = True
         End If
         If modified Then
-            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Invoice.Inv_Invoice)(value) Then
+            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Invoice.Inv_Invoice)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("INV_INVOICE #{0} Does Not Exist In Database [St_Serial_Number]",value))
             End If
             _Invoice = Nothing
@@ -365,7 +365,7 @@ Public Class St_Serial_Number
     End Set
     End Property
     <Browsable(True), JsonIgnore(), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Invoice As Invoice.Inv_Invoice
+    Public Overridable ReadOnly Property Invoice As Global.melredor.Invoice.Inv_Invoice
     Get
         If Not _invoiceno.HasValue Then Return Nothing
         If _Invoice Is Nothing Then
@@ -402,9 +402,9 @@ Public Class St_Serial_Number
         Else
             If Not (_Invoice Is Nothing) AndAlso Not reload AndAlso Not (CType(_Invoice,DD.Invoice.Inv_Invoice).__primarykey <> _invoiceno) Then Exit Sub
             If cached Then
-                _Invoice = ddx.LoadCached(Of Invoice.Inv_Invoice)(_invoiceno)
+                _Invoice = ddx.LoadCached(Of Global.melredor.Invoice.Inv_Invoice)(_invoiceno)
             Else
-                _Invoice = ddx.Load(Of Invoice.Inv_Invoice)(_invoiceno)
+                _Invoice = ddx.Load(Of Global.melredor.Invoice.Inv_Invoice)(_invoiceno)
             End If
         End If
     End Sub
@@ -412,7 +412,7 @@ Public Class St_Serial_Number
     ''' Skips PropertyModify, zero folding and the existence check. A different instance with the
     ''' same invoice key raises no event.
     ''' </summary>
-    Public Sub setInvoice(ob As Invoice.Inv_Invoice)
+    Public Sub setInvoice(ob As Global.melredor.Invoice.Inv_Invoice)
         Dim modified As Boolean
         If isloadedInvoice() Then
             If Me.Invoice IsNot ob Then
@@ -452,7 +452,7 @@ Public Class St_Serial_Number
             modified = True
         End If
         If modified Then
-            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Jobcard_.Jobcard)(value) Then
+            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Jobcard_.Jobcard)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("JOBCARD #{0} Does Not Exist In Database [St_Serial_Number]",value))
             End If
             _Jobcard = Nothing
@@ -462,7 +462,7 @@ Public Class St_Serial_Number
     End Set
     End Property
     <Browsable(True), JsonIgnore(), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Jobcard As Jobcard_.Jobcard
+    Public Overridable ReadOnly Property Jobcard As Global.melredor.Jobcard_.Jobcard
     Get
         If Not _jobcardno.HasValue Then Return Nothing
         If _Jobcard Is Nothing Then
@@ -499,9 +499,9 @@ Public Class St_Serial_Number
         Else
             If Not (_Jobcard Is Nothing) AndAlso Not reload AndAlso Not (CType(_Jobcard,DD.Jobcard_.Jobcard).__primarykey <> _jobcardno) Then Exit Sub
             If cached Then
-                _Jobcard = ddx.LoadCached(Of Jobcard_.Jobcard)(_jobcardno)
+                _Jobcard = ddx.LoadCached(Of Global.melredor.Jobcard_.Jobcard)(_jobcardno)
             Else
-                _Jobcard = ddx.Load(Of Jobcard_.Jobcard)(_jobcardno)
+                _Jobcard = ddx.Load(Of Global.melredor.Jobcard_.Jobcard)(_jobcardno)
             End If
         End If
     End Sub
@@ -509,7 +509,7 @@ Public Class St_Serial_Number
     ''' Skips PropertyModify, zero folding and the existence check. Passing Nothing always raises
     ''' the change event.
     ''' </summary>
-    Public Sub setJobcard(ob As Jobcard_.Jobcard)
+    Public Sub setJobcard(ob As Global.melredor.Jobcard_.Jobcard)
         Dim modified As Boolean
         If isloadedJobcard() Then
             If Me.Jobcard IsNot ob Then
@@ -549,7 +549,7 @@ Public Class St_Serial_Number
             modified = True
         End If
         If modified Then
-            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of St_Return_To_Supplier)(value) Then
+            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.St_Return_To_Supplier)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("ST_RETURN_TO_SUPPLIER #{0} Does Not Exist In Database [St_Serial_Number]",value))
             End If
             _Rts = Nothing
@@ -559,7 +559,7 @@ Public Class St_Serial_Number
     End Set
     End Property
     <Browsable(True), JsonIgnore(), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Rts As St_Return_To_Supplier
+    Public Overridable ReadOnly Property Rts As Global.melredor.Stock.St_Return_To_Supplier
     Get
         If Not _rtsno.HasValue Then Return Nothing
         If _Rts Is Nothing Then
@@ -596,9 +596,9 @@ Public Class St_Serial_Number
         Else
             If Not (_Rts Is Nothing) AndAlso Not reload AndAlso Not (CType(_Rts,DD.Stock.St_Return_To_Supplier).__primarykey <> _rtsno) Then Exit Sub
             If cached Then
-                _Rts = ddx.LoadCached(Of St_Return_To_Supplier)(_rtsno)
+                _Rts = ddx.LoadCached(Of Global.melredor.Stock.St_Return_To_Supplier)(_rtsno)
             Else
-                _Rts = ddx.Load(Of St_Return_To_Supplier)(_rtsno)
+                _Rts = ddx.Load(Of Global.melredor.Stock.St_Return_To_Supplier)(_rtsno)
             End If
         End If
     End Sub
@@ -606,7 +606,7 @@ Public Class St_Serial_Number
     ''' Skips PropertyModify, zero folding and the existence check. Passing Nothing always raises
     ''' the change event.
     ''' </summary>
-    Public Sub setRts(ob As St_Return_To_Supplier)
+    Public Sub setRts(ob As Global.melredor.Stock.St_Return_To_Supplier)
         Dim modified As Boolean
         If isloadedRts() Then
             If Me.Rts IsNot ob Then
@@ -670,7 +670,7 @@ Public Class St_Serial_Number
             modified = True
         End If
         If modified Then
-            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Stmaster)(value) Then
+            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stmaster)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("STMASTER #{0} Does Not Exist In Database [St_Serial_Number]",value))
             End If
             _Stock = Nothing
@@ -680,7 +680,7 @@ Public Class St_Serial_Number
     End Set
     End Property
     <Browsable(True), JsonIgnore(), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Stock As Stmaster
+    Public Overridable ReadOnly Property Stock As Global.melredor.Stock.Stmaster
     Get
         If Not _stockno.HasValue Then Return Nothing
         If _Stock Is Nothing Then
@@ -717,16 +717,16 @@ Public Class St_Serial_Number
         Else
             If Not (_Stock Is Nothing) AndAlso Not reload AndAlso Not (CType(_Stock,Stmaster).__primarykey <> _stockno) Then Exit Sub
             If cached Then
-                _Stock = ddx.LoadCached(Of Stmaster)(_stockno)
+                _Stock = ddx.LoadCached(Of Global.melredor.Stock.Stmaster)(_stockno)
             Else
-                _Stock = ddx.Load(Of Stmaster)(_stockno)
+                _Stock = ddx.Load(Of Global.melredor.Stock.Stmaster)(_stockno)
             End If
         End If
     End Sub
     ''' <summary>
     ''' Skips PropertyModify, zero folding and the existence check against Stmaster.
     ''' </summary>
-    Public Sub setStock(ob As Stmaster)
+    Public Sub setStock(ob As Global.melredor.Stock.Stmaster)
         Dim modified As Boolean
         If isloadedStock() Then
             If Me.Stock IsNot ob Then
@@ -788,7 +788,7 @@ Public Class St_Serial_Number
             modified = True
         End If
         If modified Then
-            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of St_Bom_Production_Run)(value) Then
+            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.St_Bom_Production_Run)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("ST_BOM_PRODUCTION_RUN #{0} Does Not Exist In Database [St_Serial_Number]",value))
             End If
             _Bom_Prod_Run = Nothing
@@ -798,7 +798,7 @@ Public Class St_Serial_Number
     End Set
     End Property
     <Browsable(True), JsonIgnore(), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Bom_Prod_Run As St_Bom_Production_Run
+    Public Overridable ReadOnly Property Bom_Prod_Run As Global.melredor.Stock.St_Bom_Production_Run
     Get
         If Not _bom_prod_runno.HasValue Then Return Nothing
         If _Bom_Prod_Run Is Nothing Then
@@ -835,9 +835,9 @@ Public Class St_Serial_Number
         Else
             If Not (_Bom_Prod_Run Is Nothing) AndAlso Not reload AndAlso Not (CType(_Bom_Prod_Run,DD.Stock.St_Bom_Production_Run).__primarykey <> _bom_prod_runno) Then Exit Sub
             If cached Then
-                _Bom_Prod_Run = ddx.LoadCached(Of Stock.St_Bom_Production_Run)(_bom_prod_runno)
+                _Bom_Prod_Run = ddx.LoadCached(Of Global.melredor.Stock.St_Bom_Production_Run)(_bom_prod_runno)
             Else
-                _Bom_Prod_Run = ddx.Load(Of Stock.St_Bom_Production_Run)(_bom_prod_runno)
+                _Bom_Prod_Run = ddx.Load(Of Global.melredor.Stock.St_Bom_Production_Run)(_bom_prod_runno)
             End If
         End If
     End Sub
@@ -845,7 +845,7 @@ Public Class St_Serial_Number
     ''' Skips PropertyModify, zero folding and the existence check. Passing Nothing always raises
     ''' the change event.
     ''' </summary>
-    Public Sub setBom_Prod_Run(ob As St_Bom_Production_Run)
+    Public Sub setBom_Prod_Run(ob As Global.melredor.Stock.St_Bom_Production_Run)
         Dim modified As Boolean
         If isloadedBom_Prod_Run() Then
             If Me.Bom_Prod_Run IsNot ob Then
@@ -885,7 +885,7 @@ Public Class St_Serial_Number
             modified = True
         End If
         If modified Then
-            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of St_Bill_Of_Material)(value) Then
+            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.St_Bill_Of_Material)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("ST_BILL_OF_MATERIAL #{0} Does Not Exist In Database [St_Serial_Number]",value))
             End If
             _Bom = Nothing
@@ -895,7 +895,7 @@ Public Class St_Serial_Number
     End Set
     End Property
     <Browsable(True), JsonIgnore(), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Bom As St_Bill_Of_Material
+    Public Overridable ReadOnly Property Bom As Global.melredor.Stock.St_Bill_Of_Material
     Get
         If Not _bomno.HasValue Then Return Nothing
         If _Bom Is Nothing Then
@@ -932,9 +932,9 @@ Public Class St_Serial_Number
         Else
             If Not (_Bom Is Nothing) AndAlso Not reload AndAlso Not (CType(_Bom,DD.Stock.St_Bill_Of_Material).__primarykey <> _bomno) Then Exit Sub
             If cached Then
-                _Bom = ddx.LoadCached(Of St_Bill_Of_Material)(_bomno)
+                _Bom = ddx.LoadCached(Of Global.melredor.Stock.St_Bill_Of_Material)(_bomno)
             Else
-                _Bom = ddx.Load(Of St_Bill_Of_Material)(_bomno)
+                _Bom = ddx.Load(Of Global.melredor.Stock.St_Bill_Of_Material)(_bomno)
             End If
         End If
     End Sub
@@ -942,7 +942,7 @@ Public Class St_Serial_Number
     ''' Skips PropertyModify, zero folding and the existence check. Passing Nothing always raises
     ''' the change event.
     ''' </summary>
-    Public Sub setBom(ob As St_Bill_Of_Material)
+    Public Sub setBom(ob As Global.melredor.Stock.St_Bill_Of_Material)
         Dim modified As Boolean
         If isloadedBom() Then
             If Me.Bom IsNot ob Then
@@ -982,7 +982,7 @@ Public Class St_Serial_Number
             modified = True
         End If
         If modified Then
-            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of St_Adjustment)(value) Then
+            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.St_Adjustment)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("ST_ADJUSTMENT #{0} Does Not Exist In Database [St_Serial_Number]",value))
             End If
             _Stadj = Nothing
@@ -992,7 +992,7 @@ Public Class St_Serial_Number
     End Set
     End Property
     <Browsable(True), JsonIgnore(), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Stadj As St_Adjustment
+    Public Overridable ReadOnly Property Stadj As Global.melredor.Stock.St_Adjustment
     Get
         If Not _stadjno.HasValue Then Return Nothing
         If _Stadj Is Nothing Then
@@ -1029,9 +1029,9 @@ Public Class St_Serial_Number
         Else
             If Not (_Stadj Is Nothing) AndAlso Not reload AndAlso Not (CType(_Stadj,DD.Stock.St_Adjustment).__primarykey <> _stadjno) Then Exit Sub
             If cached Then
-                _Stadj = ddx.LoadCached(Of St_Adjustment)(_stadjno)
+                _Stadj = ddx.LoadCached(Of Global.melredor.Stock.St_Adjustment)(_stadjno)
             Else
-                _Stadj = ddx.Load(Of St_Adjustment)(_stadjno)
+                _Stadj = ddx.Load(Of Global.melredor.Stock.St_Adjustment)(_stadjno)
             End If
         End If
     End Sub
@@ -1039,7 +1039,7 @@ Public Class St_Serial_Number
     ''' Skips PropertyModify, zero folding and the existence check. Passing Nothing always raises
     ''' the change event.
     ''' </summary>
-    Public Sub setStadj(ob As St_Adjustment)
+    Public Sub setStadj(ob As Global.melredor.Stock.St_Adjustment)
         Dim modified As Boolean
         If isloadedStadj() Then
             If Me.Stadj IsNot ob Then
@@ -1079,7 +1079,7 @@ Public Class St_Serial_Number
             modified = True
         End If
         If modified Then
-            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Quote.Qu_Sales_Order)(value) Then
+            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Quote.Qu_Sales_Order)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("QU_SALES_ORDER #{0} Does Not Exist In Database [St_Serial_Number]",value))
             End If
             _Salesorder = Nothing
@@ -1089,7 +1089,7 @@ Public Class St_Serial_Number
     End Set
     End Property
     <Browsable(True), JsonIgnore(), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Salesorder As Quote.Qu_Sales_Order
+    Public Overridable ReadOnly Property Salesorder As Global.melredor.Quote.Qu_Sales_Order
     Get
         If Not _salesorderno.HasValue Then Return Nothing
         If _Salesorder Is Nothing Then
@@ -1126,9 +1126,9 @@ Public Class St_Serial_Number
         Else
             If Not (_Salesorder Is Nothing) AndAlso Not reload AndAlso Not (CType(_Salesorder,DD.Quote.Qu_Sales_Order).__primarykey <> _salesorderno) Then Exit Sub
             If cached Then
-                _Salesorder = ddx.LoadCached(Of Quote.Qu_Sales_Order)(_salesorderno)
+                _Salesorder = ddx.LoadCached(Of Global.melredor.Quote.Qu_Sales_Order)(_salesorderno)
             Else
-                _Salesorder = ddx.Load(Of Quote.Qu_Sales_Order)(_salesorderno)
+                _Salesorder = ddx.Load(Of Global.melredor.Quote.Qu_Sales_Order)(_salesorderno)
             End If
         End If
     End Sub
@@ -1136,7 +1136,7 @@ Public Class St_Serial_Number
     ''' Skips PropertyModify, zero folding and the existence check. Passing Nothing always raises
     ''' the change event.
     ''' </summary>
-    Public Sub setSalesorder(ob As Quote.Qu_Sales_Order)
+    Public Sub setSalesorder(ob As Global.melredor.Quote.Qu_Sales_Order)
         Dim modified As Boolean
         If isloadedSalesorder() Then
             If Me.Salesorder IsNot ob Then
@@ -1197,7 +1197,7 @@ Public Class St_Serial_Number
             modified = True
         End If
         If modified Then
-            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Stock_Wh_Transfer_Order)(value) Then
+            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stock_Wh_Transfer_Order)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("STOCK_WH_TRANSFER_ORDER #{0} Does Not Exist In Database [St_Serial_Number]",value))
             End If
             _Wh_Transfer_Order = Nothing
@@ -1207,7 +1207,7 @@ Public Class St_Serial_Number
     End Set
     End Property
     <Browsable(True), JsonIgnore(), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Wh_Transfer_Order As Stock_Wh_Transfer_Order
+    Public Overridable ReadOnly Property Wh_Transfer_Order As Global.melredor.Stock.Stock_Wh_Transfer_Order
     Get
         If Not _wh_transfer_orderno.HasValue Then Return Nothing
         If _Wh_Transfer_Order Is Nothing Then
@@ -1244,9 +1244,9 @@ Public Class St_Serial_Number
         Else
             If Not (_Wh_Transfer_Order Is Nothing) AndAlso Not reload AndAlso Not (CType(_Wh_Transfer_Order,DD.Stock.Stock_Wh_Transfer_Order).__primarykey <> _wh_transfer_orderno) Then Exit Sub
             If cached Then
-                _Wh_Transfer_Order = ddx.LoadCached(Of Stock_Wh_Transfer_Order)(_wh_transfer_orderno)
+                _Wh_Transfer_Order = ddx.LoadCached(Of Global.melredor.Stock.Stock_Wh_Transfer_Order)(_wh_transfer_orderno)
             Else
-                _Wh_Transfer_Order = ddx.Load(Of Stock_Wh_Transfer_Order)(_wh_transfer_orderno)
+                _Wh_Transfer_Order = ddx.Load(Of Global.melredor.Stock.Stock_Wh_Transfer_Order)(_wh_transfer_orderno)
             End If
         End If
     End Sub
@@ -1254,7 +1254,7 @@ Public Class St_Serial_Number
     ''' Skips PropertyModify, zero folding and the existence check. Passing Nothing always raises
     ''' the change event.
     ''' </summary>
-    Public Sub setWh_Transfer_Order(ob As Stock_Wh_Transfer_Order)
+    Public Sub setWh_Transfer_Order(ob As Global.melredor.Stock.Stock_Wh_Transfer_Order)
         Dim modified As Boolean
         If isloadedWh_Transfer_Order() Then
             If Me.Wh_Transfer_Order IsNot ob Then
@@ -1294,7 +1294,7 @@ Public Class St_Serial_Number
             modified = True
         End If
         If modified Then
-            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Stock_Warehouse)(value) Then
+            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stock_Warehouse)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [St_Serial_Number]",value))
             End If
             _Warehouse = Nothing
@@ -1304,7 +1304,7 @@ Public Class St_Serial_Number
     End Set
     End Property
     <Browsable(True), JsonIgnore(), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Warehouse As Stock_Warehouse
+    Public Overridable ReadOnly Property Warehouse As Global.melredor.Stock.Stock_Warehouse
     Get
         If Not _warehouseno.HasValue Then Return Nothing
         If _Warehouse Is Nothing Then
@@ -1341,9 +1341,9 @@ Public Class St_Serial_Number
         Else
             If Not (_Warehouse Is Nothing) AndAlso Not reload AndAlso Not (CType(_Warehouse,DD.Stock.Stock_Warehouse).__primarykey <> _warehouseno) Then Exit Sub
             If cached Then
-                _Warehouse = ddx.LoadCached(Of Stock_Warehouse)(_warehouseno)
+                _Warehouse = ddx.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(_warehouseno)
             Else
-                _Warehouse = ddx.Load(Of Stock_Warehouse)(_warehouseno)
+                _Warehouse = ddx.Load(Of Global.melredor.Stock.Stock_Warehouse)(_warehouseno)
             End If
         End If
     End Sub
@@ -1351,7 +1351,7 @@ Public Class St_Serial_Number
     ''' Skips PropertyModify, zero folding and the existence check. Passing Nothing always raises
     ''' the change event.
     ''' </summary>
-    Public Sub setWarehouse(ob As Stock_Warehouse)
+    Public Sub setWarehouse(ob As Global.melredor.Stock.Stock_Warehouse)
         Dim modified As Boolean
         If isloadedWarehouse() Then
             If Me.Warehouse IsNot ob Then
@@ -1391,7 +1391,7 @@ Public Class St_Serial_Number
             modified = True
         End If
         If modified Then
-            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Stock_Take)(value) Then
+            If Not _ddx Is Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stock_Take)(value) Then
                 Throw New DatabaseNotFoundException(String.Format("STOCK_TAKE #{0} Does Not Exist In Database [St_Serial_Number]",value))
             End If
             _Take = Nothing
@@ -1401,7 +1401,7 @@ Public Class St_Serial_Number
     End Set
     End Property
     <Browsable(True), JsonIgnore(), IgnoreDataMember()> _
-    Public Overridable ReadOnly Property Take As Stock_Take
+    Public Overridable ReadOnly Property Take As Global.melredor.Stock.Stock_Take
     Get
         If Not _takeno.HasValue Then Return Nothing
         If _Take Is Nothing Then
@@ -1438,9 +1438,9 @@ Public Class St_Serial_Number
         Else
             If Not (_Take Is Nothing) AndAlso Not reload AndAlso Not (CType(_Take,DD.Stock.Stock_Take).__primarykey <> _takeno) Then Exit Sub
             If cached Then
-                _Take = ddx.LoadCached(Of Stock_Take)(_takeno)
+                _Take = ddx.LoadCached(Of Global.melredor.Stock.Stock_Take)(_takeno)
             Else
-                _Take = ddx.Load(Of Stock_Take)(_takeno)
+                _Take = ddx.Load(Of Global.melredor.Stock.Stock_Take)(_takeno)
             End If
         End If
     End Sub
@@ -1448,7 +1448,7 @@ Public Class St_Serial_Number
     ''' Skips PropertyModify, zero folding and the existence check. Passing Nothing always raises
     ''' the change event.
     ''' </summary>
-    Public Sub setTake(ob As Stock_Take)
+    Public Sub setTake(ob As Global.melredor.Stock.Stock_Take)
         Dim modified As Boolean
         If isloadedTake() Then
             If Me.Take IsNot ob Then

@@ -10,14 +10,14 @@ Namespace DD.Stock
 	<System.Serializable(),
  System.Runtime.Serialization.DataContract()>
 	Public Class Stgroups_Image
-		Inherits melredor.DD.Core.DDbase
+		Inherits DDbase
 #Region "Columns"
 
 		Private _groupimageno As Integer
 		Private _groupno? As Integer
-		Private _Group As DD.Stock.Stgroups = Nothing
+		Private _Group As Global.melredor.Stock.Stgroups = Nothing
 		Private _docimgno? As Integer
-		Private _Docimg As DD.Common.C_Document_Image = Nothing
+		Private _Docimg As Global.melredor.Common.C_Document_Image = Nothing
 
 		Public Sub New()
 			MyBase.New()
@@ -94,7 +94,7 @@ Namespace DD.Stock
 					' The existence check runs only with a context, a non-null key, outside
 					' loading and with __checkForeignExists on; it throws before any field
 					' changes, so the old key stays.
-					If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of DD.Stock.Stgroups)(value) Then Throw New DatabaseNotFoundException(String.Format("STGROUPS #{0} Does Not Exist In Database [Stgroups_Image]", value))
+					If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stgroups)(value) Then Throw New DatabaseNotFoundException(String.Format("STGROUPS #{0} Does Not Exist In Database [Stgroups_Image]", value))
 					' Drop the loaded group so the next Group access fetches the row for the new
 					' key.
 					_Group = Nothing
@@ -109,7 +109,7 @@ Namespace DD.Stock
 		<Newtonsoft.Json.JsonIgnore(),
  System.ComponentModel.Browsable(True),
  System.Runtime.Serialization.IgnoreDataMember()>
-		Public Overridable ReadOnly Property Group As DD.Stock.Stgroups
+		Public Overridable ReadOnly Property Group As Global.melredor.Stock.Stgroups
 			Get
 
 				If _groupno Is Nothing Then Return Nothing
@@ -163,10 +163,10 @@ Namespace DD.Stock
 			End If
 
 			If cached Then
-				_Group = ddx.LoadCached(Of DD.Stock.Stgroups)(_groupno)
+				_Group = ddx.LoadCached(Of Global.melredor.Stock.Stgroups)(_groupno)
 
 			Else
-				_Group = ddx.Load(Of DD.Stock.Stgroups)(_groupno)
+				_Group = ddx.Load(Of Global.melredor.Stock.Stgroups)(_groupno)
 			End If
 
 		End Sub
@@ -175,7 +175,7 @@ Namespace DD.Stock
 		''' Sets the object and key together, bypassing PropertyModify and the existence check; a
 		''' change is raised only when the key or loaded object differs.
 		''' </summary>
-		Public Sub setGroup(ob As DD.Stock.Stgroups)
+		Public Sub setGroup(ob As Global.melredor.Stock.Stgroups)
 			Dim changed As Boolean
 			If isloadedGroup() = True Then
 				' Group is read only when already loaded, so this comparison never triggers a
@@ -224,7 +224,7 @@ Namespace DD.Stock
 				End If
 				If selfUpdate Then
 					' Same guard as groupno: a missing image throws and leaves docimgno unchanged.
-					If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of DD.Common.C_Document_Image)(value) Then Throw New DatabaseNotFoundException(String.Format("C_DOCUMENT_IMAGE #{0} Does Not Exist In Database [Stgroups_Image]", value))
+					If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Common.C_Document_Image)(value) Then Throw New DatabaseNotFoundException(String.Format("C_DOCUMENT_IMAGE #{0} Does Not Exist In Database [Stgroups_Image]", value))
 					' Forces the next Docimg access to fetch the image for the new key.
 					_Docimg = Nothing
 					_docimgno = value
@@ -238,7 +238,7 @@ Namespace DD.Stock
 		<System.Runtime.Serialization.IgnoreDataMember(),
  Newtonsoft.Json.JsonIgnore(),
  System.ComponentModel.Browsable(True)>
-		Public Overridable ReadOnly Property Docimg As DD.Common.C_Document_Image
+		Public Overridable ReadOnly Property Docimg As Global.melredor.Common.C_Document_Image
 			Get
 
 				If _docimgno Is Nothing Then Return Nothing
@@ -289,10 +289,10 @@ Namespace DD.Stock
 			End If
 
 			If cached Then
-				_Docimg = ddx.LoadCached(Of DD.Common.C_Document_Image)(_docimgno)
+				_Docimg = ddx.LoadCached(Of Global.melredor.Common.C_Document_Image)(_docimgno)
 
 			Else
-				_Docimg = ddx.Load(Of DD.Common.C_Document_Image)(_docimgno)
+				_Docimg = ddx.Load(Of Global.melredor.Common.C_Document_Image)(_docimgno)
 			End If
 
 		End Sub
@@ -301,7 +301,7 @@ Namespace DD.Stock
 		''' Mirrors setGroup: bypasses PropertyModify and the existence check and raises docimgno
 		''' only when something differs.
 		''' </summary>
-		Public Sub setDocimg(ob As DD.Common.C_Document_Image)
+		Public Sub setDocimg(ob As Global.melredor.Common.C_Document_Image)
 			Dim changed As Boolean
 			If isloadedDocimg() = True Then
 				If Docimg Is ob Then

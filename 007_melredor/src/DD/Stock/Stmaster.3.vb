@@ -544,7 +544,7 @@ Namespace DD.Stock
                     ' cached Supplier keep their old values.
                     If _ddx IsNot Nothing AndAlso value IsNot Nothing Then
                         If Not _ddx._loading And __checkForeignExists Then
-                            If Not _ddx.Exists(Of Crmaster)(value) Then
+                            If Not _ddx.Exists(Of Global.melredor.Supplier.Crmaster)(value) Then
                                 Throw New DatabaseNotFoundException(String.Format("CRMASTER #{0} Does Not Exist In Database [Stmaster]", value))
                             End If
                         End If
@@ -564,7 +564,7 @@ Namespace DD.Stock
         <Newtonsoft.Json.JsonIgnore>
         <System.ComponentModel.Browsable(True)>
         <System.Runtime.Serialization.IgnoreDataMember>
-        Public overridable ReadOnly Property Supplier() As Crmaster
+        Public overridable ReadOnly Property Supplier() As Global.melredor.Supplier.Crmaster
             Get
                 ' With no key this returns Nothing without touching the context. An unloaded
                 ' Supplier is fetched on demand only when __AutoLoad is set. Without it, reading
@@ -625,13 +625,13 @@ Namespace DD.Stock
                 End If
                 ' cached chooses _ddx.LoadCached over _ddx.Load for the fetch.
                 If cached Then
-                    _Supplier = _ddx.LoadCached(Of Crmaster)(_supplierno)
+                    _Supplier = _ddx.LoadCached(Of Global.melredor.Supplier.Crmaster)(_supplierno)
                 Else
-                    _Supplier = _ddx.Load(Of Crmaster)(_supplierno)
+                    _Supplier = _ddx.Load(Of Global.melredor.Supplier.Crmaster)(_supplierno)
                 End If
             End If
         End Sub
-        Public Sub setSupplier(ByVal ob As Crmaster)
+        Public Sub setSupplier(ByVal ob As Global.melredor.Supplier.Crmaster)
             ' Starts True unless the loaded Supplier is already this exact object. For a non-null
             ' argument the key comparison below overrides it.
             Dim _changed = Not (Me.isloadedSupplier() AndAlso Me.Supplier Is ob)
@@ -789,7 +789,7 @@ Namespace DD.Stock
                     ' stay.
                     If _ddx IsNot Nothing AndAlso value IsNot Nothing Then
                         If Not _ddx._loading And __checkForeignExists Then
-                            If Not _ddx.Exists(Of Employees)(value) Then
+                            If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
                                 Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Stmaster]", value))
                             End If
                         End If
@@ -809,7 +809,7 @@ Namespace DD.Stock
         <System.Runtime.Serialization.IgnoreDataMember>
         <Newtonsoft.Json.JsonIgnore>
         <System.ComponentModel.Browsable(True)>
-        Public overridable ReadOnly Property Useredit() As Employees
+        Public overridable ReadOnly Property Useredit() As Global.melredor.Employee.Employees
             Get
                 ' Returns Nothing when there is no key. Otherwise the employee is loaded on demand
                 ' with __AutoLoad, and without it an unloaded Useredit throws.
@@ -867,13 +867,13 @@ Namespace DD.Stock
                 End If
                 ' cached chooses _ddx.LoadCached over _ddx.Load.
                 If cached Then
-                    _Useredit = _ddx.LoadCached(Of Employees)(_usereditno)
+                    _Useredit = _ddx.LoadCached(Of Global.melredor.Employee.Employees)(_usereditno)
                 Else
-                    _Useredit = _ddx.Load(Of Employees)(_usereditno)
+                    _Useredit = _ddx.Load(Of Global.melredor.Employee.Employees)(_usereditno)
                 End If
             End If
         End Sub
-        Public Sub setUseredit(ByVal ob As Employees)
+        Public Sub setUseredit(ByVal ob As Global.melredor.Employee.Employees)
             ' Starts True unless the loaded Useredit is already this exact object.
             Dim _changed = Not (Me.isloadedUseredit() AndAlso Me.Useredit Is ob)
             _Useredit = ob

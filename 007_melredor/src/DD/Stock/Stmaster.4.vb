@@ -50,7 +50,7 @@ Namespace DD.Stock
                     If Not _ddx Is Nothing AndAlso Not value Is Nothing AndAlso Not _ddx._loading And __checkForeignExists Then
                         ' The exception is thrown before any field is touched, so both the old key
                         ' and the loaded object stay in place.
-                        If Not _ddx.Exists(Of C_Vattable)(value) Then Throw New DatabaseNotFoundException(String.Format("C_VATTABLE #{0} Does Not Exist In Database [Stmaster]", value))
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Vattable)(value) Then Throw New DatabaseNotFoundException(String.Format("C_VATTABLE #{0} Does Not Exist In Database [Stmaster]", value))
                     End If
                     ' The cached object must be dropped before the key changes. Otherwise
                     ' Vatpurchases would keep returning the row for the previous key.
@@ -68,7 +68,7 @@ Namespace DD.Stock
         <IgnoreDataMember>
         <System.ComponentModel.Browsable(True)>
         <Newtonsoft.Json.JsonIgnore>
-        Public Overridable ReadOnly Property Vatpurchases() As melredor.DD.Common.C_Vattable
+        Public Overridable ReadOnly Property Vatpurchases() As Global.melredor.Common.C_Vattable
             Get
                 ' With no key, this returns Nothing without touching the context, even when
                 ' __AutoLoad is off.
@@ -129,9 +129,9 @@ Namespace DD.Stock
                 ' when reload is False.
                 If Me._Vatpurchases Is Nothing OrElse reload OrElse Me._Vatpurchases.__primarykey <> Me._vatnopurchases Then
                     If cached Then
-                        Me._Vatpurchases = dd.LoadCached(Of C_Vattable)(Me._vatnopurchases)
+                        Me._Vatpurchases = dd.LoadCached(Of Global.melredor.Common.C_Vattable)(Me._vatnopurchases)
                     Else
-                        Me._Vatpurchases = dd.Load(Of C_Vattable)(Me._vatnopurchases)
+                        Me._Vatpurchases = dd.Load(Of Global.melredor.Common.C_Vattable)(Me._vatnopurchases)
                     End If
                 End If
             Else
@@ -145,7 +145,7 @@ Namespace DD.Stock
         ''' Sets the reference from an object rather than a key. This path skips PropertyModify and
         ''' the database existence check.
         ''' </summary>
-        Public Sub setVatpurchases(ByVal ob As C_Vattable)
+        Public Sub setVatpurchases(ByVal ob As Global.melredor.Common.C_Vattable)
             Dim hasChanged As Boolean
             If Me.isloadedVatpurchases Then
                 ' isloadedVatpurchases has just confirmed the field is set, so this getter returns
@@ -205,7 +205,7 @@ Namespace DD.Stock
                 End If
                 If propertyChanged Then
                     If Not _ddx Is Nothing AndAlso Not value Is Nothing AndAlso Not _ddx._loading And __checkForeignExists Then
-                        If Not _ddx.Exists(Of C_Vattable)(value) Then Throw New DatabaseNotFoundException(String.Format("C_VATTABLE #{0} Does Not Exist In Database [Stmaster]", value))
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Vattable)(value) Then Throw New DatabaseNotFoundException(String.Format("C_VATTABLE #{0} Does Not Exist In Database [Stmaster]", value))
                     End If
                     ' Drop the cached sales VAT row so the next access loads the row for the new
                     ' key.
@@ -221,7 +221,7 @@ Namespace DD.Stock
         <System.ComponentModel.Browsable(True)>
         <IgnoreDataMember>
         <Newtonsoft.Json.JsonIgnore>
-        Public Overridable ReadOnly Property Vatsales() As melredor.DD.Common.C_Vattable
+        Public Overridable ReadOnly Property Vatsales() As Global.melredor.Common.C_Vattable
             Get
                 ' No key gives Nothing. Otherwise the row is loaded under __AutoLoad, or the
                 ' getter throws if it is not loaded yet.
@@ -273,9 +273,9 @@ Namespace DD.Stock
             If Not Me._vatnosales Is Nothing Then
                 If Me._Vatsales Is Nothing OrElse reload OrElse Me._Vatsales.__primarykey <> Me._vatnosales Then
                     If cached Then
-                        Me._Vatsales = dd.LoadCached(Of C_Vattable)(Me._vatnosales)
+                        Me._Vatsales = dd.LoadCached(Of Global.melredor.Common.C_Vattable)(Me._vatnosales)
                     Else
-                        Me._Vatsales = dd.Load(Of C_Vattable)(Me._vatnosales)
+                        Me._Vatsales = dd.Load(Of Global.melredor.Common.C_Vattable)(Me._vatnosales)
                     End If
                 End If
             Else
@@ -288,7 +288,7 @@ Namespace DD.Stock
         ''' Same rules as setVatpurchases: no PropertyModify and no existence check, and equal keys
         ''' suppress the change event.
         ''' </summary>
-        Public Sub setVatsales(ByVal ob As C_Vattable)
+        Public Sub setVatsales(ByVal ob As Global.melredor.Common.C_Vattable)
             Dim hasChanged As Boolean
             If Me.isloadedVatsales Then
                 If Not Me.Vatsales Is ob Then
@@ -343,7 +343,7 @@ Namespace DD.Stock
                     If Not _ddx Is Nothing AndAlso Not value Is Nothing AndAlso Not _ddx._loading And __checkForeignExists Then
                         ' Checked against STOCK_VOLUME_DISCOUNT only when a context is attached,
                         ' it is not loading, and __checkForeignExists is set.
-                        If Not _ddx.Exists(Of Stock_Volume_Discount)(value) Then Throw New DatabaseNotFoundException(String.Format("STOCK_VOLUME_DISCOUNT #{0} Does Not Exist In Database [Stmaster]", value))
+                        If Not _ddx.Exists(Of Global.melredor.Stock.Stock_Volume_Discount)(value) Then Throw New DatabaseNotFoundException(String.Format("STOCK_VOLUME_DISCOUNT #{0} Does Not Exist In Database [Stmaster]", value))
                     End If
                     ' Drop the cached discount so it reloads for the new key.
                     Me._Voldiscount = Nothing
@@ -358,7 +358,7 @@ Namespace DD.Stock
         <System.ComponentModel.Browsable(True)>
         <IgnoreDataMember>
         <Newtonsoft.Json.JsonIgnore>
-        Public Overridable ReadOnly Property Voldiscount() As melredor.DD.Stock.Stock_Volume_Discount
+        Public Overridable ReadOnly Property Voldiscount() As Global.melredor.Stock.Stock_Volume_Discount
             Get
                 If Me._voldiscountno Is Nothing Then Return Nothing
                 If Me._Voldiscount Is Nothing Then
@@ -407,9 +407,9 @@ Namespace DD.Stock
             If Not Me._voldiscountno Is Nothing Then
                 If Me._Voldiscount Is Nothing OrElse reload OrElse Me._Voldiscount.__primarykey <> Me._voldiscountno Then
                     If cached Then
-                        Me._Voldiscount = dd.LoadCached(Of Stock_Volume_Discount)(Me._voldiscountno)
+                        Me._Voldiscount = dd.LoadCached(Of Global.melredor.Stock.Stock_Volume_Discount)(Me._voldiscountno)
                     Else
-                        Me._Voldiscount = dd.Load(Of Stock_Volume_Discount)(Me._voldiscountno)
+                        Me._Voldiscount = dd.Load(Of Global.melredor.Stock.Stock_Volume_Discount)(Me._voldiscountno)
                     End If
                 End If
             Else
@@ -422,7 +422,7 @@ Namespace DD.Stock
         ''' Same rules as setVatpurchases: Nothing always reports a change, and a matching key never
         ''' does.
         ''' </summary>
-        Public Sub setVoldiscount(ByVal ob As Stock_Volume_Discount)
+        Public Sub setVoldiscount(ByVal ob As Global.melredor.Stock.Stock_Volume_Discount)
             Dim hasChanged As Boolean
             If Me.isloadedVoldiscount Then
                 If Not Me.Voldiscount Is ob Then

@@ -43,7 +43,7 @@ Public Overridable Property custom_list1no As Int32?
 				' the new id is not Nothing, the context is not loading and __checkForeignExists
 				' is set. It throws before any field is touched, so a missing record leaves the
 				' old id and the loaded object in place.
-				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Stmaster_Custom_List1)(value) Then Throw New DatabaseNotFoundException(String.Format("STMASTER_CUSTOM_LIST1 #{0} Does Not Exist In Database [Stmaster]",value))
+				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stmaster_Custom_List1)(value) Then Throw New DatabaseNotFoundException(String.Format("STMASTER_CUSTOM_LIST1 #{0} Does Not Exist In Database [Stmaster]",value))
 				' Drop the object loaded for the old id so the next read of Custom_List1 loads the
 				' record for the new id instead of returning the old one.
 				_Custom_List1 = Nothing
@@ -61,7 +61,7 @@ Public Overridable Property custom_list1no As Int32?
 	<System.ComponentModel.Browsable(true)>
 <Newtonsoft.Json.JsonIgnore()>
 <System.Runtime.Serialization.IgnoreDataMember()> _
-Public Overridable ReadOnly Property Custom_List1 As Stmaster_Custom_List1
+Public Overridable ReadOnly Property Custom_List1 As Global.melredor.Stock.Stmaster_Custom_List1
 		Get
 			' No id means no linked record. Nothing is returned without loading or throwing,
 			' whatever __AutoLoad is.
@@ -124,9 +124,9 @@ Public Overridable ReadOnly Property Custom_List1 As Stmaster_Custom_List1
 			End If
 
 			If cached Then
-				_Custom_List1 = myddx.LoadCached(Of Stmaster_Custom_List1)(_custom_list1no)
+				_Custom_List1 = myddx.LoadCached(Of Global.melredor.Stock.Stmaster_Custom_List1)(_custom_list1no)
 			Else
-				_Custom_List1 = myddx.Load(Of Stmaster_Custom_List1)(_custom_list1no)
+				_Custom_List1 = myddx.Load(Of Global.melredor.Stock.Stmaster_Custom_List1)(_custom_list1no)
 			End If
 		End If
 
@@ -137,7 +137,7 @@ Public Overridable ReadOnly Property Custom_List1 As Stmaster_Custom_List1
 	''' the existence check. Passing Nothing raises a change whenever no object was loaded, even if
 	''' the id was already Nothing.
 	''' </summary>
-	Public Sub setCustom_List1(ob As Stmaster_Custom_List1)
+	Public Sub setCustom_List1(ob As Global.melredor.Stock.Stmaster_Custom_List1)
 		Dim changed As Boolean
 		If isloadedCustom_List1() Then
 			' The object is loaded here, so reading Custom_List1 returns the held object and
@@ -191,7 +191,7 @@ Public Overridable Property custom_list2no As Int32?
 			If is_changed Then
 				' Same existence check as custom_list1no, against Stmaster_Custom_List2; a throw
 				' leaves the old id and object untouched.
-				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Stmaster_Custom_List2)(value) Then Throw New DatabaseNotFoundException(String.Format("STMASTER_CUSTOM_LIST2 #{0} Does Not Exist In Database [Stmaster]",value))
+				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stmaster_Custom_List2)(value) Then Throw New DatabaseNotFoundException(String.Format("STMASTER_CUSTOM_LIST2 #{0} Does Not Exist In Database [Stmaster]",value))
 				_Custom_List2 = Nothing
 				_custom_list2no = value
 				PropertyHasChanged("custom_list2no")
@@ -203,7 +203,7 @@ Public Overridable Property custom_list2no As Int32?
 	<System.ComponentModel.Browsable(true)>
 <Newtonsoft.Json.JsonIgnore()>
 <System.Runtime.Serialization.IgnoreDataMember()> _
-Public Overridable ReadOnly Property Custom_List2 As Stmaster_Custom_List2
+Public Overridable ReadOnly Property Custom_List2 As Global.melredor.Stock.Stmaster_Custom_List2
 		Get
 			If _custom_list2no Is Nothing Then Return Nothing
 			If _Custom_List2 Is Nothing Then
@@ -255,9 +255,9 @@ Public Overridable ReadOnly Property Custom_List2 As Stmaster_Custom_List2
 			End If
 
 			If cached Then
-				_Custom_List2 = myddx.LoadCached(Of Stmaster_Custom_List2)(_custom_list2no)
+				_Custom_List2 = myddx.LoadCached(Of Global.melredor.Stock.Stmaster_Custom_List2)(_custom_list2no)
 			Else
-				_Custom_List2 = myddx.Load(Of Stmaster_Custom_List2)(_custom_list2no)
+				_Custom_List2 = myddx.Load(Of Global.melredor.Stock.Stmaster_Custom_List2)(_custom_list2no)
 			End If
 		End If
 
@@ -267,7 +267,7 @@ Public Overridable ReadOnly Property Custom_List2 As Stmaster_Custom_List2
 	''' Same rules as setCustom_List1: no PropertyModify, no existence check, and no change when the
 	''' key matches the stored id.
 	''' </summary>
-	Public Sub setCustom_List2(ob As Stmaster_Custom_List2)
+	Public Sub setCustom_List2(ob As Global.melredor.Stock.Stmaster_Custom_List2)
 		Dim changed As Boolean
 		If isloadedCustom_List2() Then
 			If Not (Custom_List2 Is ob) Then changed = True
@@ -313,7 +313,7 @@ Public Overridable Property custom_list3no As Int32?
 			End If
 			If is_changed Then
 				' Same existence check as custom_list1no, against Stmaster_Custom_List3.
-				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Stmaster_Custom_List3)(value) Then Throw New DatabaseNotFoundException(String.Format("STMASTER_CUSTOM_LIST3 #{0} Does Not Exist In Database [Stmaster]",value))
+				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stmaster_Custom_List3)(value) Then Throw New DatabaseNotFoundException(String.Format("STMASTER_CUSTOM_LIST3 #{0} Does Not Exist In Database [Stmaster]",value))
 				_Custom_List3 = Nothing
 				_custom_list3no = value
 				PropertyHasChanged("custom_list3no")
@@ -325,7 +325,7 @@ Public Overridable Property custom_list3no As Int32?
 	<System.ComponentModel.Browsable(true)>
 <Newtonsoft.Json.JsonIgnore()>
 <System.Runtime.Serialization.IgnoreDataMember()> _
-Public Overridable ReadOnly Property Custom_List3 As Stmaster_Custom_List3
+Public Overridable ReadOnly Property Custom_List3 As Global.melredor.Stock.Stmaster_Custom_List3
 		Get
 			If _custom_list3no Is Nothing Then Return Nothing
 			If _Custom_List3 Is Nothing Then
@@ -377,9 +377,9 @@ Public Overridable ReadOnly Property Custom_List3 As Stmaster_Custom_List3
 			End If
 
 			If cached Then
-				_Custom_List3 = myddx.LoadCached(Of Stmaster_Custom_List3)(_custom_list3no)
+				_Custom_List3 = myddx.LoadCached(Of Global.melredor.Stock.Stmaster_Custom_List3)(_custom_list3no)
 			Else
-				_Custom_List3 = myddx.Load(Of Stmaster_Custom_List3)(_custom_list3no)
+				_Custom_List3 = myddx.Load(Of Global.melredor.Stock.Stmaster_Custom_List3)(_custom_list3no)
 			End If
 		End If
 
@@ -389,7 +389,7 @@ Public Overridable ReadOnly Property Custom_List3 As Stmaster_Custom_List3
 	''' Same rules as setCustom_List1: no PropertyModify, no existence check, and no change when the
 	''' key matches the stored id.
 	''' </summary>
-	Public Sub setCustom_List3(ob As Stmaster_Custom_List3)
+	Public Sub setCustom_List3(ob As Global.melredor.Stock.Stmaster_Custom_List3)
 		Dim changed As Boolean
 		If isloadedCustom_List3() Then
 			If Not (Custom_List3 Is ob) Then changed = True
@@ -435,7 +435,7 @@ Public Overridable Property custom_list4no As Int32?
 			End If
 			If is_changed Then
 				' Same existence check as custom_list1no, against Stmaster_Custom_List4.
-				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Stmaster_Custom_List4)(value) Then Throw New DatabaseNotFoundException(String.Format("STMASTER_CUSTOM_LIST4 #{0} Does Not Exist In Database [Stmaster]",value))
+				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stmaster_Custom_List4)(value) Then Throw New DatabaseNotFoundException(String.Format("STMASTER_CUSTOM_LIST4 #{0} Does Not Exist In Database [Stmaster]",value))
 				_Custom_List4 = Nothing
 				_custom_list4no = value
 				PropertyHasChanged("custom_list4no")
@@ -447,7 +447,7 @@ Public Overridable Property custom_list4no As Int32?
 	<System.ComponentModel.Browsable(true)>
 <Newtonsoft.Json.JsonIgnore()>
 <System.Runtime.Serialization.IgnoreDataMember()> _
-Public Overridable ReadOnly Property Custom_List4 As Stmaster_Custom_List4
+Public Overridable ReadOnly Property Custom_List4 As Global.melredor.Stock.Stmaster_Custom_List4
 		Get
 			If _custom_list4no Is Nothing Then Return Nothing
 			If _Custom_List4 Is Nothing Then
@@ -499,9 +499,9 @@ Public Overridable ReadOnly Property Custom_List4 As Stmaster_Custom_List4
 			End If
 
 			If cached Then
-				_Custom_List4 = myddx.LoadCached(Of Stmaster_Custom_List4)(_custom_list4no)
+				_Custom_List4 = myddx.LoadCached(Of Global.melredor.Stock.Stmaster_Custom_List4)(_custom_list4no)
 			Else
-				_Custom_List4 = myddx.Load(Of Stmaster_Custom_List4)(_custom_list4no)
+				_Custom_List4 = myddx.Load(Of Global.melredor.Stock.Stmaster_Custom_List4)(_custom_list4no)
 			End If
 		End If
 
@@ -511,7 +511,7 @@ Public Overridable ReadOnly Property Custom_List4 As Stmaster_Custom_List4
 	''' Same rules as setCustom_List1: no PropertyModify, no existence check, and no change when the
 	''' key matches the stored id.
 	''' </summary>
-	Public Sub setCustom_List4(ob As Stmaster_Custom_List4)
+	Public Sub setCustom_List4(ob As Global.melredor.Stock.Stmaster_Custom_List4)
 		Dim changed As Boolean
 		If isloadedCustom_List4() Then
 			If Not (Custom_List4 Is ob) Then changed = True
@@ -620,7 +620,7 @@ Public Overridable Property statusno As Int32?
 			If is_changed Then
 				' Checked against Stock_Status only when the id changes. A throw leaves the old id
 				' and Status untouched.
-				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Stock_Status)(value) Then Throw New DatabaseNotFoundException(String.Format("STOCK_STATUS #{0} Does Not Exist In Database [Stmaster]",value))
+				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stock_Status)(value) Then Throw New DatabaseNotFoundException(String.Format("STOCK_STATUS #{0} Does Not Exist In Database [Stmaster]",value))
 				' Clear the Status loaded for the old id so the next read loads the new one.
 				_Status = Nothing
 				_statusno = value
@@ -636,7 +636,7 @@ Public Overridable Property statusno As Int32?
 	<System.Runtime.Serialization.IgnoreDataMember()> _
 <Newtonsoft.Json.JsonIgnore()> _
 <System.ComponentModel.Browsable(true)> _
-Public Overridable ReadOnly Property Status As Stock_Status
+Public Overridable ReadOnly Property Status As Global.melredor.Stock.Stock_Status
 		Get
 			If _statusno Is Nothing Then Return Nothing
 			If _Status Is Nothing Then
@@ -688,9 +688,9 @@ Public Overridable ReadOnly Property Status As Stock_Status
 			End If
 
 			If cached Then
-				_Status = myddx.LoadCached(Of Stock_Status)(_statusno)
+				_Status = myddx.LoadCached(Of Global.melredor.Stock.Stock_Status)(_statusno)
 			Else
-				_Status = myddx.Load(Of Stock_Status)(_statusno)
+				_Status = myddx.Load(Of Global.melredor.Stock.Stock_Status)(_statusno)
 			End If
 		End If
 
@@ -700,7 +700,7 @@ Public Overridable ReadOnly Property Status As Stock_Status
 	''' Same rules as setCustom_List1: no PropertyModify, no existence check, and no change when the
 	''' key matches the stored id.
 	''' </summary>
-	Public Sub setStatus(ob As Stock_Status)
+	Public Sub setStatus(ob As Global.melredor.Stock.Stock_Status)
 		Dim changed As Boolean
 		If isloadedStatus() Then
 			If Not (Status Is ob) Then changed = True

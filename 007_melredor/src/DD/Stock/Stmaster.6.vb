@@ -10,7 +10,7 @@ Imports DataSchema
 Namespace DD.Stock
 
     Partial Public Class Stmaster
-        Inherits DD.DDbase
+        Inherits DDbase
 
         <DataMember>
         Public Overridable Property web_tags As String

@@ -78,7 +78,7 @@ Partial Public Class Stmaster
                 If _ddx IsNot Nothing _
                 	AndAlso value.HasValue _
                 	AndAlso (Not _ddx._loading And __checkForeignExists) _
-                	AndAlso Not _ddx.Exists(Of Stock_Condition)(value) Then
+                	AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stock_Condition)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("STOCK_CONDITION #{0} Does Not Exist In Database [Stmaster]", value))
                 End If
 
@@ -98,7 +98,7 @@ Partial Public Class Stmaster
     <JsonIgnore()>
     <IgnoreDataMember()>
     <System.ComponentModel.Browsable(True)>
-    Public Overridable ReadOnly Property Condition() As Stock_Condition
+    Public Overridable ReadOnly Property Condition() As Global.melredor.Stock.Stock_Condition
         Get
             ' Without a key this never fetches or throws. With __AutoLoad set but no data context,
             ' loadCondition returns quietly and this returns Nothing although a key is stored.
@@ -158,9 +158,9 @@ Partial Public Class Stmaster
             ' differs from the stored one. The condition above reads as (_Condition.__primarykey =
             ' _conditionno) = False.
             If cached Then
-                _Condition = ddx.LoadCached(Of Stock_Condition)(_conditionno)
+                _Condition = ddx.LoadCached(Of Global.melredor.Stock.Stock_Condition)(_conditionno)
             Else
-                _Condition = ddx.Load(Of Stock_Condition)(_conditionno)
+                _Condition = ddx.Load(Of Global.melredor.Stock.Stock_Condition)(_conditionno)
             End If
         End If
     End Sub
@@ -168,7 +168,7 @@ Partial Public Class Stmaster
     ''' Stores the object and its key directly. Unlike the conditionno setter, there is no
     ''' zero-to-Nothing mapping, no PropertyModify call and no existence check.
     ''' </summary>
-    Public Sub setCondition(ByVal ob As Stock_Condition)
+    Public Sub setCondition(ByVal ob As Global.melredor.Stock.Stock_Condition)
         Dim isChanged As Boolean
         If isloadedCondition() Then
             If Not Condition Is ob Then
@@ -704,7 +704,7 @@ Partial Public Class Stmaster
                 If _ddx IsNot Nothing _
                 	AndAlso value.HasValue _
                 	AndAlso (Not _ddx._loading And __checkForeignExists) _
-                	AndAlso Not _ddx.Exists(Of Stock_Warehouse)(value) Then
+                	AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stock_Warehouse)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [Stmaster]", value))
                 End If
 
@@ -719,7 +719,7 @@ Partial Public Class Stmaster
     <IgnoreDataMember()>
     <System.ComponentModel.Browsable(True)>
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Default_Warehouse() As Stock_Warehouse
+    Public Overridable ReadOnly Property Default_Warehouse() As Global.melredor.Stock.Stock_Warehouse
         Get
             ' With __AutoLoad set but no data context, this returns Nothing although a key is
             ' stored.
@@ -766,9 +766,9 @@ Partial Public Class Stmaster
             ' Reached when nothing is held, when reload is set, or when the held warehouse's key
             ' differs from default_warehouseno.
             If cached Then
-                _Default_Warehouse = ddx.LoadCached(Of Stock_Warehouse)(_default_warehouseno)
+                _Default_Warehouse = ddx.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(_default_warehouseno)
             Else
-                _Default_Warehouse = ddx.Load(Of Stock_Warehouse)(_default_warehouseno)
+                _Default_Warehouse = ddx.Load(Of Global.melredor.Stock.Stock_Warehouse)(_default_warehouseno)
             End If
         End If
     End Sub
@@ -776,7 +776,7 @@ Partial Public Class Stmaster
     ''' Same rules as setCondition: no zero mapping, no PropertyModify, no existence check.
     ''' Convert.ToInt32 may throw after _Default_Warehouse is replaced.
     ''' </summary>
-    Public Sub setDefault_Warehouse(ByVal ob As Stock_Warehouse)
+    Public Sub setDefault_Warehouse(ByVal ob As Global.melredor.Stock.Stock_Warehouse)
         Dim isChanged As Boolean
         If isloadedDefault_Warehouse() Then
             If Not Default_Warehouse Is ob Then

@@ -13,7 +13,7 @@ Partial Public Class Stmaster
     Private _editdate As Nullable(Of Date)
     Private _exported As Boolean
     Private _groupno As Nullable(Of Integer)
-    Private _Group As Stgroups = Nothing
+    Private _Group As Global.melredor.Stock.Stgroups = Nothing
     Private _haspic As Boolean
     Private _height_ As Decimal
     Private _instock As Decimal
@@ -24,7 +24,7 @@ Partial Public Class Stmaster
     Private _lastpr As Decimal
     Private _length_ As Decimal
     Private _main_unitno As Nullable(Of Integer)
-    Private _Main_Unit As Stock_Unit_Price = Nothing
+    Private _Main_Unit As Global.melredor.Stock.Stock_Unit_Price = Nothing
     Private _mass_kg As Decimal
     Private _maxlevel As Decimal
     Private _minlevel As Decimal
@@ -77,7 +77,7 @@ Partial Public Class Stmaster
     Private _vatnosales As Nullable(Of Integer)
     Private _Vatsales As C_Vattable = Nothing
     Private _voldiscountno As Nullable(Of Integer)
-    Private _Voldiscount As Stock_Volume_Discount = Nothing
+    Private _Voldiscount As Global.melredor.Stock.Stock_Volume_Discount = Nothing
     Private _width_ As Decimal
     Private _is_scaleitem As Boolean
     Private _memo As String
@@ -99,17 +99,17 @@ Partial Public Class Stmaster
     Private _webshop_updated As Nullable(Of Date)
     Private _is_variable_price As Boolean
     Private _custom_list1no As Nullable(Of Integer)
-    Private _Custom_List1 As Stmaster_Custom_List1 = Nothing
+    Private _Custom_List1 As Global.melredor.Stock.Stmaster_Custom_List1 = Nothing
     Private _custom_list2no As Nullable(Of Integer)
-    Private _Custom_List2 As Stmaster_Custom_List2 = Nothing
+    Private _Custom_List2 As Global.melredor.Stock.Stmaster_Custom_List2 = Nothing
     Private _custom_list3no As Nullable(Of Integer)
-    Private _Custom_List3 As Stmaster_Custom_List3 = Nothing
+    Private _Custom_List3 As Global.melredor.Stock.Stmaster_Custom_List3 = Nothing
     Private _custom_list4no As Nullable(Of Integer)
-    Private _Custom_List4 As Stmaster_Custom_List4 = Nothing
+    Private _Custom_List4 As Global.melredor.Stock.Stmaster_Custom_List4 = Nothing
     Private _product_url As String
     Private _webshop_virtualitem As Boolean
     Private _statusno As Nullable(Of Integer)
-    Private _Status As Stock_Status = Nothing
+    Private _Status As Global.melredor.Stock.Stock_Status = Nothing
     Private _webshop_itemname As String
     Private _is_consignment As Boolean
     Private _date_added As Nullable(Of Date)
@@ -120,7 +120,7 @@ Partial Public Class Stmaster
     Private _is_lot_tracking As Boolean
     Private _stock_shortage As Decimal
     Private _conditionno As Nullable(Of Integer)
-    Private _Condition As Stock_Condition = Nothing
+    Private _Condition As Global.melredor.Stock.Stock_Condition = Nothing
     Private _onorder_reserved As Decimal
     Private _confirmed_demand As Decimal
     Private _web_meta_title As String
@@ -136,7 +136,7 @@ Partial Public Class Stmaster
     Private _currencyno As Nullable(Of Integer)
     Private _Currency As C_Currency = Nothing
     Private _default_warehouseno As Nullable(Of Integer)
-    Private _Default_Warehouse As Stock_Warehouse = Nothing
+    Private _Default_Warehouse As Global.melredor.Stock.Stock_Warehouse = Nothing
     Private _web_showprice As Boolean
     Private _available_for_order As Boolean
     Private _prediction_next_month_sales As Decimal
@@ -148,7 +148,7 @@ Partial Public Class Stmaster
     Private _onadd_custommsg As String
     Private _manufact_needed_conf_demand As Decimal
     Private _measureno As Nullable(Of Integer)
-    Private _Measure As Stock_Measure = Nothing
+    Private _Measure As Global.melredor.Stock.Stock_Measure = Nothing
     Private _is_jobcard_only As Boolean
     Private _is_quantity_from_price As Boolean
 
@@ -345,7 +345,7 @@ Partial Public Class Stmaster
                 ' The existence check runs only with a context attached, outside loading, and with
                 ' __checkForeignExists set. Because it throws before any field is touched, a
                 ' rejected key leaves the old key and cached Bin intact.
-                If _ddx IsNot Nothing Then If value IsNot Nothing AndAlso (_ddx._loading = False And __checkForeignExists) AndAlso _ddx.Exists(Of Stbinlocations)(value) = False Then Throw New DatabaseNotFoundException(String.Format("STBINLOCATIONS #{0} Does Not Exist In Database [Stmaster]", value))
+                If _ddx IsNot Nothing Then If value IsNot Nothing AndAlso (_ddx._loading = False And __checkForeignExists) AndAlso _ddx.Exists(Of Global.melredor.Stock.Stbinlocations)(value) = False Then Throw New DatabaseNotFoundException(String.Format("STBINLOCATIONS #{0} Does Not Exist In Database [Stmaster]", value))
                 ' The cached Bin is cleared together with the key, so the next Bin access reloads
                 ' for the new key instead of returning the old row.
                 _Bin = Nothing 'Object ob is no longer valid because the foreign key changed
@@ -354,7 +354,7 @@ Partial Public Class Stmaster
             End If
         End Set
     End Property
-    Private _Bin As Stbinlocations = Nothing
+    Private _Bin As Global.melredor.Stock.Stbinlocations = Nothing
     ''' <summary>
     ''' The linked object is left out of JSON and DataContract output, and only binno is serialized.
     ''' Serializing the getter could otherwise trigger a load or throw.
@@ -362,7 +362,7 @@ Partial Public Class Stmaster
     <Newtonsoft.Json.JsonIgnore()> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Bin() As Stbinlocations
+    Public Overridable ReadOnly Property Bin() As Global.melredor.Stock.Stbinlocations
         Get
             ' A null key returns Nothing without loading or throwing, even when __AutoLoad is off.
             If _binno Is Nothing Then Return Nothing
@@ -415,9 +415,9 @@ Partial Public Class Stmaster
             ' cached selects LoadCached, which can return an object shared through the context
             ' rather than a fresh read.
             If cached Then
-                _Bin = _ddx.LoadCached(Of Stbinlocations)(_binno)
+                _Bin = _ddx.LoadCached(Of Global.melredor.Stock.Stbinlocations)(_binno)
             Else
-                _Bin = _ddx.Load(Of Stbinlocations)(_binno)
+                _Bin = _ddx.Load(Of Global.melredor.Stock.Stbinlocations)(_binno)
             End If
         End If
     End Sub
@@ -425,7 +425,7 @@ Partial Public Class Stmaster
     ''' This sets the object and key directly. It bypasses PropertyModify, the zero check and the
     ''' existence check that the binno setter applies.
     ''' </summary>
-    Public Sub setBin(ByVal ob As Stbinlocations)
+    Public Sub setBin(ByVal ob As Global.melredor.Stock.Stbinlocations)
         Dim DoUpdate As Boolean
         If isloadedBin() Then
             ' Bin is only read here when isloadedBin is True, so this access cannot trigger a load
@@ -592,18 +592,18 @@ Partial Public Class Stmaster
             End If
 
             If DoUpdate Then
-                If _ddx IsNot Nothing Then If value IsNot Nothing AndAlso (_ddx._loading = False And __checkForeignExists) AndAlso _ddx.Exists(Of Stock_Unit_Price)(value) = False Then Throw New DatabaseNotFoundException(String.Format("STOCK_UNIT_PRICE #{0} Does Not Exist In Database [Stmaster]", value))
+                If _ddx IsNot Nothing Then If value IsNot Nothing AndAlso (_ddx._loading = False And __checkForeignExists) AndAlso _ddx.Exists(Of Global.melredor.Stock.Stock_Unit_Price)(value) = False Then Throw New DatabaseNotFoundException(String.Format("STOCK_UNIT_PRICE #{0} Does Not Exist In Database [Stmaster]", value))
                 _Buying_Unit = Nothing 'Object ob is no longer valid because the foreign key changed
                 _buying_unitno = value
                 PropertyHasChanged("buying_unitno")
             End If
         End Set
     End Property
-    Private _Buying_Unit As Stock_Unit_Price = Nothing
+    Private _Buying_Unit As Global.melredor.Stock.Stock_Unit_Price = Nothing
     <Newtonsoft.Json.JsonIgnore()> _
     <System.Runtime.Serialization.IgnoreDataMember()> _
     <System.ComponentModel.Browsable(True)> _
-    Public Overridable ReadOnly Property Buying_Unit() As Stock_Unit_Price
+    Public Overridable ReadOnly Property Buying_Unit() As Global.melredor.Stock.Stock_Unit_Price
         Get
             If _buying_unitno Is Nothing Then Return Nothing
             If _Buying_Unit Is Nothing Then
@@ -641,16 +641,16 @@ Partial Public Class Stmaster
         End If
         If _Buying_Unit Is Nothing OrElse reload OrElse (_Buying_Unit IsNot Nothing AndAlso _Buying_Unit.__primarykey <> _buying_unitno) Then
             If cached Then
-                _Buying_Unit = _ddx.LoadCached(Of Stock_Unit_Price)(_buying_unitno)
+                _Buying_Unit = _ddx.LoadCached(Of Global.melredor.Stock.Stock_Unit_Price)(_buying_unitno)
             Else
-                _Buying_Unit = _ddx.Load(Of Stock_Unit_Price)(_buying_unitno)
+                _Buying_Unit = _ddx.Load(Of Global.melredor.Stock.Stock_Unit_Price)(_buying_unitno)
             End If
         End If
     End Sub
     ''' <summary>
     ''' Same rules as setBin. A same-key object replaces the cached one silently.
     ''' </summary>
-    Public Sub setBuying_Unit(ByVal ob As Stock_Unit_Price)
+    Public Sub setBuying_Unit(ByVal ob As Global.melredor.Stock.Stock_Unit_Price)
         Dim DoUpdate As Boolean
         If isloadedBuying_Unit() Then
             If Buying_Unit IsNot ob Then

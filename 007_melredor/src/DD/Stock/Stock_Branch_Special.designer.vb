@@ -88,7 +88,7 @@ Public Class Stock_Branch_Special
             End If
             If _changed Then
                 If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If (Not _ddx.Exists(Of DD.Stock.Stock_Unit_Price)(value)) Then
+                    If (Not _ddx.Exists(Of Global.melredor.Stock.Stock_Unit_Price)(value)) Then
                         Throw New DatabaseNotFoundException(String.Format("STOCK_UNIT_PRICE #{0} Does Not Exist In Database [Stock_Branch_Special]", value))
                     End If
                 End If
@@ -104,7 +104,7 @@ Public Class Stock_Branch_Special
     <Runtime.Serialization.IgnoreDataMemberAttribute(), _
      Browsable(True), _
      Newtonsoft.Json.JsonIgnore()> _
-    Public Overridable ReadOnly Property Unit() As DD.Stock.Stock_Unit_Price
+    Public Overridable ReadOnly Property Unit() As Global.melredor.Stock.Stock_Unit_Price
         Get
             If Not _unitno.HasValue Then Return Nothing
             If _Unit Is Nothing Then
@@ -117,7 +117,7 @@ Public Class Stock_Branch_Special
             Return _Unit
         End Get
     End Property
-    Private _Unit As DD.Stock.Stock_Unit_Price = Nothing
+    Private _Unit As Global.melredor.Stock.Stock_Unit_Price = Nothing
     Public ReadOnly Property unitno_NiceID() As String
         Get
             If Not unitno.HasValue Then
@@ -158,12 +158,12 @@ Public Class Stock_Branch_Special
         End If
 DoLoad:
         If cached Then
-            _Unit = _ddx.LoadCached(Of DD.Stock.Stock_Unit_Price)(_unitno)
+            _Unit = _ddx.LoadCached(Of Global.melredor.Stock.Stock_Unit_Price)(_unitno)
         Else
-            _Unit = _ddx.Load(Of DD.Stock.Stock_Unit_Price)(_unitno)
+            _Unit = _ddx.Load(Of Global.melredor.Stock.Stock_Unit_Price)(_unitno)
         End If
     End Sub
-    Public Sub setUnit(ByVal ob As DD.Stock.Stock_Unit_Price)
+    Public Sub setUnit(ByVal ob As Global.melredor.Stock.Stock_Unit_Price)
         Dim _changed As Boolean = False
         If isloadedUnit Then
             If Not Unit Is ob Then _changed = True
@@ -215,7 +215,7 @@ DoLoad:
             End If
             If _changed Then
                 If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If (Not _ddx.Exists(Of DD.Common.C_Branches)(value)) Then
+                    If (Not _ddx.Exists(Of Global.melredor.Common.C_Branches)(value)) Then
                         Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [Stock_Branch_Special]", value))
                     End If
                 End If
@@ -231,7 +231,7 @@ DoLoad:
     <Runtime.Serialization.IgnoreDataMemberAttribute(), _
      Newtonsoft.Json.JsonIgnore(), _
      Browsable(True)> _
-    Public Overridable ReadOnly Property Branch() As DD.Common.C_Branches
+    Public Overridable ReadOnly Property Branch() As Global.melredor.Common.C_Branches
         Get
             If Not _branchno.HasValue Then Return Nothing
             If _Branch Is Nothing Then
@@ -244,7 +244,7 @@ DoLoad:
             Return _Branch
         End Get
     End Property
-    Private _Branch As DD.Common.C_Branches = Nothing
+    Private _Branch As Global.melredor.Common.C_Branches = Nothing
     Public ReadOnly Property branchno_NiceID() As String
         Get
             If Not branchno.HasValue Then
@@ -285,12 +285,12 @@ DoLoad:
         End If
 DoLoad:
         If cached Then
-            _Branch = _ddx.LoadCached(Of DD.Common.C_Branches)(_branchno)
+            _Branch = _ddx.LoadCached(Of Global.melredor.Common.C_Branches)(_branchno)
         Else
-            _Branch = _ddx.Load(Of DD.Common.C_Branches)(_branchno)
+            _Branch = _ddx.Load(Of Global.melredor.Common.C_Branches)(_branchno)
         End If
     End Sub
-    Public Sub setBranch(ByVal ob As DD.Common.C_Branches)
+    Public Sub setBranch(ByVal ob As Global.melredor.Common.C_Branches)
         Dim _changed As Boolean = False
         If isloadedBranch Then
             If Not Branch Is ob Then _changed = True

@@ -5,7 +5,7 @@ Namespace DD.Stock
 <Serializable>
 <System.Runtime.Serialization.DataContract()>
 Public Class Stock_Category
-    Inherits melredor.Core.DDbase
+    Inherits DDbase
 
 
     Private _stock_category_no As Integer

@@ -87,7 +87,7 @@ Public Class Stock_Combination
                 ' The existence lookup runs only when a context is attached, the new key is
                 ' non-null, the context is not loading and __checkForeignExists is set. Throwing
                 ' here leaves both the key and the cached object untouched.
-                If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Stmaster)(value) Then
+                If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stmaster)(value) Then
                     Throw New DatabaseNotFoundException($"STMASTER #{value} Does Not Exist In Database [Stock_Combination]")
                 End If
 
@@ -106,7 +106,7 @@ Public Class Stock_Combination
     <System.Runtime.Serialization.IgnoreDataMember>
     <Newtonsoft.Json.JsonIgnore>
     <System.ComponentModel.Browsable(True)>
-    Public Overridable ReadOnly Property Masterstock As Stmaster
+    Public Overridable ReadOnly Property Masterstock As Global.melredor.Stock.Stmaster
         Get
             ' A null key returns Nothing without loading or throwing, even when AutoLoad is off.
             If _masterstockno Is Nothing Then Return Nothing
@@ -124,7 +124,7 @@ Public Class Stock_Combination
             Return _Masterstock
         End Get
     End Property
-    Private _Masterstock As Stmaster = Nothing
+    Private _Masterstock As Global.melredor.Stock.Stmaster = Nothing
     Public ReadOnly Property masterstockno_NiceID As String
         Get
             If masterstockno Is Nothing Then Return Nothing
@@ -159,9 +159,9 @@ Public Class Stock_Combination
             ' reload is requested.
             If _Masterstock IsNot Nothing AndAlso reload = False AndAlso _Masterstock IsNot Nothing AndAlso _Masterstock.__primarykey = _masterstockno Then Exit Sub
             If cached = false then
-                _Masterstock = ddx.Load(Of Stmaster)(_masterstockno)
+                _Masterstock = ddx.Load(Of Global.melredor.Stock.Stmaster)(_masterstockno)
             Else
-                _Masterstock = ddx.LoadCached(Of Stmaster)(_masterstockno)
+                _Masterstock = ddx.LoadCached(Of Global.melredor.Stock.Stmaster)(_masterstockno)
             End If
             
 
@@ -173,7 +173,7 @@ Public Class Stock_Combination
     ''' Sets the key straight from the object's primary key, bypassing PropertyModify and the
     ''' existence check that the masterstockno setter performs.
     ''' </summary>
-    Public Sub setMasterstock(ob As Stmaster)
+    Public Sub setMasterstock(ob As Global.melredor.Stock.Stmaster)
         Dim changed As Boolean
 
         If isloadedMasterstock() Then
@@ -229,7 +229,7 @@ Public Class Stock_Combination
 
             If changed Then
                 ' Checked against STMASTER, under the same conditions as masterstockno.
-                If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Stmaster)(value) Then
+                If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stmaster)(value) Then
                     Throw New DatabaseNotFoundException($"STMASTER #{value} Does Not Exist In Database [Stock_Combination]")
                 End If
 
@@ -246,7 +246,7 @@ Public Class Stock_Combination
     <System.Runtime.Serialization.IgnoreDataMember>
     <System.ComponentModel.Browsable(True)>
     <Newtonsoft.Json.JsonIgnore>
-    Public Overridable ReadOnly Property Linkedstock As Stmaster
+    Public Overridable ReadOnly Property Linkedstock As Global.melredor.Stock.Stmaster
         Get
             If _linkedstockno Is Nothing Then Return Nothing
 
@@ -261,7 +261,7 @@ Public Class Stock_Combination
             Return _Linkedstock
         End Get
     End Property
-    Private _Linkedstock As Stmaster = Nothing
+    Private _Linkedstock As Global.melredor.Stock.Stmaster = Nothing
     Public ReadOnly Property linkedstockno_NiceID As String
         Get
             If linkedstockno Is Nothing Then Return Nothing
@@ -293,9 +293,9 @@ Public Class Stock_Combination
 
             If _Linkedstock IsNot Nothing AndAlso reload = False AndAlso _Linkedstock IsNot Nothing AndAlso _Linkedstock.__primarykey = _linkedstockno Then Exit Sub
             If cached = false then
-                _Linkedstock = ddx.Load(Of Stmaster)(_linkedstockno)
+                _Linkedstock = ddx.Load(Of Global.melredor.Stock.Stmaster)(_linkedstockno)
             Else
-                _Linkedstock = ddx.LoadCached(Of Stmaster)(_linkedstockno)
+                _Linkedstock = ddx.LoadCached(Of Global.melredor.Stock.Stmaster)(_linkedstockno)
             End If
             
 
@@ -306,7 +306,7 @@ Public Class Stock_Combination
     ''' <summary>
     ''' Same behaviour as setMasterstock: no PropertyModify and no existence check.
     ''' </summary>
-    Public Sub setLinkedstock(ob As Stmaster)
+    Public Sub setLinkedstock(ob As Global.melredor.Stock.Stmaster)
         Dim changed As Boolean
 
         If isloadedLinkedstock() Then
@@ -356,7 +356,7 @@ Public Class Stock_Combination
 
             If changed Then
                 ' The unit key is checked against STOCK_UNIT_PRICE, not STMASTER.
-                If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Stock_Unit_Price)(value) Then
+                If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stock_Unit_Price)(value) Then
                     Throw New DatabaseNotFoundException($"STOCK_UNIT_PRICE #{value} Does Not Exist In Database [Stock_Combination]")
                 End If
 
@@ -373,7 +373,7 @@ Public Class Stock_Combination
     <Newtonsoft.Json.JsonIgnore>
     <Browsable(true)>
     <System.Runtime.Serialization.IgnoreDataMember>
-    Public Overridable ReadOnly Property Linkedunit As Stock_Unit_Price
+    Public Overridable ReadOnly Property Linkedunit As Global.melredor.Stock.Stock_Unit_Price
         Get
             If _linkedunitno Is Nothing Then Return Nothing
 
@@ -388,7 +388,7 @@ Public Class Stock_Combination
             Return _Linkedunit
         End Get
     End Property
-    Private _Linkedunit As Stock_Unit_Price = Nothing
+    Private _Linkedunit As Global.melredor.Stock.Stock_Unit_Price = Nothing
     Public ReadOnly Property linkedunitno_NiceID As String
         Get
             If linkedunitno Is Nothing Then Return Nothing
@@ -419,9 +419,9 @@ Public Class Stock_Combination
 
             If _Linkedunit IsNot Nothing AndAlso reload = False AndAlso _Linkedunit IsNot Nothing AndAlso _Linkedunit.__primarykey = _linkedunitno Then Exit Sub
             If cached = false then
-                _Linkedunit = ddx.Load(Of Stock_Unit_Price)(_linkedunitno)
+                _Linkedunit = ddx.Load(Of Global.melredor.Stock.Stock_Unit_Price)(_linkedunitno)
             Else
-                _Linkedunit = ddx.LoadCached(Of Stock_Unit_Price)(_linkedunitno)
+                _Linkedunit = ddx.LoadCached(Of Global.melredor.Stock.Stock_Unit_Price)(_linkedunitno)
             End If
             
 
@@ -432,7 +432,7 @@ Public Class Stock_Combination
     ''' <summary>
     ''' Same behaviour as setMasterstock, for the unit price link.
     ''' </summary>
-    Public Sub setLinkedunit(ob As Stock_Unit_Price)
+    Public Sub setLinkedunit(ob As Global.melredor.Stock.Stock_Unit_Price)
         Dim changed As Boolean
 
         If isloadedLinkedunit() Then

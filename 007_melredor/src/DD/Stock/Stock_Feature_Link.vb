@@ -58,7 +58,7 @@ End If
 End Set
 End Property	
 	Private _stockno As System.Nullable(Of Integer)
-	Private _Stock As Stmaster = Nothing
+	Private _Stock As Global.melredor.Stock.Stmaster = Nothing
 	Public ReadOnly Property stockno_NiceID() As String
 	get
 	' Nothing when unset, otherwise decimal text, so 42 gives "42".
@@ -90,7 +90,7 @@ If changed Then
 ' The existence check runs only with a context, a non-null key, outside loading and with
 ' __checkForeignExists on. It throws before any field changes, so a failed set keeps the old key
 ' and loaded object.
-If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso _ddx.Exists(Of Stmaster)(value) = False then Throw new DatabaseNotFoundException(String.Format("STMASTER #{0} Does Not Exist In Database [Stock_Feature_Link]",value))
+If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso _ddx.Exists(Of Global.melredor.Stock.Stmaster)(value) = False then Throw new DatabaseNotFoundException(String.Format("STMASTER #{0} Does Not Exist In Database [Stock_Feature_Link]",value))
 ' Drops the loaded Stmaster so the next Stock access fetches the row for the new key.
 _Stock  = Nothing 
 _stockno = value
@@ -98,7 +98,7 @@ PropertyHasChanged("stockno")
 End If 
 End Set
 End Property
-	<System.ComponentModel.Browsable(true)> <System.Runtime.Serialization.IgnoreDataMemberAttribute()> <Newtonsoft.Json.JsonIgnore()> Public Overridable ReadOnly Property Stock() as Stmaster
+	<System.ComponentModel.Browsable(true)> <System.Runtime.Serialization.IgnoreDataMemberAttribute()> <Newtonsoft.Json.JsonIgnore()> Public Overridable ReadOnly Property Stock() as Global.melredor.Stock.Stmaster
 	Get
 		' No key means no linked row, so Nothing is returned without loading.
 		If _stockno is Nothing Then Return Nothing
@@ -135,14 +135,14 @@ Public Sub loadStock(Optional reload as Boolean = False, Optional cached as Bool
 	' Load.
 	If Not (Not reload AndAlso _Stock  IsNot Nothing  AndAlso Not (_Stock Is Nothing) AndAlso Not (CType(_Stock, Stmaster).__primarykey <> _stockno) ) Then
 		if cached then
-			_Stock = context.LoadCached(Of Stmaster)(_stockno)
+			_Stock = context.LoadCached(Of Global.melredor.Stock.Stmaster)(_stockno)
 		else
-			_Stock = context.Load(Of Stmaster)(_stockno)
+			_Stock = context.Load(Of Global.melredor.Stock.Stmaster)(_stockno)
 		end if
 		Exit Sub
 	End If
 End Sub
-Public Sub setStock(ob as Stmaster)
+Public Sub setStock(ob as Global.melredor.Stock.Stmaster)
 Dim changed As Boolean
 If isloadedStock then
 	If not(Stock Is ob) then
@@ -174,7 +174,7 @@ If changed Then
 End if
 End Sub
 	Private _stockfeatureno As System.Nullable(Of Integer)
-	Private _Stockfeature As Stock_Feature = Nothing
+	Private _Stockfeature As Global.melredor.Stock.Stock_Feature = Nothing
 	Public ReadOnly Property stockfeatureno_NiceID() As String
 	get
 	if stockfeatureno is Nothing then Return Nothing
@@ -203,14 +203,14 @@ Else
 If Not value.Equals(_stockfeatureno) Then changed = True
 End If
 If changed Then
-If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso _ddx.Exists(Of Stock_Feature)(value) = False then Throw new DatabaseNotFoundException(String.Format("STOCK_FEATURE #{0} Does Not Exist In Database [Stock_Feature_Link]",value))
+If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso _ddx.Exists(Of Global.melredor.Stock.Stock_Feature)(value) = False then Throw new DatabaseNotFoundException(String.Format("STOCK_FEATURE #{0} Does Not Exist In Database [Stock_Feature_Link]",value))
 _Stockfeature  = Nothing 
 _stockfeatureno = value
 PropertyHasChanged("stockfeatureno")
 End If 
 End Set
 End Property
-	<System.ComponentModel.Browsable(true)> <System.Runtime.Serialization.IgnoreDataMemberAttribute()> <Newtonsoft.Json.JsonIgnore()> Public Overridable ReadOnly Property Stockfeature() as Stock_Feature
+	<System.ComponentModel.Browsable(true)> <System.Runtime.Serialization.IgnoreDataMemberAttribute()> <Newtonsoft.Json.JsonIgnore()> Public Overridable ReadOnly Property Stockfeature() as Global.melredor.Stock.Stock_Feature
 	Get
 		If _stockfeatureno is Nothing Then Return Nothing
 		If _Stockfeature Is Nothing then		
@@ -243,9 +243,9 @@ Public Sub loadStockfeature(Optional reload as Boolean = False, Optional cached 
 	if _stockfeatureno is nothing then _Stockfeature = Nothing  : Exit Sub
 	If Not (Not reload AndAlso _Stockfeature  IsNot Nothing  AndAlso Not (_Stockfeature Is Nothing) AndAlso Not (CType(_Stockfeature, Stock_Feature).__primarykey <> _stockfeatureno) ) Then
 		if cached then
-			_Stockfeature = context.LoadCached(Of Stock_Feature)(_stockfeatureno)
+			_Stockfeature = context.LoadCached(Of Global.melredor.Stock.Stock_Feature)(_stockfeatureno)
 		else
-			_Stockfeature = context.Load(Of Stock_Feature)(_stockfeatureno)
+			_Stockfeature = context.Load(Of Global.melredor.Stock.Stock_Feature)(_stockfeatureno)
 		end if
 		Exit Sub
 	End If
@@ -253,7 +253,7 @@ End Sub
 ''' <summary>
 ''' Same rules as setStock; only a key change raises stockfeatureno.
 ''' </summary>
-Public Sub setStockfeature(ob as Stock_Feature)
+Public Sub setStockfeature(ob as Global.melredor.Stock.Stock_Feature)
 Dim changed As Boolean
 If isloadedStockfeature then
 	If not(Stockfeature Is ob) then
@@ -280,7 +280,7 @@ If changed Then
 End if
 End Sub
 	Private _valueno As System.Nullable(Of Integer)
-	Private _Value As Stock_Feature_Value = Nothing
+	Private _Value As Global.melredor.Stock.Stock_Feature_Value = Nothing
 	Public ReadOnly Property valueno_NiceID() As String
 	get
 	if valueno is Nothing then Return Nothing
@@ -309,14 +309,14 @@ Else
 If Not value.Equals(_valueno) Then changed = True
 End If
 If changed Then
-If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso _ddx.Exists(Of Stock_Feature_Value)(value) = False then Throw new DatabaseNotFoundException(String.Format("STOCK_FEATURE_VALUE #{0} Does Not Exist In Database [Stock_Feature_Link]",value))
+If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso _ddx.Exists(Of Global.melredor.Stock.Stock_Feature_Value)(value) = False then Throw new DatabaseNotFoundException(String.Format("STOCK_FEATURE_VALUE #{0} Does Not Exist In Database [Stock_Feature_Link]",value))
 _Value  = Nothing 
 _valueno = value
 PropertyHasChanged("valueno")
 End If 
 End Set
 End Property
-	<System.ComponentModel.Browsable(true)> <System.Runtime.Serialization.IgnoreDataMemberAttribute()> <Newtonsoft.Json.JsonIgnore()> Public Overridable ReadOnly Property Value() as Stock_Feature_Value
+	<System.ComponentModel.Browsable(true)> <System.Runtime.Serialization.IgnoreDataMemberAttribute()> <Newtonsoft.Json.JsonIgnore()> Public Overridable ReadOnly Property Value() as Global.melredor.Stock.Stock_Feature_Value
 	Get
 		If _valueno is Nothing Then Return Nothing
 		If _Value Is Nothing then		
@@ -349,9 +349,9 @@ Public Sub loadValue(Optional reload as Boolean = False, Optional cached as Bool
 	if _valueno is nothing then _Value = Nothing  : Exit Sub
 	If Not (Not reload AndAlso _Value  IsNot Nothing  AndAlso Not (_Value Is Nothing) AndAlso Not (CType(_Value, Stock_Feature_Value).__primarykey <> _valueno) ) Then
 		if cached then
-			_Value = context.LoadCached(Of Stock_Feature_Value)(_valueno)
+			_Value = context.LoadCached(Of Global.melredor.Stock.Stock_Feature_Value)(_valueno)
 		else
-			_Value = context.Load(Of Stock_Feature_Value)(_valueno)
+			_Value = context.Load(Of Global.melredor.Stock.Stock_Feature_Value)(_valueno)
 		end if
 		Exit Sub
 	End If
@@ -359,7 +359,7 @@ End Sub
 ''' <summary>
 ''' Same rules as setStock; only a key change raises valueno.
 ''' </summary>
-Public Sub setValue(ob as Stock_Feature_Value)
+Public Sub setValue(ob as Global.melredor.Stock.Stock_Feature_Value)
 Dim changed As Boolean
 If isloadedValue then
 	If not(Value Is ob) then

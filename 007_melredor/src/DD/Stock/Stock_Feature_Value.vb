@@ -84,7 +84,7 @@ Public Class Stock_Feature_Value
 				' The existence check runs only with a data context, a key, no load in progress
 				' and __checkForeignExists set. Because it throws before anything is assigned, a
 				' failed set keeps the old key and cached Stock.
-				If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Stmaster)(value) Then Throw New DatabaseNotFoundException(String.Format("STMASTER #{0} Does Not Exist In Database [Stock_Feature_Value]", value))
+				If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stmaster)(value) Then Throw New DatabaseNotFoundException(String.Format("STMASTER #{0} Does Not Exist In Database [Stock_Feature_Value]", value))
 				' Dropping the cached Stock makes the next Stock access load the record for the
 				' new key.
 				_Stock = Nothing 
@@ -94,14 +94,14 @@ Public Class Stock_Feature_Value
 		End Set
     End Property
 
-	Private _Stock As Stmaster = Nothing
+	Private _Stock As Global.melredor.Stock.Stmaster = Nothing
 	''' <summary>
 	'''   Foreign Table [STMASTER] 
 	''' </summary>
 	<System.ComponentModel.Browsable(True)>
     <JsonIgnore>
 	<IgnoreDataMember()>
-	Public Overridable ReadOnly Property Stock() As Stmaster
+	Public Overridable ReadOnly Property Stock() As Global.melredor.Stock.Stmaster
 		Get
 			' With no key this returns Nothing without loading. With __AutoLoad but no data
 			' context, loadStock returns quietly, so this also returns Nothing.
@@ -157,9 +157,9 @@ Public Class Stock_Feature_Value
 			If Not reload AndAlso ((_Stock Is Nothing) OrElse (CType(_Stock, Stmaster).__primarykey = _stockno)) Then Exit Sub
 		End If
 		If cached Then
-			_Stock = ddx.LoadCached(Of Stmaster)(_stockno)
+			_Stock = ddx.LoadCached(Of Global.melredor.Stock.Stmaster)(_stockno)
 		Else
-			_Stock = ddx.Load(Of Stmaster)(_stockno)
+			_Stock = ddx.Load(Of Global.melredor.Stock.Stmaster)(_stockno)
 		End If
 	End Sub
 	
@@ -169,7 +169,7 @@ Public Class Stock_Feature_Value
 	'''    Example: .setStock(ob,CType(Nothing,Stmaster))
 	''' </summary>
 	''' <param name="ob"></param>
-	Public Sub setStock(ob As Stmaster)
+	Public Sub setStock(ob As Global.melredor.Stock.Stmaster)
 		' This sets the key and object together with no existence check and no PropertyModify.
 		' Passing Nothing always reports a change to stockno.
 		Dim blnChanged As Boolean
@@ -218,7 +218,7 @@ Public Class Stock_Feature_Value
 			If blnChanged Then
 				' This follows the same rules as stockno: the check is skipped while loading, and
 				' a failure leaves the old key in place.
-				If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Stock_Feature)(value) Then Throw New DatabaseNotFoundException(String.Format("STOCK_FEATURE #{0} Does Not Exist In Database [Stock_Feature_Value]", value))
+				If _ddx IsNot Nothing AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stock_Feature)(value) Then Throw New DatabaseNotFoundException(String.Format("STOCK_FEATURE #{0} Does Not Exist In Database [Stock_Feature_Value]", value))
 				_Feature = Nothing 
 				_featureno = value
 				PropertyHasChanged("featureno")
@@ -226,14 +226,14 @@ Public Class Stock_Feature_Value
 		End Set
     End Property
 
-	Private _Feature As Stock_Feature = Nothing
+	Private _Feature As Global.melredor.Stock.Stock_Feature = Nothing
 	''' <summary>
 	'''   Foreign Table [STOCK_FEATURE] 
 	''' </summary>
 	<System.ComponentModel.Browsable(True)>
 	<JsonIgnore>
 	<IgnoreDataMember()>
-	Public Overridable ReadOnly Property Feature() As Stock_Feature
+	Public Overridable ReadOnly Property Feature() As Global.melredor.Stock.Stock_Feature
 		Get
 			If Not _featureno.HasValue Then Return Nothing
 			If _Feature Is Nothing Then
@@ -284,9 +284,9 @@ Public Class Stock_Feature_Value
 			If Not reload AndAlso ((_Feature Is Nothing) OrElse (CType(_Feature, Stock_Feature).__primarykey = _featureno)) Then Exit Sub
 		End If
 		If cached Then
-			_Feature = ddx.LoadCached(Of Stock_Feature)(_featureno)
+			_Feature = ddx.LoadCached(Of Global.melredor.Stock.Stock_Feature)(_featureno)
 		Else
-			_Feature = ddx.Load(Of Stock_Feature)(_featureno)
+			_Feature = ddx.Load(Of Global.melredor.Stock.Stock_Feature)(_featureno)
 		End If
 	End Sub
 	
@@ -296,7 +296,7 @@ Public Class Stock_Feature_Value
 	'''    Example: .setFeature(ob,CType(Nothing,Stock_Feature))
 	''' </summary>
 	''' <param name="ob"></param>
-	Public Sub setFeature(ob As Stock_Feature)
+	Public Sub setFeature(ob As Global.melredor.Stock.Stock_Feature)
 		Dim blnChanged As Boolean
 		If isloadedFeature() Then
 			blnChanged = (Not (Me.Feature Is ob))

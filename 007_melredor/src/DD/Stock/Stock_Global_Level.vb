@@ -12,7 +12,7 @@ Namespace DD.Stock
 <Serializable()>
 <DataContract()>
 Public Class Stock_Global_Level
-    Inherits DD.DDbase
+    Inherits DDbase
 
     Private _globallevelno As Integer
     Private _stockno As Integer?

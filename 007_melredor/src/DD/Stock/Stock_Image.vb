@@ -86,7 +86,7 @@ Public Class Stock_Image
 				' The existence check runs only with a context, a non-null key, outside loading
 				' and with __checkForeignExists set. A failure throws before any field changes, so
 				' the old key and the loaded object stay intact.
-				If Not _ddx Is Nothing AndAlso Not value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Stmaster)(DirectCast(value, System.Nullable(Of Int32))) Then 
+				If Not _ddx Is Nothing AndAlso Not value Is Nothing AndAlso (Not _ddx._loading And __checkForeignExists) AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stmaster)(DirectCast(value, System.Nullable(Of Int32))) Then 
 	  				Throw New DatabaseNotFoundException(String.Format("STMASTER #{0} Does Not Exist In Database [Stock_Image]", value))
 				End If
       			' Drops the loaded object so the next access loads the row for the new key.
@@ -97,9 +97,9 @@ Public Class Stock_Image
   		End Set
 	End Property
 	
-	Private _Stock As Stmaster = Nothing
+	Private _Stock As Global.melredor.Stock.Stmaster = Nothing
 	<System.ComponentModel.Browsable(true), Newtonsoft.Json.JsonIgnore, System.Runtime.Serialization.IgnoreDataMember>  
-	Public Overridable ReadOnly Property Stock() As Stmaster 
+	Public Overridable ReadOnly Property Stock() As Global.melredor.Stock.Stmaster 
   		Get
 			If _stockno Is Nothing Then Return Nothing
     		If _Stock Is Nothing Then
@@ -156,9 +156,9 @@ Public Class Stock_Image
 			return
 		End If
     	If cached Then
-      		_Stock = __ddx.LoadCached(Of Stmaster)(_stockno)
+      		_Stock = __ddx.LoadCached(Of Global.melredor.Stock.Stmaster)(_stockno)
 		else
-      		_Stock = __ddx.Load(Of Stmaster)(_stockno)
+      		_Stock = __ddx.Load(Of Global.melredor.Stock.Stmaster)(_stockno)
 		End If
   	End Sub
   	
@@ -166,7 +166,7 @@ Public Class Stock_Image
   	''' Sets the key from the object and skips the existence check and PropertyModify. An object
   	''' with the same key as the current one raises no change, even if it is a different instance.
   	''' </summary>
-  	Public Sub setStock(ob As Stmaster)
+  	Public Sub setStock(ob As Global.melredor.Stock.Stmaster)
     	Dim changed As Boolean
     	If isloadedStock() Then
  			changed = Not (Stock Is ob)

@@ -82,7 +82,7 @@ Namespace DD.Stock
             If IsChanged Then
                 ' The existence check runs only with a context, a non-null value, outside loading
                 ' and with __checkForeignExists on. Clearing the link is never checked.
-                If Not _ddx Is Nothing AndAlso value.HasValue AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Stmaster)(value) Then
+                If Not _ddx Is Nothing AndAlso value.HasValue AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Stock.Stmaster)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("STMASTER #{0} Does Not Exist In Database [Stock_Lot]", value))
                 End If
                 ' Drops the loaded Stock so the next access loads the record for the new key
@@ -96,7 +96,7 @@ Namespace DD.Stock
     Private _stockno As Nullable(Of Integer)
     ''' <remarks>Does it's own loading on first call, and fills _Stock</remarks>
     <System.Runtime.Serialization.IgnoreDataMemberAttribute(), System.ComponentModel.BrowsableAttribute(True), Newtonsoft.Json.JsonIgnoreAttribute()> _
-    Public Overridable ReadOnly Property Stock() As Stmaster
+    Public Overridable ReadOnly Property Stock() As Global.melredor.Stock.Stmaster
         Get
             ' No key means no lookup and no exception, even with AutoLoad off.
             If Not _stockno.HasValue Then Return Nothing
@@ -146,13 +146,13 @@ Namespace DD.Stock
         End If
         ' cached goes through LoadCached; otherwise Load is used.
         If cached Then
-            _Stock = lddx.LoadCached(Of Stmaster)(_stockno)
+            _Stock = lddx.LoadCached(Of Global.melredor.Stock.Stmaster)(_stockno)
         Else
-            _Stock = lddx.Load(Of Stmaster)(_stockno)
+            _Stock = lddx.Load(Of Global.melredor.Stock.Stmaster)(_stockno)
         End If
     End Sub
     ''' <remarks>object can be Nothing</remarks>
-    Public Sub setStock(ob As Stmaster)
+    Public Sub setStock(ob As Global.melredor.Stock.Stmaster)
         Dim lPropChanged As Boolean
         If isloadedStock() Then
             If Not (Me.Stock Is ob) Then lPropChanged = True Else lPropChanged = False
@@ -177,7 +177,7 @@ Namespace DD.Stock
         End If
         If lPropChanged Then PropertyHasChanged("stockno")
     End Sub
-    Private _Stock As Stmaster = Nothing
+    Private _Stock As Global.melredor.Stock.Stmaster = Nothing
     ''' <summary> Supplier Link </summary>
     ''' <remarks>Size: 4, Type: int, NotNull: False, IsPrimary: False</remarks>
     <DataMemberAttribute()> _
@@ -199,7 +199,7 @@ Namespace DD.Stock
             If IsChanged Then
                 ' Same rules as stockno: the check runs only with a context, a value, outside
                 ' loading and with __checkForeignExists on.
-                If Not _ddx Is Nothing AndAlso value.HasValue AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Supplier.Crmaster)(value) Then
+                If Not _ddx Is Nothing AndAlso value.HasValue AndAlso Not _ddx._loading And __checkForeignExists AndAlso Not _ddx.Exists(Of Global.melredor.Supplier.Crmaster)(value) Then
                     Throw New DatabaseNotFoundException(String.Format("CRMASTER #{0} Does Not Exist In Database [Stock_Lot]", value))
                 End If
                 Me._Supplier = Nothing
@@ -211,7 +211,7 @@ Namespace DD.Stock
     Private _supplierno As Nullable(Of Integer)
     ''' <remarks>Does it's own loading on first call, and fills _Supplier</remarks>
     <Newtonsoft.Json.JsonIgnoreAttribute(), System.Runtime.Serialization.IgnoreDataMemberAttribute(), System.ComponentModel.BrowsableAttribute(True)> _
-    Public Overridable ReadOnly Property Supplier() As Supplier.Crmaster
+    Public Overridable ReadOnly Property Supplier() As Global.melredor.Supplier.Crmaster
         Get
             If Not _supplierno.HasValue Then Return Nothing
             If _Supplier Is Nothing Then
@@ -257,13 +257,13 @@ Namespace DD.Stock
             End If
         End If
         If cached Then
-            _Supplier = lddx.LoadCached(Of Supplier.Crmaster)(_supplierno)
+            _Supplier = lddx.LoadCached(Of Global.melredor.Supplier.Crmaster)(_supplierno)
         Else
-            _Supplier = lddx.Load(Of Supplier.Crmaster)(_supplierno)
+            _Supplier = lddx.Load(Of Global.melredor.Supplier.Crmaster)(_supplierno)
         End If
     End Sub
     ''' <remarks>object can be Nothing</remarks>
-    Public Sub setSupplier(ob As Supplier.Crmaster)
+    Public Sub setSupplier(ob As Global.melredor.Supplier.Crmaster)
         Dim lPropChanged As Boolean
         If isloadedSupplier() Then
             If Not (Me.Supplier Is ob) Then lPropChanged = True Else lPropChanged = False
@@ -284,7 +284,7 @@ Namespace DD.Stock
         End If
         If lPropChanged Then PropertyHasChanged("supplierno")
     End Sub
-    Private _Supplier As Supplier.Crmaster = Nothing
+    Private _Supplier As Global.melredor.Supplier.Crmaster = Nothing
     ''' <summary> Batch or Lot Number or Reference </summary>
     ''' <remarks>Size: 255, Type: varchar, NotNull: False, IsPrimary: False</remarks>
     <DataMemberAttribute()> _

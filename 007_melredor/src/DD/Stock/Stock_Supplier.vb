@@ -194,11 +194,11 @@ Public Class Stock_Supplier
 			End If
 		End Set
 	End Property
-	Private _Stock As Stmaster = Nothing
+	Private _Stock As Global.melredor.Stock.Stmaster = Nothing
 	<System.Runtime.Serialization.IgnoreDataMember(),
 	Newtonsoft.Json.JsonIgnore(),
 	System.ComponentModel.Browsable(True)>
-	Public Overridable ReadOnly Property Stock() As Stmaster
+	Public Overridable ReadOnly Property Stock() As Global.melredor.Stock.Stmaster
 		Get
 			' With no id there is nothing to load, and Nothing is returned even when __AutoLoad is
 			' off.

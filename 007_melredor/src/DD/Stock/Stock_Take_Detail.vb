@@ -144,7 +144,7 @@ Namespace DD.Stock
 				' DatabaseNotFoundException before any field is written, so a rejected key leaves
 				' the old key and cached child in place.
 				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not(_ddx._loading) And __checkForeignExists) Then
-					If Not _ddx.Exists(Of Stmaster)(value) Then Throw New DatabaseNotFoundException($"STMASTER #{value} Does Not Exist In Database [Stock_Take_Detail]")
+					If Not _ddx.Exists(Of Global.melredor.Stock.Stmaster)(value) Then Throw New DatabaseNotFoundException($"STMASTER #{value} Does Not Exist In Database [Stock_Take_Detail]")
 				End If
 				' Drop the cached Stmaster so the next Stock access loads the one matching the new
 				' key.
@@ -156,13 +156,13 @@ Namespace DD.Stock
 		End Set
 	End Property
 	Private _stockno As Integer?
-	Private _Stock As Stmaster = Nothing
+	Private _Stock As Global.melredor.Stock.Stmaster = Nothing
 	''' <summary>
 	''' The getter may read the database or throw. Keeping it out of the data contract and JSON
 	''' stops serializers from triggering either. Browsable keeps it visible in property grids.
 	''' </summary>
 	<IgnoreDataMember(),ComponentModel.Browsable(true),JsonIgnore()> _
-	Public Overridable ReadOnly Property [Stock] As Stmaster
+	Public Overridable ReadOnly Property [Stock] As Global.melredor.Stock.Stmaster
 		Get
 			If _stockno Is Nothing Then Return Nothing
 			If _Stock Is Nothing Then
@@ -218,9 +218,9 @@ Namespace DD.Stock
 		' database is always read again. cached picks LoadCached over Load.
 		If _Stock IsNot Nothing AndAlso Not(reload) Then If _Stock IsNot Nothing AndAlso Not(CType(_Stock,Stmaster).__primarykey <> _stockno) Then Exit Sub 
 		If cached Then
-			_Stock = ctx.LoadCached(Of Stmaster)(_stockno)
+			_Stock = ctx.LoadCached(Of Global.melredor.Stock.Stmaster)(_stockno)
 		Else
-			_Stock = ctx.Load(Of Stmaster)(_stockno)
+			_Stock = ctx.Load(Of Global.melredor.Stock.Stmaster)(_stockno)
 		End If
 	End Sub
 	''' <summary>
@@ -229,7 +229,7 @@ Namespace DD.Stock
 	''' change. Passing an object whose key equals the current one raises none, even if a different
 	''' instance was cached.
 	''' </summary>
-	Public Sub setStock(ob As Stmaster)
+	Public Sub setStock(ob As Global.melredor.Stock.Stmaster)
 		Dim modify As Boolean
 		If isloadedStock Then
 			If Stock IsNot ob Then modify = true
@@ -270,7 +270,7 @@ Namespace DD.Stock
 				' Same rules as stockno: checked only when attached, not loading and
 				' __checkForeignExists is set. It throws before any field changes.
 				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not(_ddx._loading) And __checkForeignExists) Then
-					If Not _ddx.Exists(Of Stock_Take)(value) Then Throw New DatabaseNotFoundException($"STOCK_TAKE #{value} Does Not Exist In Database [Stock_Take_Detail]")
+					If Not _ddx.Exists(Of Global.melredor.Stock.Stock_Take)(value) Then Throw New DatabaseNotFoundException($"STOCK_TAKE #{value} Does Not Exist In Database [Stock_Take_Detail]")
 				End If
 				' Drop the cached Stock_Take so Take reloads for the new key.
 				_Take = Nothing ' clear child
@@ -281,9 +281,9 @@ Namespace DD.Stock
 		End Set
 	End Property
 	Private _takeno As Integer?
-	Private _Take As Stock_Take = Nothing
+	Private _Take As Global.melredor.Stock.Stock_Take = Nothing
 	<IgnoreDataMember(),ComponentModel.Browsable(true),JsonIgnore()> _
-	Public Overridable ReadOnly Property [Take] As Stock_Take
+	Public Overridable ReadOnly Property [Take] As Global.melredor.Stock.Stock_Take
 		Get
 			If _takeno Is Nothing Then Return Nothing
 			If _Take Is Nothing Then
@@ -324,15 +324,15 @@ Namespace DD.Stock
 		' As with Stock, the cached Stock_Take is kept only when its key still equals _takeno.
 		If _Take IsNot Nothing AndAlso Not(reload) Then If _Take IsNot Nothing AndAlso Not(CType(_Take,Stock_Take).__primarykey <> _takeno) Then Exit Sub 
 		If cached Then
-			_Take = ctx.LoadCached(Of Stock_Take)(_takeno)
+			_Take = ctx.LoadCached(Of Global.melredor.Stock.Stock_Take)(_takeno)
 		Else
-			_Take = ctx.Load(Of Stock_Take)(_takeno)
+			_Take = ctx.Load(Of Global.melredor.Stock.Stock_Take)(_takeno)
 		End If
 	End Sub
 	''' <summary>
 	''' Same as setStock: bypasses the setter's checks and raises a change for takeno only.
 	''' </summary>
-	Public Sub setTake(ob As Stock_Take)
+	Public Sub setTake(ob As Global.melredor.Stock.Stock_Take)
 		Dim modify As Boolean
 		If isloadedTake Then
 			If Take IsNot ob Then modify = true
@@ -372,7 +372,7 @@ Namespace DD.Stock
 			If modify Then 
 				' Same existence rule, against STOCK_UNIT_PRICE.
 				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not(_ddx._loading) And __checkForeignExists) Then
-					If Not _ddx.Exists(Of Stock_Unit_Price)(value) Then Throw New DatabaseNotFoundException($"STOCK_UNIT_PRICE #{value} Does Not Exist In Database [Stock_Take_Detail]")
+					If Not _ddx.Exists(Of Global.melredor.Stock.Stock_Unit_Price)(value) Then Throw New DatabaseNotFoundException($"STOCK_UNIT_PRICE #{value} Does Not Exist In Database [Stock_Take_Detail]")
 				End If
 				_Unit = Nothing ' clear child
 			
@@ -382,9 +382,9 @@ Namespace DD.Stock
 		End Set
 	End Property
 	Private _unitno As Integer?
-	Private _Unit As Stock_Unit_Price = Nothing
+	Private _Unit As Global.melredor.Stock.Stock_Unit_Price = Nothing
 	<IgnoreDataMember(),ComponentModel.Browsable(true),JsonIgnore()> _
-	Public Overridable ReadOnly Property Unit As Stock_Unit_Price
+	Public Overridable ReadOnly Property Unit As Global.melredor.Stock.Stock_Unit_Price
 		Get
 			If _unitno Is Nothing Then Return Nothing
 			If _Unit Is Nothing Then
@@ -426,15 +426,15 @@ Namespace DD.Stock
 		' _unitno.
 		If _Unit IsNot Nothing AndAlso Not(reload) Then If _Unit IsNot Nothing AndAlso Not(CType(_Unit,Stock_Unit_Price).__primarykey <> _unitno) Then Exit Sub 
 		If cached Then
-			_Unit = ctx.LoadCached(Of Stock_Unit_Price)(_unitno)
+			_Unit = ctx.LoadCached(Of Global.melredor.Stock.Stock_Unit_Price)(_unitno)
 		Else
-			_Unit = ctx.Load(Of Stock_Unit_Price)(_unitno)
+			_Unit = ctx.Load(Of Global.melredor.Stock.Stock_Unit_Price)(_unitno)
 		End If
 	End Sub
 	''' <summary>
 	''' Same as setStock: bypasses the setter's checks and raises a change for unitno only.
 	''' </summary>
-	Public Sub setUnit(ob As Stock_Unit_Price)
+	Public Sub setUnit(ob As Global.melredor.Stock.Stock_Unit_Price)
 		Dim modify As Boolean
 		If isloadedUnit Then
 			If Unit IsNot ob Then modify = true
@@ -474,7 +474,7 @@ Namespace DD.Stock
 			If modify Then 
 				' Same existence rule, against STOCK_LOT.
 				If _ddx IsNot Nothing AndAlso value IsNot Nothing AndAlso (Not(_ddx._loading) And __checkForeignExists) Then
-					If Not _ddx.Exists(Of Stock_Lot)(value) Then Throw New DatabaseNotFoundException($"STOCK_LOT #{value} Does Not Exist In Database [Stock_Take_Detail]")
+					If Not _ddx.Exists(Of Global.melredor.Stock.Stock_Lot)(value) Then Throw New DatabaseNotFoundException($"STOCK_LOT #{value} Does Not Exist In Database [Stock_Take_Detail]")
 				End If
 				_Lot = Nothing ' clear child
 			
@@ -484,9 +484,9 @@ Namespace DD.Stock
 		End Set
 	End Property
 	Private _lotno As Integer?
-	Private _Lot As Stock_Lot = Nothing
+	Private _Lot As Global.melredor.Stock.Stock_Lot = Nothing
 	<IgnoreDataMember(),ComponentModel.Browsable(true),JsonIgnore()> _
-	Public Overridable ReadOnly Property Lot As Stock_Lot
+	Public Overridable ReadOnly Property Lot As Global.melredor.Stock.Stock_Lot
 		Get
 			If _lotno Is Nothing Then Return Nothing
 			If _Lot Is Nothing Then
@@ -527,15 +527,15 @@ Namespace DD.Stock
 		' As with Stock, the cached Stock_Lot is kept only when its key still equals _lotno.
 		If _Lot IsNot Nothing AndAlso Not(reload) Then If _Lot IsNot Nothing AndAlso Not(CType(_Lot,Stock_Lot).__primarykey <> _lotno) Then Exit Sub 
 		If cached Then
-			_Lot = ctx.LoadCached(Of Stock_Lot)(_lotno)
+			_Lot = ctx.LoadCached(Of Global.melredor.Stock.Stock_Lot)(_lotno)
 		Else
-			_Lot = ctx.Load(Of Stock_Lot)(_lotno)
+			_Lot = ctx.Load(Of Global.melredor.Stock.Stock_Lot)(_lotno)
 		End If
 	End Sub
 	''' <summary>
 	''' Same as setStock: bypasses the setter's checks and raises a change for lotno only.
 	''' </summary>
-	Public Sub setLot(ob As Stock_Lot)
+	Public Sub setLot(ob As Global.melredor.Stock.Stock_Lot)
 		Dim modify As Boolean
 		If isloadedLot Then
 			If Lot IsNot ob Then modify = true

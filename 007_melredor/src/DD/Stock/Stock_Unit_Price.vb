@@ -102,7 +102,7 @@ Public Class Stock_Unit_Price
 
     Private _stockno As Nullable(Of Integer)
 
-    Private _Stock As Stmaster = Nothing
+    Private _Stock As Global.melredor.Stock.Stmaster = Nothing
 
     Private _unit_name As String
 
@@ -1437,7 +1437,7 @@ Public Class Stock_Unit_Price
                 ' written, so a rejected key leaves _stockno and _Stock as they were. Keys set
                 ' while the context is loading are never checked here.
                 If (Not _ddx Is Nothing) AndAlso value.HasValue AndAlso (Not _ddx._loading And __checkForeignExists) Then
-                    If Not _ddx.Exists(Of Stmaster)(value) Then
+                    If Not _ddx.Exists(Of Global.melredor.Stock.Stmaster)(value) Then
                         Throw New DatabaseNotFoundException(String.Format("STMASTER #{0} Does Not Exist In Database [Stock_Unit_Price]", value))
                     End If
                 End If
@@ -1457,7 +1457,7 @@ Public Class Stock_Unit_Price
     ''' context, loadStock returns quietly and this property yields Nothing even though stockno has
     ''' a value. The property is left out of JSON and data-contract output; only stockno goes out.
     ''' </summary>
-    <JsonIgnore()> <IgnoreDataMember()> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property Stock() As Stmaster
+    <JsonIgnore()> <IgnoreDataMember()> <System.ComponentModel.Browsable(True)> Public Overridable ReadOnly Property Stock() As Global.melredor.Stock.Stmaster
         Get
             If Not _stockno.HasValue Then
                 Return Nothing
@@ -1527,9 +1527,9 @@ Public Class Stock_Unit_Price
         ' changed without clearing the cache.
         If (_Stock Is Nothing OrElse reload OrElse (Not _Stock.__primarykey = _stockno)) Then
             If cached Then
-                _Stock = ctx.LoadCached(Of Stmaster)(_stockno)
+                _Stock = ctx.LoadCached(Of Global.melredor.Stock.Stmaster)(_stockno)
             Else
-                _Stock = ctx.Load(Of Stmaster)(_stockno)
+                _Stock = ctx.Load(Of Global.melredor.Stock.Stmaster)(_stockno)
             End If
         End If
     End Sub
@@ -1540,7 +1540,7 @@ Public Class Stock_Unit_Price
     ''' row exists. The object is cached in every case, but PropertyHasChanged fires only when
     ''' haschanged ends up True.
     ''' </summary>
-    Public Sub setStock(ob As Stmaster)
+    Public Sub setStock(ob As Global.melredor.Stock.Stmaster)
         Dim haschanged As Boolean
         If isloadedStock() Then
             If Stock IsNot ob Then haschanged = True Else haschanged = False

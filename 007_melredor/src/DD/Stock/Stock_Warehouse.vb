@@ -151,7 +151,7 @@ Namespace DD.Stock
                     ' previous key.
                     If _ddx IsNot Nothing AndAlso value Is Nothing = False AndAlso (_ddx._loading = False And __checkForeignExists = True) Then
 
-                        If _ddx.Exists(Of C_Branches)(value) = False Then
+                        If _ddx.Exists(Of Global.melredor.Common.C_Branches)(value) = False Then
                             Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [Stock_Warehouse]", value))
                         End If
                     End If
@@ -166,7 +166,7 @@ Namespace DD.Stock
         Dim _Branch As C_Branches = Nothing ' created on use
         <JsonIgnore>
         <IgnoreDataMember>
-        <Browsable(True)> Public Overridable ReadOnly Property Branch As C_Branches
+        <Browsable(True)> Public Overridable ReadOnly Property Branch As Global.melredor.Common.C_Branches
             Get
                 ' With no key there is nothing to load, so this returns Nothing even when
                 ' auto-load is off.
@@ -230,9 +230,9 @@ Namespace DD.Stock
             ' The cached argument chooses LoadCached over Load. Neither path is used when the key
             ' is Nothing.
             If cached = True Then
-                _Branch = _DD.LoadCached(Of C_Branches)(_branchno)
+                _Branch = _DD.LoadCached(Of Global.melredor.Common.C_Branches)(_branchno)
             Else
-                _Branch = _DD.Load(Of C_Branches)(_branchno)
+                _Branch = _DD.Load(Of Global.melredor.Common.C_Branches)(_branchno)
             End If
         End Sub
 
@@ -242,7 +242,7 @@ Namespace DD.Stock
         ''' on the key: a different object with the same key raises no change. Passing Nothing
         ''' always raises a change, even when the key was already Nothing.
         ''' </summary>
-        Public Sub setBranch(ByVal ob As C_Branches)
+        Public Sub setBranch(ByVal ob As Global.melredor.Common.C_Branches)
             Dim _didchange As Boolean = False
             If isloadedBranch() = True Then
                 If Branch Is ob = False Then
@@ -313,7 +313,7 @@ Namespace DD.Stock
                     ' packing warehouse is itself a Stock_Warehouse row.
                     If _ddx IsNot Nothing AndAlso value Is Nothing = False AndAlso (_ddx._loading = False And __checkForeignExists = True) Then
 
-                        If _ddx.Exists(Of Stock_Warehouse)(value) = False Then
+                        If _ddx.Exists(Of Global.melredor.Stock.Stock_Warehouse)(value) = False Then
                             Throw New DatabaseNotFoundException(String.Format("STOCK_WAREHOUSE #{0} Does Not Exist In Database [Stock_Warehouse]", value))
                         End If
                     End If
@@ -326,7 +326,7 @@ Namespace DD.Stock
         Dim _Packing_Warehouse As Stock_Warehouse = Nothing ' created on use
         <IgnoreDataMember>
         <JsonIgnore>
-        <Browsable(True)> Public Overridable ReadOnly Property Packing_Warehouse As Stock_Warehouse
+        <Browsable(True)> Public Overridable ReadOnly Property Packing_Warehouse As Global.melredor.Stock.Stock_Warehouse
             Get
                 If _packing_warehouseno Is Nothing Then Return Nothing
                 If _Packing_Warehouse Is Nothing Then
@@ -378,9 +378,9 @@ Namespace DD.Stock
                 If _Packing_Warehouse Is Nothing = False AndAlso DirectCast(_Packing_Warehouse, Stock_Warehouse).__primarykey = _packing_warehouseno Then Exit Sub
             End If
             If cached = True Then
-                _Packing_Warehouse = _DD.LoadCached(Of Stock_Warehouse)(_packing_warehouseno)
+                _Packing_Warehouse = _DD.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(_packing_warehouseno)
             Else
-                _Packing_Warehouse = _DD.Load(Of Stock_Warehouse)(_packing_warehouseno)
+                _Packing_Warehouse = _DD.Load(Of Global.melredor.Stock.Stock_Warehouse)(_packing_warehouseno)
             End If
         End Sub
 
@@ -388,7 +388,7 @@ Namespace DD.Stock
         ''' Same rules as setBranch: the key comparison alone decides the change flag when ob is
         ''' set, and passing Nothing always flags a change.
         ''' </summary>
-        Public Sub setPacking_Warehouse(ByVal ob As Stock_Warehouse)
+        Public Sub setPacking_Warehouse(ByVal ob As Global.melredor.Stock.Stock_Warehouse)
             Dim _didchange As Boolean = False
             If isloadedPacking_Warehouse() = True Then
                 If Packing_Warehouse Is ob = False Then

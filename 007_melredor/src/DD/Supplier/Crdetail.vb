@@ -191,7 +191,7 @@ Public Class Crdetail
                     ' The existence check is skipped when clearing the link, when there is no
                     ' context, while the context is loading, or when __checkForeignExists is off.
                     If value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists Then
-                        If Not _ddx.Exists(Of Common.C_Audit_Trail)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Audit_Trail)(value) Then
                             ' The throw happens before anything is assigned, so the old key and
                             ' cached object remain after a failed set.
                             Throw New DatabaseNotFoundException(String.Format("C_AUDIT_TRAIL #{0} Does Not Exist In Database [Crdetail]", value))
@@ -213,7 +213,7 @@ Public Class Crdetail
     ''' </summary>
     <IgnoreDataMember(), Browsable(True)>
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Audit() As Common.C_Audit_Trail
+    Public Overridable ReadOnly Property Audit() As Global.melredor.Common.C_Audit_Trail
         Get
             ' A null key returns Nothing without loading and without throwing.
             If _auditno Is Nothing Then Return Nothing
@@ -279,9 +279,9 @@ Public Class Crdetail
             End If
         End If
         If cached Then
-            _Audit = ddx.LoadCached(Of Common.C_Audit_Trail)(_auditno)
+            _Audit = ddx.LoadCached(Of Global.melredor.Common.C_Audit_Trail)(_auditno)
         Else
-            _Audit = ddx.Load(Of Common.C_Audit_Trail)(_auditno)
+            _Audit = ddx.Load(Of Global.melredor.Common.C_Audit_Trail)(_auditno)
         End If
     End Sub
 
@@ -290,7 +290,7 @@ Public Class Crdetail
     ''' PropertyModify or existence check is applied. PropertyHasChanged("auditno") is raised when
     ''' the key changes. Passing Nothing always raises it, even if the key was already null.
     ''' </summary>
-    Public Sub setAudit(ob As Common.C_Audit_Trail)
+    Public Sub setAudit(ob As Global.melredor.Common.C_Audit_Trail)
         Dim isChanged As Boolean
         If isloadedAudit() Then
             ' isloadedAudit is True here, so Audit returns the cached object without loading.
@@ -377,7 +377,7 @@ Public Class Crdetail
                 If _ddx IsNot Nothing Then
                     ' Checked against Common.C_Branches, under the same skip rules as auditno.
                     If value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists Then
-                        If Not _ddx.Exists(Of Common.C_Branches)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Branches)(value) Then
                             Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [Crdetail]", value))
                         End If
                     End If
@@ -392,7 +392,7 @@ Public Class Crdetail
 
     <IgnoreDataMember(), Browsable(True)>
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Branch() As Common.C_Branches
+    Public Overridable ReadOnly Property Branch() As Global.melredor.Common.C_Branches
         Get
             If _branchno Is Nothing Then Return Nothing
             If _Branch Is Nothing Then
@@ -444,9 +444,9 @@ Public Class Crdetail
             End If
         End If
         If cached Then
-            _Branch = ddx.LoadCached(Of Common.C_Branches)(_branchno)
+            _Branch = ddx.LoadCached(Of Global.melredor.Common.C_Branches)(_branchno)
         Else
-            _Branch = ddx.Load(Of Common.C_Branches)(_branchno)
+            _Branch = ddx.Load(Of Global.melredor.Common.C_Branches)(_branchno)
         End If
     End Sub
 
@@ -454,7 +454,7 @@ Public Class Crdetail
     ''' Same rules as setAudit: it bypasses the branchno setter and raises a change for the key
     ''' only.
     ''' </summary>
-    Public Sub setBranch(ob As Common.C_Branches)
+    Public Sub setBranch(ob As Global.melredor.Common.C_Branches)
         Dim isChanged As Boolean
         If isloadedBranch() Then
             If Branch IsNot ob Then
@@ -506,7 +506,7 @@ Public Class Crdetail
                     ' Checked against Employee.Employees. empno and usereditno point to the same
                     ' table.
                     If value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists Then
-                        If Not _ddx.Exists(Of Employee.Employees)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
                             Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Crdetail]", value))
                         End If
                     End If
@@ -521,7 +521,7 @@ Public Class Crdetail
 
     <IgnoreDataMember(), Browsable(True)>
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Clerk() As Employee.Employees
+    Public Overridable ReadOnly Property Clerk() As Global.melredor.Employee.Employees
         Get
             If _clerkno Is Nothing Then Return Nothing
             If _Clerk Is Nothing Then
@@ -572,16 +572,16 @@ Public Class Crdetail
             End If
         End If
         If cached Then
-            _Clerk = ddx.LoadCached(Of Employee.Employees)(_clerkno)
+            _Clerk = ddx.LoadCached(Of Global.melredor.Employee.Employees)(_clerkno)
         Else
-            _Clerk = ddx.Load(Of Employee.Employees)(_clerkno)
+            _Clerk = ddx.Load(Of Global.melredor.Employee.Employees)(_clerkno)
         End If
     End Sub
 
     ''' <summary>
     ''' Same rules as setAudit, applied to clerkno.
     ''' </summary>
-    Public Sub setClerk(ob As Employee.Employees)
+    Public Sub setClerk(ob As Global.melredor.Employee.Employees)
         Dim isChanged As Boolean
         If isloadedClerk() Then
             If Clerk IsNot ob Then
@@ -666,7 +666,7 @@ Public Class Crdetail
                 If _ddx IsNot Nothing Then
                     ' Checked against Crmaster, under the same skip rules as auditno.
                     If value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists Then
-                        If Not _ddx.Exists(Of Crmaster)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Supplier.Crmaster)(value) Then
                             Throw New DatabaseNotFoundException(String.Format("CRMASTER #{0} Does Not Exist In Database [Crdetail]", value))
                         End If
                     End If
@@ -681,7 +681,7 @@ Public Class Crdetail
 
     <IgnoreDataMember(), Browsable(True)>
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Creditor() As Crmaster
+    Public Overridable ReadOnly Property Creditor() As Global.melredor.Supplier.Crmaster
         Get
             If _creditorno Is Nothing Then Return Nothing
             If _Creditor Is Nothing Then
@@ -732,16 +732,16 @@ Public Class Crdetail
             End If
         End If
         If cached Then
-            _Creditor = ddx.LoadCached(Of Crmaster)(_creditorno)
+            _Creditor = ddx.LoadCached(Of Global.melredor.Supplier.Crmaster)(_creditorno)
         Else
-            _Creditor = ddx.Load(Of Crmaster)(_creditorno)
+            _Creditor = ddx.Load(Of Global.melredor.Supplier.Crmaster)(_creditorno)
         End If
     End Sub
 
     ''' <summary>
     ''' Same rules as setAudit, applied to creditorno.
     ''' </summary>
-    Public Sub setCreditor(ob As Crmaster)
+    Public Sub setCreditor(ob As Global.melredor.Supplier.Crmaster)
         Dim isChanged As Boolean
         If isloadedCreditor() Then
             If Creditor IsNot ob Then
@@ -792,7 +792,7 @@ Public Class Crdetail
                 If _ddx IsNot Nothing Then
                     ' Checked against Crrecondescriptions, under the same skip rules as auditno.
                     If value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists Then
-                        If Not _ddx.Exists(Of Crrecondescriptions)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Supplier.Crrecondescriptions)(value) Then
                             Throw New DatabaseNotFoundException(String.Format("CRRECONDESCRIPTIONS #{0} Does Not Exist In Database [Crdetail]", value))
                         End If
                     End If
@@ -807,7 +807,7 @@ Public Class Crdetail
 
     <IgnoreDataMember(), Browsable(True)>
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Crrekon() As Crrecondescriptions
+    Public Overridable ReadOnly Property Crrekon() As Global.melredor.Supplier.Crrecondescriptions
         Get
             If _crrekonno Is Nothing Then Return Nothing
             If _Crrekon Is Nothing Then
@@ -858,16 +858,16 @@ Public Class Crdetail
             End If
         End If
         If cached Then
-            _Crrekon = ddx.LoadCached(Of Crrecondescriptions)(_crrekonno)
+            _Crrekon = ddx.LoadCached(Of Global.melredor.Supplier.Crrecondescriptions)(_crrekonno)
         Else
-            _Crrekon = ddx.Load(Of Crrecondescriptions)(_crrekonno)
+            _Crrekon = ddx.Load(Of Global.melredor.Supplier.Crrecondescriptions)(_crrekonno)
         End If
     End Sub
 
     ''' <summary>
     ''' Same rules as setAudit, applied to crrekonno.
     ''' </summary>
-    Public Sub setCrrekon(ob As Crrecondescriptions)
+    Public Sub setCrrekon(ob As Global.melredor.Supplier.Crrecondescriptions)
         Dim isChanged As Boolean
         If isloadedCrrekon() Then
             If Crrekon IsNot ob Then
@@ -1030,7 +1030,7 @@ Public Class Crdetail
                     ' Checked against Employee.Employees, the same table as clerkno and
                     ' usereditno.
                     If value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists Then
-                        If Not _ddx.Exists(Of Employee.Employees)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
                             Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Crdetail]", value))
                         End If
                     End If
@@ -1045,7 +1045,7 @@ Public Class Crdetail
 
     <IgnoreDataMember(), Browsable(True)>
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Emp() As Employee.Employees
+    Public Overridable ReadOnly Property Emp() As Global.melredor.Employee.Employees
         Get
             If _empno Is Nothing Then Return Nothing
             If _Emp Is Nothing Then
@@ -1096,16 +1096,16 @@ Public Class Crdetail
             End If
         End If
         If cached Then
-            _Emp = ddx.LoadCached(Of Employee.Employees)(_empno)
+            _Emp = ddx.LoadCached(Of Global.melredor.Employee.Employees)(_empno)
         Else
-            _Emp = ddx.Load(Of Employee.Employees)(_empno)
+            _Emp = ddx.Load(Of Global.melredor.Employee.Employees)(_empno)
         End If
     End Sub
 
     ''' <summary>
     ''' Same rules as setAudit, applied to empno.
     ''' </summary>
-    Public Sub setEmp(ob As Employee.Employees)
+    Public Sub setEmp(ob As Global.melredor.Employee.Employees)
         Dim isChanged As Boolean
         If isloadedEmp() Then
             If Emp IsNot ob Then
@@ -1360,7 +1360,7 @@ Public Class Crdetail
                 If _ddx IsNot Nothing Then
                     ' Checked against Employee.Employees, the same table as clerkno and empno.
                     If value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists Then
-                        If Not _ddx.Exists(Of Employee.Employees)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
                             Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Crdetail]", value))
                         End If
                     End If
@@ -1375,7 +1375,7 @@ Public Class Crdetail
 
     <IgnoreDataMember(), Browsable(True)>
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Useredit() As Employee.Employees
+    Public Overridable ReadOnly Property Useredit() As Global.melredor.Employee.Employees
         Get
             If _usereditno Is Nothing Then Return Nothing
             If _Useredit Is Nothing Then
@@ -1426,16 +1426,16 @@ Public Class Crdetail
             End If
         End If
         If cached Then
-            _Useredit = ddx.LoadCached(Of Employee.Employees)(_usereditno)
+            _Useredit = ddx.LoadCached(Of Global.melredor.Employee.Employees)(_usereditno)
         Else
-            _Useredit = ddx.Load(Of Employee.Employees)(_usereditno)
+            _Useredit = ddx.Load(Of Global.melredor.Employee.Employees)(_usereditno)
         End If
     End Sub
 
     ''' <summary>
     ''' Same rules as setAudit, applied to usereditno.
     ''' </summary>
-    Public Sub setUseredit(ob As Employee.Employees)
+    Public Sub setUseredit(ob As Global.melredor.Employee.Employees)
         Dim isChanged As Boolean
         If isloadedUseredit() Then
             If Useredit IsNot ob Then
@@ -1517,7 +1517,7 @@ Public Class Crdetail
                 If _ddx IsNot Nothing Then
                     ' Checked against Cr_Recon_Detail, under the same skip rules as auditno.
                     If value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists Then
-                        If Not _ddx.Exists(Of Cr_Recon_Detail)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Supplier.Cr_Recon_Detail)(value) Then
                             Throw New DatabaseNotFoundException(String.Format("CR_RECON_DETAIL #{0} Does Not Exist In Database [Crdetail]", value))
                         End If
                     End If
@@ -1532,7 +1532,7 @@ Public Class Crdetail
 
     <IgnoreDataMember(), Browsable(True)>
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Cr_Recon_Detail() As Cr_Recon_Detail
+    Public Overridable ReadOnly Property Cr_Recon_Detail() As Global.melredor.Supplier.Cr_Recon_Detail
         Get
             If _cr_recon_detailno Is Nothing Then Return Nothing
             If _Cr_Recon_Detail Is Nothing Then
@@ -1583,16 +1583,16 @@ Public Class Crdetail
             End If
         End If
         If cached Then
-            _Cr_Recon_Detail = ddx.LoadCached(Of Cr_Recon_Detail)(_cr_recon_detailno)
+            _Cr_Recon_Detail = ddx.LoadCached(Of Global.melredor.Supplier.Cr_Recon_Detail)(_cr_recon_detailno)
         Else
-            _Cr_Recon_Detail = ddx.Load(Of Cr_Recon_Detail)(_cr_recon_detailno)
+            _Cr_Recon_Detail = ddx.Load(Of Global.melredor.Supplier.Cr_Recon_Detail)(_cr_recon_detailno)
         End If
     End Sub
 
     ''' <summary>
     ''' Same rules as setAudit, applied to cr_recon_detailno.
     ''' </summary>
-    Public Sub setCr_Recon_Detail(ob As Cr_Recon_Detail)
+    Public Sub setCr_Recon_Detail(ob As Global.melredor.Supplier.Cr_Recon_Detail)
         Dim isChanged As Boolean
         If isloadedCr_Recon_Detail() Then
             If Cr_Recon_Detail IsNot ob Then
@@ -1643,7 +1643,7 @@ Public Class Crdetail
                 If _ddx IsNot Nothing Then
                     ' Checked against Cr_Recon, under the same skip rules as auditno.
                     If value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists Then
-                        If Not _ddx.Exists(Of Cr_Recon)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Supplier.Cr_Recon)(value) Then
                             Throw New DatabaseNotFoundException(String.Format("CR_RECON #{0} Does Not Exist In Database [Crdetail]", value))
                         End If
                     End If
@@ -1658,7 +1658,7 @@ Public Class Crdetail
 
     <IgnoreDataMember(), Browsable(True)>
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Cr_Recon() As Cr_Recon
+    Public Overridable ReadOnly Property Cr_Recon() As Global.melredor.Supplier.Cr_Recon
         Get
             If _cr_reconno Is Nothing Then Return Nothing
             If _Cr_Recon Is Nothing Then
@@ -1709,16 +1709,16 @@ Public Class Crdetail
             End If
         End If
         If cached Then
-            _Cr_Recon = ddx.LoadCached(Of Cr_Recon)(_cr_reconno)
+            _Cr_Recon = ddx.LoadCached(Of Global.melredor.Supplier.Cr_Recon)(_cr_reconno)
         Else
-            _Cr_Recon = ddx.Load(Of Cr_Recon)(_cr_reconno)
+            _Cr_Recon = ddx.Load(Of Global.melredor.Supplier.Cr_Recon)(_cr_reconno)
         End If
     End Sub
 
     ''' <summary>
     ''' Same rules as setAudit, applied to cr_reconno.
     ''' </summary>
-    Public Sub setCr_Recon(ob As Cr_Recon)
+    Public Sub setCr_Recon(ob As Global.melredor.Supplier.Cr_Recon)
         Dim isChanged As Boolean
         If isloadedCr_Recon() Then
             If Cr_Recon IsNot ob Then
@@ -1886,7 +1886,7 @@ Public Class Crdetail
                 If _ddx IsNot Nothing Then
                     ' Checked against Cr_Journal, under the same skip rules as auditno.
                     If value IsNot Nothing AndAlso Not _ddx._loading And __checkForeignExists Then
-                        If Not _ddx.Exists(Of Cr_Journal)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Supplier.Cr_Journal)(value) Then
                             Throw New DatabaseNotFoundException(String.Format("CR_JOURNAL #{0} Does Not Exist In Database [Crdetail]", value))
                         End If
                     End If
@@ -1901,7 +1901,7 @@ Public Class Crdetail
 
     <IgnoreDataMember(), Browsable(True)>
     <JsonIgnore()>
-    Public Overridable ReadOnly Property Payment_Journal() As Cr_Journal
+    Public Overridable ReadOnly Property Payment_Journal() As Global.melredor.Supplier.Cr_Journal
         Get
             If _payment_journalno Is Nothing Then Return Nothing
             If _Payment_Journal Is Nothing Then
@@ -1952,16 +1952,16 @@ Public Class Crdetail
             End If
         End If
         If cached Then
-            _Payment_Journal = ddx.LoadCached(Of Cr_Journal)(_payment_journalno)
+            _Payment_Journal = ddx.LoadCached(Of Global.melredor.Supplier.Cr_Journal)(_payment_journalno)
         Else
-            _Payment_Journal = ddx.Load(Of Cr_Journal)(_payment_journalno)
+            _Payment_Journal = ddx.Load(Of Global.melredor.Supplier.Cr_Journal)(_payment_journalno)
         End If
     End Sub
 
     ''' <summary>
     ''' Same rules as setAudit, applied to payment_journalno.
     ''' </summary>
-    Public Sub setPayment_Journal(ob As Cr_Journal)
+    Public Sub setPayment_Journal(ob As Global.melredor.Supplier.Cr_Journal)
         Dim isChanged As Boolean
         If isloadedPayment_Journal() Then
             If Payment_Journal IsNot ob Then

@@ -239,7 +239,7 @@ Namespace DD.Supplier
                     If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
                         ' A missing row throws before either field is written, so the old key and
                         ' any loaded Bankbranch object stay as they were.
-                        If Not _ddx.Exists(Of Common.C_Bankbranches)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Bankbranches)(value) Then
                             Throw New DatabaseNotFoundException(String.Format("C_BANKBRANCHES #{0} Does Not Exist In Database [Crmaster]", value))
                         End If
                     End If
@@ -260,7 +260,7 @@ Namespace DD.Supplier
         <JsonIgnore()>
         <IgnoreDataMember()>
         <System.ComponentModel.Browsable(True)>
-        Public Overridable ReadOnly Property Bankbranch As Common.C_Bankbranches
+        Public Overridable ReadOnly Property Bankbranch As Global.melredor.Common.C_Bankbranches
             Get
                 ' An empty key returns Nothing without loading or throwing, whatever __AutoLoad is
                 ' set to.
@@ -284,7 +284,7 @@ Namespace DD.Supplier
         ''' Cache for the linked record. Nothing means either not loaded or no link. Check
         ''' bankbranchno to tell the two apart.
         ''' </summary>
-        Private _Bankbranch As Common.C_Bankbranches = Nothing
+        Private _Bankbranch As Global.melredor.Common.C_Bankbranches = Nothing
 
         ''' <summary>
         ''' Returns Nothing, not an empty string, when there is no link.
@@ -346,9 +346,9 @@ Namespace DD.Supplier
             ' cached selects LoadCached over Load. Either result is stored as-is, so a Nothing
             ' result leaves the link unloaded and a later getter call tries again.
             If (cached) Then
-                _Bankbranch = ddx.LoadCached(Of Common.C_Bankbranches)(_bankbranchno)
+                _Bankbranch = ddx.LoadCached(Of Global.melredor.Common.C_Bankbranches)(_bankbranchno)
             Else
-                _Bankbranch = ddx.Load(Of Common.C_Bankbranches)(_bankbranchno)
+                _Bankbranch = ddx.Load(Of Global.melredor.Common.C_Bankbranches)(_bankbranchno)
             End If
         End Sub
         ''' <summary>
@@ -356,7 +356,7 @@ Namespace DD.Supplier
         ''' copied from its __primarykey. Unlike the bankbranchno setter, this skips the 0-to-empty
         ''' rule, the existence check and PropertyModify.
         ''' </summary>
-        Public Sub setBankbranch(ByVal ob As Common.C_Bankbranches)
+        Public Sub setBankbranch(ByVal ob As Global.melredor.Common.C_Bankbranches)
             Dim hasChanged = False
             ' When nothing was loaded, any call counts as a change. When an object was loaded,
             ' only a different instance counts, compared by reference and not by key.
@@ -406,7 +406,7 @@ Namespace DD.Supplier
                 If hasChanged Then
                     'only validate if value has actually changed..
                     If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                        If Not _ddx.Exists(Of Common.C_Banks)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Banks)(value) Then
                             ' Throws before any field changes, so the old key and Bank object are
                             ' kept.
                             Throw New DatabaseNotFoundException(String.Format("C_BANKS #{0} Does Not Exist In Database [Crmaster]", value))
@@ -423,7 +423,7 @@ Namespace DD.Supplier
         <JsonIgnore()>
         <IgnoreDataMember()>
         <System.ComponentModel.Browsable(True)>
-        Public Overridable ReadOnly Property Bank As Common.C_Banks
+        Public Overridable ReadOnly Property Bank As Global.melredor.Common.C_Banks
             Get
                 ' An empty key always returns Nothing. An unloaded key either loads the record or
                 ' throws, depending on __AutoLoad.
@@ -440,7 +440,7 @@ Namespace DD.Supplier
                 Return _Bank
             End Get
         End Property
-        Private _Bank As Common.C_Banks = Nothing
+        Private _Bank As Global.melredor.Common.C_Banks = Nothing
 
         Public ReadOnly Property bankno_NiceID As String
             Get
@@ -483,16 +483,16 @@ Namespace DD.Supplier
                 End If
             End If
             If (cached) Then
-                _Bank = ddx.LoadCached(Of Common.C_Banks)(_bankno)
+                _Bank = ddx.LoadCached(Of Global.melredor.Common.C_Banks)(_bankno)
             Else
-                _Bank = ddx.Load(Of Common.C_Banks)(_bankno)
+                _Bank = ddx.Load(Of Global.melredor.Common.C_Banks)(_bankno)
             End If
         End Sub
         ''' <summary>
         ''' Caches the given object and copies its key. The 0-to-empty rule, the existence check and
         ''' PropertyModify are all bypassed.
         ''' </summary>
-        Public Sub setBank(ByVal ob As Common.C_Banks)
+        Public Sub setBank(ByVal ob As Global.melredor.Common.C_Banks)
             Dim hasChanged = False
             If (isloadedBank()) Then
                 If (Me.Bank IsNot ob) Then hasChanged = True
@@ -534,7 +534,7 @@ Namespace DD.Supplier
                 If hasChanged Then
                     'only validate if value has actually changed..
                     If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                        If Not _ddx.Exists(Of Common.C_Bankaccountype)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Bankaccountype)(value) Then
                             ' Throws before any field changes, so the old key and cache are kept.
                             Throw New DatabaseNotFoundException(String.Format("C_BANKACCOUNTYPE #{0} Does Not Exist In Database [Crmaster]", value))
                         End If
@@ -550,7 +550,7 @@ Namespace DD.Supplier
         <System.ComponentModel.Browsable(True)>
         <JsonIgnore()>
         <IgnoreDataMember()>
-        Public Overridable ReadOnly Property Banktype As Common.C_Bankaccountype
+        Public Overridable ReadOnly Property Banktype As Global.melredor.Common.C_Bankaccountype
             Get
                 ' Returns Nothing for an empty key. An unloaded key loads on demand only when
                 ' __AutoLoad is on.
@@ -567,7 +567,7 @@ Namespace DD.Supplier
                 Return _Banktype
             End Get
         End Property
-        Private _Banktype As Common.C_Bankaccountype = Nothing
+        Private _Banktype As Global.melredor.Common.C_Bankaccountype = Nothing
 
         Public ReadOnly Property banktypeno_NiceID As String
             Get
@@ -609,16 +609,16 @@ Namespace DD.Supplier
                 End If
             End If
             If (cached) Then
-                _Banktype = ddx.LoadCached(Of Common.C_Bankaccountype)(_banktypeno)
+                _Banktype = ddx.LoadCached(Of Global.melredor.Common.C_Bankaccountype)(_banktypeno)
             Else
-                _Banktype = ddx.Load(Of Common.C_Bankaccountype)(_banktypeno)
+                _Banktype = ddx.Load(Of Global.melredor.Common.C_Bankaccountype)(_banktypeno)
             End If
         End Sub
         ''' <summary>
         ''' This is reference-based change detection. A different instance with the same key raises
         ''' nothing, because of the early return.
         ''' </summary>
-        Public Sub setBanktype(ByVal ob As Common.C_Bankaccountype)
+        Public Sub setBanktype(ByVal ob As Global.melredor.Common.C_Bankaccountype)
             Dim hasChanged = False
             If (isloadedBanktype()) Then
                 If (Me.Banktype IsNot ob) Then hasChanged = True
@@ -721,7 +721,7 @@ Namespace DD.Supplier
                 If hasChanged Then
                     'only validate if value has actually changed..
                     If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                        If Not _ddx.Exists(Of Common.C_Branches)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Branches)(value) Then
                             ' Throws before the key or cache change.
                             Throw New DatabaseNotFoundException(String.Format("C_BRANCHES #{0} Does Not Exist In Database [Crmaster]", value))
                         End If
@@ -737,7 +737,7 @@ Namespace DD.Supplier
         <System.ComponentModel.Browsable(True)>
         <JsonIgnore()>
         <IgnoreDataMember()>
-        Public Overridable ReadOnly Property Branch As Common.C_Branches
+        Public Overridable ReadOnly Property Branch As Global.melredor.Common.C_Branches
             Get
                 ' An empty key returns Nothing. An unloaded link loads or throws depending on
                 ' __AutoLoad.
@@ -754,7 +754,7 @@ Namespace DD.Supplier
                 Return _Branch
             End Get
         End Property
-        Private _Branch As Common.C_Branches = Nothing
+        Private _Branch As Global.melredor.Common.C_Branches = Nothing
 
         Public ReadOnly Property branchno_NiceID As String
             Get
@@ -795,15 +795,15 @@ Namespace DD.Supplier
                 End If
             End If
             If (cached) Then
-                _Branch = ddx.LoadCached(Of Common.C_Branches)(_branchno)
+                _Branch = ddx.LoadCached(Of Global.melredor.Common.C_Branches)(_branchno)
             Else
-                _Branch = ddx.Load(Of Common.C_Branches)(_branchno)
+                _Branch = ddx.Load(Of Global.melredor.Common.C_Branches)(_branchno)
             End If
         End Sub
         ''' <summary>
         ''' Replaces the cache and key in one step, without the existence check or PropertyModify.
         ''' </summary>
-        Public Sub setBranch(ByVal ob As Common.C_Branches)
+        Public Sub setBranch(ByVal ob As Global.melredor.Common.C_Branches)
             Dim hasChanged = False
             If (isloadedBranch()) Then
                 If (Me.Branch IsNot ob) Then hasChanged = True
@@ -844,7 +844,7 @@ Namespace DD.Supplier
                 If hasChanged Then
                     'only validate if value has actually changed..
                     If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                        If Not _ddx.Exists(Of Common.C_Businessform)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Businessform)(value) Then
                             ' Throws before any field changes.
                             Throw New DatabaseNotFoundException(String.Format("C_BUSINESSFORM #{0} Does Not Exist In Database [Crmaster]", value))
                         End If
@@ -860,7 +860,7 @@ Namespace DD.Supplier
         <System.ComponentModel.Browsable(True)>
         <JsonIgnore()>
         <IgnoreDataMember()>
-        Public Overridable ReadOnly Property Businessform As Common.C_Businessform
+        Public Overridable ReadOnly Property Businessform As Global.melredor.Common.C_Businessform
             Get
                 ' An empty key returns Nothing. An unloaded link loads or throws depending on
                 ' __AutoLoad.
@@ -877,7 +877,7 @@ Namespace DD.Supplier
                 Return _Businessform
             End Get
         End Property
-        Private _Businessform As Common.C_Businessform = Nothing
+        Private _Businessform As Global.melredor.Common.C_Businessform = Nothing
 
         Public ReadOnly Property businessformno_NiceID As String
             Get
@@ -918,15 +918,15 @@ Namespace DD.Supplier
                 End If
             End If
             If (cached) Then
-                _Businessform = ddx.LoadCached(Of Common.C_Businessform)(_businessformno)
+                _Businessform = ddx.LoadCached(Of Global.melredor.Common.C_Businessform)(_businessformno)
             Else
-                _Businessform = ddx.Load(Of Common.C_Businessform)(_businessformno)
+                _Businessform = ddx.Load(Of Global.melredor.Common.C_Businessform)(_businessformno)
             End If
         End Sub
         ''' <summary>
         ''' Sets the form object and copies its key, without the existence check.
         ''' </summary>
-        Public Sub setBusinessform(ByVal ob As Common.C_Businessform)
+        Public Sub setBusinessform(ByVal ob As Global.melredor.Common.C_Businessform)
             Dim hasChanged = False
             If (isloadedBusinessform()) Then
                 If (Me.Businessform IsNot ob) Then hasChanged = True
@@ -1117,7 +1117,7 @@ Namespace DD.Supplier
                 If hasChanged Then
                     'only validate if value has actually changed..
                     If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                        If Not _ddx.Exists(Of Common.C_Currency)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Currency)(value) Then
                             ' Throws before any field changes, so the old currency is kept.
                             Throw New DatabaseNotFoundException(String.Format("C_CURRENCY #{0} Does Not Exist In Database [Crmaster]", value))
                         End If
@@ -1133,7 +1133,7 @@ Namespace DD.Supplier
         <System.ComponentModel.Browsable(True)>
         <JsonIgnore()>
         <IgnoreDataMember()>
-        Public Overridable ReadOnly Property Currency As Common.C_Currency
+        Public Overridable ReadOnly Property Currency As Global.melredor.Common.C_Currency
             Get
                 ' An empty key returns Nothing. An unloaded link loads or throws depending on
                 ' __AutoLoad.
@@ -1150,7 +1150,7 @@ Namespace DD.Supplier
                 Return _Currency
             End Get
         End Property
-        Private _Currency As Common.C_Currency = Nothing
+        Private _Currency As Global.melredor.Common.C_Currency = Nothing
 
         Public ReadOnly Property currencyno_NiceID As String
             Get
@@ -1191,15 +1191,15 @@ Namespace DD.Supplier
                 End If
             End If
             If (cached) Then
-                _Currency = ddx.LoadCached(Of Common.C_Currency)(_currencyno)
+                _Currency = ddx.LoadCached(Of Global.melredor.Common.C_Currency)(_currencyno)
             Else
-                _Currency = ddx.Load(Of Common.C_Currency)(_currencyno)
+                _Currency = ddx.Load(Of Global.melredor.Common.C_Currency)(_currencyno)
             End If
         End Sub
         ''' <summary>
         ''' Caches the given currency and copies its key, bypassing the setter's checks.
         ''' </summary>
-        Public Sub setCurrency(ByVal ob As Common.C_Currency)
+        Public Sub setCurrency(ByVal ob As Global.melredor.Common.C_Currency)
             Dim hasChanged = False
             If (isloadedCurrency()) Then
                 If (Me.Currency IsNot ob) Then hasChanged = True
@@ -1926,7 +1926,7 @@ Namespace DD.Supplier
                 If hasChanged Then
                     'only validate if value has actually changed..
                     If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                        If Not _ddx.Exists(Of Supplier.Crstatus)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Supplier.Crstatus)(value) Then
                             ' Throws before any field changes.
                             Throw New DatabaseNotFoundException(String.Format("CRSTATUS #{0} Does Not Exist In Database [Crmaster]", value))
                         End If
@@ -1942,7 +1942,7 @@ Namespace DD.Supplier
         <System.ComponentModel.Browsable(True)>
         <JsonIgnore()>
         <IgnoreDataMember()>
-        Public Overridable ReadOnly Property Status1 As Supplier.Crstatus
+        Public Overridable ReadOnly Property Status1 As Global.melredor.Supplier.Crstatus
             Get
                 ' An empty key returns Nothing. An unloaded link loads or throws depending on
                 ' __AutoLoad.
@@ -1959,7 +1959,7 @@ Namespace DD.Supplier
                 Return _Status1
             End Get
         End Property
-        Private _Status1 As Supplier.Crstatus = Nothing
+        Private _Status1 As Global.melredor.Supplier.Crstatus = Nothing
 
         Public ReadOnly Property statusno1_NiceID As String
             Get
@@ -2000,15 +2000,15 @@ Namespace DD.Supplier
                 End If
             End If
             If (cached) Then
-                _Status1 = ddx.LoadCached(Of Supplier.Crstatus)(_statusno1)
+                _Status1 = ddx.LoadCached(Of Global.melredor.Supplier.Crstatus)(_statusno1)
             Else
-                _Status1 = ddx.Load(Of Supplier.Crstatus)(_statusno1)
+                _Status1 = ddx.Load(Of Global.melredor.Supplier.Crstatus)(_statusno1)
             End If
         End Sub
         ''' <summary>
         ''' Caches the status object and copies its key, without the existence check.
         ''' </summary>
-        Public Sub setStatus1(ByVal ob As Supplier.Crstatus)
+        Public Sub setStatus1(ByVal ob As Global.melredor.Supplier.Crstatus)
             Dim hasChanged = False
             If (isloadedStatus1()) Then
                 If (Me.Status1 IsNot ob) Then hasChanged = True
@@ -2094,7 +2094,7 @@ Namespace DD.Supplier
                 If hasChanged Then
                     'only validate if value has actually changed..
                     If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                        If Not _ddx.Exists(Of Employee.Employees)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
                             ' Throws before any field changes.
                             Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Crmaster]", value))
                         End If
@@ -2110,7 +2110,7 @@ Namespace DD.Supplier
         <System.ComponentModel.Browsable(True)>
         <JsonIgnore()>
         <IgnoreDataMember()>
-        Public Overridable ReadOnly Property Useredit As Employee.Employees
+        Public Overridable ReadOnly Property Useredit As Global.melredor.Employee.Employees
             Get
                 ' An empty key returns Nothing. An unloaded link loads or throws depending on
                 ' __AutoLoad.
@@ -2127,7 +2127,7 @@ Namespace DD.Supplier
                 Return _Useredit
             End Get
         End Property
-        Private _Useredit As Employee.Employees = Nothing
+        Private _Useredit As Global.melredor.Employee.Employees = Nothing
 
         Public ReadOnly Property usereditno_NiceID As String
             Get
@@ -2168,15 +2168,15 @@ Namespace DD.Supplier
                 End If
             End If
             If (cached) Then
-                _Useredit = ddx.LoadCached(Of Employee.Employees)(_usereditno)
+                _Useredit = ddx.LoadCached(Of Global.melredor.Employee.Employees)(_usereditno)
             Else
-                _Useredit = ddx.Load(Of Employee.Employees)(_usereditno)
+                _Useredit = ddx.Load(Of Global.melredor.Employee.Employees)(_usereditno)
             End If
         End Sub
         ''' <summary>
         ''' Sets the employee object and key together, bypassing the existence check.
         ''' </summary>
-        Public Sub setUseredit(ByVal ob As Employee.Employees)
+        Public Sub setUseredit(ByVal ob As Global.melredor.Employee.Employees)
             Dim hasChanged = False
             If (isloadedUseredit()) Then
                 If (Me.Useredit IsNot ob) Then hasChanged = True
@@ -2217,7 +2217,7 @@ Namespace DD.Supplier
                 If hasChanged Then
                     'only validate if value has actually changed..
                     If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                        If Not _ddx.Exists(Of Common.C_Vattable)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Vattable)(value) Then
                             ' Throws before any field changes.
                             Throw New DatabaseNotFoundException(String.Format("C_VATTABLE #{0} Does Not Exist In Database [Crmaster]", value))
                         End If
@@ -2233,7 +2233,7 @@ Namespace DD.Supplier
         <System.ComponentModel.Browsable(True)>
         <JsonIgnore()>
         <IgnoreDataMember()>
-        Public Overridable ReadOnly Property Vat As Common.C_Vattable
+        Public Overridable ReadOnly Property Vat As Global.melredor.Common.C_Vattable
             Get
                 ' An empty key returns Nothing. An unloaded link loads or throws depending on
                 ' __AutoLoad.
@@ -2250,7 +2250,7 @@ Namespace DD.Supplier
                 Return _Vat
             End Get
         End Property
-        Private _Vat As Common.C_Vattable = Nothing
+        Private _Vat As Global.melredor.Common.C_Vattable = Nothing
 
         Public ReadOnly Property vatno_NiceID As String
             Get
@@ -2291,15 +2291,15 @@ Namespace DD.Supplier
                 End If
             End If
             If (cached) Then
-                _Vat = ddx.LoadCached(Of Common.C_Vattable)(_vatno)
+                _Vat = ddx.LoadCached(Of Global.melredor.Common.C_Vattable)(_vatno)
             Else
-                _Vat = ddx.Load(Of Common.C_Vattable)(_vatno)
+                _Vat = ddx.Load(Of Global.melredor.Common.C_Vattable)(_vatno)
             End If
         End Sub
         ''' <summary>
         ''' Caches the VAT object and copies its key, without the existence check.
         ''' </summary>
-        Public Sub setVat(ByVal ob As Common.C_Vattable)
+        Public Sub setVat(ByVal ob As Global.melredor.Common.C_Vattable)
             Dim hasChanged = False
             If (isloadedVat()) Then
                 If (Me.Vat IsNot ob) Then hasChanged = True
@@ -2564,7 +2564,7 @@ Namespace DD.Supplier
                 If hasChanged Then
                     'only validate if value has actually changed..
                     If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                        If Not _ddx.Exists(Of Common.C_Tax_System)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Common.C_Tax_System)(value) Then
                             ' Throws before any field changes.
                             Throw New DatabaseNotFoundException(String.Format("C_TAX_SYSTEM #{0} Does Not Exist In Database [Crmaster]", value))
                         End If
@@ -2580,7 +2580,7 @@ Namespace DD.Supplier
         <System.ComponentModel.Browsable(True)>
         <JsonIgnore()>
         <IgnoreDataMember()>
-        Public Overridable ReadOnly Property Taxsystem As Common.C_Tax_System
+        Public Overridable ReadOnly Property Taxsystem As Global.melredor.Common.C_Tax_System
             Get
                 ' An empty key returns Nothing. An unloaded link loads or throws depending on
                 ' __AutoLoad.
@@ -2597,7 +2597,7 @@ Namespace DD.Supplier
                 Return _Taxsystem
             End Get
         End Property
-        Private _Taxsystem As Common.C_Tax_System = Nothing
+        Private _Taxsystem As Global.melredor.Common.C_Tax_System = Nothing
 
         Public ReadOnly Property taxsystemno_NiceID As String
             Get
@@ -2638,15 +2638,15 @@ Namespace DD.Supplier
                 End If
             End If
             If (cached) Then
-                _Taxsystem = ddx.LoadCached(Of Common.C_Tax_System)(_taxsystemno)
+                _Taxsystem = ddx.LoadCached(Of Global.melredor.Common.C_Tax_System)(_taxsystemno)
             Else
-                _Taxsystem = ddx.Load(Of Common.C_Tax_System)(_taxsystemno)
+                _Taxsystem = ddx.Load(Of Global.melredor.Common.C_Tax_System)(_taxsystemno)
             End If
         End Sub
         ''' <summary>
         ''' Caches the object and copies its key, bypassing the existence check.
         ''' </summary>
-        Public Sub setTaxsystem(ByVal ob As Common.C_Tax_System)
+        Public Sub setTaxsystem(ByVal ob As Global.melredor.Common.C_Tax_System)
             Dim hasChanged = False
             If (isloadedTaxsystem()) Then
                 If (Me.Taxsystem IsNot ob) Then hasChanged = True
@@ -2731,7 +2731,7 @@ Namespace DD.Supplier
                 If hasChanged Then
                     'only validate if value has actually changed..
                     If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                        If Not _ddx.Exists(Of Employee.Employees)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Employee.Employees)(value) Then
                             ' Throws before any field changes.
                             Throw New DatabaseNotFoundException(String.Format("EMPLOYEES #{0} Does Not Exist In Database [Crmaster]", value))
                         End If
@@ -2747,7 +2747,7 @@ Namespace DD.Supplier
         <JsonIgnore()>
         <IgnoreDataMember()>
         <System.ComponentModel.Browsable(True)>
-        Public Overridable ReadOnly Property Purchaser_Employee As Employee.Employees
+        Public Overridable ReadOnly Property Purchaser_Employee As Global.melredor.Employee.Employees
             Get
                 ' An empty key returns Nothing. An unloaded link loads or throws depending on
                 ' __AutoLoad.
@@ -2764,7 +2764,7 @@ Namespace DD.Supplier
                 Return _Purchaser_Employee
             End Get
         End Property
-        Private _Purchaser_Employee As Employee.Employees = Nothing
+        Private _Purchaser_Employee As Global.melredor.Employee.Employees = Nothing
 
         Public ReadOnly Property purchaser_employeeno_NiceID As String
             Get
@@ -2805,15 +2805,15 @@ Namespace DD.Supplier
                 End If
             End If
             If (cached) Then
-                _Purchaser_Employee = ddx.LoadCached(Of Employee.Employees)(_purchaser_employeeno)
+                _Purchaser_Employee = ddx.LoadCached(Of Global.melredor.Employee.Employees)(_purchaser_employeeno)
             Else
-                _Purchaser_Employee = ddx.Load(Of Employee.Employees)(_purchaser_employeeno)
+                _Purchaser_Employee = ddx.Load(Of Global.melredor.Employee.Employees)(_purchaser_employeeno)
             End If
         End Sub
         ''' <summary>
         ''' Sets the purchaser object and key together, without the existence check.
         ''' </summary>
-        Public Sub setPurchaser_Employee(ByVal ob As Employee.Employees)
+        Public Sub setPurchaser_Employee(ByVal ob As Global.melredor.Employee.Employees)
             Dim hasChanged = False
             If (isloadedPurchaser_Employee()) Then
                 If (Me.Purchaser_Employee IsNot ob) Then hasChanged = True
@@ -2995,7 +2995,7 @@ Namespace DD.Supplier
                 If hasChanged Then
                     'only validate if value has actually changed..
                     If Not _ddx Is Nothing AndAlso value IsNot Nothing AndAlso (Not _ddx._loading And Me.__checkForeignExists) Then
-                        If Not _ddx.Exists(Of Supplier.Crstatus2)(value) Then
+                        If Not _ddx.Exists(Of Global.melredor.Supplier.Crstatus2)(value) Then
                             ' Throws before any field changes.
                             Throw New DatabaseNotFoundException(String.Format("CRSTATUS2 #{0} Does Not Exist In Database [Crmaster]", value))
                         End If
@@ -3011,7 +3011,7 @@ Namespace DD.Supplier
         <System.ComponentModel.Browsable(True)>
         <JsonIgnore()>
         <IgnoreDataMember()>
-        Public Overridable ReadOnly Property Status2 As Supplier.Crstatus2
+        Public Overridable ReadOnly Property Status2 As Global.melredor.Supplier.Crstatus2
             Get
                 ' An empty key returns Nothing. An unloaded link loads or throws depending on
                 ' __AutoLoad.
@@ -3028,7 +3028,7 @@ Namespace DD.Supplier
                 Return _Status2
             End Get
         End Property
-        Private _Status2 As Supplier.Crstatus2 = Nothing
+        Private _Status2 As Global.melredor.Supplier.Crstatus2 = Nothing
 
         Public ReadOnly Property statusno2_NiceID As String
             Get
@@ -3069,15 +3069,15 @@ Namespace DD.Supplier
                 End If
             End If
             If (cached) Then
-                _Status2 = ddx.LoadCached(Of Supplier.Crstatus2)(_statusno2)
+                _Status2 = ddx.LoadCached(Of Global.melredor.Supplier.Crstatus2)(_statusno2)
             Else
-                _Status2 = ddx.Load(Of Supplier.Crstatus2)(_statusno2)
+                _Status2 = ddx.Load(Of Global.melredor.Supplier.Crstatus2)(_statusno2)
             End If
         End Sub
         ''' <summary>
         ''' Caches the status object and copies its key, bypassing the existence check.
         ''' </summary>
-        Public Sub setStatus2(ByVal ob As Supplier.Crstatus2)
+        Public Sub setStatus2(ByVal ob As Global.melredor.Supplier.Crstatus2)
             Dim hasChanged = False
             If (isloadedStatus2()) Then
                 If (Me.Status2 IsNot ob) Then hasChanged = True

@@ -84,7 +84,7 @@ Public Class StockHealthIncorrectStockLevelsAtTimeOfStockTake
                 SetPrg(String.Format("Creating Stock Take for {0} items", stocktake.Count))
 
                 'Create a stock take in the db.
-                Dim st As New MelreDor.DD.Stock.Stock_Take
+                Dim st As New Stock_Take
                 st.Init(ddx)
                 st.warehouseno = warehouseno
                 st.description = "Detected SOH Incorrect"

@@ -31,7 +31,7 @@ Public Class WarehouseTransferUpdateItemController
             Next
             If line Is Nothing Then
                 ddx.RollbackTransaction()
-                Return ErrorRequest(String.Format("WTO Detail '{0}' not found", req.warehousetransfer_detailno))
+                Return ErrorResponse(String.Format("WTO Detail '{0}' not found", req.warehousetransfer_detailno))
             End If
             ' Replaces the requested quantity rather than adding to it.
             line.quantity_requested = req.quantity_requested

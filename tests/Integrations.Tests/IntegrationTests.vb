@@ -1,0 +1,118 @@
+Imports Xunit
+
+''' <summary>
+''' The integration jobs the backend server's tasks run, each through the part's own code against
+''' its loopback stand-in (stubs/IntegrationServers) and a database made by the DataSchema engine.
+''' </summary>
+Public Class IntegrationTests
+    Implements IClassFixture(Of TestDatabase)
+
+    Private ReadOnly _db As TestDatabase
+
+    Public Sub New(db As TestDatabase)
+        _db = db
+    End Sub
+
+    Private Function NewLink(ddx As MelreDorContext, name As String, tag As String, json As String) As App.Core_Link_Main
+        Dim l = App.Core_Link_Main.ByNameAndTag(ddx, name, tag)
+        l.settings_json = json
+        ddx.Save(l)
+        Return l
+    End Function
+
+    <Fact>
+    Public Sub DisableSyncAfterRestore_SwitchesOffSyncAndBackgroundShopSync_SameOnSecondRun()
+        Dim ddx = _db.NewContext
+        ddx.Config.setConfig("integrate.nordenor.autosync", "True")
+        Dim shop As New Shopify.ShopifySettings
+        shop.Init()
+        shop.ShopName = "s" : shop.APIKEY = "k" : shop.APIPassword = "p" : shop.ShippingItemStockNo = 1 : shop.DiscountItemStockNo = 2
+        shop.BackgroundSyncEnabled = True
+        Dim sl = NewLink(ddx, "shop1", App.Core_Link_Main.Tag_Shopify, "")
+        Shopify.ShopifySync.SetShopifySettings(sl, shop)
+        ddx.Save(sl)
+        Dim woo As New Woocommerce.Settings
+        woo.Init()
+        woo.ShopURL = "127.0.0.1:1" : woo.consumer_key = "k" : woo.consumer_secret = "s" : woo.ShippingItemStockNo = 1 : woo.DiscountItemStockNo = 2
+        woo.BackgroundSyncEnabled = True
+        Dim wl = NewLink(ddx, "woo1", App.Core_Link_Main.Tag_WooCommerce, "")
+        Woocommerce.SiteSync.SaveShopSettings(wl, woo, ddx)
+
+        IntegrationsCommon.DisableSyncAfterRestore(ddx)
+        Dim after1 = ddx.getSQLvalue("select list(settings_json, '|') from core_link_main")
+        IntegrationsCommon.DisableSyncAfterRestore(ddx)
+
+        Dim check = _db.NewContext
+        Assert.Equal(after1, check.getSQLvalue("select list(settings_json, '|') from core_link_main"))
+        Assert.False(check.Config.getConfigBool("integrate.nordenor.autosync", False))
+        Assert.False(Shopify.ShopifySync.GetShopifySettings(check.Load(Of App.Core_Link_Main)(sl.linkmainno)).BackgroundSyncEnabled)
+        Assert.False(Woocommerce.SiteSync.GetShopSettings(check.Load(Of App.Core_Link_Main)(wl.linkmainno)).BackgroundSyncEnabled)
+    End Sub
+
+    <Fact>
+    Public Sub SMSSender_SendsThroughTheConfiguredGateway_AndRejectsBadLogin()
+        Dim ddx = _db.NewContext
+        ddx.Config.setConfig("sms.provider", "Clickatell")
+        ddx.Config.setConfig("sms.clickatell.username", _db.Server.SmsUser)
+        ddx.Config.setConfig("sms.clickatell.password", _db.Server.SmsPassword)
+        ddx.Config.setConfig("sms.clickatell.http_api_id", _db.Server.SmsApiId)
+        SMS_Clickatell.BaseURL = _db.ServerUrl
+
+        Dim sender = SMSSender.Create(ddx)
+        sender.VerifySettings(ddx)
+        Assert.True(sender.Check())
+        sender.SendSMS("Reminder" & vbNewLine & "About:Test", "+27821234567")
+        Assert.Contains(_db.Server.Messages, Function(m) m.Gateway = "clickatell" AndAlso m.To = "+27821234567" AndAlso m.Text.Contains("About:Test"))
+
+        ddx.Config.setConfig("sms.clickatell.password", "wrong")
+        sender.VerifySettings(ddx)
+        Dim ex = Assert.Throws(Of InvalidBizException)(Sub() sender.SendSMS("x", "1"))
+        Assert.Contains("Authentication failed", ex.Message)
+    End Sub
+
+    <Fact>
+    Public Sub SMSSender_Create_MapsProviderNames()
+        Dim ddx = _db.NewContext
+        ddx.Config.setConfig("sms.provider", "BundleSMS")
+        Assert.IsType(Of SMS_smsportal)(SMSSender.Create(ddx))
+        ddx.Config.setConfig("sms.provider", "nosuch")
+        Assert.Throws(Of InvalidBizException)(Function() SMSSender.Create(ddx))
+    End Sub
+
+    <Fact>
+    Public Sub RestWebException_CarriesStatusAndBody()
+        Dim c As New siWebRestClient
+        Dim ex = Assert.Throws(Of RestWebException)(Function() c.WebGetNoCache(_db.ServerUrl & "/files/missing.xml"))
+        Assert.Equal(Net.HttpStatusCode.NotFound, ex.statuscode)
+        Assert.Equal("Not Found", ex.ResponseContent)
+        Assert.Contains("Not Found", ex.FullMessage)
+    End Sub
+
+    <Fact>
+    Public Sub WooCommerceSyncAll_InvalidLinkIsLeftOutWithANotice()
+        Dim ddx = _db.NewContext
+        Dim bad As New Woocommerce.Settings
+        bad.Init()
+        bad.ShopURL = "127.0.0.1:1" : bad.consumer_key = "k" : bad.consumer_secret = "s" : bad.ShippingItemStockNo = 1 : bad.DiscountItemStockNo = 2
+        bad.ExportProducts = True ' cannot be combined with stock/price updates (on by default)
+        NewLink(ddx, "badwoo", App.Core_Link_Main.Tag_WooCommerce, AppCore.DataTransfer.SerializeJson(bad, False, True, True))
+
+        Dim all As New Woocommerce.SyncAll
+        Assert.DoesNotContain(all.GetValidSites(ddx), Function(s) s.ExportProducts)
+        all.Run(ddx)
+        Assert.Contains(all.Notices, Function(n) n.StartsWith("badwoo:") AndAlso n.Contains("Export Products"))
+    End Sub
+
+    <Fact>
+    Public Sub FileImport_HeadersMatchFuzzily_MissingRequiredColumnStopsTheRun()
+        Dim fn = IO.Path.Combine(_db.Folder, "accounts.csv")
+        IO.File.WriteAllLines(fn, {"Account Nme,Additional Code", """Assets>Bank"",1000"})
+        Dim imp As New GLAccountFileImport With {.FileName = fn}
+        imp.InspectFileHeader()
+        Assert.Equal(0, imp.getMap("account-name").ColumnIndex)
+        Assert.Equal(1, imp.getMap("additional-code").ColumnIndex)
+        Assert.Null(imp.getMap("account-type").ColumnIndex)
+        Dim ex = Assert.Throws(Of InvalidBizException)(Sub() imp.Run(_db.NewContext))
+        Assert.Equal("Account Type Required", ex.Message)
+    End Sub
+End Class

@@ -1,0 +1,134 @@
+Imports Xunit
+
+''' <summary>
+''' Jobs that save stock items or read the stock turnover query: the brisaVex stock-level publish, the
+''' DunlopZone day export, a scheduled supplier price-list feed and the WooCommerce stock and price push
+''' (through the HTTPS shop stand-in).
+''' </summary>
+Public Class StockJobTests
+    Implements IClassFixture(Of TestDatabase)
+
+    Private ReadOnly _db As TestDatabase
+
+    Public Sub New(db As TestDatabase)
+        _db = db
+    End Sub
+
+    Private Function NewSupplier(ddx As MelreDorContext, code As String) As Supplier.Crmaster
+        Dim s As New Supplier.Crmaster
+        s.Init(ddx)
+        s.crcode = code
+        s.nameregistered = code
+        s.nametrading = code
+        ddx.Save(s)
+        Return s
+    End Function
+
+    <Fact>
+    Public Sub BrisaVexStockLevelsPublish_PostsTheLevelsToTheHub()
+        Dim ddx = _db.NewContext
+        ddx.Config.setConfig("brisavex.share.stocklevels", "True")
+        ddx.Config.setConfig("brisavex.publish.apikey", "hubkey")
+        _db.Server.HubApiKeys.Add("hubkey")
+        brisaVex.brisaVexClient.SILINKURL = _db.ServerUrl
+        Dim st As New Stock.Stmaster
+        st.Init(ddx)
+        st.stcode = "BV-1"
+        st.description1 = "Hub item"
+        ddx.Save(st)
+
+        Dim t As New brisaVex.StockLevels_Publish
+        t.Run(ddx)
+        Dim xml = Text.Encoding.UTF8.GetString(_db.Server.Hub("stocklevels"))
+        Assert.Contains("<code>BV-1</code>", xml)
+        Assert.Single(_db.Server.Requests.Where(Function(r) r.StartsWith("POST /api/v1/stocklevels")))
+    End Sub
+
+    <Fact>
+    Public Sub DunlopZone_ExportsEachDayOnce()
+        Dim ddx = _db.NewContext
+        Dim sup = NewSupplier(ddx, "DUNLOP")
+        ddx.Config.setConfig("integrate.dunlopzone.autosync", "True")
+        ddx.Config.setConfig("integrate.dunlopzone.dealercode", "D42")
+        ddx.Config.setConfig("integrate.dunlopzone.supplierno", CStr(sup.creditorno))
+        ddx.Config.setConfig("integrate.dunlopzone.startdate", AppCore.Utils.date2string(Date.Today.AddDays(-2)))
+        DunlopZone.DunlopZoneScheduledTask.ExportFolder = IO.Path.Combine(_db.Folder, "dz")
+        Dim task As IScheduledTask = New DunlopZone.DunlopZoneScheduledTask
+        Assert.True(task.GetRunInfo(ddx).Enabled)
+
+        task.Run(ddx)
+        Dim files = IO.Directory.GetFiles(DunlopZone.DunlopZoneScheduledTask.ExportFolder)
+        Assert.Equal(2, files.Length)
+        Assert.StartsWith("dealer_code,", IO.File.ReadAllLines(files(0))(0))
+        IO.File.Delete(files(0))
+        task.Run(ddx)
+        Assert.Single(IO.Directory.GetFiles(DunlopZone.DunlopZoneScheduledTask.ExportFolder))
+    End Sub
+
+    <Fact>
+    Public Sub MustekFeed_ScheduledImport_CreatesItems_FirstDuplicateWins_DiscontinuedSkipped()
+        Dim ddx = _db.NewContext
+        Dim sup = NewSupplier(ddx, "MUSTEK")
+        Dim grp = Stock.Stgroups.forName(ddx, "Mustek")
+        ddx.Config.setConfig("integrate.mustek.supplierno", CStr(sup.creditorno))
+        ddx.Config.setConfig("integrate.mustek.stgroupno", CStr(grp.groupno))
+        ddx.Config.setConfig("integrate.mustek.apitoken", "tok")
+        ddx.Config.setConfig("integrate.mustek.autosync_enabled", "True")
+        ddx.Config.setConfig("integrate.mustek.import_images", "False")
+        ddx.Config.setConfig("integrate.mustek.mark_missing_discontinued", "False")
+        IO.File.WriteAllLines(IO.Path.Combine(_db.Folder, "mustek.csv"), {
+            "code,name,price,stock,category,photo,status,model,ean,qty",
+            "MU-1,First name,100.00,Yes,Cables,,Active,M1,6001,5",
+            "MU-1,Second name,120.00,Yes,Cables,,Active,M1,6001,7",
+            "MU-2,Gone,50.00,No,Cables,,Discontinued,M2,6002,0"})
+
+        Dim url = _db.ServerUrl & "/files/mustek.csv"
+        Dim task As New SupplierWS.ScheduledPricelistImportWS(
+            Function(c As MelreDorContext)
+                Dim sd = MustekPricelistImportWS.GetScheduleData(c)
+                sd.import.PricelistURL = url
+                Return sd
+            End Function, "Supplier Mustek")
+        task.Run(ddx)
+
+        Dim check = _db.NewContext
+        Dim items = check.getSQLvalues("select supplier_stcode, list_price from stock_supplier where supplierno = @s", New With {.s = sup.creditorno})
+        Assert.Single(items)
+        Assert.Equal("MU-1", CStr(items(0)("supplier_stcode")))
+        Assert.Equal(100D, CDec(items(0)("list_price")))
+    End Sub
+
+    <Fact>
+    Public Sub WooCommerceSync_PushesStockLevelAndPriceBySKU()
+        Dim ddx = _db.NewContext
+        ddx.runSQL("INSERT INTO STMASTER (STCODE, DESCRIPTION1, ISACTIVE, IS_WEB, STOCK_AVAILABLE, INSTOCK) VALUES ('WC-1', 'Woo item', 1, 1, 7, 9)")
+        Dim stockno = CInt(ddx.getSQLvalue("SELECT STOCKNO FROM STMASTER WHERE STCODE = 'WC-1'"))
+        ddx.runSQL("INSERT INTO STOCK_UNIT_PRICE (STOCKNO, UNIT_NAME, PR10_EXC, PR10_INC) VALUES (@s, 'Each', 100, 115)", New With {.s = stockno})
+        ddx.runSQL("UPDATE STMASTER SET MAIN_UNITNO = (SELECT MAX(PRICENO) FROM STOCK_UNIT_PRICE) WHERE STOCKNO = @s", New With {.s = stockno})
+
+        Dim link As App.Core_Link_Main
+        Using shop As New IntegrationServers.WooCommerceShop(_db.Folder)
+            shop.Products.Add(Newtonsoft.Json.Linq.JObject.Parse("{""id"":11,""sku"":""WC-1"",""type"":""simple"",""stock_quantity"":1,""regular_price"":""1.00"",""sale_price"":""""}"))
+            shop.Products.Add(Newtonsoft.Json.Linq.JObject.Parse("{""id"":12,""sku"":""NOT-HERE"",""type"":""simple"",""stock_quantity"":3}"))
+            Dim woo As New Woocommerce.Settings
+            woo.Init()
+            woo.ShopURL = shop.ShopURL : woo.consumer_key = shop.ConsumerKey : woo.consumer_secret = shop.ConsumerSecret
+            woo.ShippingItemStockNo = stockno : woo.DiscountItemStockNo = stockno
+            woo.ImportOrders = False : woo.UpdateOrders = False
+            link = App.Core_Link_Main.ByNameAndTag(ddx, "wooshop", App.Core_Link_Main.Tag_WooCommerce)
+            Woocommerce.SiteSync.SaveShopSettings(link, woo, ddx)
+            ' The test trusts the stand-in's own certificate, as a shop's certificate is trusted.
+            Net.ServicePointManager.ServerCertificateValidationCallback = Function(snd, cert, chain, errs) cert.GetCertHashString() = shop.Certificate.GetCertHashString()
+
+            Dim all As New Woocommerce.SyncAll
+            all.Run(ddx)
+
+            Assert.Empty(all.Exceptions)
+            Assert.Equal(7, CInt(shop.Products(0)("stock_quantity")))
+            Assert.Equal(115D, CDec(shop.Products(0)("regular_price")))
+            Assert.Equal(3, CInt(shop.Products(1)("stock_quantity")))
+            Assert.Contains(shop.Requests, Function(r) r.StartsWith("POST /wp-json/wc/v3/products/batch"))
+        End Using
+        Assert.True(Woocommerce.SiteSync.GetShopSettings(_db.NewContext.Load(Of App.Core_Link_Main)(link.linkmainno)).LastSync > Date.Today)
+    End Sub
+End Class
