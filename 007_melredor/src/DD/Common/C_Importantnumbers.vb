@@ -445,14 +445,15 @@ Namespace DD.Common
         ''' Unset nullable fields are stored as Nothing, not DBNull.
         ''' </summary>
         Public Overrides Function _ToDictionary() As Dictionary(Of String, Object)
-            _ToDictionary = New Dictionary(Of String, Object)(7)
-            _ToDictionary("i_no") = _i_no
-            _ToDictionary("branchno") = _branchno
-            _ToDictionary("description") = _description
-            _ToDictionary("editdate") = _editdate
-            _ToDictionary("filename") = _filename
-            _ToDictionary("onlymyself") = _onlymyself
-            _ToDictionary("useredit") = _usereditno
+            Dim d As New Dictionary(Of String, Object)(7)
+            d("i_no") = _i_no
+            d("branchno") = _branchno
+            d("description") = _description
+            d("editdate") = _editdate
+            d("filename") = _filename
+            d("onlymyself") = _onlymyself
+            d("useredit") = _usereditno
+            Return d
         End Function
 
         ''' <summary>
