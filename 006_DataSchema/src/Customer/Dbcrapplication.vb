@@ -16,7 +16,7 @@ Public Class Dbcrapplication
             .Column("businessform", ddTypes.aInteger).ForeignKey("c_businessform")
             .Column("businesstype", ddTypes.aInteger).ForeignKey("c_businesstypes")
             .Column("creditcardccv", ddTypes.aString).Length(3)
-            .Column("creditcardexpirydate", ddTypes.aDateTime)
+            .Column("creditcardexpirydate", ddTypes.aDate)
             .Column("creditcardholder", ddTypes.aString).Length(255)
             .Column("creditcardname", ddTypes.aInteger).ForeignKey("c_creditcardname")
             .Column("creditcardno", ddTypes.aString).Length(20)

@@ -15,7 +15,7 @@ Public Class Inv_Creditnote
             .Column("auditno", ddTypes.aInteger).ForeignKey("c_audit_trail")
             .Column("branchno", ddTypes.aInteger).ForeignKey("c_branches")
             .Column("chequeno", ddTypes.aString).Length(20)
-            .Column("creditnotedate", ddTypes.aDateTime)
+            .Column("creditnotedate", ddTypes.aDate)
             .Column("creditnotetype", ddTypes.aString).Length(255)
             .Column("custno", ddTypes.aInteger).ForeignKey("dbmaster")
             .Column("customer_address", ddTypes.aString).Length(1000)

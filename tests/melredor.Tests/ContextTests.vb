@@ -1,0 +1,89 @@
+Imports melredor.Common
+Imports Xunit
+
+Public Class ContextTests
+    Implements IClassFixture(Of TestDatabase)
+
+    Private ReadOnly _db As TestDatabase
+
+    Public Sub New(db As TestDatabase)
+        _db = db
+    End Sub
+
+    Private Function NewTitle(ddx As MelreDorContext, name As String) As C_Title
+        Dim t As New C_Title With {.title = name}
+        Assert.True(ddx.Save(t))
+        Return t
+    End Function
+
+    <Fact>
+    Public Sub Save_InsertsWithReturnedKey_ThenUpdatesOnlyWhenChanged()
+        Dim ddx = _db.NewContext
+        Dim t = NewTitle(ddx, "Dr")
+        Assert.True(t.titleno > 0)
+
+        Dim loaded = _db.NewContext.Load(Of C_Title)(t.titleno)
+        Assert.Equal("Dr", loaded.title)
+        Assert.False(ddx.HasChanged(loaded))
+        ' Nothing changed: no UPDATE is sent and Save reports False.
+        Assert.False(ddx.Save(loaded))
+
+        loaded.title = "Prof"
+        Assert.True(ddx.HasChanged(loaded))
+        Assert.True(ddx.Save(loaded))
+        Assert.Equal("Prof", _db.NewContext.Load(Of C_Title)(t.titleno).title)
+    End Sub
+
+    <Fact>
+    Public Sub Delete_RemovesTheRow()
+        Dim ddx = _db.NewContext
+        Dim t = NewTitle(ddx, "Rev")
+        Dim deleted As Boolean = False
+        AddHandler t.AfterDelete, Sub() deleted = True
+        ddx.Delete(t)
+        Assert.True(deleted)
+        Assert.False(ddx.Exists(Of C_Title)(t.titleno))
+        Assert.Throws(Of DatabaseNotFoundException)(Function() ddx.Load(Of C_Title)(t.titleno))
+    End Sub
+
+    <Fact>
+    Public Sub Rollback_ForgetsTheInsertedKey()
+        Dim ddx = _db.NewContext
+        ddx.BeginSave()
+        Dim t = NewTitle(ddx, "Sir")
+        Dim key = t.titleno
+        ddx.RollbackTransaction()
+        Assert.Equal(0, t.titleno)
+        Assert.False(ddx.Exists(Of C_Title)(key))
+    End Sub
+
+    <Fact>
+    Public Sub Query_FiltersOrdersPagesAndCounts()
+        Dim ddx = _db.NewContext
+        For Each n In {"qa", "qc", "qb", "qd"}
+            NewTitle(ddx, n)
+        Next
+        Dim q As New MelreDorQuery(Of C_Title)(ddx)
+        q.AddWhere("title", "like", "q%")
+        q.AddOrderBy("title desc")
+        Assert.Equal(4L, q.Count)
+        q.Run(2, 2)
+        Assert.Equal({"qc", "qb"}, q.List.Select(Function(x) x.title).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub DuplicateKey_BecomesConstraintException()
+        Dim ddx = _db.NewContext
+        Dim t = NewTitle(ddx, "Ms")
+        Dim dup As New C_Title With {.title = "Ms2", .titleno = t.titleno, .__forceInsert = True}
+        Assert.Throws(Of DatabaseConstraintException)(Function() ddx.Save(dup))
+    End Sub
+
+    <Fact>
+    Public Sub TransportId_FindsTheRecordOfThisDatabase()
+        Dim ddx = _db.NewContext
+        Dim t = NewTitle(ddx, "Capt")
+        Assert.Equal(t.titleno, CInt(New C_Title().GetLocalIDByTransportID(ddx, t.TransportID)))
+        Assert.Null(New C_Title().GetLocalIDByTransportID(ddx, "no such title"))
+    End Sub
+End Class
