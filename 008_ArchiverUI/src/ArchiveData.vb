@@ -25,7 +25,7 @@ Public Class ArchiveData
         cb.Port = 55504
         cb.Database = fn
         cb.UserID = "SYSDBA"
-        cb.Password = "masterke"
+        cb.Password = AppCore.InstallSettings.FirebirdPassword()
         ' Pooling is off so that no connection lingers after use; shutdowns and file moves need
         ' the file free.
         cb.IsolationLevel = IsolationLevel.Serializable
@@ -107,14 +107,26 @@ Public Class ArchiveData
 
     Public Sub RunAsyncWait(db As ServerDatabase, archivedate As Date)
         ' Run executes on a worker thread while this loop pumps the message queue, so the form
-        ' keeps repainting. ProgressFeedback is raised on the worker thread.
-        Dim t As New Thread(Sub() Run(db, archivedate))
+        ' keeps repainting. ProgressFeedback is raised on the worker thread. An exception of Run
+        ' is thrown again here, on the caller's thread.
+        Dim runError As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    Run(db, archivedate)
+                                Catch ex As Exception
+                                    runError = ex
+                                End Try
+                            End Sub)
         t.Start()
         Do While t.IsAlive
             Application.DoEvents()
             Thread.Sleep(50)
         Loop
         t.Join()
+        If runError IsNot Nothing Then
+            PreserveStackTrace(runError)
+            Throw runError
+        End If
     End Sub
 
     Private Sub Prep(dbfn As String)
@@ -350,16 +362,19 @@ WHERE
         End Try
     End Sub
     ''' <summary>
-    ''' If the byte at offset 43 of a copied file reads 5, it is rewritten as 1; any other value is
-    ''' left alone. Only an IOException gives False, so True does not mean the byte was changed.
+    ''' Clears the backup "stalled" flag (0x0400 of the header flags, value 4 in the byte at offset
+    ''' 43) that a copy made during begin backup carries: 5 is rewritten as 1 (Firebird 2.5) and 4
+    ''' as 0 (Firebird 3); a byte without that flag is left alone. Only an IOException gives False,
+    ''' so True does not mean the byte was changed.
     ''' </summary>
     Private Function UnlockCopiedDatabase(databaseFile As String) As Boolean
         Try
             Using _InStream As FileStream = File.Open(databaseFile, FileMode.Open)
                 _InStream.Position = 43
-                If _InStream.ReadByte = 5 Then
+                Dim flags = _InStream.ReadByte
+                If (flags And 4) = 4 Then
                     _InStream.Position -= 1
-                    _InStream.WriteByte(1)
+                    _InStream.WriteByte(CByte(flags And Not 4))
                 End If
             End Using
             Return True
@@ -581,29 +596,39 @@ WHERE
         ToolEnableTriggers(cs.Database)
     End Sub
     Private Sub ToolDisableTriggers(fn As String)
+        ' Firebird 3 refuses updates of system tables: each trigger is switched by ALTER TRIGGER.
         Dim py = <sql>
-update 
+execute block as
+declare n varchar(63);
+begin
+for select rdb$trigger_name from
     rdb$triggers 
-set 
-    rdb$trigger_inactive = 1
 where 
     rdb$trigger_source is not null 
     and (coalesce(rdb$system_flag,0) = 0)
 and rdb$trigger_source not starting with 'CHECK'                                
+into :n do
+    execute statement 'alter trigger "' || trim(n) || '" inactive';
+end
                             </sql>
         Dim pysql As String = py.Value
         ExecuteSQL(fn, pysql)
     End Sub
     Private Sub ToolEnableTriggers(fn As String)
+        ' Firebird 3 refuses updates of system tables: each trigger is switched by ALTER TRIGGER.
         Dim py = <sql>
-update 
+execute block as
+declare n varchar(63);
+begin
+for select rdb$trigger_name from
     rdb$triggers 
-set 
-    rdb$trigger_inactive = 0
 where 
     rdb$trigger_source is not null 
     and (coalesce(rdb$system_flag,0) = 0)
 and rdb$trigger_source not starting with 'CHECK'                              
+into :n do
+    execute statement 'alter trigger "' || trim(n) || '" active';
+end
                             </sql>
         Dim pysql As String = py.Value
         ExecuteSQL(fn, pysql)

@@ -119,12 +119,12 @@ Public Class GLArchiver
 
     Sub Archive(ddx As MelreDorContext) Implements IArchiver.Archive
         ' Triggers are off only during the bulk delete and are re-enabled afterwards.
-        DisableTriggers(ddx)
+        Master.DisableTriggers(ddx)
 
         ddx.BeginSave()
         ddx.runSQL("delete from GLDETAIL where GLDATE <= @gdate", New With {.gdate = ArchiveDate})
         ddx.EndSave()
-        EnableTriggers(ddx)
+        Master.EnableTriggers(ddx)
 
     End Sub
 

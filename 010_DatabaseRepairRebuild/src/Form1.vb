@@ -55,8 +55,8 @@ Public Class Form1
     Private Sub ComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox1.SelectedIndexChanged
         ' SelectedItem is Nothing after Items.Clear in GoFillDatabase.
         If ComboBox1.SelectedItem Is Nothing Then Exit Sub
-        Dim dbInf As Database = CType(ComboBox1.SelectedItem, Database)
-        fDB.Text = dbInf.Path
+        Dim dbInf As ServerDatabase = CType(ComboBox1.SelectedItem, ServerDatabase)
+        fDB.Text = dbInf.DatabasePath
     End Sub
 
     Public Sub SetDoubleBuffer(ctl As Control, DoubleBuffered As Boolean)
@@ -414,7 +414,7 @@ Public Class Form1
         Get
             Dim pdata As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
 
-            Return Path.Combine(pdata, "belbetra-v3", "backend")
+            Return Path.Combine(pdata, "sibackend")
         End Get
     End Property
 

@@ -51,7 +51,7 @@ Public Class StockJobTests
         ddx.Config.setConfig("integrate.dunlopzone.autosync", "True")
         ddx.Config.setConfig("integrate.dunlopzone.dealercode", "D42")
         ddx.Config.setConfig("integrate.dunlopzone.supplierno", CStr(sup.creditorno))
-        ddx.Config.setConfig("integrate.dunlopzone.startdate", AppCore.Utils.date2string(Date.Today.AddDays(-2)))
+        ddx.Config.setConfig("integrate.dunlopzone.startdate", Date.Today.AddDays(-2).ToString("yyyy-MM-dd"))
         DunlopZone.DunlopZoneScheduledTask.ExportFolder = IO.Path.Combine(_db.Folder, "dz")
         Dim task As IScheduledTask = New DunlopZone.DunlopZoneScheduledTask
         Assert.True(task.GetRunInfo(ddx).Enabled)
@@ -59,7 +59,7 @@ Public Class StockJobTests
         task.Run(ddx)
         Dim files = IO.Directory.GetFiles(DunlopZone.DunlopZoneScheduledTask.ExportFolder)
         Assert.Equal(2, files.Length)
-        Assert.StartsWith("dealer_code,", IO.File.ReadAllLines(files(0))(0))
+        Assert.StartsWith("""dealer_code"",", IO.File.ReadAllLines(files(0))(0))
         IO.File.Delete(files(0))
         task.Run(ddx)
         Assert.Single(IO.Directory.GetFiles(DunlopZone.DunlopZoneScheduledTask.ExportFolder))

@@ -1,5 +1,8 @@
 Imports FirebirdSql.Data.FirebirdClient
 
+' The tests set process-wide values (service addresses, the certificate callback), so they run one at a time.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' A new company database made by the DataSchema engine on the local server (in the temp folder,
 ''' which the firebird user can write), opened and started through AppClass as the backend opens a
@@ -21,14 +24,18 @@ Public Class TestDatabase
         sync.CloseConnection()
         App.Start()
         ' A new database holds no tax system; the company's own is set up here: South African VAT
-        ' with its output, input and not-applicable types.
+        ' with its output, input and not-applicable types, a branch on the seeded warehouse and the
+        ' rand as the default currency.
         Dim ddx = NewContext()
         ddx.runSQL("INSERT INTO C_TAX_SYSTEM (TAXSYSTEMNO, DESCRIPTION, NAME_SHORT, NAME_LONG, INCLUSIVE, FIXED) VALUES (1, 'VAT', 'VAT', 'Value Added Tax', 0, 1)")
         ddx.runSQL("INSERT INTO C_VATTABLE (DESCRIPTION, IDENTIFICATION, RATE, RATE_PER, VATKODE, TAXSYSTEMNO, FIXED) VALUES ('Standard Output', 'O', 15, 15, 'O', 1, 1)")
         ddx.runSQL("INSERT INTO C_VATTABLE (DESCRIPTION, IDENTIFICATION, RATE, RATE_PER, VATKODE, TAXSYSTEMNO, FIXED) VALUES ('Standard Input', 'I', 15, 15, 'I', 1, 1)")
         ddx.runSQL("INSERT INTO C_VATTABLE (DESCRIPTION, IDENTIFICATION, RATE, RATE_PER, VATKODE, TAXSYSTEMNO, FIXED) VALUES ('Not Applicable', 'N', 0, 0, 'N', 1, 1)")
-        ddx.runSQL("INSERT INTO C_BRANCHES (BRANCH_NAME, TRADINGNAME) VALUES ('Main', 'Test Trading')")
+        ddx.runSQL("INSERT INTO C_BRANCHES (BRANCH_NAME, TRADINGNAME, WAREHOUSENO) VALUES ('Main', 'Test Trading', (SELECT MIN(WAREHOUSENO) FROM STOCK_WAREHOUSE))")
         ddx.Config.setConfig("branch.default", CStr(ddx.getSQLvalue("SELECT MAX(BRANCHNO) FROM C_BRANCHES")))
+        ddx.runSQL("INSERT INTO C_CURRENCY (DESCRIPTION, ISO_CURRENCY_CODE, BASE_ROE, IS_ACTIVE) VALUES ('Rand', 'ZAR', 1, 1)")
+        ddx.Config.setConfig("app.currency.default", CStr(ddx.getSQLvalue("SELECT MAX(CURRENCYNO) FROM C_CURRENCY")))
+        ddx.Config.setConfig("tax.system", "1")
         Server = IntegrationServers.Server.StartOnFreePort(Folder)
     End Sub
 

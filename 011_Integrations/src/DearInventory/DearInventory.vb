@@ -16,6 +16,11 @@ Namespace DearInventory
         Private application_key As String
         Private supplierno As Integer
 
+        ''' <summary>
+        ''' The inventory service's API address.
+        ''' </summary>
+        Public Shared Property APIURL As String = "https://inventory.dearsystems.com/ExternalApi/v2/"
+
         Sub New(ddx As MelreDorContext)
             Init(ddx)
         End Sub
@@ -64,7 +69,7 @@ Namespace DearInventory
 
             Dim ret As New List(Of Product)
             ReportProgress(1, "Get Product List")
-            Dim res As WebResponse = WebGet(String.Format("https://inventory.dearsystems.com/ExternalApi/v2/product?Page={0}&Limit={1}", page_start, page_size))
+            Dim res As WebResponse = WebGet(String.Format(APIURL & "product?Page={0}&Limit={1}", page_start, page_size))
             Dim pr As ProductResult = DataTransfer.DeSerializeJson(Of ProductResult)(res.Content)
             ret.AddRange(pr.Products)
             ' Pages are counted from Total at 500 per page. For example, 1201 / 500 = 2.402 rounds
@@ -73,7 +78,7 @@ Namespace DearInventory
             Dim totalpages As Integer = CInt(Math.Ceiling(CDec(pr.Total) / page_size))
             For page As Integer = 2 To totalpages
                 ReportTaskProgressNonPerc(totalpages, page, "Get Product List")
-                res = WebGet(String.Format("https://inventory.dearsystems.com/ExternalApi/v2/product?Page={0}&Limit={1}", page, page_size))
+                res = WebGet(String.Format(APIURL & "product?Page={0}&Limit={1}", page, page_size))
                 pr = DataTransfer.DeSerializeJson(Of ProductResult)(res.Content)
                 ret.AddRange(pr.Products)
                 ' Cancellation is checked after each page is added. The caller sees the pages
@@ -89,13 +94,13 @@ Namespace DearInventory
 
             Dim ret As New List(Of ProductAvailability)
             ReportProgress(1, "Get Product Availability")
-            Dim res As WebResponse = WebGet(String.Format("https://inventory.dearsystems.com/ExternalApi/v2/ref/productavailability?Page={0}&Limit={1}", page_start, page_size))
+            Dim res As WebResponse = WebGet(String.Format(APIURL & "ref/productavailability?Page={0}&Limit={1}", page_start, page_size))
             Dim pr As ProductAvailabilityPageResult = DataTransfer.DeSerializeJson(Of ProductAvailabilityPageResult)(res.Content)
             ret.AddRange(pr.ProductAvailabilityList)
             Dim totalpages As Integer = CInt(Math.Ceiling(CDec(pr.Total) / page_size))
             For page As Integer = 2 To totalpages
                 ReportTaskProgressNonPerc(totalpages, page, "Get Product Availability")
-                res = WebGet(String.Format("https://inventory.dearsystems.com/ExternalApi/v2/ref/productavailability?Page={0}&Limit={1}", page, page_size))
+                res = WebGet(String.Format(APIURL & "ref/productavailability?Page={0}&Limit={1}", page, page_size))
                 pr = DataTransfer.DeSerializeJson(Of ProductAvailabilityPageResult)(res.Content)
                 ret.AddRange(pr.ProductAvailabilityList)
                 If CancellationRequested Then Exit For
@@ -106,7 +111,7 @@ Namespace DearInventory
         Private Sub ConnectionTest()
             ' Only the exception matters here. Bad credentials or an unreachable service fail
             ' before any paging starts.
-            Dim res As WebResponse = WebGet("https://inventory.dearsystems.com/ExternalApi/v2/me")
+            Dim res As WebResponse = WebGet(APIURL & "me")
         End Sub
 
         Private Function Norm(s As String) As String

@@ -10,6 +10,12 @@ Namespace LightspeedRetail
 Public Class LightspeedRetailAPIClient
     Protected _rclient As New siWebRestClient
 
+    ''' <summary>
+    ''' The OAuth token address and the API address.
+    ''' </summary>
+    Public Shared Property AuthURL As String = "https://cloud.lightspeedapp.com/oauth/access_token.php"
+    Public Shared Property APIURL As String = "https://api.lightspeedapp.com/API/"
+
     Private _RefreshToken As String
     Public Property RefreshToken As String
         Get
@@ -71,7 +77,7 @@ Public Class LightspeedRetailAPIClient
                 NVC("client_secret") = "YOUR_CLIENT_SECRET"
                 NVC("grant_type") = "refresh_token"
 
-                Dim resp = wc.UploadValues("https://cloud.lightspeedapp.com/oauth/access_token.php", NVC)
+                Dim resp = wc.UploadValues(AuthURL, NVC)
                 Dim wr As New WebResponse With {.Content = System.Text.Encoding.UTF8.GetString(resp), .Headers = wc.ResponseHeaders}
                 ' Only access_token is kept and expires_in is not tracked, so expiry shows up
                 ' later as a 401.
@@ -158,7 +164,7 @@ Public Class LightspeedRetailAPIClient
     ''' stored for every later call.
     ''' </summary>
     Public Function Account() As Account
-        Dim resp = WebGet("https://api.lightspeedapp.com/API/Account.json")
+        Dim resp = WebGet(APIURL & "Account.json")
         Dim d = DeSerializeJson(Of Dictionary(Of String, Object))(resp.Content)
         Dim m = CType(d("Account"), Newtonsoft.Json.Linq.JObject)
         Dim o = DeSerializeJson(Of Account)(SerializeJson(Of Newtonsoft.Json.Linq.JObject)(m, False, False, True))
@@ -173,7 +179,7 @@ Public Class LightspeedRetailAPIClient
         If Me.AccountID = 0 Then
             Throw New InvalidBizException("AccountID Missing")
         End If
-        Dim resp = WebGet(String.Format("https://api.lightspeedapp.com/API/Account/{0}/Shop.json?orderby=shopID", Me.AccountID))
+        Dim resp = WebGet(String.Format(APIURL & "Account/{0}/Shop.json?orderby=shopID", Me.AccountID))
         Dim d = DeSerializeJson(Of ShopResponse)(resp.Content)
         Return d.Shop
     End Function
@@ -182,7 +188,7 @@ Public Class LightspeedRetailAPIClient
         If Me.AccountID = 0 Then
             Throw New InvalidBizException("AccountID Missing")
         End If
-        Dim resp = WebGet(String.Format("https://api.lightspeedapp.com/API/Account/{0}/Employee.json", Me.AccountID))
+        Dim resp = WebGet(String.Format(APIURL & "Account/{0}/Employee.json", Me.AccountID))
         Dim d = DeSerializeJson(Of EmployeeResponse)(resp.Content)
         Return d.Employee
     End Function
@@ -202,7 +208,7 @@ Public Class LightspeedRetailAPIClient
         Dim remain = 1
         Dim offset = 0
         While remain > 0
-            Dim resp = WebGet(String.Format("https://api.lightspeedapp.com/API/Account/{0}/Manufacturer.json?orderby=manufacturerID&manufacturerID=%3E%2C{1}", Me.AccountID, offset))
+            Dim resp = WebGet(String.Format(APIURL & "Account/{0}/Manufacturer.json?orderby=manufacturerID&manufacturerID=%3E%2C{1}", Me.AccountID, offset))
             Dim d = DeSerializeJson(Of ManufacturerResponse)(resp.Content)
             If d.Attributes.count = 0 Then
                 Exit While
@@ -229,7 +235,7 @@ Public Class LightspeedRetailAPIClient
         Dim remain = 1
         Dim offset = 0
         While remain > 0
-            Dim resp = WebGet(String.Format("https://api.lightspeedapp.com/API/Account/{0}/Item.json?load_relations=[""ItemShops""]&orderby=itemID&itemID=%3E%2C{1}&manufacturerID={2}", Me.AccountID, offset, manufacturerID))
+            Dim resp = WebGet(String.Format(APIURL & "Account/{0}/Item.json?load_relations=[""ItemShops""]&orderby=itemID&itemID=%3E%2C{1}&manufacturerID={2}", Me.AccountID, offset, manufacturerID))
             Dim d = DeSerializeJson(Of ReadAttributes)(resp.Content)
             If d.Attributes.count = 0 Then
                 Exit While
@@ -285,27 +291,27 @@ Public Class LightspeedRetailAPIClient
     End Function
 
     Public Function CreateManufacturer(manu As Manufacturer) As Manufacturer
-        Dim url = String.Format("https://api.lightspeedapp.com/API/Account/{0}/Manufacturer.json", Me.AccountID)
+        Dim url = String.Format(APIURL & "Account/{0}/Manufacturer.json", Me.AccountID)
         Return Create(Of Manufacturer)(url, manu)
     End Function
 
     Public Function CreateItem(itm As Item) As Item
-        Dim url = String.Format("https://api.lightspeedapp.com/API/Account/{0}/Item.json", Me.AccountID)
+        Dim url = String.Format(APIURL & "Account/{0}/Item.json", Me.AccountID)
         Return Create(Of Item)(url, itm)
     End Function
 
     Public Function CreateInventoryCount(ob As InventoryCount) As InventoryCount
-        Dim url = String.Format("https://api.lightspeedapp.com/API/Account/{0}/InventoryCount.json", Me.AccountID)
+        Dim url = String.Format(APIURL & "Account/{0}/InventoryCount.json", Me.AccountID)
         Return Create(Of InventoryCount)(url, ob)
     End Function
 
     Public Function CreateInventoryCountItem(ob As InventoryCountItem) As InventoryCountItem
-        Dim url = String.Format("https://api.lightspeedapp.com/API/Account/{0}/InventoryCountItem.json", Me.AccountID)
+        Dim url = String.Format(APIURL & "Account/{0}/InventoryCountItem.json", Me.AccountID)
         Return Create(Of InventoryCountItem)(url, ob)
     End Function
 
     Public Function CreateInventoryCountReconcile(ob As InventoryCountReconcile) As InventoryCountReconcile
-        Dim url = String.Format("https://api.lightspeedapp.com/API/Account/{0}/InventoryCountReconcile.json", Me.AccountID)
+        Dim url = String.Format(APIURL & "Account/{0}/InventoryCountReconcile.json", Me.AccountID)
         Return Create(Of InventoryCountReconcile)(url, ob)
     End Function
 

@@ -16,6 +16,11 @@ Public Class ShopifyAPIClient
 #End Region
 
     ''' <summary>
+    ''' The Admin API address; {0} is the shop name.
+    ''' </summary>
+    Public Shared Property APIURL As String = "https://{0}.myshopify.com/admin/api/2024-01/"
+
+    ''' <summary>
     ''' All list calls share this source. Once it is cancelled, every later RetrieveList stops after
     ''' its first page until a new source is assigned.
     ''' </summary>
@@ -98,7 +103,7 @@ Public Class ShopifyAPIClient
     Private Function BuildURL(ByVal ParamArray urlparts() As String) As String
         ' ShopName is the store subdomain. The API version is fixed here for every call, and the
         ' parts are joined with "/" without escaping.
-        Return String.Format("https://{0}.myshopify.com/admin/api/2024-01/{1}", ShopName, String.Join("/", urlparts))
+        Return String.Format(APIURL & "{1}", ShopName, String.Join("/", urlparts))
     End Function
 
     Private Function WebGet(ByVal url As String) As WebResponse

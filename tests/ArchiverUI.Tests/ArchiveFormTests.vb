@@ -1,0 +1,71 @@
+Imports BackendServiceClient
+Imports Xunit
+
+Public Class ArchiveFormTests
+    Implements IClassFixture(Of ArchiveWorld)
+
+    Private ReadOnly W As ArchiveWorld
+
+    Public Sub New(world As ArchiveWorld)
+        W = world
+    End Sub
+
+    <Fact>
+    Public Sub Archive_SummarisesUpToTheCutOffAndKeepsTheArchive()
+        Dim before = {W.Value("SELECT SUM(debit-credit) FROM gldetail WHERE accountno = " & W.AccBank),
+                      W.Value("SELECT SUM(debit-credit) FROM dbdetail"), W.Value("SELECT SUM(credit-debit) FROM crdetail")}
+        Using win As New ArchiverWindow
+            win.Control(Of ComboBox)("ComboBox1").Items.Add(New ServerDatabase("test", "Test", W.Path))
+            win.Control(Of ComboBox)("ComboBox1").SelectedIndex = 0
+            win.Control(Of DateTimePicker)("DateTimePicker1").Value = New Date(2024, 3, 15)
+            win.Click("bArchive_Click")
+            ' Without a backend the attach fails with a message, and the run completes.
+            Assert.Equal("DONE", win.Boxes.Last)
+            Assert.Equal("Successfully Completed", win.Control(Of Label)("lStatus").Text)
+        End Using
+        ' Totals stay; rows up to the cut-off are summary rows; the later rows stay as they were.
+        Assert.Equal(before, {W.Value("SELECT SUM(debit-credit) FROM gldetail WHERE accountno = " & W.AccBank),
+                              W.Value("SELECT SUM(debit-credit) FROM dbdetail"), W.Value("SELECT SUM(credit-debit) FROM crdetail")})
+        Assert.Equal(0D, W.Value("SELECT COUNT(*) FROM gldetail WHERE gldate <= '2024-03-31' AND reference <> 'archive'"))
+        Assert.Equal(0D, W.Value("SELECT COUNT(*) FROM dbdetail WHERE dbdate <= '2024-03-31' AND module <> 'ARC'"))
+        Assert.Equal(0D, W.Value("SELECT COUNT(*) FROM crdetail WHERE purdate <= '2024-03-31' AND module <> 'ARC'"))
+        Assert.Equal(500D, W.Value("SELECT SUM(debit) FROM gldetail WHERE gldate > '2024-03-31' AND accountno = " & W.AccBank))
+        ' The archive holds the rows as they were, read-only; the original is kept as the backup.
+        Dim archive = W.Path.Replace(".fdb4", "_archive_31Mar24.fdb4")
+        Assert.Equal(3D, W.Value("SELECT COUNT(*) FROM dbdetail WHERE dbdate <= '2024-03-31'", archive))
+        Assert.Equal(1D, W.Value("SELECT mon$read_only FROM mon$database", archive))
+        Assert.True(IO.File.Exists(W.Path.Replace(".fdb4", "_before_archive_31Mar24.fdb4")))
+    End Sub
+
+    <Fact>
+    Public Sub Cancel_StopsTheRunBeforeAnythingIsCopied()
+        Using win As New ArchiverWindow
+            win.Control(Of ComboBox)("ComboBox1").Items.Add(New ServerDatabase("test", "Test", W.Path))
+            win.Control(Of ComboBox)("ComboBox1").SelectedIndex = 0
+            win.Control(Of DateTimePicker)("DateTimePicker1").Value = New Date(2024, 1, 20)
+            Dim cancel As New Timer With {.Interval = 1}
+            AddHandler cancel.Tick, Sub()
+                                        cancel.Stop()
+                                        win.Click("bCancel_Click")
+                                    End Sub
+            cancel.Start()
+            win.Click("bArchive_Click")
+            ' A cancelled run ends like a finished one.
+            Assert.Equal({"DONE"}, win.Boxes)
+        End Using
+        Assert.Empty(IO.Directory.GetFiles(IO.Path.GetTempPath(), IO.Path.GetFileNameWithoutExtension(W.Path) & "_*31Jan24*"))
+        Assert.Equal(1D, W.Value("SELECT COUNT(*) FROM rdb$database"))
+    End Sub
+
+    <Fact>
+    Public Sub Close_IsRefusedWhileARunIsActive()
+        Using win As New ArchiverWindow
+            GetType(ArchiveForm).GetField("Archiver", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(win.Form, New ArchiveData)
+            win.Form.Show()
+            win.Form.Close()
+            Application.DoEvents()
+            Assert.Equal("Archive in Progress - Cancel Before Closing Form", win.Boxes.Last)
+            Assert.False(win.Form.IsDisposed)
+        End Using
+    End Sub
+End Class

@@ -1,0 +1,143 @@
+Imports System.Reflection
+Imports AppCore
+Imports FirebirdSql.Data.FirebirdClient
+Imports melredor
+
+''' <summary>
+''' A company database made by the DataSchema engine, with a VAT "not applicable" tax, a branch,
+''' two GL accounts, a customer and a supplier, and made-up rows dated before the cut-off (31 Mar
+''' 2024) and after it.
+''' </summary>
+Public Class ArchiveWorld
+    Implements IDisposable
+
+    Public Shared ReadOnly CutOff As New Date(2024, 3, 31)
+    Public ReadOnly Path As String = IO.Path.Combine(IO.Path.GetTempPath(), "archtest_" & Guid.NewGuid.ToString("N") & ".fdb4")
+    Public ReadOnly App As AppClass
+    Public CustNo, SupplierNo, AccBank, AccSales As Integer
+
+    Public Sub New()
+        EnsureDisplay()
+        Dim cs = ArchiveData.ConstringForDB(Path, False)
+        Dim sync As New DataSchema.ddSync("test", cs)
+        sync.CreateDB()
+        sync.Cleanup()
+        App = New AppClass("127.0.0.1", Path)
+        App.Start()
+        Dim ddx = NewContext()
+        ddx.runSQL("INSERT INTO C_TAX_SYSTEM (taxsystemno, description) VALUES (1, 'VAT')")
+        Dim v As New Common.C_Vattable With {.taxsystemno = 1, .identification = "N", .vatkode = "N", .rate_per = 0, .description = "None"}
+        ddx.Save(v)
+        For Each t In {"AssetCA", "IncOPSales", GL.Glacctype.CapitalEquity}
+            ddx.runSQL("INSERT INTO GLACCTYPE (acctype, description) VALUES (@t, @t)", New With {t})
+        Next
+        AccBank = NewAccount(ddx, "Bank", "AssetCA", v.vatno)
+        AccSales = NewAccount(ddx, "Sales", "IncOPSales", v.vatno)
+        Dim br As New Common.C_Branches With {.branch_name = "Main", .warehouseno = 1}
+        ddx.Save(br)
+        App.siConfig.setConfig("tax.system", "1")
+        App.siConfig.setConfig("branch.default", br.branchno.ToString)
+        Dim c As New Customer.Dbmaster
+        c.Init(ddx)
+        c.name = "Customer One"
+        c.genDbCode()
+        ddx.Save(c)
+        CustNo = c.custno
+        SupplierNo = 1
+        ddx.runSQL("INSERT INTO CRMASTER (creditorno, crcode, nametrading, aktief) VALUES (1, 'SUP1', 'Supplier One', 1)")
+        ddx.runSQL("INSERT INTO CRRECONDESCRIPTIONS (crrekonno, recondesc) VALUES (1, 'Unreconciled')")
+
+        For Each d In {New Date(2024, 1, 10), New Date(2024, 2, 20), New Date(2024, 3, 5), New Date(2024, 5, 15)}
+            Dim aj As New GL.Gl_Adjustmentjournal
+            aj.Init(ddx)
+            For Each acc In {AccBank, AccSales}
+                Dim l = aj.addLine()
+                l.gldate = d
+                l.vattypeno = v.vatno
+                l.description = "sale"
+                l.glaccno = acc
+                If acc = AccBank Then l.debit = d.Month * 100 Else l.credit = d.Month * 100
+            Next
+            ddx.Save(aj)
+            aj.Detail.Save(ddx)
+            aj.Process(ddx)
+            ddx.runSQL("INSERT INTO DBDETAIL (dbdetailno, custno, dbdate, debit, credit, allocations, branchno, module, description) VALUES (0, @c, @d, @a, 0, 0, @b, 'TST', 'invoice')", New With {.c = CustNo, d, .a = d.Month * 10, .b = br.branchno})
+            ddx.runSQL("INSERT INTO CRDETAIL (detailno, creditorno, purdate, debit, credit, branchno, module, description) VALUES (0, 1, @d, 0, @a, @b, 'TST', 'invoice')", New With {d, .a = d.Month * 20, .b = br.branchno})
+        Next
+    End Sub
+
+    Private Function NewAccount(ddx As MelreDorContext, name As String, acctype As String, vatno As Integer) As Integer
+        Dim a = GL.Glaccount.forName(ddx, name, Nothing, acctype)
+        a.vatdefaultno = vatno
+        ddx.Save(a)
+        Return a.accountno
+    End Function
+
+    Public Function NewContext(Optional db As String = Nothing) As MelreDorContext
+        Return New MelreDorContext(App, ArchiveData.ConstringForDB(If(db, Path)).ToString)
+    End Function
+
+    Public Function Value(sql As String, Optional db As String = Nothing) As Decimal
+        Using c As New FbConnection(ArchiveData.ConstringForDB(If(db, Path)).ToString)
+            c.Open()
+            Using cmd = c.CreateCommand()
+                cmd.CommandText = sql
+                Return Convert.ToDecimal(cmd.ExecuteScalar())
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' WinForms under Mono needs an X display; without one a private Xvfb is started.
+    ''' </summary>
+    Private Shared Sub EnsureDisplay()
+        If Not String.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")) Then Return
+        Dim x = Process.Start(New ProcessStartInfo("Xvfb", "-displayfd 1 -nolisten tcp") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Environment.SetEnvironmentVariable("DISPLAY", ":" & x.StandardOutput.ReadLine())
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() x.Kill()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        FbConnection.ClearAllPools()
+        For Each f In IO.Directory.GetFiles(IO.Path.GetTempPath(), IO.Path.GetFileNameWithoutExtension(Path) & "*")
+            IO.File.Delete(f)
+        Next
+    End Sub
+End Class
+
+''' <summary>
+''' ArchiveForm on the test's thread, driven through its own handlers. Message boxes it opens are
+''' recorded (Mono's message box keeps its text in msgbox_text) and closed.
+''' </summary>
+Public Class ArchiverWindow
+    Implements IDisposable
+
+    Private Const Flags = BindingFlags.NonPublic Or BindingFlags.Instance
+    Public ReadOnly Form As New ArchiveForm
+    Public ReadOnly Boxes As New List(Of String)
+    Private ReadOnly _timer As New Timer With {.Interval = 200}
+
+    Public Sub New()
+        Dim h = Form.Handle
+        AddHandler _timer.Tick, Sub()
+                                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
+                                        Boxes.Add(CStr(f.GetType.GetField("msgbox_text", Flags).GetValue(f)))
+                                        f.Close()
+                                    Next
+                                End Sub
+        _timer.Start()
+    End Sub
+
+    Public Function Control(Of T As Control)(name As String) As T
+        Return CType(Form.Controls.Find(name, True)(0), T)
+    End Function
+
+    Public Sub Click(handler As String)
+        GetType(ArchiveForm).GetMethod(handler, Flags).Invoke(Form, {Nothing, EventArgs.Empty})
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _timer.Stop()
+        Form.Dispose()
+    End Sub
+End Class

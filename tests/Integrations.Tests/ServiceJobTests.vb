@@ -1,0 +1,166 @@
+Imports Newtonsoft.Json.Linq
+Imports Xunit
+
+''' <summary>
+''' The backend server's scheduled jobs that reach a shop or stock service (Shopify, Dear Inventory,
+''' Lightspeed Retail) or upload day files (NordeNor over FTP, Zenriren over SFTP), each through the
+''' job's own entry point against its loopback stand-in.
+''' </summary>
+Public Class ServiceJobTests
+    Implements IClassFixture(Of TestDatabase)
+
+    Private ReadOnly _db As TestDatabase
+
+    Public Sub New(db As TestDatabase)
+        _db = db
+    End Sub
+
+    Private Function NewItem(ddx As MelreDorContext, code As String, instock As Decimal, pr10_inc As Decimal, sup As Supplier.Crmaster) As Integer
+        Dim st As New Stock.Stmaster
+        st.Init(ddx)
+        st.stcode = code : st.barcode = code : st.description1 = code : st.supplierstno = code
+        st.setSupplier(sup)
+        st.setGroup(Stock.Stgroups.forName(ddx, "Web"))
+        st.use_group_pricing = False
+        ddx.Save(st)
+        st.Maintenance()
+        st.Main_Unit.pricetype = "F" : st.Main_Unit.inc_or_exc = "I" : st.Main_Unit.pr10_inc = pr10_inc
+        st.Main_Unit.SpreadPrices()
+        ddx.Save(st.Main_Unit)
+        ddx.runSQL("UPDATE STMASTER SET INSTOCK = @q, STOCK_AVAILABLE = @q WHERE STOCKNO = @s", New With {.q = instock, .s = st.stockno})
+        Return st.stockno
+    End Function
+
+    Private Function NewSupplier(ddx As MelreDorContext, code As String) As Supplier.Crmaster
+        Dim s As New Supplier.Crmaster
+        s.Init(ddx)
+        s.crcode = code
+        s.nameregistered = code
+        s.nametrading = code
+        ddx.Save(s)
+        Return s
+    End Function
+
+    <Fact>
+    Public Sub ShopifySyncAll_PushesStockAndPrice_ImportsTheOpenOrder()
+        Dim ddx = _db.NewContext
+        Dim srv = _db.Server
+        Dim stockno = NewItem(ddx, "SH-1", 7, 115, NewSupplier(ddx, "SHOPSUP"))
+        srv.ShopifyProducts.Add(JObject.Parse("{""id"":1,""status"":""active"",""variants"":[{""id"":11,""product_id"":1,""sku"":""SH-1"",""inventory_item_id"":111,""price"":""1.00""}]}"))
+        srv.ShopifyLocations.Add(JObject.Parse("{""id"":5,""name"":""Main"",""active"":true}"))
+        srv.ShopifyLevels.Add(JObject.Parse("{""location_id"":5,""inventory_item_id"":111,""available"":1}"))
+        srv.ShopifyOrders.Add(JObject.Parse("{""id"":900,""name"":""#1001"",""order_number"":1001,""email"":""ann@example.com"",""created_at"":""" & Date.Now.ToString("s") &
+            """,""total_price"":""230.00"",""taxes_included"":true,""customer"":{""first_name"":""Ann"",""last_name"":""Lee""}," &
+            """line_items"":[{""sku"":""SH-1"",""name"":""Shop item"",""quantity"":2,""price"":""115.00"",""total_discount"":""0.00"",""taxable"":true}]}"))
+        Shopify.ShopifyAPIClient.APIURL = srv.Url & "shopify/{0}/admin/api/2024-01/"
+        Dim shop As New Shopify.ShopifySettings
+        shop.Init()
+        shop.ShopName = "s1" : shop.APIKEY = "k" : shop.APIPassword = srv.ShopifyToken
+        shop.ShippingItemStockNo = stockno : shop.DiscountItemStockNo = stockno
+        shop.OrderImportStartDate = Date.Today.AddDays(-1)
+        Dim link = App.Core_Link_Main.ByNameAndTag(ddx, "shopify1", App.Core_Link_Main.Tag_Shopify)
+        Shopify.ShopifySync.SetShopifySettings(link, shop)
+        ddx.Save(link)
+
+        Dim all As New Shopify.ShopifySyncAll
+        all.Run(ddx)
+
+        Assert.Empty(all.Exceptions)
+        Assert.Equal(7, CInt(srv.ShopifyLevels(0)("available")))
+        Assert.Equal(115D, CDec(srv.ShopifyProducts(0)("variants")(0)("price")))
+        Dim so = _db.NewContext.getSQLvalues("select customer_orderno, paytype from qu_sales_order where webshop_order_id = 900", Nothing)
+        Assert.Equal("Shopify s1 #1001", CStr(so.Single()("customer_orderno")))
+        Assert.Equal("A", CStr(so.Single()("paytype")))
+    End Sub
+
+    <Fact>
+    Public Sub DearInventory_SetsSupplierPriceAndSummedAvailability()
+        Dim ddx = _db.NewContext
+        Dim srv = _db.Server
+        Dim sup = NewSupplier(ddx, "DEAR")
+        Dim stockno = NewItem(ddx, "DI-LOCAL", 0, 10, NewSupplier(ddx, "LOCALSUP"))
+        ddx.runSQL("INSERT INTO STOCK_SUPPLIER (STOCKNO, SUPPLIERNO, SUPPLIER_STCODE) VALUES (@s, @c, 'DI-1')", New With {.s = stockno, .c = sup.creditorno})
+        ddx.Config.setConfig("integrate.dearinventory.account_id", srv.DearAccountId)
+        ddx.Config.setConfig("integrate.dearinventory.application_key", srv.DearApplicationKey)
+        ddx.Config.setConfig("integrate.dearinventory.supplierno", CStr(sup.creditorno))
+        srv.DearProducts.Add(JObject.Parse("{""ID"":""a"",""SKU"":""DI-1"",""Name"":""Dear item"",""PriceTier1"":250}"))
+        srv.DearProducts.Add(JObject.Parse("{""ID"":""b"",""SKU"":""NOT-LINKED"",""PriceTier1"":9}"))
+        srv.DearAvailability.Add(JObject.Parse("{""SKU"":""DI-1"",""Location"":""A"",""Available"":3}"))
+        srv.DearAvailability.Add(JObject.Parse("{""SKU"":""DI-1"",""Location"":""B"",""Available"":4}"))
+        DearInventory.DearInventorySupplierWS.APIURL = srv.Url & "dear/ExternalApi/v2/"
+
+        Dim task As IScheduledTask = New DearInventory.DearInventorySupplierWS
+        task.Run(ddx)
+
+        Dim row = _db.NewContext.getSQLvalues("select list_price, stock_onhand from stock_supplier where supplierno = @s", New With {.s = sup.creditorno}).Single()
+        Assert.Equal(250D, CDec(row("list_price")))
+        Assert.Equal(7D, CDec(row("stock_onhand")))
+    End Sub
+
+    <Fact>
+    Public Sub LightspeedRetailSync_CreatesManufacturerAndItem_CountsLocalStock()
+        Dim ddx = _db.NewContext
+        Dim srv = _db.Server
+        Dim sup = NewSupplier(ddx, "Acme")
+        NewItem(ddx, "LS-1", 5, 20, sup)
+        ddx.Config.setConfig("integrate.lightspeed.refreshtoken", srv.LightspeedRefreshToken)
+        ddx.Config.setConfig("integrate.lightspeed.supplierno", CStr(sup.creditorno))
+        srv.LightspeedRecords("Shop").Add(JObject.Parse("{""shopID"":""1"",""name"":""Main""}"))
+        srv.LightspeedRecords("Shop").Add(JObject.Parse("{""shopID"":""2"",""name"":""Branch""}"))
+        srv.LightspeedRecords("Employee").Add(JObject.Parse("{""employeeID"":""7"",""firstName"":""Pat""}"))
+        srv.LightspeedRecords("Employee").Add(JObject.Parse("{""employeeID"":""8"",""firstName"":""Sam""}"))
+        LightspeedRetail.LightspeedRetailAPIClient.AuthURL = srv.Url & "lightspeed/oauth/access_token.php"
+        LightspeedRetail.LightspeedRetailAPIClient.APIURL = srv.Url & "lightspeed/API/"
+
+        Dim task As IScheduledTask = New LightspeedRetail.LightspeedRetailSync
+        task.Run(ddx)
+
+        Assert.Equal("Acme", CStr(srv.LightspeedRecords("Manufacturer").Single()("name")))
+        Dim item = srv.LightspeedRecords("Item").Single()
+        Assert.Equal("LS-1", CStr(item("manufacturerSku")))
+        Assert.Equal("5", CStr(item("ItemShops")("ItemShop").Single(Function(s) CStr(s("shopID")) = "1")("qoh")))
+        Assert.Equal("7", CStr(srv.LightspeedRecords("InventoryCountItem").Single()("employeeID")))
+    End Sub
+
+    <Fact>
+    Public Sub NordeNor_UploadsEachDayOnceOverFTP()
+        Dim ddx = _db.NewContext
+        For Each kv In {"autosync=True", "sqcompanyname=Test Co", "sqbranchname=Main", "sqbranchcode=B7", "sqbranchemail=b7@example.com"}
+            ddx.Config.setConfig("integrate.nordenor." & kv.Split("="c)(0), kv.Split("="c)(1))
+        Next
+        ddx.Config.setConfig("integrate.nordenor.startdate", Date.Today.AddDays(-2).ToString("yyyy-MM-dd"))
+        Using ftp As New IntegrationServers.FtpServer(IO.Path.Combine(_db.Folder, "ftp"), "FTP_USER", "FTP_PASSWORD")
+            NordeNor.NordeNorFTP.FTPRoot = ftp.Url
+            Dim task As IScheduledTask = New NordeNor.NordeNorScheduledTask
+
+            task.Run(ddx)
+            Dim files = IO.Directory.GetFiles(ftp.Folder).Select(Function(f) IO.Path.GetFileName(f)).OrderBy(Function(f) f).ToList()
+            Assert.Equal({String.Format("SIB7{0:yyyyMMdd}001.csv", Date.Today.AddDays(-2)), String.Format("SIB7{0:yyyyMMdd}001.csv", Date.Today.AddDays(-1))}, files)
+            Assert.StartsWith("""drs_acc""", IO.File.ReadAllLines(IO.Path.Combine(ftp.Folder, files(0)))(0))
+            IO.File.Delete(IO.Path.Combine(ftp.Folder, files(0)))
+            task.Run(ddx)
+            Assert.Single(IO.Directory.GetFiles(ftp.Folder))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Zenriren_UploadsTheDayFilesOverSFTP()
+        Dim ddx = _db.NewContext
+        ddx.Config.setConfig("integrate.zenriren.autosync", "True")
+        ddx.Config.setConfig("integrate.zenriren.storecode", "ST1")
+        ddx.Config.setConfig("integrate.zenriren.ftp.username", "zen")
+        ddx.Config.setConfig("integrate.zenriren.ftp.password", "zenpw")
+        ddx.Config.setConfig("integrate.zenriren.startdate", Date.Today.AddDays(-1).ToString("yyyy-MM-dd"))
+        Using sftp As New IntegrationServers.SftpServer(IO.Path.Combine(_db.Folder, "sftp"), "zen", "zenpw")
+            Zallevik.Zallevik_SFTP.Host = "127.0.0.1"
+            Zallevik.Zallevik_SFTP.Port = sftp.Port
+            Dim task As IScheduledTask = New Zallevik.ZenrirenScheduledTask
+
+            task.Run(ddx)
+            Dim files = IO.Directory.GetFiles(sftp.Folder).Select(Function(f) IO.Path.GetFileName(f)).ToList()
+            Assert.Contains(String.Format("IN{0:yyMMdd}.ST1", Date.Today.AddDays(-1)), files)
+            Assert.Equal(4, files.Count)
+            Assert.True(_db.NewContext.Config.getConfigDatetime("integrate.zenriren.lastsync", False) > Date.Today)
+        End Using
+    End Sub
+End Class
