@@ -14,6 +14,19 @@ Public Class GLSummary
         _reset = Reset
     End Sub
 
+    ''' <summary>
+    ''' Brings the summaries up to date for the dates pending, on the calling thread, writing its
+    ''' progress and any errors to the console.
+    ''' </summary>
+    Public Shared Sub RunInConsole(ddx As MelreDorContext)
+        Dim s As New GLSummary()
+        AddHandler s.Progress, Sub(perc As Integer, msg As String) Console.WriteLine("GL Summary {0}%:{1}", perc, msg)
+        s.Run(ddx)
+        For Each ex In s.Exceptions
+            Console.WriteLine("GL Summary:{0}", ex)
+        Next
+    End Sub
+
     Shared Function HasPending(ddx As melredor.MelreDorContext) As Boolean
         ' Any single pending row means work is due. "rows 1" stops the scan at the first one.
         If ddx.getSQLvalueInt("select 1 from GL_SUMMARY_PENDING rows 1").HasValue Then

@@ -151,7 +151,6 @@ Public Module Main
         _tl_main_ddx = Nothing
         FbConnection.ClearAllPools()
         GC.Collect()
-        GC.WaitForFullGCComplete()
     End Sub
 
     ''' <summary>

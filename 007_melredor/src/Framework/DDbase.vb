@@ -186,10 +186,11 @@ Public MustInherit Class DDbase
     End Function
 
     ''' <summary>
-    ''' Raises PropertyChanged with the lower-case name unless notifications are suspended.
+    ''' Raises PropertyChanged with the lower-case name unless notifications are suspended or the
+    ''' record is in loading mode.
     ''' </summary>
     Public Sub PropertyHasChanged(Optional propName As String = "NotSet")
-        If _suspendPropertyChange > 0 Then Return
+        If _suspendPropertyChange > 0 OrElse __LoadingMode Then Return
         propName = propName.ToLowerInvariant
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
     End Sub
@@ -249,6 +250,19 @@ Public MustInherit Class DDbase
     Public ReadOnly Property [Error] As String Implements IDataErrorInfo.Error
         Get
             Return _error
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The record's message and its columns' messages, each once, on one line.
+    ''' </summary>
+    <IgnoreDataMember(), JsonIgnore(), Browsable(False)>
+    Public ReadOnly Property ErrorAllOneLine As String
+        Get
+            Dim msgs As New List(Of String)
+            If Not String.IsNullOrEmpty(_error) Then msgs.Add(_error)
+            If _columnErrors IsNot Nothing Then msgs.AddRange(_columnErrors.Values.Where(Function(m) Not String.IsNullOrEmpty(m) AndAlso Not msgs.Contains(m)))
+            Return String.Join("; ", msgs).Replace(vbCr, " ").Replace(vbLf, " ")
         End Get
     End Property
 

@@ -400,7 +400,7 @@ Public Class Glaccount
         Return qx.List(0)
     End Function
 
-    Public Shared Function forName(ByVal ddx As MelreDorContext, ByVal name As String, ByVal parentaccno As Integer?, Optional ByVal acctype As String = Nothing) As Glaccount
+    Public Shared Function forName(ByVal ddx As MelreDorContext, ByVal name As String, Optional ByVal parentaccno As Integer? = Nothing, Optional ByVal acctype As String = Nothing) As Glaccount
 
         Dim o = FindByName(ddx, name, parentaccno)
         If o Is Nothing Then

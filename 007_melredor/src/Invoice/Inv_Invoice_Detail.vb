@@ -336,8 +336,10 @@ Namespace Invoice
                 Me.vattypeno = qd.vattypeno
                 Me.quantity = qd.quantity
                 Me.discount_perc = qd.discount_perc
-                Me.unitprice_exc = qd.unitprice_exc
+                ' With a VAT type each price sets the other; the exclusive one is set last, as the
+                ' quote's own totals are worked from it.
                 Me.unitprice_inc = qd.unitprice_inc
+                Me.unitprice_exc = qd.unitprice_exc
                 Me.linetotal_exc = qd.linetotal_exc
                 Me.linetotal_inc = qd.linetotal_inc
                 Me.vatamount = qd.vatamount

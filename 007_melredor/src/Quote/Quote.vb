@@ -692,7 +692,7 @@ Partial Public Class Quote
         dict("details") = det_lst
         q.__LoadingMode = True
         q._FromDictionary(dict)
-        q.__LoadingMode = True
+        q.__LoadingMode = False
         q.setCust(Customer.Dbmaster.forDbCode(ddx, dict("customercode")))
         For Each rdict In dict("details")
             rdict = Quotedetail._SanitizeDictionary(rdict)

@@ -401,16 +401,17 @@ Namespace DD.Common
         ''' those navigation names carry integer keys.
         ''' </summary>
         Private Shared Function _Fields() As Dictionary(Of String, Type)
-            _Fields = New Dictionary(Of String, Type)(7)
-            _Fields("i_no") = GetType(Integer)
-            _Fields("branchno") = GetType(Nullable(Of Integer))
-            _Fields("Branch") = GetType(Nullable(Of Integer))
-            _Fields("description") = GetType(String)
-            _Fields("editdate") = GetType(Nullable(Of DateTime))
-            _Fields("filename") = GetType(String)
-            _Fields("onlymyself") = GetType(Boolean)
-            _Fields("useredit") = GetType(Nullable(Of Integer))
-            _Fields("Useredit") = GetType(Nullable(Of Integer))
+            Dim fields As New Dictionary(Of String, Type)(7)
+            fields("i_no") = GetType(Integer)
+            fields("branchno") = GetType(Nullable(Of Integer))
+            fields("Branch") = GetType(Nullable(Of Integer))
+            fields("description") = GetType(String)
+            fields("editdate") = GetType(Nullable(Of DateTime))
+            fields("filename") = GetType(String)
+            fields("onlymyself") = GetType(Boolean)
+            fields("useredit") = GetType(Nullable(Of Integer))
+            fields("Useredit") = GetType(Nullable(Of Integer))
+            Return fields
         End Function
 
         Public Shared Function _SanitizeDictionary(dict As Dictionary(Of String, Object)) As Dictionary(Of String, Object)
