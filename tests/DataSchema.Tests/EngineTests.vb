@@ -20,9 +20,27 @@ Public Class EngineTests
         Assert.Equal("Main", s.getSQLvalue("SELECT name FROM stock_warehouse WHERE warehouseno = 1"))
         Assert.Equal(500, CInt(s.getSQLvalue("SELECT COUNT(*) FROM core_intrange")))
         Assert.Equal("Invoice", s.getSQLvalue("SELECT description FROM core_seq_start WHERE tblname = 'INV_INVOICE'"))
+        Assert.Equal(13, CInt(s.getSQLvalue("SELECT COUNT(*) FROM crrecondescriptions WHERE crrekonno BETWEEN 1 AND 13")))
         ' An insert with key 0, as melredor makes it, gets the next key from the generator.
         Assert.Equal(4, CInt(s.getSQLvalue("INSERT INTO dbmarkaction (actionno, description) VALUES (0, 'x') RETURNING actionno")))
         Assert.Equal(dbversioning.DBversion, s.GetDatabaseVersion())
+    End Sub
+
+    <Fact>
+    Public Sub StockWarehouseLevels_ValuesTheItemPerWarehouseAsAtTheDate()
+        Dim s = _db.Sync
+        s.ExecuteSQL("INSERT INTO stmaster (stockno, stcode, description1) VALUES (1, 'BOLT', 'Bolt')")
+        s.ExecuteSQL("INSERT INTO stock_unit_price (priceno, stockno, unit_quantity) VALUES (1, 1, 1)")
+        s.ExecuteSQL("INSERT INTO stock_unit_price (priceno, stockno, unit_quantity) VALUES (2, 1, 6)")
+        s.ExecuteSQL("UPDATE stmaster SET main_unitno = 1 WHERE stockno = 1")
+        ' Two boxes of 6 at 30 (5 each) and 12 at 7 average 6; 4 sold leave 20. The receipt after
+        ' the date does not count.
+        For Each m In {"2, 2, 30, 'GRV', '2024-01-05'", "12, 1, 7, 'GRV', '2024-01-10'", "-4, 1, 6, 'INV', '2024-01-20'", "10, 1, 50, 'GRV', '2024-02-01'"}
+            s.ExecuteSQL("INSERT INTO stdetail (detailno, stockno, warehouseno, qty, unitno, costprice, module, stdate) VALUES (0, 1, 1, " & m & ")")
+        Next
+        Dim r = Assert.Single(s.getSQLvalues("SELECT * FROM stock_warehouse_levels(1, '2024-01-31')"))
+        Assert.Equal({1, 1, 1}, {CInt(r("stockno")), CInt(r("warehouseno")), CInt(r("unitno"))})
+        Assert.Equal({1D, 20D, 20D, 6D, 120D}, {CDec(r("unit_quantity")), CDec(r("quantity_on_hand")), CDec(r("each_quantity_on_hand")), CDec(r("avgcost")), CDec(r("avgcost_stockvalue"))})
     End Sub
 
     <Fact>

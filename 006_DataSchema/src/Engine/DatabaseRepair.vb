@@ -62,15 +62,15 @@ Public Class DatabaseRepair
         Dim fbk = IO.Path.Combine(dir, name & "_repairing.fbk")
         Dim repaired = IO.Path.Combine(dir, name & "_repaired" & IO.Path.GetExtension(db))
 
+        Report("Copy " & db & " to " & work)
+        ' The server makes the file first so that it owns the copy and may mend it.
+        FbConnection.CreateDatabase(ConnectionFor(work), 4096, True, True)
+        FbConnection.ClearAllPools()
         If StopFirebird IsNot Nothing Then
             Report("Stopping Firebird")
             StopFirebird.Invoke()
         End If
         Try
-            Report("Copy " & db & " to " & work)
-            ' The server makes the file first so that it owns the copy and may mend it.
-            FbConnection.CreateDatabase(ConnectionFor(work), 4096, True, True)
-            FbConnection.ClearAllPools()
             Using src = IO.File.OpenRead(db), dst = New IO.FileStream(work, IO.FileMode.Truncate)
                 src.CopyTo(dst)
             End Using
@@ -81,7 +81,12 @@ Public Class DatabaseRepair
             End If
         End Try
 
-        Validate(work, FbValidationFlags.MendDatabase Or FbValidationFlags.IgnoreChecksum Or FbValidationFlags.Full)
+        Try
+            Validate(work, FbValidationFlags.MendDatabase Or FbValidationFlags.IgnoreChecksum Or FbValidationFlags.Full)
+        Catch ex As FbException
+            ' The server ends the validation in an error whenever it found damage, mended or not.
+            Report(ex.Message)
+        End Try
 
         Dim b As New FbBackup(ConnectionFor(work)) With {
             .Options = FbBackupFlags.IgnoreLimbo Or FbBackupFlags.NoGarbageCollect,

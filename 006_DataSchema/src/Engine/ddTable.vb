@@ -6,7 +6,7 @@ Public Class ddTable
     ''' </summary>
     Public _indexes As New List(Of ddIndex)
     ''' <summary>
-    ''' Full CREATE OR ALTER TRIGGER / VIEW statements run after all tables exist.
+    ''' Full CREATE OR ALTER TRIGGER / VIEW / PROCEDURE statements run after all tables exist.
     ''' </summary>
     Public _triggers As New List(Of String)
     Private ReadOnly _columns As New List(Of ddColumn)

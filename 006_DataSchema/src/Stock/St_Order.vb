@@ -28,7 +28,7 @@ Public Class St_Order
             .Column("custom_bool3", ddTypes.aBoolean)
             .Column("is_rfq", ddTypes.aBoolean)
             .Column("warehouseno", ddTypes.aInteger).ForeignKey("stock_warehouse")
-            .Column("created_date", ddTypes.aDateTime)
+            .Column("created_date", ddTypes.aDate)
             .Column("brisavex_customerno", ddTypes.aInteger).ForeignKey("dbmaster")
             .Column("is_brisavex_ready", ddTypes.aBoolean)
             .Column("prodrunno", ddTypes.aInteger).ForeignKey("st_bom_production_run")

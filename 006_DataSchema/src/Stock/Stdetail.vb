@@ -37,6 +37,7 @@ Public Class Stdetail
             .Column("currencyno", ddTypes.aInteger).ForeignKey("c_currency")
             .Column("valuation_currency_roe", ddTypes.aDecimal).Precision(12, 2)
             .Column("is_consignment", ddTypes.aBoolean)
+            .Trigger(StockWarehouseLevels.Procedure)
         End With
         Return tbl
     End Function
