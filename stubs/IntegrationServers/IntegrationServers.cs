@@ -9,7 +9,8 @@
 //     FoneWorx             POST /sendsms form username,password,number,message
 // - supplier feeds: GET /files/<name> sends <folder>/<name>; when BearerToken is set the request must carry it.
 // - shops and stock services (one file each): Shopify under /shopify/, Dear Inventory under /dear/, Lightspeed
-//   Retail under /lightspeed/.
+//   Retail under /lightspeed/, TransactionJunction card payments under /tjpos/v1/, the online SMTP proxy under
+//   /api/v1/smtp/proxy/.
 // - brisaVex hub: /api/v1/<path>: POST keeps the body (gunzipped when sent as application/x-gzip), GET returns the
 //   last body kept under that path, HEAD answers with its MD5 as ETag, DELETE forgets it; Basic auth user = API key,
 //   which must be one of HubApiKeys.
@@ -102,10 +103,12 @@ namespace IntegrationServers
                 byte[] body;
                 using (var ms = new MemoryStream()) { req.InputStream.CopyTo(ms); body = ms.ToArray(); }
                 if (path.StartsWith("/files/")) Files(c, path.Substring(7));
+                else if (path.StartsWith("/api/v1/smtp/proxy/")) SmtpProxy(c, path.Substring(19), body);
                 else if (path.StartsWith("/api/v1/") || path == "/api/v1") HubRequest(c, path.Substring(Math.Min(path.Length, 8)), body);
                 else if (path.StartsWith("/shopify/")) Shopify(c, path.Substring(9), body);
                 else if (path.StartsWith("/dear/")) Dear(c, path.Substring(6));
                 else if (path.StartsWith("/lightspeed/")) Lightspeed(c, path.Substring(12), body);
+                else if (path.StartsWith("/tjpos/v1/")) TransactionJunction(c, path.Substring(10), body);
                 else Sms(c, path, body);
             }
             catch (Exception ex)

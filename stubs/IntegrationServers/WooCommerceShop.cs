@@ -101,7 +101,7 @@ namespace IntegrationServers
             }
         }
 
-        private static string ReadHead(Stream s)
+        internal static string ReadHead(Stream s)
         {
             var sb = new StringBuilder();
             while (!sb.ToString().EndsWith("\r\n\r\n"))

@@ -14,6 +14,10 @@ Public Class ArchiveFormTests
     Public Sub Archive_SummarisesUpToTheCutOffAndKeepsTheArchive()
         Dim before = {W.Value("SELECT SUM(debit-credit) FROM gldetail WHERE accountno = " & W.AccBank),
                       W.Value("SELECT SUM(debit-credit) FROM dbdetail"), W.Value("SELECT SUM(credit-debit) FROM crdetail")}
+        ' Quantity on hand and stock value per item and warehouse, at the cut-off and today.
+        Const levels = "SELECT LIST(x, ' ') FROM (SELECT l.stockno || '/' || l.warehouseno || '/' || l.quantity_on_hand || '/' || l.avgcost_stockvalue || '/' || t.quantity_on_hand || '/' || t.avgcost_stockvalue x " &
+            "FROM stmaster s LEFT JOIN stock_warehouse_levels(s.stockno, '2024-03-31') l ON 1=1 LEFT JOIN stock_warehouse_levels(s.stockno, CURRENT_DATE) t ON t.warehouseno = l.warehouseno ORDER BY 1)"
+        Dim stockBefore = W.Scalar(levels)
         Using win As New ArchiverWindow
             win.Control(Of ComboBox)("ComboBox1").Items.Add(New ServerDatabase("test", "Test", W.Path))
             win.Control(Of ComboBox)("ComboBox1").SelectedIndex = 0
@@ -30,6 +34,12 @@ Public Class ArchiveFormTests
         Assert.Equal(0D, W.Value("SELECT COUNT(*) FROM dbdetail WHERE dbdate <= '2024-03-31' AND module <> 'ARC'"))
         Assert.Equal(0D, W.Value("SELECT COUNT(*) FROM crdetail WHERE purdate <= '2024-03-31' AND module <> 'ARC'"))
         Assert.Equal(500D, W.Value("SELECT SUM(debit) FROM gldetail WHERE gldate > '2024-03-31' AND accountno = " & W.AccBank))
+        ' Stock: one balance row per item and warehouse (a +1/-1 pair more below zero) replaces the
+        ' movements; levels and values stay, and so do the 2 later movements.
+        Assert.Equal(stockBefore, W.Scalar(levels))
+        Assert.Equal("1/1/3 1/2/4 2/1/5 2/2/-1 2/2/-1 2/2/1", W.Scalar("SELECT LIST(x, ' ') FROM (SELECT stockno || '/' || warehouseno || '/' || cast(qty AS INTEGER) x FROM stdetail WHERE stdate <= '2024-03-31' AND module = 'ARC' ORDER BY 1)"))
+        Assert.Equal(0D, W.Value("SELECT COUNT(*) FROM stdetail WHERE stdate <= '2024-03-31' AND module <> 'ARC'"))
+        Assert.Equal(2D, W.Value("SELECT COUNT(*) FROM stdetail WHERE stdate > '2024-03-31' AND module <> 'ARC'"))
         ' The archive holds the rows as they were, read-only; the original is kept as the backup.
         Dim archive = W.Path.Replace(".fdb4", "_archive_31Mar24.fdb4")
         Assert.Equal(3D, W.Value("SELECT COUNT(*) FROM dbdetail WHERE dbdate <= '2024-03-31'", archive))

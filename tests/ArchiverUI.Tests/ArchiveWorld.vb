@@ -5,8 +5,8 @@ Imports melredor
 
 ''' <summary>
 ''' A company database made by the DataSchema engine, with a VAT "not applicable" tax, a branch,
-''' two GL accounts, a customer and a supplier, and made-up rows dated before the cut-off (31 Mar
-''' 2024) and after it.
+''' two GL accounts, a customer, a supplier, two stock items in two warehouses, and made-up rows
+''' dated before the cut-off (31 Mar 2024) and after it.
 ''' </summary>
 Public Class ArchiveWorld
     Implements IDisposable
@@ -45,7 +45,6 @@ Public Class ArchiveWorld
         CustNo = c.custno
         SupplierNo = 1
         ddx.runSQL("INSERT INTO CRMASTER (creditorno, crcode, nametrading, aktief) VALUES (1, 'SUP1', 'Supplier One', 1)")
-        ddx.runSQL("INSERT INTO CRRECONDESCRIPTIONS (crrekonno, recondesc) VALUES (1, 'Unreconciled')")
 
         For Each d In {New Date(2024, 1, 10), New Date(2024, 2, 20), New Date(2024, 3, 5), New Date(2024, 5, 15)}
             Dim aj As New GL.Gl_Adjustmentjournal
@@ -64,6 +63,26 @@ Public Class ArchiveWorld
             ddx.runSQL("INSERT INTO DBDETAIL (dbdetailno, custno, dbdate, debit, credit, allocations, branchno, module, description) VALUES (0, @c, @d, @a, 0, 0, @b, 'TST', 'invoice')", New With {.c = CustNo, d, .a = d.Month * 10, .b = br.branchno})
             ddx.runSQL("INSERT INTO CRDETAIL (detailno, creditorno, purdate, debit, credit, branchno, module, description) VALUES (0, 1, @d, 0, @a, @b, 'TST', 'invoice')", New With {d, .a = d.Month * 20, .b = br.branchno})
         Next
+
+        ' Two stock items moving in two warehouses; item 2 ends the cut-off month below zero in
+        ' the second one.
+        Dim wh2 As New Stock.Stock_Warehouse With {.name = "Second", .branchno = br.branchno}
+        ddx.Save(wh2)
+        For Each s In {1, 2}
+            ddx.runSQL("INSERT INTO STMASTER (stockno, stcode, description1, isactive) VALUES (@s, @c, @c, 1)", New With {s, .c = "ITEM" & s})
+            ddx.runSQL("INSERT INTO STOCK_UNIT_PRICE (priceno, stockno, unit_name, unit_quantity) VALUES (@s, @s, 'Each', 1)", New With {s})
+            ddx.runSQL("UPDATE STMASTER SET main_unitno = @s WHERE stockno = @s", New With {s})
+        Next
+        Dim move = Sub(s As Integer, w As Integer, d As Date, q As Decimal, cost As Decimal) ddx.runSQL(
+            "INSERT INTO STDETAIL (detailno, stockno, unitno, warehouseno, stdate, qty, costprice, module, branchno, description) VALUES (0, @s, @s, @w, @d, @q, @c, @m, @b, 'movement')",
+            New With {s, w, d, q, .c = cost, .m = If(q > 0, "GRV", "INV"), .b = br.branchno})
+        move(1, 1, #1/10/2024#, 6, 5)
+        move(1, wh2.warehouseno, #2/20/2024#, 4, 10)
+        move(1, 1, #3/5/2024#, -3, 7)
+        move(1, wh2.warehouseno, #5/15/2024#, 2, 16)
+        move(2, 1, #1/10/2024#, 5, 2)
+        move(2, wh2.warehouseno, #3/5/2024#, -1, 2)
+        move(2, 1, #5/15/2024#, -2, 2)
     End Sub
 
     Private Function NewAccount(ddx As MelreDorContext, name As String, acctype As String, vatno As Integer) As Integer
@@ -78,11 +97,15 @@ Public Class ArchiveWorld
     End Function
 
     Public Function Value(sql As String, Optional db As String = Nothing) As Decimal
+        Return Convert.ToDecimal(Scalar(sql, db))
+    End Function
+
+    Public Function Scalar(sql As String, Optional db As String = Nothing) As Object
         Using c As New FbConnection(ArchiveData.ConstringForDB(If(db, Path)).ToString)
             c.Open()
             Using cmd = c.CreateCommand()
                 cmd.CommandText = sql
-                Return Convert.ToDecimal(cmd.ExecuteScalar())
+                Return cmd.ExecuteScalar()
             End Using
         End Using
     End Function

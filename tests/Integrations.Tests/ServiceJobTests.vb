@@ -163,4 +163,45 @@ Public Class ServiceJobTests
             Assert.True(_db.NewContext.Config.getConfigDatetime("integrate.zenriren.lastsync", False) > Date.Today)
         End Using
     End Sub
+    <Fact>
+    Public Sub PrestashopScheduledTask_PushesStockLevel_ImportsTheNewOrder()
+        Dim ddx = _db.NewContext
+        Dim stockno = NewItem(ddx, "PS-1", 6, 115, NewSupplier(ddx, "PSSUP"))
+        Dim discno = NewItem(ddx, "PS-DISC", 0, 0, NewSupplier(ddx, "PSSUP2"))
+        ddx.runSQL("UPDATE STMASTER SET IS_WEB = 1 WHERE STOCKNO = @s", New With {.s = stockno})
+        ddx.runSQL("UPDATE STMASTER SET IS_DISCOUNT = 1 WHERE STOCKNO = @s", New With {.s = discno})
+        ddx.Config.setConfig("integrate.prestashop.autosync", True)
+        ddx.Config.setConfig("integrate.prestashop.autosync.type", "P")
+        ddx.Config.setConfig("integrate.prestashop.shipping_stockno", stockno)
+        ddx.Config.setConfig("integrate.prestashop.discount.stockno", discno)
+        Using shop As New IntegrationServers.PrestashopShop
+            Dim site As New App.Core_Prestashop_Site
+            site.Init(ddx)
+            site.url = shop.SiteUrl : site.webservice_apikey = shop.ApiKey : site.do_export = True : site.do_import = True
+            ddx.Save(site)
+            ' Links left by an earlier full sync that exported the item.
+            Call New App.Core_Prestashop_LinkMapper(Of Stock.Stmaster)("Stmaster", "products", site.siteno).setMap(ddx, CStr(stockno), "10")
+            Call New App.Core_Prestashop_LinkMapper(Of Stock.Stmaster)("Stmaster", "stock_availables", site.siteno).setMap(ddx, CStr(stockno), "20")
+            shop("configurations").Add(<configuration><id>1</id><name>PS_VERSION_DB</name><value>1.7.8.0</value></configuration>)
+            shop("order_states").Add(<order_state><id>2</id><name><language id="1">Payment accepted</language></name></order_state>)
+            shop("customers").Add(<customer><id>1</id><firstname>Ann</firstname><lastname>Lee</lastname><email>ann@example.com</email></customer>)
+            shop("addresses").Add(<address><id>1</id><id_customer>1</id_customer><deleted>0</deleted><address1>1 Main Rd</address1><city>Durban</city><id_state>0</id_state><id_country>0</id_country></address>)
+            shop("stock_availables").Add(<stock_available><id>20</id><id_product>10</id_product><quantity>0</quantity></stock_available>)
+            shop("orders").Add(<order><id>5</id><id_customer>1</id_customer><reference>ABC</reference><payment>Card</payment><current_state>2</current_state>
+                                   <total_shipping_tax_excl>0</total_shipping_tax_excl><total_discounts_tax_excl>0</total_discounts_tax_excl>
+                                   <associations><order_rows><order_row><product_id>10</product_id><product_reference>PS-1</product_reference>
+                                       <product_name>Web item</product_name><product_quantity>2</product_quantity><unit_price_tax_excl>100.000000</unit_price_tax_excl>
+                                   </order_row></order_rows></associations></order>)
+
+            Dim task As IScheduledTask = New Prestashop.PrestashopScheduledTask
+            task.Run(ddx)
+
+            ' The imported order of 2 runs before the stock step, so the uncommitted level is 6 - 2.
+            Assert.Equal("4", shop("stock_availables").Single().Element("quantity").Value)
+            Dim so = _db.NewContext.getSQLvalues("select customer_orderno, customerno from qu_sales_order where customer_orderno like 'PS %'", Nothing).Single()
+            Assert.Equal("PS " & shop.SiteUrl & " ABC", CStr(so("customer_orderno")))
+            Assert.Equal("Ann Lee", CStr(_db.NewContext.getSQLvalue("select name from dbmaster where custno = @c", New With {.c = so("customerno")})))
+            Assert.Equal(1, shop.ClearCacheCount)
+        End Using
+    End Sub
 End Class

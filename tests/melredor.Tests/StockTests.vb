@@ -56,7 +56,6 @@ Public Class StockDatabase
         GroupNo = grp.groupno
         Dim cur As New C_Currency With {.description = "Rand", .iso_currency_code = "ZAR", .base_roe = 1, .is_active = True}
         ddx.Save(cur)
-        ddx.runSQL("insert into crrecondescriptions (crrekonno, recondesc) values (1, 'Unreconciled')")
         ddx.EndSave()
 
         Dim cfg = App.siConfig

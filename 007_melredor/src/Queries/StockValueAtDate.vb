@@ -53,6 +53,20 @@ Public Class StockValueAtDate
     Public Property IsPhysical As Boolean
 
     ''' <summary>
+    ''' Reads the base columns, then the ones this class adds (stock_warehouse_levels returns
+    ''' each_quantity_on_hand, avgcost and avgcost_stockvalue). Missing columns keep their value.
+    ''' </summary>
+    Public Overrides Sub _FromSQLReader(ByVal reader As IDataReader, ByVal colidx As Dictionary(Of String, Int32))
+        MyBase._FromSQLReader(reader, colidx)
+        Dim idx As Int32 = 0
+        If colidx.TryGetValue("each_value", idx) AndAlso Not reader.IsDBNull(idx) Then each_value = reader.GetDecimal(idx)
+        If colidx.TryGetValue("each_quantity_on_hand", idx) AndAlso Not reader.IsDBNull(idx) Then each_quantity_on_hand = reader.GetDecimal(idx)
+        If colidx.TryGetValue("avgcost", idx) AndAlso Not reader.IsDBNull(idx) Then avgcost = reader.GetDecimal(idx)
+        If colidx.TryGetValue("avgcost_stockvalue", idx) AndAlso Not reader.IsDBNull(idx) Then avgcost_stockvalue = reader.GetDecimal(idx)
+        If colidx.TryGetValue("stmaster_avgcost", idx) AndAlso Not reader.IsDBNull(idx) Then stmaster_avgcost = reader.GetDecimal(idx)
+    End Sub
+
+    ''' <summary>
     ''' calc_avgcost False values at current cost, calc_instock False reuses the stored
     ''' quantity_on_hand. When calc_instock is False, d and lpd stay Nothing, so the cost calls
     ''' below receive Nothing.

@@ -12,7 +12,7 @@ Namespace SIOnlineServices
 
 	Public Class SMTPProxyClient
 		Private rclient As New siWebRestClient
-		Dim APIRootURL As String = "https://onlineservices.example/"
+		Public Shared Property APIRootURL As String = "https://onlineservices.example/"
 		Private Property Servername As String
 		Private Property Port As Integer
 		Private Property Username As String
