@@ -10,6 +10,11 @@ Public Class KevroPricelistImportWS_Get
 
     Public Property SharedData As KevroPricelistImportWS
 
+    ''' <summary>
+    ''' Address of the StockFeed SOAP service.
+    ''' </summary>
+    Public Shared Property ServiceURL As String = "https://wslive.kevro.co.za/StockFeed.asmx"
+
     Public Overrides ReadOnly Property TaskName As String
         Get
             Return "Get Pricelist"
@@ -30,7 +35,7 @@ Public Class KevroPricelistImportWS_Get
         binding.MaxBufferSize = Integer.MaxValue
         binding.MaxReceivedMessageSize = 2147483647
 
-        Dim address As New EndpointAddress("https://wslive.kevro.co.za/StockFeed.asmx")
+        Dim address As New EndpointAddress(ServiceURL)
         Dim client As New KevroSoapWS.StockFeedSoapClient(binding, address)
         client.ClientCredentials.UserName.UserName = "YOUR_SERVICE_USERNAME"
         client.ClientCredentials.UserName.Password = "YOUR_SERVICE_PASSWORD"

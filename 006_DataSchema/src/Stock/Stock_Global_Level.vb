@@ -5,7 +5,7 @@ Public Class Stock_Global_Level
         Dim tbl As New ddTable("stock_global_level")
         With tbl
             .PrimaryKey("globallevelno", ddTypes.aInteger)
-            .Column("stockno", ddTypes.aInteger).ForeignKey("stmaster")
+            .Column("stockno", ddTypes.aInteger).ForeignKey("stmaster", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
             .Column("quantity_on_hand", ddTypes.aDecimal).Precision(14, 6)
             .Column("quantity_reserved", ddTypes.aDecimal).Precision(14, 6)
             .Column("quantity_available", ddTypes.aDecimal).Precision(14, 6)

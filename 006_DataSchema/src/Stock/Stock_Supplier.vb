@@ -9,7 +9,7 @@ Public Class Stock_Supplier
             .Column("guarantee", ddTypes.aString).Length(50)
             .Column("list_date", ddTypes.aDate)
             .Column("list_price", ddTypes.aDecimal).Precision(12, 2)
-            .Column("stockno", ddTypes.aInteger).ForeignKey("stmaster")
+            .Column("stockno", ddTypes.aInteger).ForeignKey("stmaster", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
             .Column("supplier_stcode", ddTypes.aString).Length(100)
             .Column("do_not_use", ddTypes.aBoolean)
             .Column("supplierno", ddTypes.aInteger).ForeignKey("crmaster")

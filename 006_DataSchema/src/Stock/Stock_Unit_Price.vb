@@ -41,7 +41,7 @@ Public Class Stock_Unit_Price
             .Column("special_end", ddTypes.aDate)
             .Column("special_exc", ddTypes.aDecimal).Precision(12, 2)
             .Column("special_inc", ddTypes.aDecimal).Precision(12, 2)
-            .Column("stockno", ddTypes.aInteger).ForeignKey("stmaster")
+            .Column("stockno", ddTypes.aInteger).ForeignKey("stmaster", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
             .Column("unit_name", ddTypes.aString).Length(10)
             .Column("unit_quantity", ddTypes.aDecimal).Precision(18, 6)
             .Column("is_stockholding", ddTypes.aBoolean)

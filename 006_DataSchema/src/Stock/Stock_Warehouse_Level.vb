@@ -5,8 +5,8 @@ Public Class Stock_Warehouse_Level
         Dim tbl As New ddTable("stock_warehouse_level")
         With tbl
             .PrimaryKey("warehouselevelno", ddTypes.aInteger)
-            .Column("stockno", ddTypes.aInteger).ForeignKey("stmaster")
-            .Column("unitno", ddTypes.aInteger).ForeignKey("stock_unit_price")
+            .Column("stockno", ddTypes.aInteger).ForeignKey("stmaster", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
+            .Column("unitno", ddTypes.aInteger).ForeignKey("stock_unit_price", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
             .Column("warehouseno", ddTypes.aInteger).ForeignKey("stock_warehouse", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
             .Column("quantity_on_hand", ddTypes.aDecimal).Precision(14, 6)
             .Column("quantity_reserved", ddTypes.aDecimal).Precision(14, 6)

@@ -3398,9 +3398,10 @@ Public Class Inv_Invoice
             so.Details.Save(ctxlocal)
         Next
 
-        ' Lets the recurring invoice move its schedule on from this invoice.
+        ' Lets the recurring invoice move its schedule on from this invoice; reloaded through the
+        ' posting context, the only one that sees the new invoice.
         If recurinvoiceno IsNot Nothing Then
-            loadRecurinvoice()
+            loadRecurinvoice(True)
             Recurinvoice.OnInvoice(ctxlocal, Me)
             ctxlocal.Save(Recurinvoice)
         End If
