@@ -265,6 +265,14 @@ Public Class BackendException
     Public Property HTTPStatus As HttpStatusCode = HttpStatusCode.InternalServerError
     Public Property Reason As String
     ''' <summary>
+    ''' A task that throws this reports the reason as its failure status.
+    ''' </summary>
+    Public Overrides ReadOnly Property Message As String
+        Get
+            Return Reason
+        End Get
+    End Property
+    ''' <summary>
     ''' Reason becomes the body of the HTTP error.
     ''' </summary>
     Public Function HTTPResult() As HttpResult

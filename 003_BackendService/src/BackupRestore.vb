@@ -18,17 +18,18 @@ Public Class BackupRestore
 	End Sub
 
 	''' <summary>
-	''' Changes the byte at offset &amp;H2B of the copied file from 5 to 1 and leaves any other
-	''' value alone. Returns False only on IOException; other exceptions reach the caller.
+	''' Clears the backup-lock bit (4) of the byte at offset &amp;H2B of the copied file (5 to 1 under
+	''' Firebird 2.5, 4 to 0 under Firebird 3) and leaves other values alone. Returns False only on
+	''' IOException; other exceptions reach the caller.
 	''' </summary>
 	Private Function UnlockCopiedDatabase(databaseFile As String) As Boolean
 		Try
 			Using sr As FileStream = File.Open(databaseFile, FileMode.Open)
 				sr.Position = &H2B
 				Dim bt As Integer = sr.ReadByte()
-				If bt = 5 Then
+				If (bt And 4) <> 0 Then
 					sr.Position -= 1
-					sr.WriteByte(1)
+					sr.WriteByte(CByte(bt And Not 4))
 				End If
 			End Using
 			Return True

@@ -46,6 +46,7 @@ Public Class CloudBackupUploadTask
         client.cts = Me.cts
         client.ClientID = _bc.Settings.ServerInfo.ClientID
         client.ServerUID = _bc.Settings.ServerInfo.serverUID
+        client.ServerURL = If(AppCore.InstallSettings.GetValue("CloudBackupServerUrl"), client.ServerURL)
 
         Dim workbkp = My.Computer.FileSystem.CombinePath(workingDir, _db.DatabaseName & ".bkp")
         Dim archivebkp = My.Computer.FileSystem.CombinePath(archiveDir, _db.DatabaseName & ".bkp")

@@ -21,10 +21,7 @@ Public Class NewDatabaseTask
 
         ReportStatus("Creating database file " & dbdesc, 1)
 
-        Dim db As New BackendServiceClient.ServerDatabase()
-        db.DatabaseName = dbname
-        db.Description = dbdesc
-        db.DatabasePath = dbfile
+        Dim db As New BackendServiceClient.ServerDatabase(dbname, dbdesc, dbfile)
 
         Dim dd As New DataSchema.ddSync(dbname, _bc.Settings.connectionStringBuilderForDatabase(db))
         ' Refuses to touch an existing file rather than overwrite it.

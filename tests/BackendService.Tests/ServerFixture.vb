@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Threading
 Imports BackendServiceClient
 Imports FirebirdSql.Data.FirebirdClient
 
@@ -6,8 +7,8 @@ Imports FirebirdSql.Data.FirebirdClient
 ''' Starts the server in this process (web API on 55503, progress on 55501) with a fresh registry,
 ''' its default database folder in a temp folder the firebird user can write, and no broadcast.
 ''' The outside servers named in install.ini (TelemetryUrl, LicenseServerUrl, UpdateServerUrl,
-''' SmtpHost/SmtpPort; the last three are added as 55592 and 55593 when missing) are loopback
-''' stand-ins started here unless one already serves that port. The registry and settings.ini of
+''' SmtpHost/SmtpPort, CloudBackupServerUrl; the last four are added as 55592, 55593 and 55594 when
+''' missing) are loopback stand-ins started here unless one already serves that port. The registry and settings.ini of
 ''' the sibackend folder are restored afterwards.
 ''' </summary>
 Public Class ServerFixture
@@ -18,13 +19,14 @@ Public Class ServerFixture
     Public ReadOnly Server As New Backend
     Private ReadOnly _outside As New List(Of OutsideServers.HttpServer)
     Private _smtp As OutsideServers.SmtpServer
+    Public Cloud As CloudBackupServer.BackupServer
     Private ReadOnly _settingsFile As String = Path.Combine(BackendSettings.AppPath, "backend.settings")
     Private ReadOnly _iniFile As String = Path.Combine(BackendSettings.AppPath, "settings.ini")
 
     Public Sub New()
         Directory.CreateDirectory(Folder)
         Process.Start("chmod", "777 " & Folder).WaitForExit()
-        For Each kv In {"UpdateServerUrl=http://127.0.0.1:55592", "SmtpHost=127.0.0.1", "SmtpPort=55593"}
+        For Each kv In {"UpdateServerUrl=http://127.0.0.1:55592", "SmtpHost=127.0.0.1", "SmtpPort=55593", "CloudBackupServerUrl=http://127.0.0.1:55594"}
             If AppCore.InstallSettings.GetValue(kv.Split("="c)(0)) Is Nothing Then File.AppendAllText(AppCore.InstallSettings.FilePath, kv & vbLf)
         Next
         Dim ports As New HashSet(Of Integer)
@@ -45,6 +47,8 @@ Public Class ServerFixture
         Catch ex As Exception
             _smtp = Nothing
         End Try
+        Cloud = New CloudBackupServer.BackupServer(New Uri(AppCore.InstallSettings.GetValue("CloudBackupServerUrl")).Port, Path.Combine(Folder, "outside", "cloud"))
+        Cloud.Start()
 
         For Each f In {_settingsFile, _iniFile}
             If File.Exists(f) Then File.Move(f, f & ".beforetest")
@@ -68,10 +72,41 @@ Public Class ServerFixture
         Return db
     End Function
 
+    ''' <summary>
+    ''' A new database put in the server's registry directly (the trial's one company stays free).
+    ''' </summary>
+    Public Function Register(name As String) As ServerDatabase
+        Dim db = NewDatabase(name)
+        Server._backend.Settings.ServerInfo.databases.Add(db)
+        Return db
+    End Function
+
+    ''' <summary>
+    ''' Starts a task and waits for its last progress report (complete or failure), or for the first
+    ''' last report that isLast picks (a task the started one queued).
+    ''' </summary>
+    Public Shared Function RunTask(c As BackendClient, start As Func(Of String), Optional isLast As Func(Of ServerTaskProgress, Boolean) = Nothing) As ServerTaskProgress
+        Dim ends As New Concurrent.ConcurrentQueue(Of ServerTaskProgress)
+        AddHandler c.ServerTaskProgress, Sub(stp)
+                                             If stp.complete OrElse stp.failure Then ends.Enqueue(stp)
+                                         End Sub
+        Thread.Sleep(500) ' the subscriber connects
+        Dim id = start()
+        Xunit.Assert.False(String.IsNullOrEmpty(id))
+        If isLast Is Nothing Then isLast = Function(stp) stp.taskid = id
+        For i = 1 To 600
+            Dim last = ends.FirstOrDefault(isLast)
+            If last IsNot Nothing Then Return last
+            Thread.Sleep(100)
+        Next
+        Throw New TimeoutException("The task did not end")
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Server.Stop()
         _outside.ForEach(Sub(s) s.Stop())
         If _smtp IsNot Nothing Then _smtp.Stop()
+        Cloud.Stop()
         FbConnection.ClearAllPools()
         For Each f In {_settingsFile, _iniFile}
             If File.Exists(f) Then File.Delete(f)

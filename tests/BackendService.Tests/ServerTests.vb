@@ -45,31 +45,11 @@ Public Class ServerTests
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Starts a task and waits for its last progress report (complete or failure).
-    ''' </summary>
-    Private Shared Function RunTask(c As BackendClient, start As Func(Of String)) As ServerTaskProgress
-        Dim done As New ManualResetEvent(False)
-        Dim id As String = Nothing
-        Dim last As ServerTaskProgress = Nothing
-        AddHandler c.ServerTaskProgress, Sub(stp)
-                                             If stp.taskid = id AndAlso (stp.complete OrElse stp.failure) Then
-                                                 last = stp
-                                                 done.Set()
-                                             End If
-                                         End Sub
-        Thread.Sleep(500) ' the subscriber connects
-        id = start()
-        Assert.False(String.IsNullOrEmpty(id))
-        Assert.True(done.WaitOne(30000))
-        Return last
-    End Function
-
     <Fact>
     Public Sub Task_RunsAndPublishesItsProgress()
         Dim c = _f.Client()
         Try
-            Assert.True(RunTask(c, AddressOf c.DemoTask).complete)
+            Assert.True(ServerFixture.RunTask(c, AddressOf c.DemoTask).complete)
         Finally
             c.Stop()
         End Try
@@ -82,9 +62,9 @@ Public Class ServerTests
         IO.File.WriteAllText(IO.Path.Combine(updates, "siBackend_Update.exe"), "new backend")
         Dim c = _f.Client()
         Try
-            Assert.True(RunTask(c, AddressOf c.CheckUpdate).complete)
+            Assert.True(ServerFixture.RunTask(c, AddressOf c.CheckUpdate).complete)
             Assert.True(BackendClient.ServerInfo(ServerFixture.Url).update_available)
-            Assert.True(RunTask(c, AddressOf c.DownloadUpdate).complete)
+            Assert.True(ServerFixture.RunTask(c, AddressOf c.DownloadUpdate).complete)
             Assert.Equal("new backend", New WebClient().DownloadString(ServerFixture.Url & "/update/siBackend_Update.exe"))
         Finally
             c.Stop()

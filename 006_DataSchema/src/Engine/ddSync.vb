@@ -490,7 +490,11 @@ Public Class ddSync
 
     Public Sub BringOnline()
         CloseConnection()
-        Configuration().DatabaseOnline2(FbShutdownOnlineMode.Normal)
+        Try
+            Configuration().DatabaseOnline2(FbShutdownOnlineMode.Normal)
+        Catch ex As FbException When ex.Message.Contains("shutdown mode is invalid")
+            ' Already online: Firebird refuses to bring an online database online again.
+        End Try
         SetProgress(100, "Database online")
     End Sub
 
