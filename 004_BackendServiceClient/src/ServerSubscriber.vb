@@ -19,10 +19,9 @@ Public MustInherit Class ServerSubscriberBase
         _q_ServerTaskProgress.Enqueue(stp)
     End Sub
     Private Sub EventQueuePublisher()
-        Dim stp As ServerTaskProgress = Nothing
         While _running
             Try
-                stp = Nothing
+                Dim stp As ServerTaskProgress = Nothing
                 If _q_ServerTaskProgress.TryDequeue(stp) Then
                     ' BeginInvoke does not wait, so updates can pile up on the UI thread's message
                     ' queue.
