@@ -174,9 +174,9 @@ Namespace GL
                 ddx.Save(Me)
 
                 ' The check runs after Save, so a header saved with a zero number, or an init that
-                ' found no unreconciled VAT entries (coalesce gives auditno 0), throws and the
-                ' Catch rolls the save back.
-                If Me.vatrekonno = 0 OrElse Me.lastauditno = 0 Then
+                ' found no unreconciled VAT entries (coalesce gives auditno 0, which the key
+                ' setter stores as Nothing), throws and the Catch rolls the save back.
+                If Me.vatrekonno = 0 OrElse Not Me.lastauditno.HasValue Then
                     Throw New Exception("Vatrekonno=0orlastauditno=0")
                 End If
                 ' A Date set to Nothing is Date.MinValue, so this catches a Process call with no
