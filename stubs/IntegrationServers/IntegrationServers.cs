@@ -11,9 +11,9 @@
 // - shops and stock services (one file each): Shopify under /shopify/, Dear Inventory under /dear/, Lightspeed
 //   Retail under /lightspeed/, TransactionJunction card payments under /tjpos/v1/, the online SMTP proxy under
 //   /api/v1/smtp/proxy/.
-// - brisaVex hub: /api/v1/<path>: POST keeps the body (gunzipped when sent as application/x-gzip), GET returns the
-//   last body kept under that path, HEAD answers with its MD5 as ETag, DELETE forgets it; Basic auth user = API key,
-//   which must be one of HubApiKeys.
+// - brisaVex hub: GET / answers 200 (the sync's connection check); /api/v1/<path>: POST keeps the body (gunzipped
+//   when sent as application/x-gzip), GET returns the last body kept under that path, HEAD answers with its MD5 as
+//   ETag, DELETE forgets it; Basic auth user = API key, which must be one of HubApiKeys.
 // Run standalone: mono IntegrationServers.exe <folder> <port>
 using System;
 using System.Collections.Concurrent;
@@ -104,6 +104,7 @@ namespace IntegrationServers
                 using (var ms = new MemoryStream()) { req.InputStream.CopyTo(ms); body = ms.ToArray(); }
                 if (path.StartsWith("/files/")) Files(c, path.Substring(7));
                 else if (path.StartsWith("/api/v1/smtp/proxy/")) SmtpProxy(c, path.Substring(19), body);
+                else if (path == "/") Reply(c, 200, "text/plain", "brisaVex hub");
                 else if (path.StartsWith("/api/v1/") || path == "/api/v1") HubRequest(c, path.Substring(Math.Min(path.Length, 8)), body);
                 else if (path.StartsWith("/shopify/")) Shopify(c, path.Substring(9), body);
                 else if (path.StartsWith("/dear/")) Dear(c, path.Substring(6));

@@ -1,9 +1,11 @@
 // Loopback stand-in for a WooCommerce shop's REST API (https://<ShopURL>/wp-json/wc/v3/), which the shop sync reaches
-// over HTTPS only (an HttpsServer, HttpsServer.cs). Basic auth with the consumer key and secret.
+// over HTTPS only (an HttpsServer, HttpsServer.cs). Basic auth with the consumer key and secret, or with a WordPress
+// user's Username and ApplicationPassword.
 // It keeps products and orders in memory as JSON objects and serves:
 //   GET  settings/general, settings/tax/<id>          (PricesIncludeTax gives woocommerce_prices_include_tax)
 //   GET  products[?sku=], products/<id>               PUT products/<id>      POST products/batch {"update":[...]}
 //   GET  orders                                       PUT orders/<id>
+//   GET, POST wp/v2/location    PUT wp/v2/location/<id>   (the stock location plugin's terms, in Locations)
 // A PUT or batch update merges the sent fields into the stored object.
 using System;
 using System.Collections.Generic;
@@ -19,6 +21,8 @@ namespace IntegrationServers
         public bool PricesIncludeTax = true;
         public readonly List<JObject> Products = new List<JObject>();
         public readonly List<JObject> Orders = new List<JObject>();
+        public string Username = "shopadmin", ApplicationPassword = "abcd efgh ijkl";
+        public readonly List<JObject> Locations = new List<JObject>();
 
         public WooCommerceShop(string folder) : base(folder) { }
 
@@ -35,13 +39,23 @@ namespace IntegrationServers
             status = 200;
             string auth;
             var expected = "Basic " + Convert.ToBase64String(Encoding.Default.GetBytes(ConsumerKey + ":" + ConsumerSecret));
-            if (!headers.TryGetValue("authorization", out auth) || auth != expected) { status = 401; return Error("woocommerce_rest_cannot_view", "Sorry, you cannot list resources.", 401); }
+            var appPassword = "Basic " + Convert.ToBase64String(Encoding.Default.GetBytes(Username + ":" + ApplicationPassword));
+            if (!headers.TryGetValue("authorization", out auth) || (auth != expected && auth != appPassword)) { status = 401; return Error("woocommerce_rest_cannot_view", "Sorry, you cannot list resources.", 401); }
             var uri = new Uri("https://localhost" + target);
             var path = uri.AbsolutePath.Replace("/wp-json/wc/v3/", "").Trim('/');
             var query = System.Web.HttpUtility.ParseQueryString(uri.Query);
             var parts = path.Split('/');
             lock (Products)
             {
+                if (path == "wp-json/wp/v2/location" && method == "GET") return new JArray(Locations).ToString();
+                if (path == "wp-json/wp/v2/location" && method == "POST")
+                {
+                    var l = JObject.Parse(body);
+                    l["id"] = Locations.Count == 0 ? 1 : Locations.Max(x => (int)x["id"]) + 1;
+                    Locations.Add(l);
+                    return l.ToString();
+                }
+                if (path.StartsWith("wp-json/wp/v2/location/") && method == "PUT") return Merge(Locations, JObject.Parse(body)).ToString();
                 if (path == "settings/general") return "[]";
                 if (path == "settings/tax/woocommerce_prices_include_tax") return new JObject { ["id"] = parts[2], ["value"] = PricesIncludeTax ? "yes" : "no" }.ToString();
                 if (parts[0] == "products" && parts.Length == 1 && method == "GET")

@@ -105,18 +105,18 @@ Public Class ServiceJobTests
         NewItem(ddx, "LS-1", 5, 20, sup)
         ddx.Config.setConfig("integrate.lightspeed.refreshtoken", srv.LightspeedRefreshToken)
         ddx.Config.setConfig("integrate.lightspeed.supplierno", CStr(sup.creditorno))
+        ' One shop, one employee and one other manufacturer: each list comes back as a single object.
         srv.LightspeedRecords("Shop").Add(JObject.Parse("{""shopID"":""1"",""name"":""Main""}"))
-        srv.LightspeedRecords("Shop").Add(JObject.Parse("{""shopID"":""2"",""name"":""Branch""}"))
         srv.LightspeedRecords("Employee").Add(JObject.Parse("{""employeeID"":""7"",""firstName"":""Pat""}"))
-        srv.LightspeedRecords("Employee").Add(JObject.Parse("{""employeeID"":""8"",""firstName"":""Sam""}"))
+        srv.LightspeedRecords("Manufacturer").Add(JObject.Parse("{""manufacturerID"":""3"",""name"":""Other""}"))
         LightspeedRetail.LightspeedRetailAPIClient.AuthURL = srv.Url & "lightspeed/oauth/access_token.php"
         LightspeedRetail.LightspeedRetailAPIClient.APIURL = srv.Url & "lightspeed/API/"
 
         Dim task As IScheduledTask = New LightspeedRetail.LightspeedRetailSync
         task.Run(ddx)
 
-        Assert.Equal("Acme", CStr(srv.LightspeedRecords("Manufacturer").Single()("name")))
         Dim item = srv.LightspeedRecords("Item").Single()
+        Assert.Equal("Acme", CStr(srv.LightspeedRecords("Manufacturer").Single(Function(m) CStr(m("manufacturerID")) = CStr(item("manufacturerID")))("name")))
         Assert.Equal("LS-1", CStr(item("manufacturerSku")))
         Assert.Equal("5", CStr(item("ItemShops")("ItemShop").Single(Function(s) CStr(s("shopID")) = "1")("qoh")))
         Assert.Equal("7", CStr(srv.LightspeedRecords("InventoryCountItem").Single()("employeeID")))
@@ -195,6 +195,7 @@ Public Class ServiceJobTests
 
             Dim task As IScheduledTask = New Prestashop.PrestashopScheduledTask
             task.Run(ddx)
+            site.do_export = False : site.do_import = False : ddx.Save(site) ' the next test's sync leaves this shop out
 
             ' The imported order of 2 runs before the stock step, so the uncommitted level is 6 - 2.
             Assert.Equal("4", shop("stock_availables").Single().Element("quantity").Value)
@@ -202,6 +203,39 @@ Public Class ServiceJobTests
             Assert.Equal("PS " & shop.SiteUrl & " ABC", CStr(so("customer_orderno")))
             Assert.Equal("Ann Lee", CStr(_db.NewContext.getSQLvalue("select name from dbmaster where custno = @c", New With {.c = so("customerno")})))
             Assert.Equal(1, shop.ClearCacheCount)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PrestashopScheduledTask_FullSync_ExportsTaxesCategoryAndProduct()
+        Dim ddx = _db.NewContext
+        Dim stockno = NewItem(ddx, "PF-1", 3, 115, NewSupplier(ddx, "PFSUP"))
+        Dim discno = NewItem(ddx, "PF-DISC", 0, 0, NewSupplier(ddx, "PFSUP2"))
+        ddx.runSQL("UPDATE STMASTER SET IS_WEB = 1 WHERE STOCKNO = @s", New With {.s = stockno})
+        ddx.runSQL("UPDATE STMASTER SET IS_DISCOUNT = 1 WHERE STOCKNO = @s", New With {.s = discno})
+        ddx.Config.setConfig("integrate.prestashop.autosync", True)
+        ddx.Config.setConfig("integrate.prestashop.autosync.type", "F")
+        ddx.Config.setConfig("integrate.prestashop.shipping_stockno", stockno)
+        ddx.Config.setConfig("integrate.prestashop.discount.stockno", discno)
+        Using shop As New IntegrationServers.PrestashopShop
+            Dim site As New App.Core_Prestashop_Site
+            site.Init(ddx)
+            site.url = shop.SiteUrl : site.webservice_apikey = shop.ApiKey : site.do_export = True : site.do_import = False
+            ddx.Save(site)
+            For Each kv In {"PS_VERSION_DB=1.7.8.0", "PS_HOME_CATEGORY=2", "PS_SHOP_DEFAULT=1", "PS_CUSTOMER_GROUP=3"}
+                shop("configurations").Add(<configuration><id><%= shop("configurations").Count + 1 %></id><name><%= kv.Split("="c)(0) %></name><value><%= kv.Split("="c)(1) %></value></configuration>)
+            Next
+
+            Dim task As IScheduledTask = New Prestashop.PrestashopScheduledTask
+            task.Run(ddx)
+            site.do_export = False : site.do_import = False : ddx.Save(site) ' the next test's sync leaves this shop out
+
+            Dim product = shop("products").Single(Function(p) p.Element("reference").Value = "PF-1")
+            Dim category = shop("categories").Single(Function(c) c.Element("name").Value = "Web")
+            Dim taxGroup = shop("tax_rule_groups").Single(Function(t) t.Element("name").Value = "Standard Output")
+            Assert.Equal(category.Element("id").Value, product.Element("id_category_default").Value)
+            Assert.Equal(taxGroup.Element("id").Value, product.Element("id_tax_rules_group").Value)
+            Assert.Equal(100D, Decimal.Parse(product.Element("price").Value, Globalization.CultureInfo.InvariantCulture))
         End Using
     End Sub
 End Class

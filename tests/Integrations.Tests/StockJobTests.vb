@@ -1,9 +1,9 @@
 Imports Xunit
 
 ''' <summary>
-''' Jobs that save stock items or read the stock turnover query: the brisaVex stock-level publish, the
-''' DunlopZone day export, a scheduled supplier price-list feed and the WooCommerce stock and price push
-''' (through the HTTPS shop stand-in).
+''' Jobs that save stock items or read the stock turnover query: the brisaVex stock-level publish and full
+''' sync, the DunlopZone day export, a scheduled supplier price-list feed and the WooCommerce shop sync
+''' (stock and price push, order import, stock locations; through the HTTPS shop stand-in).
 ''' </summary>
 Public Class StockJobTests
     Implements IClassFixture(Of TestDatabase)
@@ -42,6 +42,40 @@ Public Class StockJobTests
         Dim xml = Text.Encoding.UTF8.GetString(_db.Server.Hub("stocklevels"))
         Assert.Contains("<code>BV-1</code>", xml)
         Assert.Single(_db.Server.Requests.Where(Function(r) r.StartsWith("POST /api/v1/stocklevels")))
+    End Sub
+
+    <Fact>
+    Public Sub BrisaVexSync_FullRun_PublishesCustomersAndPriceList_DropsStaleCustomer()
+        Dim ddx = _db.NewContext
+        ddx.Config.setConfig("brisavex.autosync", "True")
+        ddx.Config.setConfig("brisavex.autosync.type", "full")
+        ddx.Config.setConfig("brisavex.publish.apikey", "hubkey")
+        _db.Server.HubApiKeys.Add("hubkey")
+        brisaVex.brisaVexClient.SILINKURL = _db.ServerUrl
+        ' The hub holds no images, orders or price contracts yet, and one customer no longer enabled here.
+        For Each kv In {"customer=<customers><customer><customerno>999</customerno><apikey>k</apikey><name>Old</name><pricelist>0</pricelist><pricelevel>1</pricelevel></customer></customers>",
+                        "pricelist/image=<images/>", "order=<orders/>", "po2po=<orders/>", "pricecontract=<pricecontracts/>"}
+            _db.Server.Hub(kv.Substring(0, kv.IndexOf("="c))) = Text.Encoding.UTF8.GetBytes(kv.Substring(kv.IndexOf("="c) + 1))
+        Next
+        Dim c As New Customer.Dbmaster
+        c.Init(ddx)
+        c.name = "Hub Buyer" : c.genDbCode() : c.brisavex_enable = True : c.brisavex_apikey = "buyerkey"
+        ddx.Save(c)
+        Dim st As New Stock.Stmaster
+        st.Init(ddx)
+        st.stcode = "BV-PL" : st.barcode = "BV-PL" : st.description1 = "Listed item"
+        st.setGroup(Stock.Stgroups.forName(ddx, "Hub"))
+        ddx.Save(st)
+        st.Maintenance()
+        ddx.runSQL("UPDATE STMASTER SET PRICELIST1 = 1, ISACTIVE = 1 WHERE STOCKNO = @s", New With {.s = st.stockno})
+
+        Dim task As IScheduledTask = New brisaVex.brisaVexSyncScheduledTask
+        task.Run(ddx)
+
+        Assert.Contains(String.Format("<name>{0}:Hub Buyer</name>", c.dbcode), Text.Encoding.UTF8.GetString(_db.Server.Hub("customer/" & c.custno)))
+        Assert.Contains("<code>BV-PL</code>", Text.Encoding.UTF8.GetString(_db.Server.Hub("pricelist")))
+        Assert.Contains("DELETE /api/v1/customer/999", _db.Server.Requests)
+        Assert.True(_db.NewContext.Config.getConfigDatetime("brisavex.autosync.lastsync", False) > Date.Today)
     End Sub
 
     <Fact>
@@ -130,5 +164,63 @@ Public Class StockJobTests
             Assert.Contains(shop.Requests, Function(r) r.StartsWith("POST /wp-json/wc/v3/products/batch"))
         End Using
         Assert.True(Woocommerce.SiteSync.GetShopSettings(_db.NewContext.Load(Of App.Core_Link_Main)(link.linkmainno)).LastSync > Date.Today)
+    End Sub
+
+    <Fact>
+    Public Sub WooCommerceSync_ImportsTheProcessingOrder_LeavesThePendingOne()
+        Dim ddx = _db.NewContext
+        Dim created = Date.Today.AddDays(-1)
+        Using shop As New IntegrationServers.WooCommerceShop(_db.Folder)
+            For Each o In {"101,1001,processing", "102,1002,pending"}
+                Dim f = o.Split(","c)
+                shop.Orders.Add(Newtonsoft.Json.Linq.JObject.Parse("{""id"":" & f(0) & ",""number"":""" & f(1) & """,""status"":""" & f(2) & """,""date_created"":""" & created.ToString("s") & """,""total"":""115.00""," &
+                    """billing"":{""first_name"":""Bob"",""last_name"":""Ray"",""email"":""bob@example.com""},""shipping"":{},""meta_data"":[],""coupon_lines"":[],""shipping_lines"":[]," &
+                    """line_items"":[{""sku"":""WO-NEW"",""name"":""Web only"",""quantity"":2,""subtotal"":""100.00"",""total_tax"":""15.00""}]}"))
+            Next
+            Dim woo As New Woocommerce.Settings
+            woo.Init()
+            woo.ShopURL = shop.ShopURL : woo.consumer_key = shop.ConsumerKey : woo.consumer_secret = shop.ConsumerSecret
+            woo.ShippingItemStockNo = 1 : woo.DiscountItemStockNo = 1
+            woo.UpdateStockLevelsBySKU = False : woo.UpdatePrices = False : woo.ImportOrders = True
+            woo.OrderImportStartDate = Date.Today.AddDays(-7)
+            Dim link = App.Core_Link_Main.ByNameAndTag(ddx, "wooshop", App.Core_Link_Main.Tag_WooCommerce)
+            Woocommerce.SiteSync.SaveShopSettings(link, woo, ddx)
+            Net.ServicePointManager.ServerCertificateValidationCallback = Function(snd, cert, chain, errs) cert.GetCertHashString() = shop.Certificate.GetCertHashString()
+
+            Dim all As New Woocommerce.SyncAll
+            all.Run(ddx)
+
+            Assert.Empty(all.Exceptions)
+            Dim check = _db.NewContext
+            Dim so = check.getSQLvalues("select customer_orderno, customerno from qu_sales_order where webshop_order_id in (101, 102)", Nothing).Single()
+            Assert.Equal("WC " & shop.ShopURL & " 1001", CStr(so("customer_orderno")))
+            Assert.Equal("Bob Ray", CStr(check.getSQLvalue("select name from dbmaster where custno = @c", New With {.c = so("customerno")})))
+            Assert.Equal(created.AddDays(-30), Woocommerce.SiteSync.GetShopSettings(check.Load(Of App.Core_Link_Main)(link.linkmainno)).OrderImportStartDate.Value.Date)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WooCommerceSync_StockLocationPlugin_ReusesTheLocationOfTheSameName_CreatesTheOther()
+        Dim ddx = _db.NewContext
+        ddx.runSQL("INSERT INTO STOCK_WAREHOUSE (NAME, IS_ACTIVE) VALUES ('Branch Store', 1)")
+        Dim names = ddx.getSQLvalues("select name from stock_warehouse where is_active = 1", Nothing).Select(Function(r) CStr(r("name"))).ToList()
+        Using shop As New IntegrationServers.WooCommerceShop(_db.Folder)
+            shop.Locations.Add(Newtonsoft.Json.Linq.JObject.Parse("{""id"":40,""name"":""" & names(0).ToUpperInvariant() & " "",""taxonomy"":""location""}"))
+            Dim woo As New Woocommerce.Settings
+            woo.Init()
+            woo.ShopURL = shop.ShopURL : woo.consumer_key = shop.ConsumerKey : woo.consumer_secret = shop.ConsumerSecret
+            woo.ShippingItemStockNo = 1 : woo.DiscountItemStockNo = 1
+            woo.UpdateStockLevelsBySKU = False : woo.UpdatePrices = False : woo.ImportOrders = False : woo.UpdateOrders = False
+            woo.UseStockLocationPlugin = True : woo.Username = shop.Username : woo.ApplicationPassword = shop.ApplicationPassword
+            Woocommerce.SiteSync.SaveShopSettings(App.Core_Link_Main.ByNameAndTag(ddx, "wooshop", App.Core_Link_Main.Tag_WooCommerce), woo, ddx)
+            Net.ServicePointManager.ServerCertificateValidationCallback = Function(snd, cert, chain, errs) cert.GetCertHashString() = shop.Certificate.GetCertHashString()
+
+            Dim all As New Woocommerce.SyncAll
+            all.Run(ddx)
+
+            Assert.Empty(all.Exceptions)
+            Assert.Equal(names.OrderBy(Function(n) n), shop.Locations.Select(Function(l) CStr(l("name"))).OrderBy(Function(n) n))
+            Assert.Equal(names(0), CStr(shop.Locations.Single(Function(l) CInt(l("id")) = 40)("name")))
+        End Using
     End Sub
 End Class

@@ -173,13 +173,14 @@ Public Class LightspeedRetailAPIClient
     End Function
 
     ''' <summary>
-    ''' Single request ordered by shopID, with no paging.
+    ''' Single request ordered by shopID, with no paging. One shop comes as one object, not a list.
     ''' </summary>
     Public Function Shops() As List(Of Shop)
         If Me.AccountID = 0 Then
             Throw New InvalidBizException("AccountID Missing")
         End If
         Dim resp = WebGet(String.Format(APIURL & "Account/{0}/Shop.json?orderby=shopID", Me.AccountID))
+        If DeSerializeJson(Of ReadAttributes)(resp.Content).Attributes.count = 1 Then Return New List(Of Shop) From {UnwrapOne(Of Shop)(resp.Content)}
         Dim d = DeSerializeJson(Of ShopResponse)(resp.Content)
         Return d.Shop
     End Function
@@ -189,6 +190,7 @@ Public Class LightspeedRetailAPIClient
             Throw New InvalidBizException("AccountID Missing")
         End If
         Dim resp = WebGet(String.Format(APIURL & "Account/{0}/Employee.json", Me.AccountID))
+        If DeSerializeJson(Of ReadAttributes)(resp.Content).Attributes.count = 1 Then Return New List(Of Employee) From {UnwrapOne(Of Employee)(resp.Content)}
         Dim d = DeSerializeJson(Of EmployeeResponse)(resp.Content)
         Return d.Employee
     End Function
@@ -209,6 +211,11 @@ Public Class LightspeedRetailAPIClient
         Dim offset = 0
         While remain > 0
             Dim resp = WebGet(String.Format(APIURL & "Account/{0}/Manufacturer.json?orderby=manufacturerID&manufacturerID=%3E%2C{1}", Me.AccountID, offset))
+            ' As in Items and Shops, a single match comes as one object rather than a list.
+            If DeSerializeJson(Of ReadAttributes)(resp.Content).Attributes.count = 1 Then
+                result.Add(UnwrapOne(Of Manufacturer)(resp.Content))
+                Exit While
+            End If
             Dim d = DeSerializeJson(Of ManufacturerResponse)(resp.Content)
             If d.Attributes.count = 0 Then
                 Exit While
