@@ -1,0 +1,258 @@
+Imports melredor.Stock
+Imports melredor.Supplier
+Imports Xunit
+
+''' <summary>
+''' The stock, supplier, quote and job card jobs of note 03 that the other tests leave out: the
+''' backend server's stock tasks, the archiver's summaries, the integrations' lookups and the
+''' purchase order, supplier and transfer paths that move stock or post to the ledgers.
+''' </summary>
+Public Class StockAreaJobsTests
+    Implements IClassFixture(Of StockDatabase)
+
+    Private ReadOnly _f As StockDatabase
+    Private Shared _n As Integer
+
+    Public Sub New(f As StockDatabase)
+        _f = f
+    End Sub
+
+    Private Function OnHand(ddx As melredor.MelreDorContext, stockno As Integer, Optional wh As Integer? = Nothing) As Decimal
+        Return StMasterStatic.Calculate_StockOnHand(ddx, stockno, wh)
+    End Function
+
+    Private Function NewSupplier(ddx As melredor.MelreDorContext) As Crmaster
+        _n += 1
+        Return Crmaster.forSupplierCode(ddx, "AREA" & _n, True)
+    End Function
+
+    <Fact>
+    Public Sub NightlyStockTasks_RepairAndRecalculateTheItem()
+        ' As the server's StockCheckStockLevelsTask: maintenance, recalculation and forecast.
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        _f.Receive(ddx, item, 6, 2D)
+        ddx.runSQL("update stmaster set instock = 99, onorder = -4 where stockno = @s", New With {.s = item.stockno})
+
+        Dim runner As New melredor.DataTaskController()
+        runner.addTask(New StMasterMaintenance())
+        runner.addTask(New StMasterRecalcMaintenance(New List(Of Integer) From {item.stockno}))
+        runner.addTask(New Forecasting.DemandForecastDataTask())
+        Dim failure As Exception = Nothing
+        AddHandler runner.ExceptionHappened, Sub(ex) failure = ex
+        runner.Run(ddx)
+
+        Assert.Null(failure)
+        item = _f.NewContext.Load(Of Stmaster)(item.stockno)
+        Assert.Equal(6D, item.instock)
+        Assert.Equal(0D, item.onorder)
+    End Sub
+
+    <Fact>
+    Public Sub GlobalLevel_TableEventsRefreshTheItemAndAreCleared()
+        ' As the server's TableEventTask: install the subscription, move stock, process.
+        Dim ddx = _f.NewContext
+        Dim upd As New StockGlobalLevelSubscriberUpdater()
+        ddx.BeginSave()
+        upd.Install(ddx)
+        ddx.EndSave()
+        Dim item = _f.NewItem(ddx)
+        _f.Receive(ddx, item, 7, 3D)
+        Assert.Contains(item.stockno, StockGlobalLevelSubscriberUpdater.GetPendingStockNos(ddx))
+
+        Dim result = upd.Process(ddx)
+        Assert.True(result.RowCount > 0)
+        Assert.Empty(StockGlobalLevelSubscriberUpdater.GetPendingStockNos(ddx))
+        Assert.Equal(7D, Stock_Global_Level.GetOrCreate(ddx, item.stockno).quantity_on_hand)
+    End Sub
+
+    <Fact>
+    Public Sub StockDaySummary_AndMovement_FollowTheReceipts()
+        ' As the server's summary task (pending days) and the archiver (reset).
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        _f.Receive(ddx, item, 4, 1D)
+        _f.Receive(ddx, item, 5, 1D)
+        Dim summed = Function() ddx.getSQLvalueDecimal("select sum(quantity) from stdetail_summary_day where stockno = @s", New With {.s = item.stockno})
+
+        Call New StDetailSummary(False).Run(ddx)
+        Assert.Equal(0, StDetailSummary.PendingCount(ddx, item.stockno))
+        Assert.Equal(9D, summed())
+        Call New StDetailSummary(True).Run(ddx)
+        Assert.Equal(9D, summed())
+
+        Dim mv As New StockMovement With {.FilterStockNo = item.stockno, .FromDateTime = Today.AddDays(-1), .ToDateTime = Today.AddDays(1)}
+        mv.Run(ddx)
+        Dim one = Assert.Single(mv.Details)
+        Assert.Equal(0D, one.OpeningOnHand)
+        Assert.Equal(9D, one.ClosingOnHand)
+        Assert.Equal(2, one.Movements.Count)
+    End Sub
+
+    <Fact>
+    Public Sub PurchaseOrder_ReceivedInFull_IsArrivedAndCannotBeCancelled()
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        Dim po As New St_Order
+        po.Init(ddx)
+        po.supplierno = _f.SupplierNo
+        po.warehouseno = _f.Warehouse1
+        Dim l = po.addLine(item.stockno, Nothing)
+        l.quantity = 4
+        l.unit_price_exc = 10
+        l.Calc()
+        po.Calc()
+        po.Process(ddx)
+        Assert.Equal(4D, ddx.Load(Of Stmaster)(item.stockno).onorder)
+
+        Dim grv As New St_Goods_Receiving
+        grv.InitfromOrder(ddx, po.orderno)
+        grv.supplier_docno = "PO" & po.orderno
+        Assert.Equal(4D, grv.Details(0).quantity_arrived)
+        grv.Details(0).Calc()
+        grv.Calc()
+        grv.Process(ddx)
+
+        po = ddx.Load(Of St_Order)(po.orderno)
+        Assert.True(po.is_arrived)
+        Assert.Equal(4D, OnHand(ddx, item.stockno, _f.Warehouse1))
+        Assert.Equal(0D, ddx.Load(Of Stmaster)(item.stockno).onorder)
+        Assert.Throws(Of melredor.InvalidBizException)(Sub() po.Cancel(ddx))
+    End Sub
+
+    <Fact>
+    Public Sub OrderMaker_OneOrderPerSupplier_WithTheQuantitiesSummed()
+        Dim ddx = _f.NewContext
+        Dim a = _f.NewItem(ddx)
+        Dim b = _f.NewItem(ddx)
+        b.supplierno = NewSupplier(ddx).creditorno
+        ddx.Save(b)
+        Dim maker As New St_OrderMaker
+        maker.AddItem(ddx, _f.Warehouse1, a.stockno, 5)
+        maker.AddItem(ddx, _f.Warehouse1, a.stockno, 3)
+        maker.AddItem(ddx, _f.Warehouse1, b.stockno, 2)
+        maker.AddItem(ddx, _f.Warehouse1, b.stockno, 0)
+        Dim orders = maker.Generate(ddx, "Planned")
+
+        Assert.Equal(2, orders.Count)
+        Dim forA = orders.Single(Function(o) o.supplierno = _f.SupplierNo)
+        Assert.Equal(8D, Assert.Single(forA.Details).quantity)
+        Assert.Equal(10D, ddx.getSQLvalueDecimal("select sum(quantity) from st_order_detail where stockno in (@a, @b)", New With {.a = a.stockno, .b = b.stockno}))
+    End Sub
+
+    <Fact>
+    Public Sub ImportLookups_FindOrCreateByName()
+        ' As the price list and shop imports: group path, warehouse, status and supplier by name.
+        Dim ddx = _f.NewContext
+        Dim sub1 = Stgroups.forNameDelim(ddx, "Tools > Hand", ">"c)
+        Assert.Equal(sub1.groupno, Stgroups.forNameDelim(ddx, "TOOLS>hand", ">"c).groupno)
+        Assert.Equal(Stgroups.forName(ddx, "Tools").groupno, sub1.parentno)
+
+        Dim wh = Stock_Warehouse.forName(ddx, "Shop Floor")
+        Assert.Equal(wh.warehouseno, Stock_Warehouse.forName(ddx, "Shop Floor").warehouseno)
+        Dim st = Stock_Status.forName(ddx, "Active")
+        Assert.Equal(st.__primarykey, Stock_Status.forName(ddx, "ACTIVE").__primarykey)
+
+        Assert.Null(Crmaster.forSupplierCode(ddx, "NEWSUPPLIER-CODE-LONGER", False))
+        Dim sup = Crmaster.forSupplierCode(ddx, "NEWSUPPLIER-CODE-LONGER", True)
+        Assert.Equal("NEWSUPPLIER-CODE-LON", sup.crcode)
+        Assert.Equal(sup.creditorno, Crmaster.forSupplierCode(ddx, "newsupplier-code-lon").creditorno)
+    End Sub
+
+    <Fact>
+    Public Sub SupplierPriceList_LinksTheItemAndRecordsTheLastPurchase()
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        Dim sup = NewSupplier(ddx)
+        Assert.Null(Stock_Supplier.ForStockSupplier(ddx, item.stockno, sup.creditorno))
+        Stock_Supplier.setSupplierList(ddx, item.stockno, sup.creditorno, "abc-1", 42D, Today, stock_onhand:=3)
+        Stock_Supplier.UpdateLastBought(ddx, item.stockno, sup.creditorno, Today)
+
+        Dim link = Stock_Supplier.ForStockSupplier(ddx, item.stockno, sup.creditorno)
+        Assert.Equal("ABC-1", link.supplier_stcode)
+        Assert.Equal(42D, link.list_price)
+        Assert.True(link.has_stock)
+        Assert.Equal(Today, link.last_purchased.Value)
+    End Sub
+
+    <Fact>
+    Public Sub BillOfMaterials_QuantityCanBeMade_FromTheComponentsOnHand()
+        ' 7 components on hand, 2 a product: 3 can be made.
+        Dim ddx = _f.NewContext
+        Dim comp = _f.NewItem(ddx)
+        _f.Receive(ddx, comp, 7, 4D)
+        Dim product = _f.NewItem(ddx)
+        product.bom = True
+        ddx.Save(product)
+        ddx.BeginSave()
+        Dim bom = St_Bill_Of_Material.forStockItem(ddx, product.stockno)
+        bom.addLine(comp.stockno, Nothing).quantity_raw = 2
+        ddx.Save(bom)
+        bom.Components.Save(ddx)
+        ddx.EndSave()
+        Assert.Equal(3D, St_Bill_Of_Material.QuantityCanBeMade(ddx, product.stockno))
+    End Sub
+
+    <Fact>
+    Public Sub BranchSpecial_WinsOverTheUnitsOwnSpecial()
+        ' As the shop exports (UtilPricing.GetSpecial): the branch's active special comes first.
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        Dim unit = item.Main_Unit
+        Dim branch = ddx.Load(Of melredor.Common.C_Branches)(CInt(_f.App.siConfig.getConfig("branch.default")))
+        Assert.False(UtilPricing.GetSpecial(ddx, unit, branch).special_active)
+
+        Dim bs As New Stock_Branch_Special With {._ddx = ddx, .unitno = unit.priceno, .branchno = branch.branchno,
+            .special_begin = Today, .special_end = Today.AddDays(1)}
+        bs.special_exc = 50
+        ddx.Save(bs)
+        ddx = _f.NewContext ' the lookup above keeps "no special" in the context's cache
+        Assert.True(Stock_Branch_Special.IsActive(ddx, unit.priceno, branch.branchno))
+        Dim sp = UtilPricing.GetSpecial(ddx, unit, branch)
+        Assert.True(sp.special_active)
+        Assert.Equal(50D, sp.special_exc)
+        Assert.Equal(57.5D, sp.special_inc)
+    End Sub
+
+    <Fact>
+    Public Sub CheckStockLevels_ListsOnlyTheItemOutOfBalance()
+        Dim ddx = _f.NewContext
+        Dim good = _f.NewItem(ddx)
+        _f.Receive(ddx, good, 2, 1D)
+        Dim bad = _f.NewItem(ddx)
+        _f.Receive(ddx, bad, 2, 1D)
+        ddx.runSQL("update stmaster set instock = 5 where stockno = @s", New With {.s = bad.stockno})
+
+        Dim chk As New Operations.CheckStockLevels()
+        chk.Run(ddx)
+        Dim found = chk.ResultValues.Where(Function(r) r.HasValue).Select(Function(r) r.Value).ToList
+        Assert.Contains(bad.stockno, found)
+        Assert.DoesNotContain(good.stockno, found)
+    End Sub
+
+    <Fact>
+    Public Sub SupplierMerge_MovesTheLedgerAndItemsToTheMainSupplier()
+        Dim ddx = _f.NewContext
+        Dim main = NewSupplier(ddx)
+        Dim old = NewSupplier(ddx)
+        Dim item = _f.NewItem(ddx)
+        item.supplierno = old.creditorno
+        ddx.Save(item)
+        Dim grv As New St_Goods_Receiving
+        grv.Init(ddx)
+        grv.supplierno = old.creditorno
+        grv.supplier_docno = "MRG" & old.creditorno
+        Dim line = grv.addLine(item.stockno, Nothing)
+        line.quantity_arrived = 2
+        line.unit_price_exc = 10
+        line.Calc()
+        grv.Calc()
+        grv.Process(ddx)
+
+        Call New SupplierMerge(main.creditorno).MergeFrom(ddx, old.creditorno)
+        Assert.Equal(0D, Crmaster.BalanceAtDate(ddx, old.creditorno))
+        Assert.Equal(23D, Crmaster.BalanceAtDate(ddx, main.creditorno))
+        Assert.Equal(main.creditorno, ddx.Load(Of Stmaster)(item.stockno).supplierno)
+    End Sub
+
+End Class
