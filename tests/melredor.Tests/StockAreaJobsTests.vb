@@ -26,6 +26,21 @@ Public Class StockAreaJobsTests
         Return Crmaster.forSupplierCode(ddx, "AREA" & _n, True)
     End Function
 
+    ''' <summary>
+    ''' Logs a new employee in, as the desktop always has one (cancel and reverse note the user).
+    ''' </summary>
+    Private Function LogIn(ddx As melredor.MelreDorContext) As melredor.Employee.Employees
+        ddx.runSQL("update or insert into c_security_group (secgroupno, description) values (1, 'All') matching (secgroupno)")
+        _n += 1
+        Dim emp As New melredor.Employee.Employees
+        emp.Init()
+        emp.empcode = "clerk" & _n
+        emp.securitygroupno = 1
+        ddx.Save(emp)
+        _f.App.UserLoggedInNo = emp.empno
+        Return emp
+    End Function
+
     <Fact>
     Public Sub NightlyStockTasks_RepairAndRecalculateTheItem()
         ' As the server's StockCheckStockLevelsTask: maintenance, recalculation and forecast.
@@ -116,6 +131,7 @@ Public Class StockAreaJobsTests
         po = ddx.Load(Of St_Order)(po.orderno)
         Assert.True(po.is_arrived)
         Assert.Equal(4D, OnHand(ddx, item.stockno, _f.Warehouse1))
+        Assert.Equal(4D, Stock_Warehouse_Level.GetLevels(ddx, item.stockno).Sum(Function(w) w.quantity_on_hand))
         Assert.Equal(0D, ddx.Load(Of Stmaster)(item.stockno).onorder)
         Assert.Throws(Of melredor.InvalidBizException)(Sub() po.Cancel(ddx))
     End Sub
@@ -253,6 +269,107 @@ Public Class StockAreaJobsTests
         Assert.Equal(0D, Crmaster.BalanceAtDate(ddx, old.creditorno))
         Assert.Equal(23D, Crmaster.BalanceAtDate(ddx, main.creditorno))
         Assert.Equal(main.creditorno, ddx.Load(Of Stmaster)(item.stockno).supplierno)
+    End Sub
+
+    <Fact>
+    Public Sub SupplierJournal_Reverse_TakesThePaymentOffTheLedger()
+        Dim ddx = _f.NewContext
+        Dim sup = NewSupplier(ddx)
+        Dim bank As New melredor.GL.Glaccount With {.description = "Bank " & sup.crcode, .allowpost = True}
+        ddx.Save(bank)
+        Dim j As New Cr_Journal
+        j.Init(ddx)
+        j.jtype = "P"
+        Dim l = j.addLine()
+        l.supplierno = sup.creditorno
+        l.glaccno = bank.accountno
+        l.vattypeno = ddx.getSQLvalueInt("select vatno from c_vattable where identification = 'N'")
+        l.debit = 20
+        Assert.Throws(Of melredor.InvalidBizException)(Sub() j.Reverse(ddx))
+        j.Process(ddx)
+        Dim audit = j.auditno
+        Assert.Equal(-20D, Crmaster.BalanceAtDate(ddx, sup.creditorno))
+
+        LogIn(ddx)
+        Try
+            j.Reverse(ddx)
+        Finally
+            _f.App.UserLoggedInNo = 0
+        End Try
+        Assert.False(j.completed)
+        Assert.Equal(0D, Crmaster.BalanceAtDate(ddx, sup.creditorno))
+        Assert.Equal(0, ddx.getSQLvalueInt("select count(*) from gldetail where auditno = @a", New With {.a = audit}))
+    End Sub
+
+    <Fact>
+    Public Sub SalesOrder_Cancel_ReleasesTheReservedStock_AndNotesWhoCancelled()
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        _f.Receive(ddx, item, 5, 2D)
+        Dim emp = LogIn(ddx)
+        Try
+            Dim so As New melredor.Quote.Qu_Sales_Order
+            so.Init(ddx)
+            so.addLine(item.stockno, Nothing).quantity = 3
+            so.Calc()
+            ddx.Save(so)
+            so.Details.Save(ddx)
+            Assert.True(so.AutoAllocate)
+            Assert.Equal(3D, ddx.Load(Of Stmaster)(item.stockno).confirmed_demand)
+
+            so.Cancel(ddx)
+            Assert.True(so.is_cancelled)
+            Assert.StartsWith("Cancelled by " & emp.empcode, so.internal_note)
+            Assert.Equal(0D, ddx.Load(Of Stmaster)(item.stockno).confirmed_demand)
+        Finally
+            _f.App.UserLoggedInNo = 0
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WarehouseTransfer_Approve_OnlyBeforeSending()
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        _f.Receive(ddx, item, 3, 1D)
+        Dim wto As New Stock_Wh_Transfer_Order
+        wto.Init(ddx)
+        wto.sending_warehouseno = _f.Warehouse1
+        wto.receiving_warehouseno = _f.Warehouse2
+        wto.OmitTransitOK = True
+        wto.transit_warehouseno = Nothing
+        wto.findOrAddLine(item.stockno).quantity_sent = 2
+        wto.Approve(ddx)
+        Assert.True(wto.is_approved)
+        Assert.Equal(1, ddx.getSQLvalueInt("select count(*) from stock_wh_transfer_order where orderno = @o and is_approved = 1", New With {.o = wto.orderno}))
+        wto.Send(ddx)
+        Assert.Throws(Of melredor.InvalidBizException)(Sub() wto.Approve(ddx))
+    End Sub
+
+    <Fact>
+    Public Sub DemandForecast_LeastSquaresExtendsTheSalesLine()
+        ' Sales of 2, 4 and 6: the line Y = 2X + 2 gives 8 next month; a falling line stops at 0.
+        Dim pts = {2D, 4D, 6D}.Select(Function(y, x) New Forecasting.Datapoint(x, y)).ToList
+        Dim ls As New Forecasting.LeastSquares(pts)
+        Assert.Equal(8D, ls.Extend(pts, 1).Y)
+        Dim down = {6D, 3D, 0D}.Select(Function(y, x) New Forecasting.Datapoint(x, y)).ToList
+        Dim p = New Forecasting.LeastSquares(down).Extend(down, 1)
+        Assert.Equal(0D, p.Y)
+        Assert.Equal(-3D, p.Forecast)
+    End Sub
+
+    <Fact>
+    Public Sub JobcardMaintenance_CompletesInvoicedCards_AndKeepsTheLastFeedback()
+        Dim ddx = _f.NewContext
+        Dim jc As New melredor.Jobcard_.Jobcard
+        jc.Init(ddx)
+        ddx.Save(jc)
+        ddx.runSQL("insert into inv_invoice (jobcardno) values (@j)", New With {.j = jc.jobno})
+        For i = 1 To 2
+            ddx.runSQL("insert into db_service_feedback (jobcardno) values (@j)", New With {.j = jc.jobno})
+        Next
+        Call New melredor.Jobcard_.JobcardMaintenance().Run(ddx)
+        Assert.Equal(1, ddx.getSQLvalueInt("select count(*) from jobcard where jobno = @j and completed = 1 and invoiceno is not null", New With {.j = jc.jobno}))
+        Assert.Equal(1, ddx.getSQLvalueInt("select count(*) from db_service_feedback where jobcardno = @j", New With {.j = jc.jobno}))
     End Sub
 
 End Class

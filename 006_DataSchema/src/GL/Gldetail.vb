@@ -6,7 +6,7 @@ Public Class Gldetail
         With tbl
             .PrimaryKey("detailno", ddTypes.aInteger)
             .Column("accountno", ddTypes.aInteger).ForeignKey("glaccount")
-            .Column("auditno", ddTypes.aInteger).ForeignKey("c_audit_trail")
+            .Column("auditno", ddTypes.aInteger).ForeignKey("c_audit_trail", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
             .Column("branchno", ddTypes.aInteger).ForeignKey("c_branches")
             .Column("createdate", ddTypes.aDateTime)
             .Column("credit", ddTypes.aDecimal).Precision(14, 2)

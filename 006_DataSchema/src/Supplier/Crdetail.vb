@@ -6,7 +6,7 @@ Public Class Crdetail
         With tbl
             .PrimaryKey("detailno", ddTypes.aInteger)
             .Column("allocationnote", ddTypes.aString).Length(60)
-            .Column("auditno", ddTypes.aInteger).ForeignKey("c_audit_trail")
+            .Column("auditno", ddTypes.aInteger).ForeignKey("c_audit_trail", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
             .Column("bdreftype", ddTypes.aString).Length(3)
             .Column("branchno", ddTypes.aInteger).ForeignKey("c_branches")
             .Column("clerkno", ddTypes.aInteger).ForeignKey("employees")
