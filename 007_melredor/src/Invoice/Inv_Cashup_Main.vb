@@ -24,6 +24,7 @@ Public Class Inv_Cashup_Main
         Me.asof = datum
         Me.tillno = tillno
         Me.branchno = branchno
+        Details.NewMaster()
     End Sub
 
 #Region " Summary "
@@ -58,6 +59,8 @@ Public Class Inv_Cashup_Main
             total += line.total
         Next
         Me.total = total
+        ' Process closes the till transactions up to the last audit number summarised here.
+        auditno_end = Summary.Select(Function(l) l.to_auditno.GetValueOrDefault).DefaultIfEmpty(0).Max()
         Dim ft As Decimal = 0
         Dim cb As Decimal = 0
         Dim ctls = GetTillCashups()
