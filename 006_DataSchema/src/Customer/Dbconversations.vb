@@ -16,8 +16,8 @@ Public Class Dbconversations
             .Column("typeno", ddTypes.aInteger).ForeignKey("dbconvtype")
             .Column("withwhom", ddTypes.aString).Length(50)
             .Column("pipeline_stage", ddTypes.aInteger).ForeignKey("dbsalespipeline")
-            .Column("time_begin", ddTypes.aDateTime)
-            .Column("time_end", ddTypes.aDateTime)
+            .Column("time_begin", ddTypes.aTime)
+            .Column("time_end", ddTypes.aTime)
             .Column("duration_minutes", ddTypes.aInteger)
             .Column("contactno", ddTypes.aInteger).ForeignKey("dbcontactdetail")
         End With

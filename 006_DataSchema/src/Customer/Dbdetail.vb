@@ -8,7 +8,7 @@ Public Class Dbdetail
             .Column("allocated", ddTypes.aString).Length(1)
             .Column("allocationnote", ddTypes.aString).Length(128)
             .Column("allocations", ddTypes.aDecimal).Precision(11, 2)
-            .Column("auditno", ddTypes.aInteger).ForeignKey("c_audit_trail")
+            .Column("auditno", ddTypes.aInteger).ForeignKey("c_audit_trail", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
             .Column("bdreftype", ddTypes.aString).Length(3)
             .Column("branchno", ddTypes.aInteger).ForeignKey("c_branches")
             .Column("clerkno", ddTypes.aInteger).ForeignKey("employees")

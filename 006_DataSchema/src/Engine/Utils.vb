@@ -12,7 +12,7 @@ Friend Module Utils
             Case GetType(Date) : Return ddTypes.aDateTime
             Case GetType(Boolean) : Return ddTypes.aBoolean
             Case GetType(Byte()) : Return ddTypes.aByte
-            Case GetType(TimeSpan) : Return ddTypes.aDateTime
+            Case GetType(TimeSpan) : Return ddTypes.aTime
         End Select
         Return ddTypes.aString
     End Function

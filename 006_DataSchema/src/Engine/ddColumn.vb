@@ -63,6 +63,8 @@ Public Class ddColumn
                 Return "DATE"
             Case ddTypes.aDateTime
                 Return "TIMESTAMP"
+            Case ddTypes.aTime
+                Return "TIME"
             Case ddTypes.aText
                 Return "BLOB SUB_TYPE 1"
             Case ddTypes.aByte

@@ -16,6 +16,8 @@ Public Enum ddTypes
     aMoneyDetail
     aDate
     aDateTime
+    ''' <summary>TIME (a time of day, read as TimeSpan).</summary>
+    aTime
     ''' <summary>Text blob.</summary>
     aText
     ''' <summary>Binary blob.</summary>

@@ -15,7 +15,7 @@ Public Class Inv_Invoice
             .Column("amount_voucher", ddTypes.aDecimal).Precision(12, 2)
             .Column("amount_other", ddTypes.aDecimal).Precision(12, 2)
             .Column("amount_3rdparty_finance", ddTypes.aDecimal).Precision(12, 2)
-            .Column("auditno", ddTypes.aInteger).ForeignKey("c_audit_trail")
+            .Column("auditno", ddTypes.aInteger).ForeignKey("c_audit_trail", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
             .Column("bankbranchno", ddTypes.aString).Length(15)
             .Column("branchno", ddTypes.aInteger).ForeignKey("c_branches")
             .Column("change", ddTypes.aDecimal).Precision(12, 2)

@@ -5,7 +5,7 @@ Public Class Stdetail
         Dim tbl As New ddTable("stdetail")
         With tbl
             .PrimaryKey("detailno", ddTypes.aInteger)
-            .Column("auditno", ddTypes.aInteger).ForeignKey("c_audit_trail")
+            .Column("auditno", ddTypes.aInteger).ForeignKey("c_audit_trail", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
             .Column("branchno", ddTypes.aInteger).ForeignKey("c_branches")
             .Column("costprice", ddTypes.aDecimal).Precision(18, 4)
             .Column("credit", ddTypes.aDecimal).Precision(18, 4)

@@ -1084,14 +1084,14 @@ Public Class Dbconversations
 				' Nothing here is TimeSpan.Zero, so a missing or null time becomes 00:00.
 				Me._time_begin = Nothing
 			Else
-				Me._time_begin = If(TypeOf val Is Date, CDate(val).TimeOfDay, CType(val, TimeSpan))
+				Me._time_begin = CType(val, TimeSpan)
 			End If
 		End If
 		If dict.TryGetValue("time_end", val) Then
 			If val Is DBNull.Value OrElse val Is Nothing Then
 				Me._time_end = Nothing
 			Else
-				Me._time_end = If(TypeOf val Is Date, CDate(val).TimeOfDay, CType(val, TimeSpan))
+				Me._time_end = CType(val, TimeSpan)
 			End If
 		End If
 		If dict.TryGetValue("duration_minutes", val) Then
@@ -1128,9 +1128,8 @@ Public Class Dbconversations
 		dict("typeno") = Me._typeno
 		dict("withwhom") = Me._withwhom
 		dict("pipeline_stage") = Me._pipeline_stageno
-		' The columns are timestamps, read back as their time of day: the time goes in on day one.
-		dict("time_begin") = Date.MinValue.Add(Me._time_begin)
-		dict("time_end") = Date.MinValue.Add(Me._time_end)
+		dict("time_begin") = Me._time_begin
+		dict("time_end") = Me._time_end
 		dict("duration_minutes") = Me._duration_minutes
 		dict("contactno") = Me._contactno
 		Return dict
