@@ -73,4 +73,18 @@ Public Class DatabaseTests
         Assert.Null(_t.Db().getSQLvalue("SELECT cvalue FROM c_config WHERE ckey = 'invoice.report.cash.copies'"))
     End Sub
 
+    <Fact>
+    Public Sub PostDateMustLieWithinTheLedgerLimits()
+        Dim cfg = _t.App.siConfig
+        cfg.GL_NotPost_Before = New Date(2024, 3, 31)
+        Try
+            Assert.Equal(New Date(2024, 3, 31), cfg.GL_NotPost_Before)
+            Assert.Null(cfg.isValidPostDate(New Date(2024, 3, 31, 10, 0, 0)))
+            Assert.StartsWith("Not allowed to post before this date", cfg.isValidPostDate(New Date(2024, 3, 30)))
+            Assert.StartsWith("Not allowed to post after this date", cfg.isValidPostDate(New Date(2050, 1, 2)))
+        Finally
+            cfg.GL_NotPost_Before = New Date(2001, 1, 1)
+        End Try
+    End Sub
+
 End Class

@@ -78,4 +78,35 @@ Public Class ArchiveFormTests
             Assert.False(win.Form.IsDisposed)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A JSV stand-in answers /serverinfo on the backend's port: run under flock /tmp/server.lock.
+    ''' </summary>
+    <Fact>
+    Public Sub Shown_ListsTheBackendsDatabases_AndAMissingFileIsRefused()
+        Dim missing = W.Path.Replace(".fdb4", "_missing.fdb4")
+        Using http As New Net.HttpListener
+            http.Prefixes.Add("http://localhost:55503/")
+            http.Start()
+            Dim serve = Threading.Tasks.Task.Run(Sub()
+                                                     Dim ctx = http.GetContext()
+                                                     Dim info As New ServerInfo
+                                                     info.databases.Add(New ServerDatabase("gone", "Gone", missing))
+                                                     Dim b = Text.Encoding.UTF8.GetBytes(ServiceStack.Text.TypeSerializer.SerializeToString(info))
+                                                     ctx.Response.OutputStream.Write(b, 0, b.Length)
+                                                     ctx.Response.Close()
+                                                 End Sub)
+            Using win As New ArchiverWindow
+                win.Click("ArchiveForm_Shown")
+                serve.Wait()
+                Dim combo = win.Control(Of ComboBox)("ComboBox1")
+                Assert.Equal(missing, Assert.IsType(Of ServerDatabase)(Assert.Single(combo.Items)).DatabasePath)
+                Assert.Empty(win.Boxes)
+                combo.SelectedIndex = 0
+                win.Click("bArchive_Click")
+                Assert.StartsWith("Database File Does Not Exist", win.Boxes.Last)
+                Assert.Equal("", win.Control(Of Label)("lStatus").Text)
+            End Using
+        End Using
+    End Sub
 End Class

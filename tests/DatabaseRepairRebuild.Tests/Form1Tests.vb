@@ -136,4 +136,32 @@ Public Class Form1Tests
         End Using
         Assert.Equal(1, CInt(TestDatabase.Scalar(_db.Path, "SELECT COUNT(*) FROM rdb$database")))
     End Sub
+
+    ''' <summary>
+    ''' A JSV stand-in answers /database on the backend's port: run under flock /tmp/server.lock.
+    ''' </summary>
+    <Fact>
+    Public Sub Shown_FillsTheListFromTheBackend()
+        Using http As New Net.HttpListener
+            http.Prefixes.Add("http://localhost:55503/")
+            http.Start()
+            Dim serve = Threading.Tasks.Task.Run(Sub()
+                                                     Dim ctx = http.GetContext()
+                                                     Dim b = Text.Encoding.UTF8.GetBytes(ServiceStack.Text.TypeSerializer.SerializeToString(New List(Of ServerDatabase) From {New ServerDatabase("shop", "Shop", _db.Path)}))
+                                                     ctx.Response.OutputStream.Write(b, 0, b.Length)
+                                                     ctx.Response.Close()
+                                                 End Sub)
+            Using t As New RepairTool
+                Dim combo = t.Control(Of ComboBox)("ComboBox1")
+                t.Click("Form1_Shown")
+                Dim until = Now.AddSeconds(30)
+                Do Until combo.Enabled OrElse Now > until
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                Loop
+                Assert.True(combo.Enabled)
+                Assert.Equal(_db.Path, Assert.IsType(Of ServerDatabase)(Assert.Single(combo.Items)).DatabasePath)
+            End Using
+        End Using
+    End Sub
 End Class

@@ -134,4 +134,22 @@ public class ValvaNixBackupClientTests : IDisposable
         Assert.Equal(ValvaNixBackupClient.States.Failed, c.CurrentStatus.State);
         Assert.Empty(server.Uploads());
     }
+
+    [Fact]
+    public void HumanizeBytes_UsesBKbAndMbAsLargestUnit()
+    {
+        System.Globalization.CultureInfo saved = System.Threading.Thread.CurrentThread.CurrentCulture;
+        System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.InvariantCulture;
+        try
+        {
+            ValvaNixBackupClient c = Client();
+            Assert.Equal("1,023.00 b", c.HumanizeBytes(1023));
+            Assert.Equal("1.50 Kb", c.HumanizeBytes(1536));
+            Assert.Equal("5,120.00 Mb", c.HumanizeBytes(5L << 30));
+        }
+        finally
+        {
+            System.Threading.Thread.CurrentThread.CurrentCulture = saved;
+        }
+    }
 }
