@@ -8,6 +8,8 @@
 //     bulksms.com          POST /v1/messages [{"to","body"}], GET /v1/profile (Basic auth)
 //     FoneWorx             POST /sendsms form username,password,number,message
 // - supplier feeds: GET /files/<name> sends <folder>/<name>; when BearerToken is set the request must carry it.
+//   The Axiz proxy, POST /axiz-proxy/axiz-proxy.php {"password"}, answers {result, URL} with the /files/ URL of
+//   AxizFile when the password is AxizPassword, else result false.
 // - shops and stock services (one file each): Shopify under /shopify/, Dear Inventory under /dear/, Lightspeed
 //   Retail under /lightspeed/, TransactionJunction card payments under /tjpos/v1/, the online SMTP proxy under
 //   /api/v1/smtp/proxy/.
@@ -40,6 +42,7 @@ namespace IntegrationServers
         public readonly string Url;
         public string Folder;
         public string BearerToken;
+        public string AxizPassword, AxizFile;
         public string SmsUser = "smsuser", SmsPassword = "smspass", SmsApiId = "77", SmsApiKey = "apikey123";
         public int Credits = 100;
         public readonly List<SmsMessage> Messages = new List<SmsMessage>();
@@ -103,6 +106,9 @@ namespace IntegrationServers
                 byte[] body;
                 using (var ms = new MemoryStream()) { req.InputStream.CopyTo(ms); body = ms.ToArray(); }
                 if (path.StartsWith("/files/")) Files(c, path.Substring(7));
+                else if (path == "/axiz-proxy/axiz-proxy.php")
+                    Reply(c, 200, "application/json", AxizPassword != null && JsonStrings(Json(body), "password").FirstOrDefault() == AxizPassword
+                        ? "{\"result\":true,\"URL\":\"" + Url + "files/" + AxizFile + "\"}" : "{\"result\":false,\"URL\":null}");
                 else if (path.StartsWith("/api/v1/smtp/proxy/")) SmtpProxy(c, path.Substring(19), body);
                 else if (path == "/") Reply(c, 200, "text/plain", "brisaVex hub");
                 else if (path.StartsWith("/api/v1/") || path == "/api/v1") HubRequest(c, path.Substring(Math.Min(path.Length, 8)), body);

@@ -4,6 +4,8 @@
 // It keeps products and orders in memory as JSON objects and serves:
 //   GET  settings/general, settings/tax/<id>          (PricesIncludeTax gives woocommerce_prices_include_tax)
 //   GET  products[?sku=], products/<id>               PUT products/<id>      POST products/batch {"update":[...]}
+//   POST products (a new id)                          DELETE products/<id>
+//   GET, POST products/categories                     (in Categories; a new id)
 //   GET  orders                                       PUT orders/<id>
 //   GET, POST wp/v2/location    PUT wp/v2/location/<id>   (the stock location plugin's terms, in Locations)
 // A PUT or batch update merges the sent fields into the stored object.
@@ -23,6 +25,7 @@ namespace IntegrationServers
         public readonly List<JObject> Orders = new List<JObject>();
         public string Username = "shopadmin", ApplicationPassword = "abcd efgh ijkl";
         public readonly List<JObject> Locations = new List<JObject>();
+        public readonly List<JObject> Categories = new List<JObject>();
 
         public WooCommerceShop(string folder) : base(folder) { }
 
@@ -56,6 +59,9 @@ namespace IntegrationServers
                     return l.ToString();
                 }
                 if (path.StartsWith("wp-json/wp/v2/location/") && method == "PUT") return Merge(Locations, JObject.Parse(body)).ToString();
+                if (path == "products/categories" && method == "GET") return new JArray(Categories).ToString();
+                if (path == "products/categories" && method == "POST") return Add(Categories, JObject.Parse(body)).ToString();
+                if (path == "products" && method == "POST") return Add(Products, JObject.Parse(body)).ToString();
                 if (path == "settings/general") return "[]";
                 if (path == "settings/tax/woocommerce_prices_include_tax") return new JObject { ["id"] = parts[2], ["value"] = PricesIncludeTax ? "yes" : "no" }.ToString();
                 if (parts[0] == "products" && parts.Length == 1 && method == "GET")
@@ -70,6 +76,7 @@ namespace IntegrationServers
                 {
                     var p = Products.FirstOrDefault(x => (string)x["id"] == parts[1]);
                     if (p == null) { status = 404; return Error("woocommerce_rest_product_invalid_id", "Invalid ID.", 404); }
+                    if (method == "DELETE") { Products.Remove(p); return p.ToString(); }
                     return (method == "PUT" ? Merge(Products, JObject.Parse(body)) : p).ToString();
                 }
                 if (parts[0] == "orders" && parts.Length == 1) return new JArray(Orders).ToString();
@@ -77,6 +84,13 @@ namespace IntegrationServers
             }
             status = 404;
             return Error("rest_no_route", "No route was found matching the URL and request method.", 404);
+        }
+
+        private static JObject Add(List<JObject> store, JObject sent)
+        {
+            sent["id"] = store.Count == 0 ? 1 : store.Max(x => (int)x["id"]) + 1;
+            store.Add(sent);
+            return sent;
         }
 
         private static JObject Merge(List<JObject> store, JObject sent)

@@ -1,9 +1,9 @@
 Imports Xunit
 
 ''' <summary>
-''' Jobs that save stock items or read the stock turnover query: the brisaVex stock-level publish and full
+''' Jobs that save stock items or read the stock turnover query: the brisaVex stock-level publish, full and orders
 ''' sync, the DunlopZone day export, a scheduled supplier price-list feed and the WooCommerce shop sync
-''' (stock and price push, order import, stock locations; through the HTTPS shop stand-in).
+''' (stock and price push, order import, stock locations, product export; through the HTTPS shop stand-in).
 ''' </summary>
 Public Class StockJobTests
     Implements IClassFixture(Of TestDatabase)
@@ -76,6 +76,39 @@ Public Class StockJobTests
         Assert.Contains("<code>BV-PL</code>", Text.Encoding.UTF8.GetString(_db.Server.Hub("pricelist")))
         Assert.Contains("DELETE /api/v1/customer/999", _db.Server.Requests)
         Assert.True(_db.NewContext.Config.getConfigDatetime("brisavex.autosync.lastsync", False) > Date.Today)
+    End Sub
+
+    <Fact>
+    Public Sub BrisaVexSync_OrdersMode_ImportsTheHubsOrderOnce()
+        Dim ddx = _db.NewContext
+        ddx.Config.setConfig("brisavex.autosync", "True")
+        ddx.Config.setConfig("brisavex.autosync.type", "orders")
+        ddx.Config.setConfig("brisavex.publish.apikey", "hubkey")
+        _db.Server.HubApiKeys.Add("hubkey")
+        brisaVex.brisaVexClient.SILINKURL = _db.ServerUrl
+        Dim c As New Customer.Dbmaster
+        c.Init(ddx)
+        c.name = "Order Buyer" : c.genDbCode()
+        ddx.Save(c)
+        Dim st As New Stock.Stmaster
+        st.Init(ddx)
+        st.stcode = "BVO-1" : st.barcode = "BVO-1" : st.description1 = "Ordered item" : st.supplierstno = "BVO-1"
+        st.setSupplier(NewSupplier(ddx, "HUBSUP"))
+        st.setGroup(Stock.Stgroups.forName(ddx, "Hub"))
+        ddx.Save(st)
+        st.Maintenance()
+        For Each kv In {"order=<orders><order href=""7"">" & c.custno & "-R77</order></orders>", "po2po=<orders/>",
+                        "order/7=<order><items><item><itemcode>BVO-1</itemcode><quantity>2</quantity></item></items><orderno>R77</orderno></order>"}
+            _db.Server.Hub(kv.Substring(0, kv.IndexOf("="c))) = Text.Encoding.UTF8.GetBytes(kv.Substring(kv.IndexOf("="c) + 1))
+        Next
+
+        Dim task As IScheduledTask = New brisaVex.brisaVexSyncScheduledTask
+        task.Run(ddx)
+        task.Run(ddx)
+
+        Dim so = _db.NewContext.getSQLvalues("select o.customerno, d.quantity from qu_sales_order o join qu_sales_order_detail d on d.salesorderno = o.salesorderno where o.customer_orderno = 'R77'", Nothing).Single()
+        Assert.Equal(c.custno, CInt(so("customerno")))
+        Assert.Equal(2D, CDec(so("quantity")))
     End Sub
 
     <Fact>
@@ -164,6 +197,43 @@ Public Class StockJobTests
             Assert.Contains(shop.Requests, Function(r) r.StartsWith("POST /wp-json/wc/v3/products/batch"))
         End Using
         Assert.True(Woocommerce.SiteSync.GetShopSettings(_db.NewContext.Load(Of App.Core_Link_Main)(link.linkmainno)).LastSync > Date.Today)
+    End Sub
+
+    <Fact>
+    Public Sub WooCommerceSync_ExportProducts_CreatesCategoryAndProduct_CleanupDeletesTheDroppedOne()
+        Dim ddx = _db.NewContext
+        ddx.runSQL("INSERT INTO STMASTER (STCODE, DESCRIPTION1, ISACTIVE, IS_WEB, STOCK_AVAILABLE, GROUPNO) VALUES ('WX-1', 'Export item', 1, 1, 4, @g)", New With {.g = Stock.Stgroups.forName(ddx, "Web Export").groupno})
+        ddx.runSQL("INSERT INTO STMASTER (STCODE, DESCRIPTION1, ISACTIVE, IS_WEB) VALUES ('WX-OLD', 'Dropped item', 1, 0)")
+        Dim stockno = CInt(ddx.getSQLvalue("SELECT STOCKNO FROM STMASTER WHERE STCODE = 'WX-1'"))
+        ddx.runSQL("INSERT INTO STOCK_UNIT_PRICE (STOCKNO, UNIT_NAME, PR10_EXC, PR10_INC) VALUES (@s, 'Each', 100, 115)", New With {.s = stockno})
+        ddx.runSQL("UPDATE STMASTER SET MAIN_UNITNO = (SELECT MAX(PRICENO) FROM STOCK_UNIT_PRICE) WHERE STOCKNO = @s", New With {.s = stockno})
+        Using shop As New IntegrationServers.WooCommerceShop(_db.Folder)
+            shop.Products.Add(Newtonsoft.Json.Linq.JObject.Parse("{""id"":50,""sku"":""WX-OLD"",""type"":""simple""}"))
+            Dim woo As New Woocommerce.Settings
+            woo.Init()
+            woo.ShopURL = shop.ShopURL : woo.consumer_key = shop.ConsumerKey : woo.consumer_secret = shop.ConsumerSecret
+            woo.ShippingItemStockNo = stockno : woo.DiscountItemStockNo = stockno
+            woo.UpdateStockLevelsBySKU = False : woo.UpdatePrices = False : woo.ImportOrders = False : woo.UpdateOrders = False
+            woo.ExportProducts = True : woo.Cleanup = True
+            Dim link = App.Core_Link_Main.ByNameAndTag(ddx, "wooshop", App.Core_Link_Main.Tag_WooCommerce)
+            Woocommerce.SiteSync.SaveShopSettings(link, woo, ddx)
+            ' The product of an item taken off the web by an earlier export.
+            Dim stale = link.GetLinkLookup(ddx, App.Core_Link_Entitytype.StockItem).GetOrCreateLinkByLocalID(ddx, CStr(ddx.getSQLvalue("SELECT STOCKNO FROM STMASTER WHERE STCODE = 'WX-OLD'")))
+            stale.remote_id = "50"
+            ddx.Save(stale)
+            Net.ServicePointManager.ServerCertificateValidationCallback = Function(snd, cert, chain, errs) cert.GetCertHashString() = shop.Certificate.GetCertHashString()
+
+            Dim all As New Woocommerce.SyncAll
+            all.Run(ddx)
+
+            Assert.Empty(all.Exceptions)
+            Dim product = shop.Products.Single(Function(p) CStr(p("sku")) = "WX-1")
+            Assert.Equal("Web Export", CStr(shop.Categories.Single()("name")))
+            Assert.Equal(CInt(shop.Categories.Single()("id")), CInt(product("categories")(0)("id")))
+            Assert.Equal(115D, CDec(product("regular_price")))
+            Assert.Equal(4, CInt(product("stock_quantity")))
+            Assert.DoesNotContain(shop.Products, Function(p) CInt(p("id")) = 50)
+        End Using
     End Sub
 
     <Fact>

@@ -69,6 +69,11 @@ Public Class AxizPricelistImportWS_RequestNewFromProxy
 
     Public Property SharedData As PricelistImportWSBase
 
+    ''' <summary>
+    ''' The proxy that answers with the URL of the current price list.
+    ''' </summary>
+    Public Shared Property ProxyURL As String = "http://s1.vendorhost.example/axiz-proxy/axiz-proxy.php"
+
     Public Overrides ReadOnly Property TaskName As String
         Get
             Return "Request New Pricelist"
@@ -84,7 +89,7 @@ Public Class AxizPricelistImportWS_RequestNewFromProxy
             client.Proxy = Nothing
             client.Headers("User-Agent") = "vendorhost.example"
             client.Headers("x-apikey") = "YOUR_API_KEY"
-            Dim respJson As String = client.UploadString(New Uri("http://s1.vendorhost.example/axiz-proxy/axiz-proxy.php"), "POST", reqJson)
+            Dim respJson As String = client.UploadString(New Uri(ProxyURL), "POST", reqJson)
             Dim resp As Response = AppCore.DataTransfer.DeSerializeJson(Of Response)(respJson)
             SharedData.PricelistURL = resp.URL
         End Using
