@@ -122,7 +122,7 @@ Public Class UtilClasses2
         ' The seed holds one empty combination. With no lists the result is one empty combination,
         ' and any empty list gives no combinations. For example, {1,2} and {a} give {1,a} and
         ' {2,a}.
-        Return inputs.Aggregate(New T()() {New T() {}}, Function(soFar, input) From prevProductItem In soFar From item In input Select prevProductItem.Concat({item}))
+        Return inputs.Aggregate(Of IEnumerable(Of IEnumerable(Of T)))(New T()() {New T() {}}, Function(soFar, input) From prevProductItem In soFar From item In input Select prevProductItem.Concat({item}))
     End Function
 
 

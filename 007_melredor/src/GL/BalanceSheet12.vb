@@ -213,7 +213,7 @@ Public Class BalanceSheet12
         sf.Name = sectionName
         sf.HeadingsFromStartDate_MonthYear(Me.DateZero)
         For i = 0 To Me.NPeriods
-            sf.Amounts(i) = totalfunc(Me.Data(i))
+            If totalfunc IsNot Nothing Then sf.Amounts(i) = totalfunc(Me.Data(i))
             sf.EndDates(i) = Me.Data(i).DateEnd
         Next
         'add everything to this statement entry
