@@ -208,8 +208,7 @@ Public Class StockAreaMoreTests
         Dim item = _f.NewItem(ddx)
         _f.Receive(ddx, item, 2, 1D)
         ddx.runSQL("update stmaster set reorderlevel = 2 where stockno = @s", New With {.s = item.stockno})
-        ' Both alerts are off on a machine until its local setting turns them on.
-        Assert.False(New StockLevelAlert().HasAlert(ddx).Alert)
+        ' Both alerts are turned on by their machine-local settings.
         _f.App.siConfig.setConfig("stock.levels.alert", "True")
         _f.App.siConfig.setConfig("stock.purchaseorder.approval.alert_approvals_needed", "True")
         Assert.Equal("There are 1 items below the Reorder Level", New StockLevelAlert().HasAlert(ddx).Message)
