@@ -156,11 +156,11 @@ Public Class CustomerAreaMoreTests
         Assert.Equal(New Date(2016, 5, 31), cf.DatePrevious)
         Assert.Equal(-400D, cf.NetChange.Amount_3)
 
-        Dim inc As New IncomeStatement(New Date(2016, 6, 1), New Date(2016, 6, 30), oddx:=ddx)
+        Dim inc As New IncomeStatement(New Date(2016, 5, 1), New Date(2016, 6, 30), oddx:=ddx)
         Dim bs As New BalanceSheet(New Date(2016, 6, 30), Nothing, oddx:=ddx, IncomeStatementBegin:=New Date(2016, 1, 1))
         Dim m As New AccountingMeasures2(inc, bs)
-        Assert.Equal(-400D, inc.NettProfitAfterTax)
-        Assert.NotNull(m)
+        Assert.Equal(600D, inc.NettProfitAfterTax)
+        Assert.Equal(1000D, m.Revenue())
     End Sub
 
     <Fact>
@@ -270,5 +270,49 @@ Public Class CustomerAreaMoreTests
         Finally
             W.App.siConfig.setConfig("employee.timeclock.auto_clockout.enabled", "False")
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub LoyaltyPoints_ConvertAtTheCardRate_AndCustomPointsAddToTheCustomer()
+        Dim ddx = W.NewContext
+        Dim card As New Db_Loyaltycard_Type With {.points_per_rand = 10}
+        Assert.Equal(15D, card.PointsToValue(150))
+        Assert.Equal(150D, card.ValueToPoints(15))
+        Assert.Equal(7D, New Db_Loyaltycard_Type With {.points_per_rand = 0}.PointsToValue(7))
+        Dim c = W.NewCustomer(ddx, "Points Customer")
+        Db_Loyaltycard_Type.AddCustomPoints(c, 40.7D)
+        Db_Loyaltycard_Type.AddCustomPoints(c, 2)
+        Assert.Equal(42D, W.NewContext.Load(Of Dbmaster)(c.custno).loyaltycard_points)
+    End Sub
+
+    <Fact>
+    Public Sub CustomerGrowth_SlopeAndAveragesOfTheMonthlySales()
+        Dim ddx = W.NewContext
+        Dim c = W.NewCustomer(ddx, "Growing Customer")
+        c.aktief = True
+        c.creditlimit = 5000
+        ddx.Save(c)
+        Dim st = W.NewStockItem(ddx, "GROW1", 115)
+        Dim first = New Date(Date.Today.Year, Date.Today.Month, 1)
+        For m = 1 To 3
+            Dim inv As New Invoice.Inv_Invoice
+            inv.Init(ddx)
+            inv.setCust(ddx.Load(Of Dbmaster)(c.custno))
+            inv.invoicetype = "A"
+            Dim l = inv.addLine(st.stockno, Nothing)
+            l.unitprice_inc = 115
+            l.quantity = 4 - m
+            inv.Calc()
+            inv.Process(ddx)
+            ddx.runSQL("update inv_invoice set invoicedate=@d where invoiceno=@i", New With {.d = first.AddMonths(-m), .i = inv.invoiceno})
+        Next
+        Dim calc As New CustomerGrowthCalculator
+        calc.RunAsyncAndWait(ddx)
+        Dim r = calc.ResultValues.Single(Function(x) x.customerno = c.custno)
+        ' 100, 200 and 300 in the last three months, nothing before.
+        Assert.Equal(100D, r.growth_3m)
+        Assert.Equal(200D, r.avg_3m)
+        Assert.Equal(100D, r.avg_6m)
+        Assert.Equal(50D, r.avg_12m)
     End Sub
 End Class
