@@ -315,4 +315,30 @@ Public Class CustomerAreaMoreTests
         Assert.Equal(100D, r.avg_6m)
         Assert.Equal(50D, r.avg_12m)
     End Sub
+
+    <Fact>
+    Public Sub TillNumbers_MachineTillIsMadeOnce_EmployeeLinkWins_LastInvoicePerTill()
+        Dim ddx = W.NewContext
+        For Each m In {901, 904, 905}
+            ddx.runSQL("INSERT INTO C_COMPUTERCLIENTS (machineno, computername) VALUES (@m, 'PC')", New With {m})
+        Next
+        Dim made = Invoice.Inv_Tillno.GetTillNo(ddx, 901, 902)
+        Assert.Equal(made, Invoice.Inv_Tillno.GetTillNo(ddx, 901, 902))
+        Dim other = Invoice.Inv_Tillno.GetTillNo(ddx, 905, 906)
+        Assert.NotEqual(made, other)
+        Dim emp = Employees.forCode(ddx, "tillemp", "Tim").empno
+        ddx.Save(New Invoice.Inv_Till_Employee With {.tillno = other, .employeeno = emp})
+        Assert.Equal(other, Invoice.Inv_Tillno.GetTillNo(ddx, 904, emp))
+
+        Dim st = W.NewStockItem(ddx, "TILL1", 10)
+        Dim inv As New Invoice.Inv_Invoice
+        inv.Init(ddx)
+        inv.tillno = made
+        inv.addLine(st.stockno, Nothing).unitprice_inc = 10
+        inv.Calc()
+        inv.amount_cash = inv.due
+        inv.Calc()
+        inv.Process(ddx)
+        Assert.Equal(inv.invoiceno, ddx.Load(Of Invoice.Inv_Tillno)(made).LastInvoiceNo)
+    End Sub
 End Class
