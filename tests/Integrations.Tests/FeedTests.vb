@@ -100,6 +100,15 @@ Public Class FeedTests
     End Sub
 
     <Fact>
+    Public Sub ScoopFeed_WithoutRetailPrice_NewItemIsPricedOnTheGroupMarkupOverTheDealerPrice()
+        Dim rows = RunFeed("scoop", AddressOf ScoopPricelistImportWS.GetScheduleData, "scoop.xml",
+            "<pricelist><entry><SKU>SC-2</SKU><Description>Switch</Description><DealerPrice>300</DealerPrice><RetailPrice>449</RetailPrice><TotalStock>5</TotalStock></entry></pricelist>", {"userrp=False"})
+        ' The group's 10% minimum markup on the 300 list cost, ex and inc 15% VAT.
+        Dim u = _db.NewContext.getSQLvalues("select u.pr1_exc, u.pr1_inc from stmaster s join stock_unit_price u on u.priceno = s.main_unitno where s.stockno = @s", New With {.s = rows("SC-2")("stockno")})(0)
+        Assert.Equal({330D, 379.5D}, {CDec(u("pr1_exc")), CDec(u("pr1_inc"))})
+    End Sub
+
+    <Fact>
     Public Sub AxizFeed_AsksTheProxyWithTheConfiguredPassword_ReadsTheSpreadsheet()
         Using p As New OfficeOpenXml.ExcelPackage(New IO.FileInfo(IO.Path.Combine(_db.Folder, "axiz.xlsx")))
             p.Workbook.Worksheets.Add("Items").Cells(1, 1).LoadFromArrays({
