@@ -298,9 +298,12 @@ Public Class ddSync
     End Sub
 
     Private Sub CreateDomains()
-        If Not ObjectExists("SELECT COUNT(*) FROM RDB$FIELDS WHERE RDB$FIELD_NAME = @n", "MONEYDETAIL_D") Then
-            __ExecuteSQLNoTransaction("CREATE DOMAIN MONEYDETAIL_D AS NUMERIC(15,4)")
-        End If
+        ' MONEY_D and BOOLEAN_D are named in the project's own SQL casts.
+        For Each d In {"MONEYDETAIL_D AS NUMERIC(15,4)", "MONEY_D AS NUMERIC(12,2)", "BOOLEAN_D AS SMALLINT"}
+            If Not ObjectExists("SELECT COUNT(*) FROM RDB$FIELDS WHERE RDB$FIELD_NAME = @n", d.Split(" "c)(0)) Then
+                __ExecuteSQLNoTransaction("CREATE DOMAIN " & d)
+            End If
+        Next
     End Sub
 
     ''' <summary>

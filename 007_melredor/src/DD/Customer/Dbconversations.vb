@@ -1234,17 +1234,18 @@ Public Class Dbconversations
 				' 00:00 and cannot be told apart from midnight.
 				Me._time_begin = Nothing
 			Else
-				' The column is read as a DateTime and only its time of day is kept. A stored
-				' 14:30:00 becomes a TimeSpan of 14 hours 30 minutes, and the date part is
-				' dropped.
-				Me._time_begin = CType(reader.GetDateTime(i), Date).TimeOfDay
+				' A TIME column reads as a TimeSpan; a date and time keeps only its time of day.
+				' A stored 14:30:00 becomes a TimeSpan of 14 hours 30 minutes.
+				Dim v = reader.GetValue(i)
+				Me._time_begin = If(TypeOf v Is Date, CDate(v).TimeOfDay, CType(v, TimeSpan))
 			End If
 		End If
 		If colidx.TryGetValue("time_end", i) Then
 			If reader.IsDBNull(i) Then
 				Me._time_end = Nothing
 			Else
-				Me._time_end = CType(reader.GetDateTime(i), Date).TimeOfDay
+				Dim v = reader.GetValue(i)
+				Me._time_end = If(TypeOf v Is Date, CDate(v).TimeOfDay, CType(v, TimeSpan))
 			End If
 		End If
 		If colidx.TryGetValue("duration_minutes", i) Then
