@@ -16,7 +16,7 @@ Public Class ServerFixture
 
     Public Const Url As String = "http://127.0.0.1:55503"
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "betest_" & Guid.NewGuid.ToString("N"))
-    Public ReadOnly Server As New Backend
+    Public ReadOnly Server As New Global.BackendService.Backend
     Private ReadOnly _outside As New List(Of OutsideServers.HttpServer)
     Private _smtp As OutsideServers.SmtpServer
     Public Cloud As CloudBackupServer.BackupServer

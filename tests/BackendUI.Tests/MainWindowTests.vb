@@ -1,8 +1,10 @@
+Imports System.IO
 Imports System.Reflection
 Imports System.Threading
 Imports BackendService
 Imports BackendServiceClient
 Imports BackendUI
+Imports FirebirdSql.Data.FirebirdClient
 Imports Xunit
 
 ''' <summary>
@@ -11,15 +13,25 @@ Imports Xunit
 ''' </summary>
 <Collection("server")>
 Public Class MainWindowTests
+    Implements IDisposable
     Private ReadOnly _f As ServerFixture
+    Private ReadOnly _ends As New List(Of ServerTaskProgress)
+    Private ReadOnly _onStatus As BackendCore.TaskStatusEventHandler = Sub(ts)
+                                                                          If ts.complete OrElse ts.failure Then SyncLock _ends : _ends.Add(ts) : End SyncLock
+                                                                      End Sub
 
     Public Sub New(f As ServerFixture)
         _f = f
+        AddHandler _f.Server._backend.TaskStatus, _onStatus
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        RemoveHandler _f.Server._backend.TaskStatus, _onStatus
     End Sub
 
     <Fact>
     Public Sub Window_FillsItsDatabasesLicenceAndSettingsFromTheServer()
-        Dim db = Register("shown")
+        Dim db = _f.Register("shown")
         Try
             WithWindow(Sub(f)
                            Assert.Equal({"shown"}, Rows(f).Select(Function(d) d.DatabaseName).ToArray())
@@ -38,20 +50,15 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub DatabaseMenu_SweepRunsOnTheServerAndItsRowShowsTheEnd()
-        Dim db = Register("swept")
-        Dim reports As New Concurrent.ConcurrentQueue(Of ServerTaskProgress)
-        Dim h As BackendCore.TaskStatusEventHandler = Sub(ts) reports.Enqueue(ts)
-        AddHandler _f.Server._backend.TaskStatus, h
+        Dim db = _f.Register("swept")
         Try
             WithWindow(Sub(f)
-                           Dim grid = Find(Of DataGridView)(f, "DataGridView1")
-                           grid.CurrentCell = grid.Rows(0).Cells(0)
-                           DirectCast(Member(f, "DatabaseMaintenanceSweepToolStripMenuItem"), ToolStripMenuItem).PerformClick()
-                           WaitFor(Function() reports.Any(Function(r) r.complete AndAlso r.database IsNot Nothing AndAlso r.database.ID = db.ID AndAlso r.taskname.Contains("Sweep")))
+                           SelectFirstRow(f)
+                           Click(f, "DatabaseMaintenanceSweepToolStripMenuItem")
+                           Assert.True(Ended("Database Sweep And Index Selectivity Update").complete)
                            WaitFor(Function() Rows(f).Single().Status = "Database Sweep And Index Selectivity Update: Done")
                        End Sub)
         Finally
-            RemoveHandler _f.Server._backend.TaskStatus, h
             Unregister(db)
         End Try
     End Sub
@@ -62,17 +69,7 @@ Public Class MainWindowTests
         Try
             WithWindow(Sub(f)
                            ' The user picks the file in the attach button's file dialog.
-                           Using pick As New Windows.Forms.Timer() With {.Interval = 200}
-                               AddHandler pick.Tick, Sub()
-                                                         Dim dlg = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(w) w IsNot f AndAlso w.Visible AndAlso Descendants(w).Any(Function(c) c.Text = "Open"))
-                                                         If dlg Is Nothing Then Return
-                                                         pick.Stop()
-                                                         Descendants(dlg).OfType(Of ComboBox).Single(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = made.DatabasePath
-                                                         DirectCast(Descendants(dlg).First(Function(c) c.Text = "Open"), Button).PerformClick()
-                                                     End Sub
-                               pick.Start()
-                               Find(Of Button)(f, "btnAttachDatabase").PerformClick()
-                           End Using
+                           Click(f, "btnAttachDatabase", PickFile(made.DatabasePath))
                            Dim row = Rows(f).Single()
                            Assert.Equal("attached", row.DatabaseName)
                            Assert.Equal(made.DatabasePath, row.DatabasePath)
@@ -103,6 +100,118 @@ Public Class MainWindowTests
                    End Sub)
     End Sub
 
+    <Fact>
+    Public Sub DatabaseMenu_DetachTakesItOffTheServer()
+        Dim db = _f.Register("detached")
+        Try
+            WithWindow(Sub(f)
+                           SelectFirstRow(f)
+                           Click(f, "DetachDatabaseToolStripMenuItem", AddressOf Yes)
+                           Assert.Empty(Rows(f))
+                           Assert.Null(_f.Server._backend.DatabaseByID(db.ID))
+                       End Sub)
+        Finally
+            Unregister(db)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseMenu_PropertiesShowTheScheduleAndSaveTheDescription()
+        Dim db = _f.Register("props")
+        Try
+            WithWindow(Sub(f)
+                           SelectFirstRow(f)
+                           Click(f, "PropertiesToolStripMenuItem",
+                                 Sub(dlg)
+                                     Dim box = Find(Of TextBox)(dlg, "TextBox1")
+                                     box.Text = "Props Co"
+                                     box.DataBindings("Text").WriteValue()
+                                     DirectCast(Member(dlg, "bSave"), ToolStripItem).PerformClick()
+                                     Assert.NotEqual(0, Find(Of DataGridView)(dlg, "ScheduledTaskInfoDataGridView").RowCount)
+                                     dlg.Close()
+                                 End Sub)
+                           Assert.Equal("Props Co", _f.Server._backend.DatabaseByID(db.ID).Description)
+                           Assert.Equal("Props Co", Rows(f).Single().Description)
+                       End Sub)
+        Finally
+            Unregister(db)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BackupNowAndRestore_MakeTheFilesAndBringBackTheBackedUpState()
+        Dim db = _f.Register("kept")
+        ' The default backup folder: gbak writes there as the firebird user.
+        Dim folder = Directory.CreateDirectory(Path.Combine(_f.Folder, "backup")).FullName
+        Process.Start("chmod", "777 " & folder).WaitForExit()
+        Try
+            WithWindow(Sub(f)
+                           SelectFirstRow(f)
+                           ' (Without images the server opens a copy it makes in its temp folder, which the firebird
+                           ' user cannot open here while the server runs as root.)
+                           For Each item In {"BackupThisDatabaseWithDocumentsImagesToolStripMenuItem", "btnBackupAll"}
+                               Click(f, item)
+                               Dim r = Ended("Backup")
+                               Assert.True(r.complete, item & ": " & r.status)
+                           Next
+                           Dim full = Directory.GetFiles(folder, "kept_*.bkp.7z").First()
+
+                           Sql(db, "insert into c_config (ckey, cvalue) values ('test.after.backup', 'x')")
+                           FbConnection.ClearAllPools()
+                           ' The restore button finds the database by the backup's name.
+                           Click(f, "btnRestoreBackup", PickFile(full), AddressOf Yes)
+                           Dim restored = Ended("DatabaseRestoreTask")
+                           Assert.True(restored.complete, restored.status)
+                           Assert.Equal(0, CInt(Sql(db, "select count(*) from c_config where ckey = 'test.after.backup'")))
+                       End Sub)
+        Finally
+            Unregister(db)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseMenu_TasksRunOnTheirDatabase()
+        Dim db = _f.Register("menu")
+        ' A company's head office, as a new company gets it (the stock check works per branch).
+        Sql(db, "insert into c_branches (branchno, branch_name, warehouseno) values (1, 'Head Office', 1)")
+        Sql(db, "insert into c_config (ckey, cvalue) values ('branch.default', '1')")
+        Try
+            WithWindow(Sub(f)
+                           SelectFirstRow(f)
+                           For Each item In {"MakeSafeCopy:Safe Database Copy", "CheckStockLevels:Check Stock Level", "CloudBackupUpload:CloudBackupUploadTask",
+                                             "RecalcIndexes:DatabaseRebuildIndexesTask", "BrisaVex:brisaVexSync", "Prestashop:Prestashop"}
+                               Click(f, item.Split(":"c)(0) & "ToolStripMenuItem")
+                               Dim r = Ended(item.Split(":"c)(1))
+                               Assert.True(r.complete AndAlso r.database.ID = db.ID, r.taskname & ": " & r.status)
+                           Next
+                           Assert.Single(Directory.GetFiles(_f.Folder, "menu at *.FDB"))
+                       End Sub)
+        Finally
+            Unregister(db)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ToolsTab_ButtonsRunTheirTasksOnTheServer()
+        Dim db = _f.Register("tools")
+        Try
+            WithWindow(Sub(f)
+                           For Each b In {"btnDemoTask DemoTask", "bDemoFailure DemoFailureTask", "bDemoDBTaskFailure DemoDBFailureTask", "bScheduler MasterScheduleTask",
+                                          "bPrestashop Prestashop", "bRebuildIndexes DatabaseRebuildIndexesTask", "bGetExclusiveDatabaseUse DatabaseExclusiveUseTask", "btnDBUpgrade DatabaseUpgradeTask"}
+                               Click(f, b.Split(" "c)(0))
+                               Dim r = Ended(b.Split(" "c)(1))
+                               ' The demo failures fail on purpose; the window shows them in error windows.
+                               Assert.True(r.complete <> r.taskname.Contains("Failure"), r.taskname & ": " & r.status)
+                           Next
+                           Dim errors = Application.OpenForms.OfType(Of ErrorWindow).ToList()
+                           Assert.NotEmpty(errors)
+                           errors.ForEach(Sub(w) w.Close())
+                       End Sub)
+        Finally
+            Unregister(db)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Shows the window, waits until it has connected and hides its glass pane, runs act, closes it.
     ''' </summary>
@@ -118,14 +227,92 @@ Public Class MainWindowTests
         End Try
     End Sub
 
-    Private Function Register(name As String) As ServerDatabase
-        Dim db = _f.NewDatabase(name)
-        _f.Server._backend.Settings.ServerInfo.databases.Add(db)
-        Return db
-    End Function
-
     Private Sub Unregister(db As ServerDatabase)
         _f.Server._backend.Settings.ServerInfo.databases.Remove(db)
+    End Sub
+
+    Private Function Sql(db As ServerDatabase, text As String) As Object
+        Using conn As New FbConnection(_f.Server._backend.Settings.connectionStringBuilderForDatabase(db).ToString), cmd As New FbCommand(text, conn)
+            conn.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Waits for the end report (complete or failure) of a task of that name and takes it.
+    ''' </summary>
+    Private Function Ended(taskname As String) As ServerTaskProgress
+        Dim found As ServerTaskProgress = Nothing
+        WaitFor(Function()
+                    SyncLock _ends
+                        found = _ends.FirstOrDefault(Function(r) r.taskname = taskname)
+                        _ends.Remove(found)
+                    End SyncLock
+                    Return found IsNot Nothing
+                End Function, 180)
+        Return found
+    End Function
+
+    Private Shared Sub SelectFirstRow(f As MainForm)
+        Dim grid = Find(Of DataGridView)(f, "DataGridView1")
+        grid.CurrentCell = grid.Rows(0).Cells(0)
+    End Sub
+
+    ''' <summary>
+    ''' Clicks a menu item, or a button on its tab once the window has no task running (else it only
+    ''' tells the user it is busy), and answers the dialogs the click opens, in turn. A dialog beyond
+    ''' the answers is closed and fails the test.
+    ''' </summary>
+    Private Shared Sub Click(f As MainForm, name As String, ParamArray answers As Action(Of Form)())
+        Dim left As New Queue(Of Action(Of Form))(answers)
+        Dim seen As New List(Of Form)
+        Dim extra As New List(Of String)
+        Using t As New Windows.Forms.Timer() With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   ' A dialog still loading its data shows a loading window.
+                                   If Application.OpenForms.OfType(Of LoadingForm)().Any() Then Return
+                                   Dim dlg = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(w) w.Modal AndAlso w.Visible AndAlso Not seen.Contains(w))
+                                   If dlg Is Nothing Then Return
+                                   seen.Add(dlg)
+                                   If left.Count > 0 Then
+                                       left.Dequeue()(dlg)
+                                   Else
+                                       ' Mono's message box holds its text in a field.
+                                       extra.Add(dlg.Text & ": " & String.Join(" ", dlg.GetType.GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) x.GetValue(dlg))))
+                                       dlg.Close()
+                                   End If
+                               End Sub
+            t.Start()
+            Dim item = Member(f, name)
+            If TypeOf item Is ToolStripItem Then
+                DirectCast(item, ToolStripItem).PerformClick()
+            Else
+                For Each busy In {"hasActiveServerTask", "hasActiveDatabaseTask"}
+                    Dim field = GetType(MainForm).GetField(busy, BindingFlags.NonPublic Or BindingFlags.Instance)
+                    WaitFor(Function() Not CBool(field.GetValue(f)))
+                Next
+                Dim b = DirectCast(item, Button)
+                Dim page As Control = b.Parent
+                While Not TypeOf page Is TabPage
+                    page = page.Parent
+                End While
+                DirectCast(page.Parent, TabControl).SelectedTab = DirectCast(page, TabPage)
+                b.PerformClick()
+            End If
+        End Using
+        Assert.Empty(extra)
+        Assert.Empty(left)
+    End Sub
+
+    Private Shared Function PickFile(fileName As String) As Action(Of Form)
+        Return Sub(dlg)
+                   Descendants(dlg).OfType(Of ComboBox).Single(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = fileName
+                   DirectCast(Descendants(dlg).First(Function(c) c.Text = "Open"), Button).PerformClick()
+               End Sub
+    End Function
+
+    Private Shared Sub Yes(dlg As Form)
+        dlg.DialogResult = DialogResult.Yes
     End Sub
 
     Private Shared Function Rows(f As MainForm) As List(Of DatabaseExt)
@@ -141,10 +328,10 @@ Public Class MainWindowTests
     End Function
 
     ''' <summary>
-    ''' A component of the window that is no control (menu item, tool tip).
+    ''' A member of a window by its name (menu item, button, tool tip).
     ''' </summary>
-    Private Shared Function Member(f As MainForm, name As String) As Object
-        Return GetType(MainForm).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f)
+    Private Shared Function Member(f As Form, name As String) As Object
+        Return f.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(f)
     End Function
 
     ''' <summary>

@@ -72,7 +72,11 @@ namespace ServiceStack.ServiceClient.Web
 
             if (request != null)
             {
-                var body = Encoding.UTF8.GetBytes(TypeSerializer.SerializeToString(request, request.GetType()));
+                // Sent without __type info, read as the declared types: ServiceStack.Text refuses a runtime type it finds
+                // (005 sends its DatabaseExt rows as the ServerDatabase of BackupOneRequest and DatabaseSafeCopyRequest).
+                string jsv;
+                using (JsConfig.With(new Config { ExcludeTypeInfo = true })) jsv = TypeSerializer.SerializeToString(request, request.GetType());
+                var body = Encoding.UTF8.GetBytes(jsv);
                 req.ContentType = JsvContentType;
                 req.ContentLength = body.Length;
                 using (var rs = req.GetRequestStream()) rs.Write(body, 0, body.Length);
