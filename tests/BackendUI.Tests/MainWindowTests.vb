@@ -212,6 +212,118 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub NewCompany_IsMadeAndRegisteredByTheServer()
+        Dim db As ServerDatabase = Nothing
+        Try
+            WithWindow(Sub(f)
+                           Find(Of TextBox)(f, "fNewCompanyName").Text = "UI Shop"
+                           Click(f, "btnNewCompany")
+                           Dim r = Ended("NewDatabaseTask")
+                           Assert.True(r.complete, r.status)
+                           db = _f.Server._backend.getRegisteredDBs.Single(Function(d) d.Description = "UI Shop")
+                           Assert.Equal("Head Office", Sql(db, "select branch_name from c_branches"))
+                           WaitFor(Function() Rows(f).Any(Function(d) d.ID = db.ID))
+                       End Sub)
+        Finally
+            If db IsNot Nothing Then Unregister(db)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Monitor_ShowsTheServersBacklogAndUsersUntilStopped()
+        Dim db = _f.Register("watched")
+        Try
+            WithWindow(Sub(f)
+                           Click(f, "btnMonitor")
+                           WaitFor(Function() Rows(f).Single().ActiveUsers.HasValue AndAlso Rows(f).Single().TransactionBacklog.HasValue)
+                           Assert.True(DirectCast(Member(f, "ActiveUsers"), DataGridViewColumn).Visible)
+                           Click(f, "btnMonitor")
+                           WaitFor(Function() Not Rows(f).Single().ActiveUsers.HasValue)
+                           Assert.False(DirectCast(Member(f, "TransactionBacklog"), DataGridViewColumn).Visible)
+                       End Sub)
+        Finally
+            Unregister(db)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DownloadUpdate_FetchesTheFilesIntoTheServersFileFolder()
+        ' The update server offers only a frontend, so the window finds no backend installer to start.
+        File.WriteAllText(Path.Combine(_f.Folder, "outside", "update", "siFrontend_Update.exe"), "new frontend")
+        Dim got = Path.Combine(BackendSettings.ServerFilePath, "siFrontend_Update.exe")
+        Try
+            WithWindow(Sub(f)
+                           Dim told As String = Nothing
+                           ' Nothing newer than this build: the user forces it.
+                           Click(f, "btnDownloadUpdate", Function() told IsNot Nothing, AddressOf Yes, Sub(m)
+                                                                                                        told = Text(m)
+                                                                                                        m.Close()
+                                                                                                    End Sub)
+                           Assert.Contains("Update file does not exist", told)
+                           Assert.Equal("new frontend", File.ReadAllText(got))
+                       End Sub)
+        Finally
+            File.Delete(got)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RenewLicence_TheLicenceServerRefusesAndTheTrialStays()
+        Dim told As String = Nothing
+        WithWindow(Sub(f)
+                       Click(f, "btnRenew", Function() told IsNot Nothing,
+                             Sub(dlg) dlg.BeginInvoke(Sub() Find(Of Button)(dlg, "btnRequestFromWeb").PerformClick()),
+                             Sub(m)
+                                 told = Text(m)
+                                 m.Close()
+                                 Application.OpenForms.OfType(Of LicenseRenewForm).Single().Close()
+                             End Sub)
+                       Assert.Contains("403", told)
+                       Assert.Equal("Trial", _f.Server._backend.Settings.ServerInfo.License.Status)
+                       Assert.Equal("Trial", Find(Of Label)(f, "StatusLabel1").Text)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CloudBackup_TurnsOnAndOffAndItsCounterResets()
+        Dim si = _f.Server._backend.Settings.ServerInfo
+        Dim id = si.ClientID
+        si.ClientID = "C1"
+        si.ValvaNixBackupBytesTransferred = 1234
+        Try
+            WithWindow(Sub(f)
+                           ' The terms, accepted.
+                           Click(f, "bCloudbackupToggle", AddressOf Yes)
+                           Assert.True(BackendSettings.Load().ServerInfo.ValvaNixBackup)
+                           Click(f, "bResetTransferCounter")
+                           Assert.Equal(0D, si.ValvaNixBackupBytesTransferred)
+                           Assert.True(si.ValvaNixBackup)
+                           Click(f, "bCloudbackupToggle", AddressOf Yes)
+                           Assert.False(BackendSettings.Load().ServerInfo.ValvaNixBackup)
+                       End Sub)
+        Finally
+            si.ClientID = id
+            si.ValvaNixBackup = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BackupLocation_TypedInIsSavedOnTheServer()
+        Try
+            WithWindow(Sub(f)
+                           Click(f, "btnAddBackupLocationCustom", Sub(dlg)
+                                                                      Descendants(dlg).OfType(Of TextBox).Single().Text = "/tmp/ui-backups"
+                                                                      DirectCast(Descendants(dlg).First(Function(c) c.Text = "OK"), Button).PerformClick()
+                                                                  End Sub)
+                           Assert.Equal("/tmp/ui-backups", BackendSettings.Load().Backup.Locations.Single().Path)
+                       End Sub)
+        Finally
+            _f.Server._backend.Settings.Backup.Locations.Clear()
+            _f.Server._backend.Settings.Save()
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Shows the window, waits until it has connected and hides its glass pane, runs act, closes it.
     ''' </summary>
@@ -264,6 +376,13 @@ Public Class MainWindowTests
     ''' the answers is closed and fails the test.
     ''' </summary>
     Private Shared Sub Click(f As MainForm, name As String, ParamArray answers As Action(Of Form)())
+        Click(f, name, Function() True, answers)
+    End Sub
+
+    ''' <summary>
+    ''' Clicks as above and goes on answering until done holds (dialogs the task's end opens).
+    ''' </summary>
+    Private Shared Sub Click(f As MainForm, name As String, done As Func(Of Boolean), ParamArray answers As Action(Of Form)())
         Dim left As New Queue(Of Action(Of Form))(answers)
         Dim seen As New List(Of Form)
         Dim extra As New List(Of String)
@@ -277,8 +396,7 @@ Public Class MainWindowTests
                                    If left.Count > 0 Then
                                        left.Dequeue()(dlg)
                                    Else
-                                       ' Mono's message box holds its text in a field.
-                                       extra.Add(dlg.Text & ": " & String.Join(" ", dlg.GetType.GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) x.GetValue(dlg))))
+                                       extra.Add(Text(dlg))
                                        dlg.Close()
                                    End If
                                End Sub
@@ -299,10 +417,18 @@ Public Class MainWindowTests
                 DirectCast(page.Parent, TabControl).SelectedTab = DirectCast(page, TabPage)
                 b.PerformClick()
             End If
+            WaitFor(done)
         End Using
         Assert.Empty(extra)
         Assert.Empty(left)
     End Sub
+
+    ''' <summary>
+    ''' A dialog's title and text (Mono's message box holds its text in a field).
+    ''' </summary>
+    Private Shared Function Text(dlg As Form) As String
+        Return dlg.Text & ": " & String.Join(" ", dlg.GetType.GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) x.GetValue(dlg)))
+    End Function
 
     Private Shared Function PickFile(fileName As String) As Action(Of Form)
         Return Sub(dlg)
