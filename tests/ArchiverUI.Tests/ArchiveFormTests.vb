@@ -80,22 +80,15 @@ Public Class ArchiveFormTests
     End Sub
 
     ''' <summary>
-    ''' A JSV stand-in answers /serverinfo on the backend's port: run under flock /tmp/server.lock.
+    ''' A stand-in answers /serverinfo on the backend's port (AnswerOnce).
     ''' </summary>
     <Fact>
     Public Sub Shown_ListsTheBackendsDatabases_AndAMissingFileIsRefused()
         Dim missing = W.Path.Replace(".fdb4", "_missing.fdb4")
+        Dim info As New ServerInfo
+        info.databases.Add(New ServerDatabase("gone", "Gone", missing))
         Using http As New Net.HttpListener
-            http.Prefixes.Add("http://localhost:55503/")
-            http.Start()
-            Dim serve = Threading.Tasks.Task.Run(Sub()
-                                                     Dim ctx = http.GetContext()
-                                                     Dim info As New ServerInfo
-                                                     info.databases.Add(New ServerDatabase("gone", "Gone", missing))
-                                                     Dim b = Text.Encoding.UTF8.GetBytes(ServiceStack.Text.TypeSerializer.SerializeToString(info))
-                                                     ctx.Response.OutputStream.Write(b, 0, b.Length)
-                                                     ctx.Response.Close()
-                                                 End Sub)
+            Dim serve = AnswerOnce(http, info)
             Using win As New ArchiverWindow
                 win.Click("ArchiveForm_Shown")
                 serve.Wait()

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports AppCore
 Imports FirebirdSql.Data.FirebirdClient
 Imports melredor
@@ -110,16 +109,6 @@ Public Class ArchiveWorld
         End Using
     End Function
 
-    ''' <summary>
-    ''' WinForms under Mono needs an X display; without one a private Xvfb is started.
-    ''' </summary>
-    Private Shared Sub EnsureDisplay()
-        If Not String.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")) Then Return
-        Dim x = Process.Start(New ProcessStartInfo("Xvfb", "-displayfd 1 -nolisten tcp") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Environment.SetEnvironmentVariable("DISPLAY", ":" & x.StandardOutput.ReadLine())
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() x.Kill()
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
         FbConnection.ClearAllPools()
         For Each f In IO.Directory.GetFiles(IO.Path.GetTempPath(), IO.Path.GetFileNameWithoutExtension(Path) & "*")
@@ -129,38 +118,12 @@ Public Class ArchiveWorld
 End Class
 
 ''' <summary>
-''' ArchiveForm on the test's thread, driven through its own handlers. Message boxes it opens are
-''' recorded (Mono's message box keeps its text in msgbox_text) and closed.
+''' ArchiveForm on the test's thread (FormDriver).
 ''' </summary>
 Public Class ArchiverWindow
-    Implements IDisposable
-
-    Private Const Flags = BindingFlags.NonPublic Or BindingFlags.Instance
-    Public ReadOnly Form As New ArchiveForm
-    Public ReadOnly Boxes As New List(Of String)
-    Private ReadOnly _timer As New Timer With {.Interval = 200}
-
-    Public Sub New()
-        Dim h = Form.Handle
-        AddHandler _timer.Tick, Sub()
-                                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
-                                        Boxes.Add(CStr(f.GetType.GetField("msgbox_text", Flags).GetValue(f)))
-                                        f.Close()
-                                    Next
-                                End Sub
-        _timer.Start()
-    End Sub
-
-    Public Function Control(Of T As Control)(name As String) As T
-        Return CType(Form.Controls.Find(name, True)(0), T)
-    End Function
+    Inherits FormDriver(Of ArchiveForm)
 
     Public Sub Click(handler As String)
-        GetType(ArchiveForm).GetMethod(handler, Flags).Invoke(Form, {Nothing, EventArgs.Empty})
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        _timer.Stop()
-        Form.Dispose()
+        RunHandler(handler)
     End Sub
 End Class

@@ -138,19 +138,12 @@ Public Class Form1Tests
     End Sub
 
     ''' <summary>
-    ''' A JSV stand-in answers /database on the backend's port: run under flock /tmp/server.lock.
+    ''' A stand-in answers /database on the backend's port (AnswerOnce).
     ''' </summary>
     <Fact>
     Public Sub Shown_FillsTheListFromTheBackend()
         Using http As New Net.HttpListener
-            http.Prefixes.Add("http://localhost:55503/")
-            http.Start()
-            Dim serve = Threading.Tasks.Task.Run(Sub()
-                                                     Dim ctx = http.GetContext()
-                                                     Dim b = Text.Encoding.UTF8.GetBytes(ServiceStack.Text.TypeSerializer.SerializeToString(New List(Of ServerDatabase) From {New ServerDatabase("shop", "Shop", _db.Path)}))
-                                                     ctx.Response.OutputStream.Write(b, 0, b.Length)
-                                                     ctx.Response.Close()
-                                                 End Sub)
+            AnswerOnce(http, New List(Of ServerDatabase) From {New ServerDatabase("shop", "Shop", _db.Path)})
             Using t As New RepairTool
                 Dim combo = t.Control(Of ComboBox)("ComboBox1")
                 t.Click("Form1_Shown")

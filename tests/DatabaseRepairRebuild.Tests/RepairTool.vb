@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports FirebirdSql.Data.FirebirdClient
 Imports Microsoft.Extensions.Configuration
 Imports Microsoft.Win32
@@ -70,16 +69,6 @@ Public Class TestDatabase
         Return d.FullName
     End Function
 
-    ''' <summary>
-    ''' WinForms under Mono needs an X display; without one a private Xvfb is started.
-    ''' </summary>
-    Private Shared Sub EnsureDisplay()
-        If Not String.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")) Then Return
-        Dim x = Process.Start(New ProcessStartInfo("Xvfb", "-displayfd 1 -nolisten tcp") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Environment.SetEnvironmentVariable("DISPLAY", ":" & x.StandardOutput.ReadLine())
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() x.Kill()
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each f In IO.Directory.GetFiles(IO.Path.GetTempPath(), IO.Path.GetFileNameWithoutExtension(Path) & "*")
             IO.File.Delete(f)
@@ -88,44 +77,21 @@ Public Class TestDatabase
 End Class
 
 ''' <summary>
-''' Form1 on the test's thread, driven through its own handlers. It gets a window handle but is not
-''' shown: Mono's shown TextBox slows down with every line the log grows. Message boxes it opens are
-''' recorded (Mono's message box keeps its text in msgbox_text) and closed.
+''' Form1 on the test's thread (FormDriver). It gets a window handle but is not shown: Mono's shown
+''' TextBox slows down with every line the log grows.
 ''' </summary>
 Public Class RepairTool
-    Implements IDisposable
-
-    Private Const Flags = BindingFlags.NonPublic Or BindingFlags.Instance
-    Public ReadOnly Form As New Form1
-    Public ReadOnly Boxes As New List(Of String)
-    Private ReadOnly _timer As New Timer With {.Interval = 200}
+    Inherits FormDriver(Of Form1)
 
     Public Sub New(Optional db As String = "")
-        Dim h = Form.Handle
         Control(Of TextBox)("fDB").Text = db
-        AddHandler _timer.Tick, Sub()
-                                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
-                                        Boxes.Add(CStr(f.GetType.GetField("msgbox_text", Flags).GetValue(f)))
-                                        f.Close()
-                                    Next
-                                End Sub
-        _timer.Start()
     End Sub
-
-    Public Function Control(Of T As Control)(name As String, Optional f As Form = Nothing) As T
-        Return CType((If(f, Form)).Controls.Find(name, True)(0), T)
-    End Function
 
     ''' <summary>
     ''' Runs a button's handler and returns the log.
     ''' </summary>
     Public Function Click(handler As String) As String
-        GetType(Form1).GetMethod(handler, Flags).Invoke(Form, {Nothing, EventArgs.Empty})
+        RunHandler(handler)
         Return Control(Of TextBox)("TextBox1").Text
     End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        _timer.Stop()
-        Form.Close()
-    End Sub
 End Class
