@@ -43,21 +43,6 @@ Public Class CustomerAreaJobsTests
         Return inv
     End Function
 
-    Private Function Journal(ddx As MelreDorContext, custno As Integer, debit As Decimal, credit As Decimal, datum As Date) As Db_Journal
-        Dim j As New Db_Journal
-        j.Init(ddx)
-        Dim l = j.addLine()
-        l.customerno = custno
-        l.glaccno = W.AccSales
-        l.vattypeno = W.VatNone
-        l.transdate = datum
-        l.debit = debit
-        l.credit = credit
-        l.description = "journal"
-        j.Process(ddx)
-        Return j
-    End Function
-
     <Fact>
     Public Sub CustomerMaster_CodesContactsAddressesAndTerms()
         Dim ddx = W.NewContext
@@ -99,9 +84,9 @@ Public Class CustomerAreaJobsTests
             Dim c = W.NewCustomer(ddx, "Days Customer")
             c.paymenttermsno = Dbpaymentterms.forDays(ddx, 30).paymenttermsno
             ddx.Save(c)
-            Journal(ddx, c.custno, 100, 0, Date.Today.AddDays(-5))
-            Journal(ddx, c.custno, 40, 0, Date.Today.AddDays(-45))
-            Journal(ddx, c.custno, 10, 0, Date.Today.AddDays(-75))
+            W.Journal(ddx, c.custno, 100, 0, Date.Today.AddDays(-5))
+            W.Journal(ddx, c.custno, 40, 0, Date.Today.AddDays(-45))
+            W.Journal(ddx, c.custno, 10, 0, Date.Today.AddDays(-75))
             Dim runner As New AgeAnalysisRunner(Date.Today, New List(Of Integer) From {c.custno})
             runner.RunAsyncAndWait(ddx)
             Dim r = runner.GetResult.Single
@@ -121,8 +106,8 @@ Public Class CustomerAreaJobsTests
         Dim ddx = W.NewContext
         Dim main = W.NewCustomer(ddx, "Merge Main")
         Dim dup = W.NewCustomer(ddx, "Merge Duplicate")
-        Journal(ddx, main.custno, 20, 0, Date.Today)
-        Journal(ddx, dup.custno, 80, 0, Date.Today)
+        W.Journal(ddx, main.custno, 20, 0, Date.Today)
+        W.Journal(ddx, dup.custno, 80, 0, Date.Today)
         ddx.Save(New Dbcontactdetail With {.custno = dup.custno, .name = "Dup"})
         Call New CustomerMerge(main.custno).MergeFrom(ddx, dup.custno)
         Assert.Equal(100D, main.CalcBalance(ddx))
@@ -220,7 +205,7 @@ Public Class CustomerAreaJobsTests
         Dim c = W.NewCustomer(ddx, "Debit Order Customer")
         c.clerkno_empno = manager.empno
         ddx.Save(c)
-        Journal(ddx, c.custno, 350.5D, 0, Date.Today.AddDays(-10))
+        W.Journal(ddx, c.custno, 350.5D, 0, Date.Today.AddDays(-10))
         W.App.siConfig.setConfig("gl.acc.bank", W.AccBank.ToString)
         Dim batch As New Gl_Eft_Batch
         batch.Init(ddx)

@@ -22,22 +22,6 @@ Public Class CustomerAreaMoreTests
         melredor.Main.StartUp(W.App)
     End Sub
 
-    Private Function PostAJ(ddx As MelreDorContext, datum As Date, ParamArray lines As (acc As Integer, dr As Decimal, cr As Decimal)()) As Gl_Adjustmentjournal
-        Dim aj As New Gl_Adjustmentjournal
-        aj.Init(ddx)
-        For Each x In lines
-            Dim l = aj.addLine()
-            l.glaccno = x.acc
-            l.vattypeno = W.VatNone
-            l.gldate = datum
-            If x.dr <> 0 Then l.debit = x.dr
-            If x.cr <> 0 Then l.credit = x.cr
-            l.description = "aj"
-        Next
-        aj.Process(ddx)
-        Return aj
-    End Function
-
     Private Function SalesOrder(ddx As MelreDorContext, c As Dbmaster, code As String, qty As Decimal) As melredor.Quote.Qu_Sales_Order
         Dim st = W.NewStockItem(ddx, code, 115)
         Dim so As New melredor.Quote.Qu_Sales_Order
@@ -128,8 +112,8 @@ Public Class CustomerAreaMoreTests
     <Fact>
     Public Sub TwelveMonthAndPreviousPeriodReports_PutEachMonthInItsColumn()
         Dim ddx = W.NewContext
-        PostAJ(ddx, New Date(2017, 4, 10), (W.AccBank, 500D, 0D), (W.AccSales, 0D, 500D))
-        PostAJ(ddx, New Date(2017, 5, 10), (W.AccBank, 300D, 0D), (W.AccSales, 0D, 300D))
+        W.PostAJ(ddx, New Date(2017, 4, 10), (W.AccBank, 500D, 0D), (W.AccSales, 0D, 500D))
+        W.PostAJ(ddx, New Date(2017, 5, 10), (W.AccBank, 300D, 0D), (W.AccSales, 0D, 300D))
         Call New GLSummary(True).Run(ddx)
 
         Dim inc As New IncomeStatement12(ddx, 2017, 5, Nothing, N:=2)
@@ -148,8 +132,8 @@ Public Class CustomerAreaMoreTests
     <Fact>
     Public Sub CashFlowAndRatios_FromTheTwoPeriodsStatements()
         Dim ddx = W.NewContext
-        PostAJ(ddx, New Date(2016, 5, 10), (W.AccBank, 1000D, 0D), (W.AccSales, 0D, 1000D))
-        PostAJ(ddx, New Date(2016, 6, 10), (W.AccExpense, 400D, 0D), (W.AccBank, 0D, 400D))
+        W.PostAJ(ddx, New Date(2016, 5, 10), (W.AccBank, 1000D, 0D), (W.AccSales, 0D, 1000D))
+        W.PostAJ(ddx, New Date(2016, 6, 10), (W.AccExpense, 400D, 0D), (W.AccBank, 0D, 400D))
         Call New GLSummary(True).Run(ddx)
 
         Dim cf As New CashFlow(New Date(2016, 6, 1), New Date(2016, 6, 30), Nothing)
@@ -168,7 +152,7 @@ Public Class CustomerAreaMoreTests
         Dim ddx = W.NewContext
         Dim parent = Glaccount.forName(ddx, "Tree Assets", Nothing, "AssetCA")
         Dim child = Glaccount.forName(ddx, "Till Float", parent.accountno, "AssetCA")
-        Dim aj = PostAJ(ddx, New Date(2015, 2, 10), (child.accountno, 60D, 0D), (W.AccSales, 0D, 60D))
+        Dim aj = W.PostAJ(ddx, New Date(2015, 2, 10), (child.accountno, 60D, 0D), (W.AccSales, 0D, 60D))
         Call New GLSummary(True).Run(ddx)
 
         Dim s As New sGLaccount_Summary

@@ -19,46 +19,13 @@ Public Class CustomerGLJobsMoreTests
         melredor.Main.StartUp(W.App)
     End Sub
 
-    Private Function Journal(ddx As MelreDorContext, custno As Integer, debit As Decimal, credit As Decimal, datum As Date) As Db_Journal
-        Dim j As New Db_Journal
-        j.Init(ddx)
-        Dim l = j.addLine()
-        l.customerno = custno
-        l.glaccno = W.AccSales
-        l.vattypeno = W.VatNone
-        l.transdate = datum
-        l.debit = debit
-        l.credit = credit
-        l.description = "journal"
-        ddx.Save(j)
-        j.Details.Save(ddx)
-        j.Process(ddx)
-        Return j
-    End Function
-
-    Private Function PostAJ(ddx As MelreDorContext, datum As Date, ParamArray lines As (acc As Integer, dr As Decimal, cr As Decimal)()) As Gl_Adjustmentjournal
-        Dim aj As New Gl_Adjustmentjournal
-        aj.Init(ddx)
-        For Each x In lines
-            Dim l = aj.addLine()
-            l.glaccno = x.acc
-            l.vattypeno = W.VatNone
-            l.gldate = datum
-            If x.dr <> 0 Then l.debit = x.dr
-            If x.cr <> 0 Then l.credit = x.cr
-            l.description = "aj"
-        Next
-        aj.Process(ddx)
-        Return aj
-    End Function
-
     <Fact>
     Public Sub Statement_SplitsOpeningBalanceFromThePeriodsTransactions()
         Dim ddx = W.NewContext
         Dim c = W.NewCustomer(ddx, "Statement Customer")
         Dim first = New Date(Date.Today.Year, Date.Today.Month, 1)
-        Journal(ddx, c.custno, 100, 0, first.AddMonths(-1))
-        Journal(ddx, c.custno, 50, 0, first)
+        W.Journal(ddx, c.custno, 100, 0, first.AddMonths(-1))
+        W.Journal(ddx, c.custno, 50, 0, first)
         Dim st As New Rpt.Customer_Statement(ddx, c, first, Utils.DateLastDayOfMonth(first))
         Assert.Equal(100D, st.OpeningBalance)
         Assert.Single(st.CurrentTransactions)
@@ -71,7 +38,7 @@ Public Class CustomerGLJobsMoreTests
     Public Sub Interest_IsAMonthOfTheYearlyRateOnTheOverdueAmount()
         Dim ddx = W.NewContext
         Dim c = W.NewCustomer(ddx, "Interest Customer")
-        Journal(ddx, c.custno, 1200, 0, Date.Today.AddMonths(-2))
+        W.Journal(ddx, c.custno, 1200, 0, Date.Today.AddMonths(-2))
         W.App.siConfig.setConfig("customer.interest.rate_neg", "18")
         Dim r = DbMasterExtended.CalculateInterest(ddx, c.custno, Date.Today)
         Assert.Equal(1200D, r.amount)
@@ -85,7 +52,7 @@ Public Class CustomerGLJobsMoreTests
         Dim c = W.NewCustomer(ddx, "Credit Customer")
         c.creditlimit = 1000
         ddx.Save(c)
-        Journal(ddx, c.custno, 400, 0, Date.Today)
+        W.Journal(ddx, c.custno, 400, 0, Date.Today)
         Assert.Equal(600D, W.NewContext.Load(Of Dbmaster)(c.custno).CreditAvailable)
     End Sub
 
@@ -93,7 +60,7 @@ Public Class CustomerGLJobsMoreTests
     Public Sub Payment_Process_PostsCashAgainstTheDebtorsControlOnce()
         Dim ddx = W.NewContext
         Dim c = W.NewCustomer(ddx, "Paying Customer")
-        Journal(ddx, c.custno, 300, 0, Date.Today.AddDays(-3))
+        W.Journal(ddx, c.custno, 300, 0, Date.Today.AddDays(-3))
         Dim p As New Dbpayment
         p.Init(ddx)
         p.custno = c.custno
@@ -188,8 +155,8 @@ Public Class CustomerGLJobsMoreTests
     Public Sub TrialBalanceIncomeStatementAndBalanceSheet_FromThePeriodsJournals()
         Dim ddx = W.NewContext
         Dim d = New Date(2019, 6, 15)
-        PostAJ(ddx, d, (W.AccBank, 500D, 0D), (W.AccSales, 0D, 500D))
-        PostAJ(ddx, d, (W.AccExpense, 120D, 0D), (W.AccBank, 0D, 120D))
+        W.PostAJ(ddx, d, (W.AccBank, 500D, 0D), (W.AccSales, 0D, 500D))
+        W.PostAJ(ddx, d, (W.AccExpense, 120D, 0D), (W.AccBank, 0D, 120D))
         Call New GLSummary(True).Run(ddx)
 
         Dim tb As New TrialBalance(New Date(2019, 6, 1), New Date(2019, 6, 30))

@@ -126,6 +126,46 @@ Public Class SalesWorld
         Return ddx.getSQLvalueDecimal("select coalesce(sum(debit-credit),0) from gldetail where auditno=@a and accountno=@acc", New With {.a = auditno, .acc = accountno}).GetValueOrDefault
     End Function
 
+    ''' <summary>A processed customer journal: one line against sales, without VAT.</summary>
+    Public Function Journal(ddx As MelreDorContext, custno As Integer, debit As Decimal, credit As Decimal, datum As Date) As Db_Journal
+        Dim j As New Db_Journal
+        j.Init(ddx)
+        Dim l = j.addLine()
+        l.customerno = custno
+        l.glaccno = AccSales
+        l.vattypeno = VatNone
+        l.transdate = datum
+        l.debit = debit
+        l.credit = credit
+        l.description = "journal"
+        ddx.Save(j)
+        j.Details.Save(ddx)
+        j.Process(ddx)
+        Return j
+    End Function
+
+    ''' <summary>A processed adjustment journal dated datum: a line per (account, debit, credit, VAT type).</summary>
+    Public Function PostAJ(ddx As MelreDorContext, datum As Date, ParamArray lines As (acc As Integer, dr As Decimal, cr As Decimal, vat As Integer)()) As Gl_Adjustmentjournal
+        Dim aj As New Gl_Adjustmentjournal
+        aj.Init(ddx)
+        For Each x In lines
+            Dim l = aj.addLine()
+            l.glaccno = x.acc
+            l.vattypeno = x.vat
+            l.gldate = datum
+            If x.dr <> 0 Then l.debit = x.dr
+            If x.cr <> 0 Then l.credit = x.cr
+            l.description = "aj"
+        Next
+        aj.Process(ddx)
+        Return aj
+    End Function
+
+    ''' <summary>The same, every line without VAT.</summary>
+    Public Function PostAJ(ddx As MelreDorContext, datum As Date, ParamArray lines As (acc As Integer, dr As Decimal, cr As Decimal)()) As Gl_Adjustmentjournal
+        Return PostAJ(ddx, datum, lines.Select(Function(x) (x.acc, x.dr, x.cr, VatNone)).ToArray)
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Db.Dispose()
     End Sub

@@ -14,22 +14,6 @@ Public Class GLReconTests
         W = world
     End Sub
 
-    Private Function PostAJ(ddx As MelreDorContext, datum As Date, ParamArray lines As (acc As Integer, dr As Decimal, cr As Decimal, vat As Integer)()) As Gl_Adjustmentjournal
-        Dim aj As New Gl_Adjustmentjournal
-        aj.Init(ddx)
-        For Each x In lines
-            Dim l = aj.addLine()
-            l.glaccno = x.acc
-            l.vattypeno = x.vat
-            l.gldate = datum
-            If x.dr <> 0 Then l.debit = x.dr
-            If x.cr <> 0 Then l.credit = x.cr
-            l.description = "aj"
-        Next
-        aj.Process(ddx)
-        Return aj
-    End Function
-
     <Fact>
     Public Sub VatReturn_PayableStampsTheLedgerAndTransfersToControl()
         Dim ddx = W.NewContext
@@ -43,10 +27,10 @@ Public Class GLReconTests
         Assert.Throws(Of Exception)(Sub() empty.Process(ddx))
         Assert.Equal(0, ddx.getSQLvalueInt("select count(*) from gl_vatrekon").Value)
         Dim d = New Date(2019, 2, 15)
-        Dim sale = PostAJ(ddx, d, (W.AccBank, 1150D, 0D, W.VatNone), (W.AccSales, 0D, 1150D, W.VatOut))
-        Dim buy = PostAJ(ddx, d, (W.AccExpense, 460D, 0D, W.VatIn), (W.AccBank, 0D, 460D, W.VatNone))
+        Dim sale = W.PostAJ(ddx, d, (W.AccBank, 1150D, 0D, W.VatNone), (W.AccSales, 0D, 1150D, W.VatOut))
+        Dim buy = W.PostAJ(ddx, d, (W.AccExpense, 460D, 0D, W.VatIn), (W.AccBank, 0D, 460D, W.VatNone))
         ' A deferred sale is left out of the return and stays unreconciled.
-        Dim later = PostAJ(ddx, d, (W.AccBank, 575D, 0D, W.VatNone), (W.AccSales, 0D, 575D, W.VatOut))
+        Dim later = W.PostAJ(ddx, d, (W.AccBank, 575D, 0D, W.VatNone), (W.AccSales, 0D, 575D, W.VatOut))
         ddx.Save(New Gl_Vat_Deferred With {.auditno = later.Detail(0).auditno})
         Call New GLSummary(True).Run(ddx)
 
@@ -148,7 +132,7 @@ Public Class GLReconTests
         rule.description = "Bank charges"
         ddx.Save(rule)
         ' The ledger already holds the customer's deposit of 230 on the statement date.
-        Dim dep = PostAJ(ddx, New Date(2024, 5, 6), (W.AccBank, 230D, 0D, W.VatNone), (W.AccSales, 0D, 230D, W.VatNone))
+        Dim dep = W.PostAJ(ddx, New Date(2024, 5, 6), (W.AccBank, 230D, 0D, W.VatNone), (W.AccSales, 0D, 230D, W.VatNone))
 
         Dim lines As New List(Of Gl_Bank_Transaction)
         For Each t In doc.Transactions
