@@ -126,22 +126,28 @@ Public Class SalesWorld
         Return ddx.getSQLvalueDecimal("select coalesce(sum(debit-credit),0) from gldetail where auditno=@a and accountno=@acc", New With {.a = auditno, .acc = accountno}).GetValueOrDefault
     End Function
 
-    ''' <summary>A processed customer journal: one line against sales, without VAT.</summary>
-    Public Function Journal(ddx As MelreDorContext, custno As Integer, debit As Decimal, credit As Decimal, datum As Date) As Db_Journal
+    ''' <summary>A processed customer journal: one line against the contra account.</summary>
+    Public Function PostCustomerJournal(ddx As MelreDorContext, custno As Integer, debit As Decimal, credit As Decimal, contra As Integer, vatno As Integer, vatamount As Decimal, datum As Date) As Db_Journal
         Dim j As New Db_Journal
         j.Init(ddx)
         Dim l = j.addLine()
         l.customerno = custno
-        l.glaccno = AccSales
-        l.vattypeno = VatNone
+        l.glaccno = contra
+        l.vattypeno = vatno
         l.transdate = datum
         l.debit = debit
         l.credit = credit
+        l.vatamount = vatamount
         l.description = "journal"
         ddx.Save(j)
         j.Details.Save(ddx)
         j.Process(ddx)
         Return j
+    End Function
+
+    ''' <summary>The same against sales, without VAT.</summary>
+    Public Function Journal(ddx As MelreDorContext, custno As Integer, debit As Decimal, credit As Decimal, datum As Date) As Db_Journal
+        Return PostCustomerJournal(ddx, custno, debit, credit, AccSales, VatNone, 0, datum)
     End Function
 
     ''' <summary>A processed adjustment journal dated datum: a line per (account, debit, credit, VAT type).</summary>
@@ -245,29 +251,12 @@ Public Class CustomerInvoiceGLTests
         Assert.Equal("Debits and credits do not match in sequence 1", ex.Message)
         Assert.False(aj.completed)
     End Sub
-    Private Function PostCustomerJournal(ddx As MelreDorContext, custno As Integer, debit As Decimal, credit As Decimal, contra As Integer, vatno As Integer, vatamount As Decimal, datum As Date) As Db_Journal
-        Dim j As New Db_Journal
-        j.Init(ddx)
-        Dim l = j.addLine()
-        l.customerno = custno
-        l.glaccno = contra
-        l.vattypeno = vatno
-        l.transdate = datum
-        l.debit = debit
-        l.credit = credit
-        l.vatamount = vatamount
-        l.description = "journal"
-        ddx.Save(j)
-        j.Details.Save(ddx)
-        j.Process(ddx)
-        Return j
-    End Function
 
     <Fact>
     Public Sub CustomerJournal_Process_PostsControlCustomerVatAndContra()
         Dim ddx = W.NewContext
         Dim c = W.NewCustomer(ddx, "Journal Customer")
-        Dim j = PostCustomerJournal(ddx, c.custno, 0, 115, W.AccSales, W.VatOut, 15, Date.Today)
+        Dim j = W.PostCustomerJournal(ddx, c.custno, 0, 115, W.AccSales, W.VatOut, 15, Date.Today)
         Dim audit = ddx.getSQLvalueInt("select max(auditno) from dbdetail where custno=@c", New With {.c = c.custno}).Value
         Assert.Equal(-115D, W.GLNet(ddx, audit, W.AccDebtors))
         Assert.Equal(15D, W.GLNet(ddx, audit, W.AccVatOut))
@@ -281,7 +270,7 @@ Public Class CustomerInvoiceGLTests
         Dim ddx = W.NewContext
         Dim c = W.NewCustomer(ddx, "Aged Customer")
         Dim idle = W.NewCustomer(ddx, "Idle Customer")
-        PostCustomerJournal(ddx, c.custno, 230, 0, W.AccSales, W.VatNone, 0, DateSerial(Date.Today.Year, Date.Today.Month - 2, 15))
+        W.PostCustomerJournal(ddx, c.custno, 230, 0, W.AccSales, W.VatNone, 0, DateSerial(Date.Today.Year, Date.Today.Month - 2, 15))
         Dim runner As New AgeAnalysisAllRunner(Utils.DateLastDayOfMonth(Date.Today))
         runner.RunAsyncAndWait(ddx)
         Dim rows = runner.GetResult
@@ -430,10 +419,10 @@ Public Class CustomerInvoiceGLTests
         c.allocation_type = CustomerAllocationTypes.Linked
         c.isautoreconcile = False
         ddx.Save(c)
-        PostCustomerJournal(ddx, c.custno, 100, 0, W.AccSales, W.VatNone, 0, Date.Today.AddDays(-20))
-        PostCustomerJournal(ddx, c.custno, 40, 0, W.AccSales, W.VatNone, 0, Date.Today.AddDays(-10))
-        PostCustomerJournal(ddx, c.custno, 0, 50, W.AccSales, W.VatNone, 0, Date.Today.AddDays(-5))
-        PostCustomerJournal(ddx, c.custno, 0, 80, W.AccSales, W.VatNone, 0, Date.Today)
+        W.PostCustomerJournal(ddx, c.custno, 100, 0, W.AccSales, W.VatNone, 0, Date.Today.AddDays(-20))
+        W.PostCustomerJournal(ddx, c.custno, 40, 0, W.AccSales, W.VatNone, 0, Date.Today.AddDays(-10))
+        W.PostCustomerJournal(ddx, c.custno, 0, 50, W.AccSales, W.VatNone, 0, Date.Today.AddDays(-5))
+        W.PostCustomerJournal(ddx, c.custno, 0, 80, W.AccSales, W.VatNone, 0, Date.Today)
 
         c.AutoAllocate(ddx)
 
@@ -479,7 +468,7 @@ Public Class CustomerInvoiceGLTests
     Public Sub WriteOffAmount_PostsBadDebtNetOfVat_AndRefusesMoreThanTheBalance()
         Dim ddx = W.NewContext
         Dim c = W.NewCustomer(ddx, "Bad Payer")
-        PostCustomerJournal(ddx, c.custno, 230, 0, W.AccSales, W.VatNone, 0, Date.Today)
+        W.PostCustomerJournal(ddx, c.custno, 230, 0, W.AccSales, W.VatNone, 0, Date.Today)
         Assert.Throws(Of InvalidBizException)(Function() DbMasterExtended.WriteOffAmount(ddx, c.custno, 300, Date.Today))
         Dim j = DbMasterExtended.WriteOffAmount(ddx, c.custno, 115, Date.Today)
         Assert.True(j.completed)
