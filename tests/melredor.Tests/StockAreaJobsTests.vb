@@ -197,16 +197,8 @@ Public Class StockAreaJobsTests
         Dim ddx = _f.NewContext
         Dim comp = _f.NewItem(ddx)
         _f.Receive(ddx, comp, 7, 4D)
-        Dim product = _f.NewItem(ddx)
-        product.bom = True
-        ddx.Save(product)
-        ddx.BeginSave()
-        Dim bom = St_Bill_Of_Material.forStockItem(ddx, product.stockno)
-        bom.addLine(comp.stockno, Nothing).quantity_raw = 2
-        ddx.Save(bom)
-        bom.Components.Save(ddx)
-        ddx.EndSave()
-        Assert.Equal(3D, St_Bill_Of_Material.QuantityCanBeMade(ddx, product.stockno))
+        Dim bom = _f.NewBom(ddx, comp, 2)
+        Assert.Equal(3D, St_Bill_Of_Material.QuantityCanBeMade(ddx, bom.stockno))
     End Sub
 
     <Fact>

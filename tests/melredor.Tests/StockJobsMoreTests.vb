@@ -111,18 +111,7 @@ Public Class StockJobsMoreTests
         Dim ddx = _f.NewContext
         Dim comp = _f.NewItem(ddx)
         _f.Receive(ddx, comp, 10, 5D)
-        Dim product = _f.NewItem(ddx)
-        product.bom = True
-        ddx.Save(product)
-        ddx.BeginSave()
-        Dim bom = St_Bill_Of_Material.forStockItem(ddx, product.stockno)
-        bom.quantity = 4
-        bom.addLine(comp.stockno, Nothing).quantity_raw = 4
-        ddx.Save(bom)
-        bom.Components.Save(ddx)
-        ddx.EndSave()
-
-        bom = St_Bill_Of_Material.forStockItem(ddx, product.stockno)
+        Dim bom = St_Bill_Of_Material.forStockItem(ddx, _f.NewBom(ddx, comp, 4, batch:=4).stockno)
         Assert.Equal(10D, bom.EstimateCostToManufacture(2))
     End Sub
 

@@ -104,6 +104,23 @@ Public Class StockDatabase
     End Function
 
     ''' <summary>
+    ''' A new product item made of perProduct of the component (per batch, where given): its bill of materials.
+    ''' </summary>
+    Public Function NewBom(ddx As melredor.MelreDorContext, component As Stmaster, perProduct As Decimal, Optional batch As Decimal? = Nothing) As St_Bill_Of_Material
+        Dim product = NewItem(ddx)
+        product.bom = True
+        ddx.Save(product)
+        ddx.BeginSave()
+        Dim bom = St_Bill_Of_Material.forStockItem(ddx, product.stockno)
+        If batch.HasValue Then bom.quantity = batch
+        bom.addLine(component.stockno, Nothing).quantity_raw = perProduct
+        ddx.Save(bom)
+        bom.Components.Save(ddx)
+        ddx.EndSave()
+        Return bom
+    End Function
+
+    ''' <summary>
     ''' Receives qty of the item into warehouse 1 at the unit price (no VAT on the line amounts'
     ''' rounding) and posts it.
     ''' </summary>
@@ -318,16 +335,7 @@ Public Class StockTests
         Dim ddx = _f.NewContext
         Dim comp = _f.NewItem(ddx)
         _f.Receive(ddx, comp, 10, 4D)
-        Dim product = _f.NewItem(ddx)
-        product.bom = True
-        ddx.Save(product)
-
-        ddx.BeginSave()
-        Dim bom = St_Bill_Of_Material.forStockItem(ddx, product.stockno)
-        bom.addLine(comp.stockno, Nothing).quantity_raw = 2
-        ddx.Save(bom)
-        bom.Components.Save(ddx)
-        ddx.EndSave()
+        Dim bom = _f.NewBom(ddx, comp, 2)
 
         Dim run As New St_Bom_Production_Run
         run.Init(ddx, bom)
@@ -337,8 +345,8 @@ Public Class StockTests
 
         Assert.True(run.is_complete)
         Assert.Equal(4D, InStock(ddx, comp.stockno))
-        Assert.Equal(3D, InStock(ddx, product.stockno))
-        Assert.Equal(24D, ddx.getSQLvalueDecimal("select sum(debit) from stdetail where module = 'BOM' and stockno = @s", New With {.s = product.stockno}))
+        Assert.Equal(3D, InStock(ddx, bom.stockno.Value))
+        Assert.Equal(24D, ddx.getSQLvalueDecimal("select sum(debit) from stdetail where module = 'BOM' and stockno = @s", New With {.s = bom.stockno}))
     End Sub
 
     <Fact>
