@@ -45,6 +45,7 @@ Public Class StockAreaMoreTests
         Assert.Equal(4D, item.avecopr)
         Assert.Equal(1D, item.lastpr)
         Assert.Equal(2D, allocated())
+        Assert.Equal(5D, ddx.getSQLvalueDecimal("select quantity_on_hand from stock_global_level where stockno = @s", New With {.s = item.stockno}).Value)
     End Sub
 
     <Fact>

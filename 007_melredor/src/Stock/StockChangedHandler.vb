@@ -175,9 +175,6 @@ ORDER BY datein ASC
                         If UpdateSuggested Then sm.UpdateSuggested(ddx2, item.WarehouseNo)
                     End If
 
-                    ' The global level is updated in both branches.
-                    Stock_Global_Level.Update(ddx2, sm.stockno)
-
                     sm.Units.Load(ddx2)
                     For Each unit In sm.Units
                         unit.CheckWhileStockLastsSpecial(ddx2)
@@ -198,6 +195,9 @@ ORDER BY datein ASC
                     sm.UpdatePrices(ddx2)
                 End If
                 ddx2.Save(sm)
+                ' The global level is updated in both branches, once the new levels are saved (it
+                ' reads them from the database).
+                If StockLevelChanged Then Stock_Global_Level.Update(ddx2, sm.stockno)
             End If
 
             ' These steps run whatever the first three flags are, and each reloads Stmaster
