@@ -357,6 +357,7 @@ Public Class CustomerAreaJobsTests
         q.Init(ddx)
         q.setCust(c)
         q.employeeno = W.EmpNo
+        q.datequote = Date.Today.AddDays(-40)
         ddx.Save(q)
         Dim conv As New Dbconversations
         conv.Init(ddx)
@@ -365,6 +366,7 @@ Public Class CustomerAreaJobsTests
         Assert.True(conv.isValid())
         ddx.Save(conv)
         Assert.True(Employees.ActiveQuoteCount(ddx, W.EmpNo) >= 1)
+        Assert.Equal(1, Employees.OldQuotesCount(ddx, W.EmpNo, 30))
         Assert.Equal(1, Employees.FollowupCount(ddx, W.EmpNo, Date.Today.AddDays(2), Date.Today.AddDays(2)))
         Assert.Equal(0, Employees.FollowupCount(ddx, W.EmpNo, Date.Today, Date.Today.AddDays(1)))
     End Sub

@@ -15,7 +15,7 @@ Public Class Quote
             .Column("dateclose_estimated", ddTypes.aDate)
             .Column("datecompleted", ddTypes.aDateTime)
             .Column("datefollowup", ddTypes.aDate)
-            .Column("datequote", ddTypes.aDate)
+            .Column("datequote", ddTypes.aDateTime)
             .Column("editdate", ddTypes.aDateTime)
             .Column("employeeno", ddTypes.aInteger).ForeignKey("employees")
             .Column("howrequested", ddTypes.aInteger).ForeignKey("quoterequested")
