@@ -163,5 +163,10 @@ Public Class GLReconTests
         Assert.True(later.Reconciled)
         Assert.Equal("MONTHLY BANK SERVICE FEES", later.Details.Single.description)
         Assert.Equal(9D, W.GLNet(ddx, later.Details.Single.match_auditno.Value, W.AccVatIn))
+
+        ' Reversing the posted fee line takes its posting off the ledger with it.
+        lines(0).ReverseAndDeleteDetail(ddx)
+        Assert.Empty(lines(0).Details)
+        Assert.Equal(0D, W.GLNet(ddx, fee.match_auditno.Value, W.AccBank))
     End Sub
 End Class

@@ -269,6 +269,8 @@ Public Class StockAreaJobsTests
         Dim sup = NewSupplier(ddx)
         Dim bank As New melredor.GL.Glaccount With {.description = "Bank " & sup.crcode, .allowpost = True}
         ddx.Save(bank)
+        ' Paid from the cash control account, so the journal also writes a till transaction.
+        _f.App.siConfig.setConfig("gl.acc.cashcontrol", CStr(bank.accountno))
         Dim j As New Cr_Journal
         j.Init(ddx)
         j.jtype = "P"
@@ -291,6 +293,7 @@ Public Class StockAreaJobsTests
         Assert.False(j.completed)
         Assert.Equal(0D, Crmaster.BalanceAtDate(ddx, sup.creditorno))
         Assert.Equal(0, ddx.getSQLvalueInt("select count(*) from gldetail where auditno = @a", New With {.a = audit}))
+        Assert.Equal(0, ddx.getSQLvalueInt("select count(*) from inv_till_transaction where auditno = @a", New With {.a = audit}))
     End Sub
 
     <Fact>

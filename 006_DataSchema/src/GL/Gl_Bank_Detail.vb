@@ -16,7 +16,7 @@ Public Class Gl_Bank_Detail
             .Column("credit", ddTypes.aDecimal).Precision(12, 2)
             .Column("description", ddTypes.aString).Length(255)
             .Column("reference", ddTypes.aString).Length(255)
-            .Column("match_auditno", ddTypes.aInteger).ForeignKey("c_audit_trail")
+            .Column("match_auditno", ddTypes.aInteger).ForeignKey("c_audit_trail", ForeignKey_Delete_Action.SetNull, ForeignKey_Update_Action.Update)
             .Column("branchno", ddTypes.aInteger).ForeignKey("c_branches")
             .Column("projectno", ddTypes.aInteger).ForeignKey("c_projects")
             .Column("vatamount", ddTypes.aDecimal).Precision(11, 2)

@@ -12,7 +12,7 @@ Public Class Inv_Till_Transaction
             .Column("amount_directbank", ddTypes.aDecimal).Precision(12, 2)
             .Column("amount_voucher", ddTypes.aDecimal).Precision(12, 2)
             .Column("amount_other", ddTypes.aDecimal).Precision(12, 2)
-            .Column("auditno", ddTypes.aInteger).ForeignKey("c_audit_trail")
+            .Column("auditno", ddTypes.aInteger).ForeignKey("c_audit_trail", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
             .Column("cashupno", ddTypes.aInteger).ForeignKey("inv_cashup_main")
             .Column("chequeno", ddTypes.aString).Length(50)
             .Column("creditnoteno", ddTypes.aInteger).ForeignKey("inv_creditnote")
