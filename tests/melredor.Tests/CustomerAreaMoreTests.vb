@@ -325,4 +325,37 @@ Public Class CustomerAreaMoreTests
         inv.Process(ddx)
         Assert.Equal(inv.invoiceno, ddx.Load(Of Invoice.Inv_Tillno)(made).LastInvoiceNo)
     End Sub
+
+    <Fact>
+    Public Sub InvoiceFromJobcard_TakesTheLinesOfTheLoadedCard()
+        Dim ddx = W.NewContext
+        Dim st = W.NewStockItem(ddx, "JOB1", 115)
+        Dim jc As New melredor.Jobcard_.Jobcard
+        jc.Init(ddx)
+        jc.addLine(st.stockno, Nothing).quantity = 2
+        ddx.Save(jc)
+        jc.Details.Save(ddx)
+        Dim inv As New Invoice.Inv_Invoice
+        inv.InitFromJobcard(ddx, ddx.Load(Of melredor.Jobcard_.Jobcard)(jc.jobno))
+        Assert.Equal(2D, Assert.Single(inv.Details).quantity)
+    End Sub
+
+    <Fact>
+    Public Sub Dashboard_Sales_CashSaleCountsInCashSales()
+        Dim ddx = W.NewContext
+        Dim sales = Function()
+                        Dim d As New melredor.Dashboard.DashboardMain
+                        d.Run(W.NewContext)
+                        Return d.GetElement(Of melredor.Dashboard.Sales2)()
+                    End Function
+        Dim before = sales()
+        Dim inv As New Invoice.Inv_Invoice
+        inv.Init(ddx)
+        inv.addLine(W.NewStockItem(ddx, "DASH1", 230).stockno, Nothing).unitprice_inc = 230
+        inv.Calc()
+        inv.amount_cash = inv.due
+        inv.Calc()
+        inv.Process(ddx)
+        Assert.Equal(200D, sales().CashSales - before.CashSales)
+    End Sub
 End Class

@@ -84,8 +84,8 @@ Public Class Sales2
 
         Dim cashsales As Decimal = ddx.getSQLvalue("select sum(INV_INVOICE.TOTALEX - INV_INVOICE.discount_amount) as turnover from inv_invoice where invoicetype=@type AND invoicedate >= @fd AND invoicedate <= @td", New With {.type = "C", .fd = dshared.CurrentMonth.FromDate, .td = dshared.CurrentMonth.ToDate})
         ' On-account and cash sales are net of their own credit notes.
-        OnAccountSales = onaccountsales - creditnotea
-        CashSales = cashsales - creditnotec
+        Me.OnAccountSales = onaccountsales - creditnotea
+        Me.CashSales = cashsales - creditnotec
 
         'ONACCOUNT SALES BY CREDIT LIMIT
 
@@ -97,7 +97,7 @@ Public Class Sales2
 
         ' gs is net sales. NewSales subtracts recurring invoices of every type, not net of credit
         ' notes, so the two need not reconcile exactly.
-        Dim gs As Decimal = OnAccountSales + CashSales
+        Dim gs As Decimal = Me.OnAccountSales + Me.CashSales
 
         'RECURRING SALES
         RecurringSales = ddx.getSQLvalue("select sum(INV_INVOICE.TOTALEX - INV_INVOICE.discount_amount) as turnover from inv_invoice where RECURINVOICENO is not null AND invoicedate >= @fd AND invoicedate <= @td", New With {.fd = dshared.CurrentMonth.FromDate, .td = dshared.CurrentMonth.ToDate})

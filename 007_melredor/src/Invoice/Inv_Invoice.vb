@@ -337,6 +337,7 @@ Public Class Inv_Invoice
         If j.TillNo IsNot Nothing Then tillno = j.TillNo
 
         Details.Clear()
+        j.Details.Load()
         For Each jd As melredor.Jobcard_.Jobdetails In j.Details
             Dim d As New Inv_Invoice_Detail(ddx, jd, Me)
 
