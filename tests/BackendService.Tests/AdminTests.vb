@@ -91,10 +91,9 @@ Public Class AdminTests
         Dim db = _f.Register("maint")
         Dim c = _f.Client()
         Try
-            ' The copy opens as a database of its own (the firebird user needs write access to it).
+            ' The copy opens as a database of its own.
             Dim req As New DatabaseSafeCopyRequest With {.Database = db}
             Assert.True(ServerFixture.RunTask(c, Function() c.DatabaseSafeCopy(req)).complete)
-            Process.Start("chmod", "666 """ & req.getSafeCopyFileName & """").WaitForExit()
             Using conn As New FbConnection(_f.Server._backend.Settings.connectionStringBuilderForDatabase(New ServerDatabase With {.DatabasePath = req.getSafeCopyFileName}).ToString)
                 conn.Open()
             End Using
@@ -116,16 +115,13 @@ Public Class AdminTests
     Public Sub Backup_SettingsOneDatabaseCloudUploadAndRestore()
         Dim db = _f.Register("bk")
         Dim c = _f.Client()
-        Dim folder = Path.Combine(_f.Folder, "backup")
         Dim copies = Path.Combine(_f.Folder, "copies")
-        Directory.CreateDirectory(folder)
         Directory.CreateDirectory(copies)
-        Process.Start("chmod", "777 " & folder).WaitForExit()
         Try
+            ' The server's default backup folder, which the backup makes.
             Dim bs = c.getBackupSettings()
-            bs.DefaultBackupPath = folder
             bs.Locations.Add(New ServerBackupLocation With {.Path = copies})
-            Assert.Equal(folder, c.setBackupSettings(bs).DefaultBackupPath)
+            Assert.Equal(Path.Combine(_f.Folder, "backup"), c.setBackupSettings(bs).DefaultBackupPath)
 
             ' Cloud backup on (it needs a ClientID): the backup stages a copy and queues the upload.
             Dim si = BackendClient.ServerInfo(ServerFixture.Url)

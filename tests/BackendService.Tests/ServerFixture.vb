@@ -5,7 +5,7 @@ Imports FirebirdSql.Data.FirebirdClient
 
 ''' <summary>
 ''' Starts the server in this process (web API on 55503, progress on 55501) with a fresh registry,
-''' its default database folder in a temp folder the firebird user can write, and no broadcast.
+''' its default database folder in a temp folder, and no broadcast.
 ''' The outside servers named in install.ini (TelemetryUrl, LicenseServerUrl, UpdateServerUrl,
 ''' SmtpHost/SmtpPort, CloudBackupServerUrl; the last four are added as 55592, 55593 and 55594 when
 ''' missing) are loopback stand-ins started here unless one already serves that port. The registry and settings.ini of
@@ -25,7 +25,6 @@ Public Class ServerFixture
 
     Public Sub New()
         Directory.CreateDirectory(Folder)
-        Process.Start("chmod", "777 " & Folder).WaitForExit()
         For Each kv In {"UpdateServerUrl=http://127.0.0.1:55592", "SmtpHost=127.0.0.1", "SmtpPort=55593", "CloudBackupServerUrl=http://127.0.0.1:55594"}
             If AppCore.InstallSettings.GetValue(kv.Split("="c)(0)) Is Nothing Then File.AppendAllText(AppCore.InstallSettings.FilePath, kv & vbLf)
         Next

@@ -141,23 +141,19 @@ Public Class MainWindowTests
     <Fact>
     Public Sub BackupNowAndRestore_MakeTheFilesAndBringBackTheBackedUpState()
         Dim db = _f.Register("kept")
-        ' The default backup folder: gbak writes there as the firebird user.
-        Dim folder = Directory.CreateDirectory(Path.Combine(_f.Folder, "backup")).FullName
-        Process.Start("chmod", "777 " & folder).WaitForExit()
+        ' The server's default backup folder, which the backup makes.
+        Dim folder = _f.Server._backend.Settings.Backup.DefaultBackupPath
         Try
             WithWindow(Sub(f)
                            SelectFirstRow(f)
-                           ' (Without images the server opens a copy it makes in its temp folder, which the firebird
-                           ' user cannot open here while the server runs as root.)
-                           For Each item In {"BackupThisDatabaseWithDocumentsImagesToolStripMenuItem", "btnBackupAll"}
+                           For Each item In {"BackupThisDatabaseWithDocumentsImagesToolStripMenuItem", "BackupThisDatabaseWithoutDocumentsImagesToolStripMenuItem", "btnBackupAll"}
                                Click(f, item)
                                Dim r = Ended("Backup")
                                Assert.True(r.complete, item & ": " & r.status)
                            Next
-                           Dim full = Directory.GetFiles(folder, "kept_*.bkp.7z").First()
+                           Dim full = Directory.GetFiles(folder, "kept_*.bkp.7z").First(Function(p) Not p.Contains("_NI_"))
 
                            Sql(db, "insert into c_config (ckey, cvalue) values ('test.after.backup', 'x')")
-                           FbConnection.ClearAllPools()
                            ' The restore button finds the database by the backup's name.
                            Click(f, "btnRestoreBackup", PickFile(full), AddressOf Yes)
                            Dim restored = Ended("DatabaseRestoreTask")
