@@ -65,6 +65,7 @@ Public Class AppClass
         cs.DataSource = If(String.IsNullOrEmpty(ServerInfo.server_firebird), "127.0.0.1", ServerInfo.server_firebird)
         cs.Port = If(ServerInfo.server_firebird_port > 0, ServerInfo.server_firebird_port, 55504)
         cs.Charset = "UTF8"
+        cs.Pooling = False
         Return cs
     End Function
 

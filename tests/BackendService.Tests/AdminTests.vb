@@ -139,15 +139,16 @@ Public Class AdminTests
             Assert.NotEmpty(_f.Cloud.Uploads())
             Assert.True(c.GetSettings().ValvaNixBackupBytesTransferred > 0)
 
-            ' A restore brings back the backed-up state.
+            ' A restore brings back the backed-up state, with the shop syncs switched off.
             Using conn = Connection(db), cmd As New FbCommand("insert into c_config (ckey, cvalue) values ('test.after.backup', 'x')", conn)
                 cmd.ExecuteNonQuery()
             End Using
-            FbConnection.ClearAllPools()
             last = ServerFixture.RunTask(c, Function() c.Restore(req.getBackupFilePathCompressed, db.ID))
             Assert.True(last.complete, last.status)
             Using conn = Connection(db), cmd As New FbCommand("select count(*) from c_config where ckey = 'test.after.backup'", conn)
                 Assert.Equal(0, CInt(cmd.ExecuteScalar))
+                cmd.CommandText = "select cvalue from c_config where ckey = 'brisavex.autosync'"
+                Assert.Equal("False", cmd.ExecuteScalar)
             End Using
         Finally
             Dim s = c.GetSettings()
