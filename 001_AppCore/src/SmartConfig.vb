@@ -1153,6 +1153,8 @@ Public Class SmartConfig
         addServer("integrate.zenriren.storecode", "companycode", "SI")
         addServer("integrate.zenriren.ftp.username", "FTP Username", "")
         addServer("integrate.zenriren.ftp.password", "FTP password", "")
+        addServer("integrate.zenriren.ftp.host", "SFTP host", "")
+        addServer("integrate.zenriren.ftp.port", "SFTP port", 22)
         ' Date.Today is evaluated when the object is constructed. The registered default is
         ' therefore the day the application started, not a fixed date.
         addServer("integrate.zenriren.startdate", "startdate", Date.Today)

@@ -24,16 +24,12 @@ Inherits MaintenanceBase
 	End Function
 
 	''' <summary>
-	''' The SFTP server; no setting holds it yet, so it is set here (port 22 unless given).
-	''' </summary>
-	Public Shared Property Host As String = ""
-	Public Shared Property Port As Integer = 22
-
-	''' <summary>
 	''' Uploads the day's files to the SFTP home folder, then records the day as exported, as
 	''' NordeNorFTP does: a day that fails or is cancelled is sent again on the next run.
 	''' </summary>
 	Public Overrides Sub Run(ddx As MelreDorContext)
+		Dim Host = ddx.Config.getConfigStr("integrate.zenriren.ftp.host", True)
+		Dim Port = ddx.Config.getConfigInt("integrate.zenriren.ftp.port")
 		If String.IsNullOrEmpty(Host) Then Throw New InvalidBizException("SFTP host required")
 		Using client As New Renci.SshNet.SftpClient(Host, Port, main.FTPusername, main.FTPpassword)
 			client.Connect()
