@@ -137,11 +137,6 @@ Public Class NordeNorFTP
     Inherits MaintenanceBase
     Dim main As NordeNorDay
 
-    ''' <summary>
-    ''' The FTP folder the day files are uploaded to.
-    ''' </summary>
-    Public Shared Property FTPRoot As String = "ftp://exports.example/"
-
     Public Sub New(m As NordeNorDay)
         main = m
     End Sub
@@ -160,7 +155,7 @@ Public Class NordeNorFTP
         For Each fn In main.files
             Dim fs As New IO.FileInfo(fn)
             ReportTaskProgressNonPerc(main.files.Count, i, String.Format("Uploading:{0}", fn))
-            ftpaddress = String.Format("{0}{1}", FTPRoot, fs.Name)
+            ftpaddress = String.Format("{0}{1}", If(AppCore.InstallSettings.GetValue("NordeNorFtpRoot"), "ftp://exports.example/"), fs.Name)
             Dim request As System.Net.FtpWebRequest = Nothing
             request = CType(System.Net.FtpWebRequest.Create(New Uri(ftpaddress)), System.Net.FtpWebRequest)
             request.Credentials = New System.Net.NetworkCredential(user, pwd)
