@@ -129,17 +129,22 @@ Public Class ServiceJobTests
             ddx.Config.setConfig("integrate.nordenor." & kv.Split("="c)(0), kv.Split("="c)(1))
         Next
         ddx.Config.setConfig("integrate.nordenor.startdate", Date.Today.AddDays(-2).ToString("yyyy-MM-dd"))
+        Dim ini = IO.File.ReadAllText(AppCore.InstallSettings.FilePath)
         Using ftp As New IntegrationServers.FtpServer(IO.Path.Combine(_db.Folder, "ftp"), "FTP_USER", "FTP_PASSWORD")
-            NordeNor.NordeNorFTP.FTPRoot = ftp.Url
-            Dim task As IScheduledTask = New NordeNor.NordeNorScheduledTask
+            IO.File.AppendAllText(AppCore.InstallSettings.FilePath, vbLf & "NordeNorFtpRoot=" & ftp.Url)
+            Try
+                Dim task As IScheduledTask = New NordeNor.NordeNorScheduledTask
 
-            task.Run(ddx)
-            Dim files = IO.Directory.GetFiles(ftp.Folder).Select(Function(f) IO.Path.GetFileName(f)).OrderBy(Function(f) f).ToList()
-            Assert.Equal({String.Format("SIB7{0:yyyyMMdd}001.csv", Date.Today.AddDays(-2)), String.Format("SIB7{0:yyyyMMdd}001.csv", Date.Today.AddDays(-1))}, files)
-            Assert.StartsWith("""drs_acc""", IO.File.ReadAllLines(IO.Path.Combine(ftp.Folder, files(0)))(0))
-            IO.File.Delete(IO.Path.Combine(ftp.Folder, files(0)))
-            task.Run(ddx)
-            Assert.Single(IO.Directory.GetFiles(ftp.Folder))
+                task.Run(ddx)
+                Dim files = IO.Directory.GetFiles(ftp.Folder).Select(Function(f) IO.Path.GetFileName(f)).OrderBy(Function(f) f).ToList()
+                Assert.Equal({String.Format("SIB7{0:yyyyMMdd}001.csv", Date.Today.AddDays(-2)), String.Format("SIB7{0:yyyyMMdd}001.csv", Date.Today.AddDays(-1))}, files)
+                Assert.StartsWith("""drs_acc""", IO.File.ReadAllLines(IO.Path.Combine(ftp.Folder, files(0)))(0))
+                IO.File.Delete(IO.Path.Combine(ftp.Folder, files(0)))
+                task.Run(ddx)
+                Assert.Single(IO.Directory.GetFiles(ftp.Folder))
+            Finally
+                IO.File.WriteAllText(AppCore.InstallSettings.FilePath, ini)
+            End Try
         End Using
     End Sub
 
@@ -152,8 +157,8 @@ Public Class ServiceJobTests
         ddx.Config.setConfig("integrate.zenriren.ftp.password", "zenpw")
         ddx.Config.setConfig("integrate.zenriren.startdate", Date.Today.AddDays(-1).ToString("yyyy-MM-dd"))
         Using sftp As New IntegrationServers.SftpServer(IO.Path.Combine(_db.Folder, "sftp"), "zen", "zenpw")
-            Zallevik.Zallevik_SFTP.Host = "127.0.0.1"
-            Zallevik.Zallevik_SFTP.Port = sftp.Port
+            ddx.Config.setConfig("integrate.zenriren.ftp.host", "127.0.0.1")
+            ddx.Config.setConfig("integrate.zenriren.ftp.port", sftp.Port)
             Dim task As IScheduledTask = New Zallevik.ZenrirenScheduledTask
 
             task.Run(ddx)
