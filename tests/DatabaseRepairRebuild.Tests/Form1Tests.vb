@@ -112,6 +112,21 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub RebuildWithAKnownGoodBackup_AddsTheRowsTheDatabaseLost()
+        Dim p = _db.CopyOf()
+        Dim fbk = p.Replace(".fdb4", ".fbk")
+        Dim backup As New FirebirdSql.Data.Services.FbBackup(TestDatabase.Connection(p).ToString)
+        backup.BackupFiles.Add(New FirebirdSql.Data.Services.FbBackupFile(fbk))
+        backup.Execute()
+        TestDatabase.Scalar(p, "DELETE FROM dbmarkaction WHERE actionno = 2")
+        Using t As New RepairTool(p)
+            t.Control(Of TextBox)("fMissingDataBackupFilename").Text = fbk
+            Assert.EndsWith("Rebuild Complete" & vbCrLf, t.Click("bRebuild_Click"))
+        End Using
+        Assert.Equal(1, CInt(TestDatabase.Scalar(p, "SELECT COUNT(*) FROM dbmarkaction WHERE actionno = 2")))
+    End Sub
+
+    <Fact>
     Public Sub RebuildIndexes()
         Using t As New RepairTool(_db.Path)
             Assert.EndsWith("Rebuild Indexes Complete" & vbCrLf, t.Click("bRebuildIndexes_Click"))

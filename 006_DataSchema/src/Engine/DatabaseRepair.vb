@@ -12,10 +12,18 @@ Public Class DatabaseRepair
     ''' </summary>
     Public Property FirebirdBinPath As String
     Public Property FirebirdPort As Integer = 55504
-    Public Property Username As String = "SYSDBA"
-    Public Property Password As String
+    Public Property Username As String = If(InstallValue("FirebirdUsername"), "SYSDBA")
+    Public Property Password As String = InstallValue("FirebirdPassword")
     Public Property StartFirebird As Action
     Public Property StopFirebird As Action
+
+    ''' <summary>
+    ''' A key of [install] in install.ini (sibackend folder under CommonApplicationData), as the
+    ''' repair tool reads it; Nothing when the file or the key is missing.
+    ''' </summary>
+    Private Shared Function InstallValue(key As String) As String
+        Return New ConfigurationBuilder().AddIniFile(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "sibackend", "install.ini"), True).Build()("install:" & key)
+    End Function
 
     Private Sub Report(m As String)
         If Callback IsNot Nothing Then Callback.Invoke(m)
