@@ -32,7 +32,7 @@ Namespace Employee
             If e.PropertyName = "clock_in" Or e.PropertyName = "clock_out" Then
                 CalculateHours()
             End If
-            If e.PropertyName = "hours_worked" Or e.PropertyName = "overtime_worked" Or e.PropertyName = "is_publicholiday" Then
+            If e.PropertyName = "hours_worked" Or e.PropertyName = "nighthours_worked" Or e.PropertyName = "overtime_worked" Or e.PropertyName = "is_publicholiday" Then
                 CalculatePay()
             End If
             ' Approving stamps the active user as approver, and unapproving clears it.
