@@ -68,9 +68,10 @@ Public Class ServiceJobTests
         Assert.Empty(all.Exceptions)
         Assert.Equal(7, CInt(srv.ShopifyLevels(0)("available")))
         Assert.Equal(115D, CDec(srv.ShopifyProducts(0)("variants")(0)("price")))
-        Dim so = _db.NewContext.getSQLvalues("select customer_orderno, paytype from qu_sales_order where webshop_order_id = 900", Nothing)
+        Dim so = _db.NewContext.getSQLvalues("select customer_orderno, paytype, total_inc from qu_sales_order where webshop_order_id = 900", Nothing)
         Assert.Equal("Shopify s1 #1001", CStr(so.Single()("customer_orderno")))
         Assert.Equal("A", CStr(so.Single()("paytype")))
+        Assert.Equal(230D, CDec(so.Single()("total_inc")))
     End Sub
 
     <Fact>

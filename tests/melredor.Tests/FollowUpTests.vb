@@ -64,6 +64,29 @@ Public Class FollowUpSalesTests
     End Sub
 
     <Fact>
+    Public Sub QuoteAndSalesOrder_PricedFromTheItem_TotalItsPrice()
+        Dim ddx = W.NewContext
+        Dim c = W.NewCustomer(ddx, "Priced Customer")
+        Dim st = W.NewStockItem(ddx, "PRICED1", 115)
+        st.use_group_pricing = False
+        ddx.Save(st)
+        Dim u = st.getPriceUnits(False)(0)
+        u.pricetype = "F" : u.pr10_inc = 115
+        ddx.Save(u)
+        Dim q As New melredor.Quote.Quote
+        q.Init(ddx)
+        q.setCust(c)
+        q.addLine(st.stockno, Nothing).quantity = 2
+        q.Calc()
+        Dim so As New melredor.Quote.Qu_Sales_Order
+        so.Init(ddx)
+        so.customerno = c.custno
+        so.addLine(st.stockno, Nothing).quantity = 2
+        so.Calc()
+        Assert.Equal({200D, 230D, 200D, 230D}, {q.total_exc, q.total_inc, so.total_exc, so.total_inc})
+    End Sub
+
+    <Fact>
     Public Sub Quote_ConvertToInvoice_PostsTheWonLinesOnce()
         Dim ddx = W.NewContext
         Dim q = NewQuote(ddx, "QINV1")

@@ -521,6 +521,16 @@ Public Class Qu_Sales_Order_Detail
     End Property
 
     Private Sub Qu_Sales_Order_Detail_PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Handles Me.PropertyChanged
+        ' One price set works out the other, with events suspended so it is not worked back.
+        If Not vattypeno.HasValue Then Return
+        loadVattype(False, False)
+        SuspendPropertyChangeEvent()
+        If e.PropertyName = "unitprice_inc" Then
+            unitprice_exc = AppCore.Utils.SmartRoundPreferRoundNumber(Vattype.ExclusiveFromInclusive(unitprice_inc, False, 3), 6)
+        ElseIf e.PropertyName = "unitprice_exc" Or e.PropertyName = "vattypeno" Then
+            unitprice_inc = AppCore.Utils.SmartRoundPreferRoundNumber(Vattype.InclusiveFromExclusive(unitprice_exc, False, 3), 6)
+        End If
+        ResumePropertyChangeEvent()
     End Sub
 
     Public Shadows Property stockno() As Integer? Implements IStockRelatedDetail.stockno

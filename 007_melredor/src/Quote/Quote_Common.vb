@@ -320,6 +320,17 @@ Namespace Quote
             End If
             If e.PropertyName = "quantity" Then Me.Measures.UpdateFromQuoteDetailQty()
             If Me.stockno.HasValue AndAlso Me._ddx IsNot Nothing AndAlso Not e.PropertyName.StartsWith("linetotal") AndAlso e.PropertyName <> "vatamount" Then
+                ' One price set works out the other, with events suspended so it is not worked back.
+                If Me.vattypeno.HasValue Then
+                    Me.loadVattype(False, False)
+                    Me.SuspendPropertyChangeEvent()
+                    If e.PropertyName = "unitprice_inc" Then
+                        Me.unitprice_exc = AppCore.Utils.SmartRoundPreferRoundNumber(Me.Vattype.ExclusiveFromInclusive(Me.unitprice_inc, False, 3), 6)
+                    ElseIf e.PropertyName = "unitprice_exc" Or e.PropertyName = "vattypeno" Then
+                        Me.unitprice_inc = AppCore.Utils.SmartRoundPreferRoundNumber(Me.Vattype.InclusiveFromExclusive(Me.unitprice_exc, False, 3), 6)
+                    End If
+                    Me.ResumePropertyChangeEvent()
+                End If
                 Me.Calc()
             End If
             If Me.isloadedQuote() Then Me.Quote.DetailChanged(e.PropertyName)
