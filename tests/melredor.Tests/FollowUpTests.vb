@@ -68,8 +68,6 @@ Public Class FollowUpSalesTests
         Dim ddx = W.NewContext
         Dim c = W.NewCustomer(ddx, "Priced Customer")
         Dim st = W.NewStockItem(ddx, "PRICED1", 115)
-        st.use_group_pricing = False
-        ddx.Save(st)
         Dim u = st.getPriceUnits(False)(0)
         u.pricetype = "F" : u.pr10_inc = 115
         ddx.Save(u)
