@@ -115,4 +115,26 @@ Public Class IntegrationTests
         Dim ex = Assert.Throws(Of InvalidBizException)(Sub() imp.Run(_db.NewContext))
         Assert.Equal("Account Type Required", ex.Message)
     End Sub
+
+    <Fact>
+    Public Sub PastelPartner_ImportsACustomer_WithTheAddressOfTheOfflinePostcodeLookup()
+        Dim dir = IO.Directory.CreateDirectory(IO.Path.Combine(_db.Folder, "pastel")).FullName
+        Dim rec = Enumerable.Repeat("", 127).ToArray ' one ACCMASD record: code, name and address lines 1 to 4
+        rec(1) = "PAS1" : rec(2) = "Pastel Customer" : rec(55) = "12 Oak Street" : rec(56) = "Oakridge" : rec(57) = "Fairhaven" : rec(58) = "7999"
+        IO.File.WriteAllText(IO.Path.Combine(dir, "ACCMASD.txt"), String.Join("|", rec))
+        Dim gl = Enumerable.Repeat("", 682).ToArray ' the GL parameters: period 1 is March 2026 (day, month, year low and high byte)
+        gl(10) = ChrW(1) & ChrW(3) & ChrW(234) & ChrW(7) : gl(36) = ChrW(31) & ChrW(3) & ChrW(234) & ChrW(7)
+        IO.File.WriteAllText(IO.Path.Combine(dir, "ACCPRMGL.txt"), String.Join("|", gl))
+        Dim ddx = _db.NewContext
+        ' What the import takes as there: a bank account type (its balance account) and security group 1.
+        ddx.runSQL("INSERT INTO GLACCTYPE (acctype, description, accountingtype) VALUES ('Bank', 'Bank', 'A')")
+        ddx.runSQL("INSERT INTO C_SECURITY_GROUP (secgroupno, description) VALUES (1, 'All')")
+        Dim pp As New PastelPartner With {.DataPath = dir, .option_Customer = True}
+        pp.Run(ddx)
+
+        Assert.Empty(pp.Exceptions)
+        Dim adr = _db.NewContext.getSQLvalues("select a.add1, a.zipcode from dbmasteraddress a join dbmaster c on c.custno = a.custno where c.dbcode = 'PAS1'", Nothing).Single()
+        Assert.Equal("12 Oak Street", CStr(adr("add1")))
+        Assert.Equal("7999", CStr(adr("zipcode")))
+    End Sub
 End Class
