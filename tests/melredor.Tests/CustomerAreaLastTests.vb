@@ -168,6 +168,13 @@ Public Class CustomerAreaLastTests
             Assert.Equal(st.stockno, line.stockno)
             Assert.Equal(2D, line.quantity)
             Assert.Equal(115D, line.unitprice_inc)
+            Assert.Equal(inv.Details(0).vattypeno, line.vattypeno)
+            copy.Calc()
+            Assert.Equal(230D, copy.totalinc)
+            ' A sales order reads the same file.
+            Dim so = melredor.Quote.Qu_Sales_Order.FromSIE(ddx, fn)
+            Assert.Equal(inv.sending_warehouseno, so.sending_warehouseno)
+            Assert.Equal(230D, Assert.Single(so.Details).linetotal_inc)
             ' The hash follows due and the lines: the invoice loaded twice matches, one more item does not.
             Dim loaded = Function()
                              Dim x = ddx.Load(Of Inv_Invoice)(inv.invoiceno)

@@ -75,6 +75,8 @@ Public Class StockAreaMoreTests
         Dim imported = Stock_Wh_Transfer_Order.FromSIEExport(ddx, sie)
         Assert.NotEqual(wto.orderno, imported.orderno)
         Assert.False(imported.is_sent)
+        Assert.Equal(_f.Warehouse1, imported.sending_warehouseno)
+        Assert.Equal(_f.Warehouse2, imported.receiving_warehouseno)
         Assert.Equal(2D, Assert.Single(imported.Details).quantity_sent)
         Dim received = Assert.Single(St_Goods_Receiving.NewFromSIE(ddx, sie).Details)
         Assert.Equal(2D, received.quantity_arrived)

@@ -324,14 +324,18 @@ Public MustInherit Class DDbase
 #Region "Transport between databases"
 
     ''' <summary>
-    ''' Makes a dictionary exported from another database loadable here: the key column and the
-    ''' columns holding other records' keys are removed, so the caller's own values stay.
+    ''' Makes a dictionary exported from another database loadable here: the key column is removed,
+    ''' and so is each column holding another record's key where the dictionary also names that
+    ''' record by a column of its own (stcode, barcode, unit_name), since the caller finds that
+    ''' record itself. The other records' keys the export wrote (VAT type, warehouses) are kept.
     ''' </summary>
     Public Function _PrepareExternalDictionary(d As Dictionary(Of String, Object)) As Dictionary(Of String, Object)
         Dim result As New Dictionary(Of String, Object)(d)
         If __pkcolname IsNot Nothing Then result.Remove(__pkcolname.ToLowerInvariant)
+        Dim own As Dictionary(Of String, Object) = _ToDictionary()
         For Each rel In TransportRelations(Me.GetType)
-            result.Remove(rel.Column)
+            Dim target As Dictionary(Of String, Object) = CType(Activator.CreateInstance(rel.Target.PropertyType), DDbase)._ToDictionary
+            If d.Keys.Any(Function(k) target.ContainsKey(k) AndAlso Not own.ContainsKey(k)) Then result.Remove(rel.Column)
         Next
         Return result
     End Function
@@ -368,6 +372,7 @@ Public MustInherit Class DDbase
     Public Shared Sub BaseLoadFromTransportableDictionary(ob As DDbase, d As Dictionary(Of String, Object))
         Dim local As Dictionary(Of String, Object) = ob._PrepareExternalDictionary(d)
         For Each rel In TransportRelations(ob.GetType)
+            local.Remove(rel.Column)
             Dim tid As Object = Nothing
             If Not d.TryGetValue(String.Format("[{0}.tid]", rel.Column), tid) OrElse tid Is Nothing Then Continue For
             Dim finder As ITransportable = CType(Activator.CreateInstance(rel.Target.PropertyType), ITransportable)
