@@ -94,7 +94,7 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
         ElseIf _advanced_mode Then
             sql = String.Format("select count(*) from ({0})", _addWhereToSQL(_select_sql))
         Else
-            sql = String.Format("select count(*) from ({0})", _addWhereToSQL(String.Format("select * from ({0})", _select_sql)))
+            sql = String.Format("select count(*) from ({0})", _addWhereToSQL(String.Format("select * from ({0}" & vbLf & ")", _select_sql)))
         End If
 
         cmd = _ddx.SQLCommand(sql)
@@ -125,7 +125,7 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
         Dim values As New Dictionary(Of String, Object)
         ' The filter is applied to the wrapped select, and sqlp is evaluated over the result.
         ' Only the first returned row is used.
-        Dim sqlo As String = String.Format("SELECT * FROM ({0})", _select_sql)
+        Dim sqlo As String = String.Format("SELECT * FROM ({0}" & vbLf & ")", _select_sql)
         sqlo = _addWhereToSQL(sqlo)
         Dim sql As String = String.Format("SELECT {0} FROM ({1})", sqlp, sqlo)
         cmd = _ddx.SQLCommand(sql)
@@ -535,11 +535,11 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
 
 
             ' The inner ORDER BY sits next to the inner ROWS, so unfiltered pages follow that
-            ' order.
+            ' order. The wrap goes on a new line, as the given SQL may end in a -- comment line.
             If _order_by_inside.Count > 0 Then
-                sql = String.Format("SELECT * FROM ({0} ORDER BY {1} {2})", sql, String.Join(",", _order_by_inside.ToArray), rw)
+                sql = String.Format("SELECT * FROM ({0}" & vbLf & " ORDER BY {1} {2})", sql, String.Join(",", _order_by_inside.ToArray), rw)
             Else
-                sql = String.Format("SELECT * FROM ({0} {1}) as body", sql, rw)
+                sql = String.Format("SELECT * FROM ({0}" & vbLf & " {1}) as body", sql, rw)
             End If
 
         End If

@@ -174,4 +174,9 @@ Public Class FollowUpSalesOrderTests
         Assert.Equal(7D, melredor.Stock.StMasterStatic.Calculate_StockOnHand(ddx, item.stockno, _f.Warehouse1))
         Assert.Equal(3D, melredor.Stock.StMasterStatic.Calculate_StockOnHand(ddx, item.stockno, _f.Warehouse2))
     End Sub
+
+    <Fact>
+    Public Sub PackingIssues_All_RunsTheGivenSqlThatEndsInCommentLines()
+        Assert.Empty(melredor.Queries.salesorder_packing_issues_qry.All(_f.NewContext))
+    End Sub
 End Class
