@@ -257,24 +257,6 @@ Public Class CustomerAreaMoreTests
     End Sub
 
     <Fact>
-    Public Sub Timeclock_NightShiftWithOvertime_PaysEachHourAtItsRate()
-        Dim ddx = W.NewContext
-        W.App.siConfig.setConfig("employee.timeclock.night_hours_enabled", "True")
-        W.App.siConfig.setConfig("employee.timeclock.night_hours_start", "18")
-        W.App.siConfig.setConfig("employee.timeclock.overtime_hours_enabled", "True")
-        Dim emp = Employees.forCode(ddx, "night1", "Nia")
-        emp.worknormal = 100 : emp.pay_night_normal = 120 : emp.overnormal = 150
-        ddx.Save(emp)
-        Dim tc As New Emp_Timeclock
-        tc.Init(ddx)
-        tc.setEmployee(emp)
-        tc.clock_in = New Date(2026, 12, 16, 16, 0, 0) ' a Wednesday
-        tc.clock_out = New Date(2026, 12, 17, 3, 0, 0)
-        Assert.Equal({2D, 7D, 2D}, {tc.hours_worked, tc.nighthours_worked, tc.overtime_worked})
-        Assert.Equal(1340D, tc.payamount)
-    End Sub
-
-    <Fact>
     Public Sub LoyaltyPoints_ConvertAtTheCardRate_AndCustomPointsAddToTheCustomer()
         Dim ddx = W.NewContext
         Dim card As New Db_Loyaltycard_Type With {.points_per_rand = 10}

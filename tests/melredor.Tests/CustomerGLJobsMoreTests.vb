@@ -254,7 +254,10 @@ Public Class CustomerGLJobsMoreTests
         W.App.siConfig.setConfig("employee.timeclock.overtime_hours_enabled", "True")
         Dim tc As New Emp_Timeclock
         tc.Init(ddx)
-        tc.setEmployee(ddx.Load(Of Employees)(W.EmpNo))
+        Dim emp = Employees.forCode(ddx, "night1", "Nia")
+        emp.worknormal = 100 : emp.pay_night_normal = 120 : emp.overnormal = 150
+        ddx.Save(emp)
+        tc.setEmployee(emp)
         tc.clock_in = New Date(2024, 5, 6, 16, 0, 45)
         tc.clock_out = New Date(2024, 5, 6, 22, 0, 10)
         Assert.Equal(4D, tc.nighthours_worked)
@@ -265,6 +268,11 @@ Public Class CustomerGLJobsMoreTests
         Assert.Equal(2.5D, tc.overtime_worked)
         Assert.Equal(0D, tc.nighthours_worked)
         Assert.Equal(9D, tc.hours_worked)
+        ' Wednesday 16:00 to Thursday 03:00: the overtime lowers the night hours, and each hour is paid at its rate.
+        tc.clock_in = New Date(2026, 12, 16, 16, 0, 0)
+        tc.clock_out = New Date(2026, 12, 17, 3, 0, 0)
+        Assert.Equal({2D, 7D, 2D}, {tc.hours_worked, tc.nighthours_worked, tc.overtime_worked})
+        Assert.Equal(1340D, tc.payamount)
     End Sub
     <Fact>
     Public Sub AcbFile_TrailersCountHashAndBlockTheRecords()
