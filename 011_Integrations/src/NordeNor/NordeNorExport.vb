@@ -151,11 +151,12 @@ Public Class NordeNorFTP
         Dim user = "FTP_USER"
         Dim pwd = "FTP_PASSWORD"
         Dim ftpaddress = ""
+        Dim ftproot = If(AppCore.InstallSettings.GetValue("NordeNorFtpRoot"), "ftp://exports.example/")
         Dim i = 0
         For Each fn In main.files
             Dim fs As New IO.FileInfo(fn)
             ReportTaskProgressNonPerc(main.files.Count, i, String.Format("Uploading:{0}", fn))
-            ftpaddress = String.Format("{0}{1}", If(AppCore.InstallSettings.GetValue("NordeNorFtpRoot"), "ftp://exports.example/"), fs.Name)
+            ftpaddress = String.Format("{0}{1}", ftproot, fs.Name)
             Dim request As System.Net.FtpWebRequest = Nothing
             request = CType(System.Net.FtpWebRequest.Create(New Uri(ftpaddress)), System.Net.FtpWebRequest)
             request.Credentials = New System.Net.NetworkCredential(user, pwd)
