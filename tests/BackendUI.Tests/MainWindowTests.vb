@@ -143,6 +143,10 @@ Public Class MainWindowTests
         Dim db = _f.Register("kept")
         ' The server's default backup folder, which the backup makes.
         Dim folder = _f.Server._backend.Settings.Backup.DefaultBackupPath
+        ' A customer with a document image attached, as the program's image links attach it.
+        Sql(db, "insert into dbmaster (custno, name) values (1, 'Imaged')")
+        Sql(db, "insert into c_document_image (docimgno, name, is_image) values (1, 'scan', 1)")
+        Sql(db, "insert into db_image (dbimageno, custno, docimgno) values (1, 1, 1)")
         Try
             WithWindow(Sub(f)
                            SelectFirstRow(f)
@@ -151,7 +155,10 @@ Public Class MainWindowTests
                                Dim r = Ended("Backup")
                                Assert.True(r.complete, item & ": " & r.status)
                            Next
+                           ' The images are taken out of a copy: the live company keeps its image and link.
+                           Assert.Equal(1, CInt(Sql(db, "select count(*) from db_image")))
                            Dim full = Directory.GetFiles(folder, "kept_*.bkp.7z").First(Function(p) Not p.Contains("_NI_"))
+                           Dim noImages = Directory.GetFiles(folder, "kept_NI_*.bkp.7z").First(Function(p) Not p.Contains("_Latest"))
 
                            Sql(db, "insert into c_config (ckey, cvalue) values ('test.after.backup', 'x')")
                            ' The restore button finds the database by the backup's name.
@@ -159,6 +166,15 @@ Public Class MainWindowTests
                            Dim restored = Ended("DatabaseRestoreTask")
                            Assert.True(restored.complete, restored.status)
                            Assert.Equal(0, CInt(Sql(db, "select count(*) from c_config where ckey = 'test.after.backup'")))
+                           Assert.Equal(1, CInt(Sql(db, "select count(*) from db_image")))
+
+                           ' The backup without images restores the records without the images and their links.
+                           Click(f, "RestoreBackupToThisDatabaseToolStripMenuItem", PickFile(noImages), AddressOf Yes)
+                           restored = Ended("DatabaseRestoreTask")
+                           Assert.True(restored.complete, restored.status)
+                           Assert.Equal("Imaged", Sql(db, "select name from dbmaster where custno = 1"))
+                           Assert.Equal(0, CInt(Sql(db, "select count(*) from c_document_image")))
+                           Assert.Equal(0, CInt(Sql(db, "select count(*) from db_image")))
                        End Sub)
         Finally
             Unregister(db)

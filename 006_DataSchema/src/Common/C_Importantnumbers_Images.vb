@@ -6,7 +6,7 @@ Public Class C_Importantnumbers_Images
         With tbl
             .PrimaryKey("importantnumberimageno", ddTypes.aInteger)
             .Column("importantnumberno", ddTypes.aInteger).ForeignKey("c_importantnumbers", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

@@ -6,7 +6,7 @@ Public Class Db_Image
         With tbl
             .PrimaryKey("dbimageno", ddTypes.aInteger)
             .Column("custno", ddTypes.aInteger).ForeignKey("dbmaster")
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

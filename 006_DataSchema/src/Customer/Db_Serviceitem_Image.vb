@@ -6,7 +6,7 @@ Public Class Db_Serviceitem_Image
         With tbl
             .PrimaryKey("serviceitemimageno", ddTypes.aInteger)
             .Column("serviceitemno", ddTypes.aInteger).ForeignKey("db_serviceitems")
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

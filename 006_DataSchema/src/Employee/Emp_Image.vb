@@ -6,7 +6,7 @@ Public Class Emp_Image
         With tbl
             .PrimaryKey("empimageno", ddTypes.aInteger)
             .Column("employeeno", ddTypes.aInteger).ForeignKey("employees")
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

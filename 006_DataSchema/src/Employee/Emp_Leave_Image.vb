@@ -6,7 +6,7 @@ Public Class Emp_Leave_Image
         With tbl
             .PrimaryKey("leaveimageno", ddTypes.aInteger)
             .Column("leaveno", ddTypes.aInteger).ForeignKey("emp_leave", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

@@ -6,7 +6,7 @@ Public Class Emp_Leave_Sick_Image
         With tbl
             .PrimaryKey("sickleaveimageno", ddTypes.aInteger)
             .Column("sickleaveno", ddTypes.aInteger).ForeignKey("emp_leave_sick", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

@@ -11,7 +11,7 @@ Public Class Gl_Image
             .Column("banktransno", ddTypes.aInteger).ForeignKey("gl_bank_transaction")
             .Column("auditno", ddTypes.aInteger)
             .Column("gldetailno", ddTypes.aInteger).ForeignKey("gldetail")
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

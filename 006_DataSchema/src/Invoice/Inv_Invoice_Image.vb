@@ -6,7 +6,7 @@ Public Class Inv_Invoice_Image
         With tbl
             .PrimaryKey("invoiceimageno", ddTypes.aInteger)
             .Column("invoiceno", ddTypes.aInteger).ForeignKey("inv_invoice", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

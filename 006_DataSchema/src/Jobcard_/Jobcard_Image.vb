@@ -6,7 +6,7 @@ Public Class Jobcard_Image
         With tbl
             .PrimaryKey("jobcardimageno", ddTypes.aInteger)
             .Column("jobcardno", ddTypes.aInteger).ForeignKey("jobcard", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

@@ -6,7 +6,7 @@ Public Class Qu_Sales_Order_Image
         With tbl
             .PrimaryKey("salesorderimageno", ddTypes.aInteger)
             .Column("salesorderno", ddTypes.aInteger).ForeignKey("qu_sales_order", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

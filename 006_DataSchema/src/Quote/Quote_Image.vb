@@ -6,7 +6,7 @@ Public Class Quote_Image
         With tbl
             .PrimaryKey("quoteimageno", ddTypes.aInteger)
             .Column("quoteno", ddTypes.aInteger).ForeignKey("quote", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

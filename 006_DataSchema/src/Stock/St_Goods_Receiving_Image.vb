@@ -6,7 +6,7 @@ Public Class St_Goods_Receiving_Image
         With tbl
             .PrimaryKey("grvimageno", ddTypes.aInteger)
             .Column("grvno", ddTypes.aInteger).ForeignKey("st_goods_receiving", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

@@ -6,7 +6,7 @@ Public Class St_Order_Image
         With tbl
             .PrimaryKey("orderimageno", ddTypes.aInteger)
             .Column("orderno", ddTypes.aInteger).ForeignKey("st_order", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

@@ -6,7 +6,7 @@ Public Class Stgroups_Image
         With tbl
             .PrimaryKey("groupimageno", ddTypes.aInteger)
             .Column("groupno", ddTypes.aInteger).ForeignKey("stgroups", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

@@ -6,7 +6,7 @@ Public Class Stock_Image
         With tbl
             .PrimaryKey("stockimageno", ddTypes.aInteger)
             .Column("stockno", ddTypes.aInteger).ForeignKey("stmaster")
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
             .Column("ext_url", ddTypes.aString).Length(255)
         End With
         Return tbl

@@ -6,7 +6,7 @@ Public Class Stock_Take_Image
         With tbl
             .PrimaryKey("stakeimageno", ddTypes.aInteger)
             .Column("takeno", ddTypes.aInteger).ForeignKey("stock_take", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function

@@ -6,7 +6,7 @@ Public Class Cr_Recon_Image
         With tbl
             .PrimaryKey("crreconimageno", ddTypes.aInteger)
             .Column("cr_reconno", ddTypes.aInteger).ForeignKey("cr_recon", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
-            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image")
+            .Column("docimgno", ddTypes.aInteger).ForeignKey("c_document_image", ForeignKey_Delete_Action.CASCADE, ForeignKey_Update_Action.Update)
         End With
         Return tbl
     End Function
