@@ -266,7 +266,7 @@ namespace ReplicationCore
 
                             case ddTypes.dtdatetime:
                                 {
-                                    MessagePackSerializer.Serialize(ms0, Conversions.ToDate(val), options);
+                                    MessagePackSerializer.Serialize(ms0, DateTime.SpecifyKind(Conversions.ToDate(val), DateTimeKind.Utc), options);
                                     break;
                                 }
 
@@ -460,7 +460,7 @@ namespace ReplicationCore
 
                             case ddTypes.dtdatetime:
                                 {
-                                    v = MessagePackSerializer.Deserialize<DateTime>(ms0, options);
+                                    v = DateTime.SpecifyKind(MessagePackSerializer.Deserialize<DateTime>(ms0, options), DateTimeKind.Unspecified);
                                     break;
                                 }
 
