@@ -135,7 +135,13 @@ namespace ReplicationCore
                     {
                         SetStatus($"({TableIndex}/{TableCount}) {tbldef.tblname} - {m}");
                     });
-                    dx.RunSync(ddx, cancelToken);
+                    try
+                    {
+                        dx.RunSync(ddx, cancelToken);
+                    }
+                    catch (Exception) when (cancelToken.IsCancellationRequested)
+                    {
+                    }
                     // Cancellation stops the table loop, but the replication source is still
                     // marked as updated for the tables already trimmed.
                     if (cancelToken.IsCancellationRequested)
@@ -540,7 +546,7 @@ AND (SHOULDBE.C_MODIFIED is null OR SHOULDBE.C_MODIFIED < @cutoff)
                 foreach (var row in rows)
                 {
                     c++;
-                    DateTimeOffset rowstamp = FirebirdDatabase.ToDateTimeOffset((FirebirdSql.Data.Types.FbZonedDateTime)row["c_modified"]);
+                    DateTimeOffset rowstamp = row["c_modified"] is FirebirdSql.Data.Types.FbZonedDateTime zmod ? FirebirdDatabase.ToDateTimeOffset(zmod) : DateTimeOffset.MinValue;
                     // A row becomes a merge candidate only when it is older than the consensus
                     // point and lies beyond the newest KeepN rows. Example: with KeepN 2 and rows
                     // 1..6 all older than the point, rows 1 and 2 are kept. If row 3 is a U, rows
