@@ -240,7 +240,7 @@ namespace ReplicationCore
                         catch (HistoryMissingException)
                         {
                             // no use. fall through and flag the problem of a history missing
-                            throw new V2RemapException(tblDef.tblname, pk, null);
+                            throw new HistoryMissingException(tblDef.tblname, pk);
                         }
                     }
                 }
@@ -914,6 +914,21 @@ order by c_modified desc," + tdef.HistoryChangeTable._global_primarykeycolumn._c
                                                         {
                                                             Resurrector(ref I, ref SessionQueue, ref ftodo, fpk);
                                                         }
+                                                        catch (V2RemapException rex)
+                                                        {
+                                                            // V2 remap happening
+                                                            LogStatus(string.Format("V2 Remap: {0}#{1} to #{2}", ftbl.tblname, rex.V2PrimaryKey, rex.V3PrimaryKey));
+                                                            newrow[fsrccol] = rex.V3PrimaryKey;
+                                                            // recreate history row as being the new version
+                                                            newrow["c_base"] = newrow["pkm"];
+                                                            newrow["pkm"] = null;
+                                                            newrow["server_idno"] = null;
+                                                            newrow["server_pk"] = null;
+                                                            newrow["c_version"] = null;
+                                                            newrow["c_action"] = "U";
+                                                            newrow["c_modified"] = DateTime.Now;
+                                                            I.runSQL("INSERT INTO " + tdef.HistoryChangeTable.tblname + " (" + string.Join(",", newrow.Keys) + ") VALUES (@" + string.Join(",@", newrow.Keys) + ")", newrow);
+                                                        }
                                                         catch (HistoryMissingException)
                                                         {
                                                             // record table-pk missing so we have the option of attempting resurrection again at a later time
@@ -1004,13 +1019,28 @@ order by c_modified desc," + tdef.HistoryChangeTable._global_primarykeycolumn._c
                                                         if (!fkcols.Contains(srccol))
                                                         {
                                                             var fdef = tdef.getColByName(srccol);
-                                                            var fpk = latest_merge[srccol];
+                                                            var fpk = newrow[srccol.ToLowerInvariant()];
                                                             var ftbl = fdef.ForeignKeyTable;
                                                             var ftodo = new TableTodo(ftbl);
 
                                                             try
                                                             {
                                                                 Resurrector(ref I, ref SessionQueue, ref ftodo, fpk);
+                                                            }
+                                                            catch (V2RemapException rex)
+                                                            {
+                                                                // V2 remap happening
+                                                                LogStatus(string.Format("V2 Remap: {0}#{1} to #{2}", ftbl.tblname, rex.V2PrimaryKey, rex.V3PrimaryKey));
+                                                                newrow[srccol.ToLowerInvariant()] = rex.V3PrimaryKey;
+                                                                // recreate history row as being the new version
+                                                                newrow["c_base"] = newrow["pkm"];
+                                                                newrow["pkm"] = null;
+                                                                newrow["server_idno"] = null;
+                                                                newrow["server_pk"] = null;
+                                                                newrow["c_version"] = null;
+                                                                newrow["c_action"] = "U";
+                                                                newrow["c_modified"] = DateTime.Now;
+                                                                I.runSQL("INSERT INTO " + tdef.HistoryChangeTable.tblname + " (" + string.Join(",", newrow.Keys) + ") VALUES (@" + string.Join(",@", newrow.Keys) + ")", newrow);
                                                             }
                                                             catch (HistoryMissingException)
                                                             {
@@ -1152,9 +1182,10 @@ order by c_modified desc," + tdef.HistoryChangeTable._global_primarykeycolumn._c
                     {
                         var t = TableQueue.AddIfNotExist(tad);
                         t.Keys.AddRange(tad.ProcessedKeys);
+                        t.Keys.AddRange(tad.Keys);
                         t.DedupKeys();
                         // Only ProcessedKeys is counted. Keys still unpopped in the session copy
-                        // are lost from TableQueue, because they were removed by RemoveRange.
+                        // are requeued too, but were never counted as processed.
                         int strike = tad.ProcessedKeys.Count;
                         total_processed -= strike;
                         if (table_processed.TryGetValue(tad.Name, out var ret))
