@@ -66,6 +66,8 @@ namespace ReplicationCore {
                         if (!(B[key] is byte[]) || !(((byte[])A[key]).SequenceEqual(((byte[])B[key])))) {
                             rv.Add(key,A[key],B[key]);
                         }
+                    } else if (B[key] is byte[]) {
+                        rv.Add(key,A[key],B[key]);
                     } else if (Conversions.ToBoolean(Operators.ConditionalCompareObjectEqual(A[key],B[key],false))!=true) {
                         rv.Add(key,A[key],B[key]);
                     }
