@@ -99,13 +99,13 @@ namespace ValvaNix
             }
 
             CurrentStatus.State = s;
-            CurrentStatus.i = msg;
+            CurrentStatus.Message = msg;
             //Raise Event
             if (StatusUpdatedEvent != null) StatusUpdatedEvent(CurrentStatus);
         }
         public void Update(string msg)
         {
-            CurrentStatus.i = msg;
+            CurrentStatus.Message = msg;
             //Raise Event
             if (StatusUpdatedEvent != null) StatusUpdatedEvent(CurrentStatus);
         }
@@ -130,7 +130,7 @@ namespace ValvaNix
             {
                 State = ValvaNixBackupClient.States.Created;
                 Aborted = false;
-                i = "";
+                Message = "";
             }
             States _State;
             public States State
@@ -147,7 +147,7 @@ namespace ValvaNix
             }
 
             string _Status;
-            public string i
+            public string Message
             {
                 get { return _Status; }
                 set { _Status = value; }
@@ -978,6 +978,6 @@ namespace ValvaNix
     // 003 (VB) reads the status message as Status, a name C# cannot give a member of class Status.
     public static class StatusExtensions
     {
-        public static string Status(this ValvaNixBackupClient.Status s) { return s.i; }
+        public static string Status(this ValvaNixBackupClient.Status s) { return s.Message; }
     }
 }

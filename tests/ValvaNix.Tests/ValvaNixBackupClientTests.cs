@@ -97,7 +97,7 @@ public class ValvaNixBackupClientTests : IDisposable
         c.Run(fn, null);
 
         Assert.Equal(ValvaNixBackupClient.States.Complete, c.CurrentStatus.State);
-        Assert.Equal("Server already has the file", c.CurrentStatus.i);
+        Assert.Equal("Server already has the file", c.CurrentStatus.Message);
         Assert.Single(server.Uploads());
     }
 
