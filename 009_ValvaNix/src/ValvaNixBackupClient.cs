@@ -25,7 +25,7 @@ namespace ValvaNix
             CurrentStatus = new Status();
 
             // Certificates are validated normally.
-            System.Net.ServicePointManager.ServerCertificateValidationCallback = ValidateServerCertificat;
+            System.Net.ServicePointManager.ServerCertificateValidationCallback = ValidateServerCertificate;
             try
             {
                 try
@@ -59,7 +59,7 @@ namespace ValvaNix
         /// request in the process, not just this client. A certificate is accepted only when the
         /// platform reports no policy errors.
         /// </summary>
-        private static bool ValidateServerCertificat(object sender, System.Security.Cryptography.X509Certificates.X509Certificate certificate, System.Security.Cryptography.X509Certificates.X509Chain chain, System.Net.Security.SslPolicyErrors sslPolicyErrors)
+        private static bool ValidateServerCertificate(object sender, System.Security.Cryptography.X509Certificates.X509Certificate certificate, System.Security.Cryptography.X509Certificates.X509Chain chain, System.Net.Security.SslPolicyErrors sslPolicyErrors)
         {
             return sslPolicyErrors == System.Net.Security.SslPolicyErrors.None;
         }
@@ -82,7 +82,7 @@ namespace ValvaNix
         /// This always throws after setting Aborted, so the return statements after each call are
         /// never reached. Callers see the failure as an exception.
         /// </summary>
-        public void isError(string msg)
+        public void AbortWithError(string msg)
         {
             SetState(ValvaNixBackupClient.States.Aborted, msg);
             throw new Exception(msg);
@@ -272,11 +272,11 @@ namespace ValvaNix
         {
             if (string.IsNullOrEmpty(ClientID))
             {
-                isError("ClientID required");
+                AbortWithError("ClientID required");
                 return;
             }
             if (string.IsNullOrEmpty(ServerUID)) {
-                isError("ServerUID required");
+                AbortWithError("ServerUID required");
                 return;
             }
             SetState(States.Running, "Starting");
@@ -306,13 +306,13 @@ namespace ValvaNix
                 sk = (ServerPublicKey)f.ReadObject(new MemoryStream(_serverkeyresponse.ResponseBytes));
                 if (!sk.success)
                 {
-                    isError(sk.message);
+                    AbortWithError(sk.message);
                     return;
                 }
             }
             catch (Exception ex)
             {
-                isError(ex.Message);
+                AbortWithError(ex.Message);
                 return;
             }
             Update("Detecting Delta or Full upload");
@@ -346,7 +346,7 @@ namespace ValvaNix
                 // held" without aborting, and any other failure aborts the run and throws.
                 if (sk.success == false)
                 {
-                    isError(sk.message);
+                    AbortWithError(sk.message);
                     return false;
                 }
                 result = true;
@@ -359,13 +359,13 @@ namespace ValvaNix
                     result = false;
                 } else
                 {
-                    isError(tex.Message);
+                    AbortWithError(tex.Message);
                     result = false;
                 }
             }
             catch (Exception ex)
             {
-                isError(ex.Message);
+                AbortWithError(ex.Message);
                 result = false;
             }
             return result;
@@ -423,11 +423,11 @@ namespace ValvaNix
                 if (ex.GetType() == typeof(TusClient.TusException))
                 {
                     TusClient.TusException texp = (TusClient.TusException)ex;
-                    isError(texp.FullMessage);
+                    AbortWithError(texp.FullMessage);
                 }
                 else
                 {
-                    isError(ex.Message);
+                    AbortWithError(ex.Message);
                 }
 
             }
@@ -507,14 +507,14 @@ namespace ValvaNix
                 ServerPublicKey sk = (ServerPublicKey)f.ReadObject(new MemoryStream(_serverkeyresponse.ResponseBytes));
                 if (sk.success == false)
                 {
-                    isError(sk.message);
+                    AbortWithError(sk.message);
                     return null;
                 }
                 return sk;
             }
             catch (Exception ex)
             {
-                isError(ex.Message);
+                AbortWithError(ex.Message);
                 return null;
             }
         }
@@ -522,7 +522,7 @@ namespace ValvaNix
         public void GoEncryptFile(string fn)
         {
 
-            // If the key fetch fails, isError throws before EncryptFile is reached. The result is
+            // If the key fetch fails, AbortWithError throws before EncryptFile is reached. The result is
             // written next to the input file as fn + "-enc.json".
             ServerPublicKey pk = GetServerPublicKey();
             EncryptFileResult r = EncryptFile(fn, pk);
@@ -915,7 +915,7 @@ namespace ValvaNix
             p.Start();
             p.WaitForExit();
             // A nonzero exit becomes an exception carrying the tool's error output. That exception
-            // is not routed through isError, so the state is left as it was.
+            // is not routed through AbortWithError, so the state is left as it was.
             if (p.ExitCode != 0)
             {
                 string _error = p.StandardError.ReadToEnd();
