@@ -534,11 +534,11 @@ namespace ValvaNix
             }
 
         }
-        EncryptFileResult EncryptFile(string BackupFile1, ServerPublicKey serverkey)
+        EncryptFileResult EncryptFile(string sourceFile, ServerPublicKey serverkey)
         {
             UInt64 currentpos = 0;
             const string encfileextension = ".AES";
-            string BackupFile = BackupFile1 + encfileextension;
+            string encryptedFile = sourceFile + encfileextension;
 
             Update("Encrypting and Compressing");
 
@@ -566,7 +566,7 @@ namespace ValvaNix
 
             // make a buffer
             byte[] bytes = new byte[bufferSize + 1];
-            using (FileStream writeStream = new FileStream(BackupFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize))
+            using (FileStream writeStream = new FileStream(encryptedFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize))
             {
                 // The streams nest as gzip, then AES, then the file. Disposing the gzip stream
                 // flushes its trailer into the cipher, and disposing the cipher writes the final
@@ -577,7 +577,7 @@ namespace ValvaNix
 
                     using (System.IO.Compression.GZipStream dStream = new System.IO.Compression.GZipStream(cStream, System.IO.Compression.CompressionMode.Compress))
                     {
-                        using (FileStream readStream = new FileStream(BackupFile1, FileMode.Open, FileAccess.Read, FileShare.Read, bufferSize))
+                        using (FileStream readStream = new FileStream(sourceFile, FileMode.Open, FileAccess.Read, FileShare.Read, bufferSize))
                         {
                             // at this point we have a stream of bytes that have been compressed,  We are going to read them all into the crypt stream.
                             int bytesRead = readStream.Read(bytes, 0, bytes.Length);
@@ -614,7 +614,7 @@ namespace ValvaNix
                 // corrupt the file by adding 0,1,3 to the stream.
                 // if the end user then tries to backup up the file again,  the server shoudl 
                 // know that the file is corrupted and block
-                using (FileStream writeStream = new FileStream(BackupFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize))
+                using (FileStream writeStream = new FileStream(encryptedFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize))
                 {
                     //seert to the end of the file
                     writeStream.Seek(10, SeekOrigin.End);
@@ -637,16 +637,16 @@ namespace ValvaNix
             string EncryptedPayload = Convert.ToBase64String(keybytes) + "." + Convert.ToBase64String(ivbytes);
 
             EncryptFileResult o = new EncryptFileResult();
-            o.encryptedFN = BackupFile;
+            o.encryptedFN = encryptedFile;
             o.EncryptedPayload = EncryptedPayload;
 
             // The hash covers the ciphertext and is taken after the streams close. It names the
             // upload URL, so a retry of the same encrypted file finds the same upload. A fresh key
             // and IV on every call give a new hash even for unchanged input.
-            o.hash = AppCore.Utils.SHA256File(BackupFile);
+            o.hash = AppCore.Utils.SHA256File(encryptedFile);
             // The encrypted file is also queued for CleanupNow, so it is removed on abort or
             // completion even if the delete after the upload never runs.
-            filestodelete.Add(BackupFile);
+            filestodelete.Add(encryptedFile);
             return o;
 
         }
