@@ -171,8 +171,7 @@ namespace ValvaNix
                     // A zero maximum would give NaN or Infinity, and casting that to decimal
                     // throws. Example: 512 of 2048 gives 25.00.
                     if (ProgressMax == 0) return 0;
-                    decimal result = (decimal)Math.Round(((double)ProgressValue / (double)ProgressMax) * 100, 2);
-                    return result;
+                    return (decimal)Math.Round(((double)ProgressValue / (double)ProgressMax) * 100, 2);
                 }
             }
             decimal _BytesTransferred;
@@ -738,8 +737,7 @@ namespace ValvaNix
 
             try
             {
-                byte[] base64decodedKey = System.Convert.FromBase64String(base64encoded);
-                return base64decodedKey;
+                return System.Convert.FromBase64String(base64encoded);
             }
             catch (FormatException ex)
             {
