@@ -72,8 +72,8 @@ Public Class ArchiveData
         ' Every message goes out as "stage: text".
         RaiseEvent ProgressFeedback($"{ProgressStage}: {msg}")
     End Sub
-    Public Sub Prg(endpoint As String, ParamArray args() As Object)
-        Dim msg As String = String.Format(endpoint, args)
+    Public Sub Prg(format As String, ParamArray args() As Object)
+        Dim msg As String = String.Format(format, args)
         Prg(msg)
     End Sub
     Private _PrgSpin As Integer = 0

@@ -14,8 +14,8 @@ Public Class ArchiverBase
         End If
     End Function
 
-    Sub Prg(ByVal endpoint As String, ByVal ParamArray args() As Object)
-        Dim s = String.Format(endpoint, args)
+    Sub Prg(ByVal format As String, ByVal ParamArray args() As Object)
+        Dim s = String.Format(format, args)
         Master.Prg(s)
     End Sub
 End Class
