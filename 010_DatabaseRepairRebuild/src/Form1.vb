@@ -424,7 +424,7 @@ Public Class Form1
         Dim builder As IConfigurationBuilder = New ConfigurationBuilder().AddIniFile(Path.Combine(BackendSettingFolder, "install.ini"))
         Dim configurationRoot As IConfigurationRoot = builder.Build()
 
-        Dim s As String = CStr(configurationRoot("install:FirebirdUsername"))
+        Dim s As String = configurationRoot("install:FirebirdUsername")
         If String.IsNullOrEmpty(s) Then
             Throw New Exception("Could not detect Firebird Username")
         End If
@@ -436,7 +436,7 @@ Public Class Form1
         Dim builder As IConfigurationBuilder = New ConfigurationBuilder().AddIniFile(Path.Combine(BackendSettingFolder, "install.ini"))
         Dim configurationRoot As IConfigurationRoot = builder.Build()
 
-        Dim s As String = CStr(configurationRoot("install:FirebirdPassword"))
+        Dim s As String = configurationRoot("install:FirebirdPassword")
         If String.IsNullOrEmpty(s) Then
             Throw New Exception("Could not detect Firebird Password")
         End If
@@ -448,7 +448,7 @@ Public Class Form1
         Dim builder As IConfigurationBuilder = New ConfigurationBuilder().AddIniFile(Path.Combine(BackendSettingFolder, "install.ini"))
         Dim configurationRoot As IConfigurationRoot = builder.Build()
 
-        Dim s As String = CStr(configurationRoot("install:FirebirdPort"))
+        Dim s As String = configurationRoot("install:FirebirdPort")
         If String.IsNullOrEmpty(s) Then
             Throw New Exception("Could not detect Firebird Port")
         End If
