@@ -43,10 +43,10 @@ Public Class Form1
         If Not IsAdmin Then proc.Verb = "runas"
 
         proc.Arguments = args
-        Dim nn = Process.Start(proc)
+        Dim elevatedCopy = Process.Start(proc)
         ' This blocks the UI thread until the elevated copy exits, so the service step is finished
         ' before the caller continues.
-        nn.WaitForExit()
+        elevatedCopy.WaitForExit()
 
         Return False
     End Function
