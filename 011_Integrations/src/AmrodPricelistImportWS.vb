@@ -185,7 +185,7 @@ Public Class AmrodPricelistImportWS
 
         For Each prod As XElement In ProdSrc
             Dim promo As Nullable(Of Integer) = prod.Element(XmlNamespace + "Promotion")
-            Dim twe As Guid = prod.Element(XmlNamespace + "ProductId")
+            Dim productId As Guid = prod.Element(XmlNamespace + "ProductId")
             Dim simple As String = prod.Element(XmlNamespace + "SimpleCode")
             If promo.HasValue AndAlso promo.Value = 4 Then Continue For
             Dim px As New PricelistItem With {.ProductCode = prod.Element(XmlNamespace + "ItemCode"), .ProductName = prod.Element(XmlNamespace + "Name")}
@@ -201,9 +201,9 @@ Public Class AmrodPricelistImportWS
             px.BrandName = prod.Element("Brand")
 
             ' A product with no category link gets no category path.
-            If ProductCats.ContainsKey(twe) Then
+            If ProductCats.ContainsKey(productId) Then
                 'AMROD just know 1 category good for us
-                Dim s As AmrodCategory = Categories(ProductCats(twe))
+                Dim s As AmrodCategory = Categories(ProductCats(productId))
                 Dim pp As List(Of AmrodCategory) = CatPath(s, Categories)
                 For Each ds As AmrodCategory In pp
                     px.Category.Add(ds.Name)

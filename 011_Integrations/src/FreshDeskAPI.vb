@@ -101,10 +101,10 @@ Public Class FreshdeskAPI
     ''' </summary>
     Private Function CreateException(ex As RestWebException) As InvalidBizException
         If ex.statuscode = Net.HttpStatusCode.BadRequest Then
-            Dim ointbad As FreskdeskInvalidRequest = AppCore.DataTransfer.DeSerializeJson(Of FreskdeskInvalidRequest)(ex.ResponseContent)
+            Dim invalidRequest As FreskdeskInvalidRequest = AppCore.DataTransfer.DeSerializeJson(Of FreskdeskInvalidRequest)(ex.ResponseContent)
             Dim errlines As New List(Of String)
             errlines.Add("Bad Request")
-            For Each er As FreskdeskInvalidRequest.ErrorDetail In ointbad.errors
+            For Each er As FreskdeskInvalidRequest.ErrorDetail In invalidRequest.errors
                 errlines.Add(String.Format("{0} - {1}", er.field, er.message))
             Next
             Dim msg As String = String.Join(Environment.NewLine, errlines.ToArray)

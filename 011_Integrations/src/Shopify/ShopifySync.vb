@@ -114,18 +114,18 @@ Public Class ShopifySyncAll
     ''' Links whose settings fail validation are left out without notice.
     ''' </summary>
     Public Function GetValidSites(ddx As MelreDorContext) As List(Of ShopifySettings)
-        Dim rvx As New List(Of ShopifySettings)
+        Dim sites As New List(Of ShopifySettings)
 
         'get all links
         Dim ctx = Core_Link_Main.RetrieveTagged(ddx, Core_Link_Main.Tag_Shopify)
         For Each c In ctx
             Try
                 Dim sync As New ShopifySync(c)
-                rvx.Add(sync.Shop)
+                sites.Add(sync.Shop)
             Catch bx As InvalidBizException
             End Try
         Next
-        Return rvx
+        Return sites
     End Function
     ''' <summary>
     ''' Only the flag is changed and each link is saved on its own. Any error on one link is

@@ -88,10 +88,10 @@ Public Class PriceContract_Subscribe
                         Dim master As melredor.Stock.Stmaster = Nothing
                         ' A stock number mapping takes priority. An item code match is used only
                         ' when there is no mapping or the mapped item does not load.
-                        Dim iss0 = relateditem.ByRemoteID(ddx, Item.stockno)
-                        If (iss0 IsNot Nothing) Then
+                        Dim mapping = relateditem.ByRemoteID(ddx, Item.stockno)
+                        If (mapping IsNot Nothing) Then
 
-                            master = ddx.Load(Of melredor.Stock.Stmaster)(iss0.local_id)
+                            master = ddx.Load(Of melredor.Stock.Stmaster)(mapping.local_id)
 
                         End If
 

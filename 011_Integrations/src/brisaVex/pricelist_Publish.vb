@@ -129,9 +129,9 @@ Namespace brisaVex
                 If rrp_pricelevel = "Item Pricing Method" Then
                     rrp_pricelevel_incl = pricelist.Vatsales.InclusiveFromExclusive(pricelist.CostForPrice(Nothing, True), True, 3)
                 Else
-                    Dim niv As Integer
-                    If Integer.TryParse(rrp_pricelevel, niv) Then
-                        rrp_pricelevel_incl = unitprice.GetPriceInclByLevel(niv)
+                    Dim rrpLevel As Integer
+                    If Integer.TryParse(rrp_pricelevel, rrpLevel) Then
+                        rrp_pricelevel_incl = unitprice.GetPriceInclByLevel(rrpLevel)
                     Else
                         ' A rrp level that is not set or is not a number falls back to price level
                         ' 10.
@@ -142,9 +142,9 @@ Namespace brisaVex
                 If reference_price_pricelevel = "Item Pricing Method" Then
                     reference_pricelevel_incl = pricelist.Vatsales.InclusiveFromExclusive(pricelist.CostForPrice(Nothing, True), True, 3)
                 Else
-                    Dim nivv As Integer
-                    If Integer.TryParse(reference_price_pricelevel, nivv) Then
-                        reference_pricelevel_incl = unitprice.GetPriceInclByLevel(nivv)
+                    Dim referenceLevel As Integer
+                    If Integer.TryParse(reference_price_pricelevel, referenceLevel) Then
+                        reference_pricelevel_incl = unitprice.GetPriceInclByLevel(referenceLevel)
                     Else
                         ' A reference level that is not set or is not a number falls back to price
                         ' level 10, the same as the rrp.
@@ -341,23 +341,23 @@ Namespace brisaVex
 
             Dim ser As New ServiceStack.Text.XmlSerializer(Nothing, False)
 
-            Dim ayload As Pricelist_Payload
+            Dim payload As Pricelist_Payload
 
             Dim combos As New List(Of PricelistCombo)
             progresso.StepOne("Generate")
-            Dim dxx As New PricelistCombo
-            dxx.pricelistno = pricelist_publish
-            dxx.pricelevel = pricelevel
-            dxx.URL = CStr(rest.BuildURL("pricelist"))
-            combos.Add(dxx)
+            Dim mainCombo As New PricelistCombo
+            mainCombo.pricelistno = pricelist_publish
+            mainCombo.pricelevel = pricelevel
+            mainCombo.URL = CStr(rest.BuildURL("pricelist"))
+            combos.Add(mainCombo)
 
             ' Builds one combo for each pricelist that customers point to, and for each distinct
             ' price level used by those customers. Each is posted to pricelist/{list}/{level}.
             Dim clients = ddx.getSQLScalarValuesInteger("select BRISAVEX_PRICELIST from DBMASTER where BRISAVEX_PRICELIST is not null and BRISAVEX_PRICELIST > 0 group by BRISAVEX_PRICELIST", Nothing)
 
             For Each cli In clients
-                Dim priological = ddx.getSQLScalarValuesInteger("select distinct PRICELEVEL from DBMASTER where PRICELEVEL is not null AND pricelevel > 0 AND BRISAVEX_PRICELIST = @pricelist", New With {.pricelist = cli})
-                For Each pliid In priological
+                Dim pricelevels = ddx.getSQLScalarValuesInteger("select distinct PRICELEVEL from DBMASTER where PRICELEVEL is not null AND pricelevel > 0 AND BRISAVEX_PRICELIST = @pricelist", New With {.pricelist = cli})
+                For Each pliid In pricelevels
                     Dim dmake = New PricelistCombo
                     dmake.pricelistno = cli
                     dmake.pricelevel = CStr(pliid)
@@ -370,10 +370,10 @@ Namespace brisaVex
             progresso.Add(combos.Count)
             For Each dx In combos
                 progresso.StepOne("")
-                ayload = generatePayload(ddx, progresso, rest, dx.pricelistno, dx.pricelevel, Nothing)
+                payload = generatePayload(ddx, progresso, rest, dx.pricelistno, dx.pricelevel, Nothing)
                 If CancellationRequested Then Return
 
-                If Not UploadPayload(dx.URL, ddx, progresso, rest, srvimglist, ridofimages, ayload) Then Return
+                If Not UploadPayload(dx.URL, ddx, progresso, rest, srvimglist, ridofimages, payload) Then Return
             Next
             progresso.EndLevel()
 
@@ -384,14 +384,14 @@ Namespace brisaVex
             progresso.BeginLevel(Nothing)
             progresso.Add(custnos.Count)
             For Each cn In custnos
-                Dim crappy As Dbmaster = ddx.Load(Of Dbmaster)(cn)
-                progresso.StepOne($"Customer {crappy.dbcode}")
+                Dim customer As Dbmaster = ddx.Load(Of Dbmaster)(cn)
+                progresso.StepOne($"Customer {customer.dbcode}")
 
                 Dim tpricelist = pricelist_publish
-                If crappy.brisavex_pricelist > 0 Then tpricelist = crappy.brisavex_pricelist
+                If customer.brisavex_pricelist > 0 Then tpricelist = customer.brisavex_pricelist
 
                 ' With "percustomer" the special price override above is not applied.
-                Dim dpp = generatePayload(ddx, progresso, rest, tpricelist, "percustomer", crappy)
+                Dim dpp = generatePayload(ddx, progresso, rest, tpricelist, "percustomer", customer)
 
                 If CancellationRequested Then Return
 
