@@ -84,16 +84,16 @@ namespace ReplicationCore
             using (var br = new BinaryReader(stream, UTF8EncodingDefault, true))
             {
 
-                var bytes = br.ReadUInt16();
+                var version = br.ReadUInt16();
 
                 // Only the exact current version is accepted; any other value throws instead of
                 // trying to read an unknown layout.
-                if (bytes != ChangeSetFileVersion)
+                if (version != ChangeSetFileVersion)
                 {
                     throw new Exception("Unknown changeset file format version");
                 }
 
-                return bytes;
+                return version;
 
             }
         }

@@ -52,7 +52,7 @@ namespace ReplicationCore
                     long TotalRowCount = 0;
 
                     cn.Open();
-                    using (var cmdWork = cn.BeginTransaction(xferChangesOptions))
+                    using (var transaction = cn.BeginTransaction(xferChangesOptions))
                     {
                         try
                         {
@@ -100,7 +100,7 @@ namespace ReplicationCore
 
                                     using (var cmdData = cn.CreateCommand())
                                     {
-                                        cmdData.Transaction = cmdWork;
+                                        cmdData.Transaction = transaction;
                                         cmdData.CommandType = System.Data.CommandType.Text;
 
                                         cmdData.CommandText = $@"select {columnList} from {dsSource.Name} WHERE {dsSource.MasterTablePK} = @pk ORDER BY c_modified desc,{hsrcTable.HistoryChangeTable._global_primarykeycolumn._colname} desc";
@@ -210,7 +210,7 @@ namespace ReplicationCore
                                 sr.WriteEndOfFile();
                             }
 
-                            cmdWork.Commit();
+                            transaction.Commit();
 
                             // Commit runs before this check, so an empty request still leaves a
                             // complete file containing only the request and end marker.
@@ -222,7 +222,7 @@ namespace ReplicationCore
                         }
                         catch (FbException fbex)
                         {
-                            cmdWork.Rollback();
+                            transaction.Rollback();
 
                             if (fbex.SQLSTATE == "40001")
                             {
@@ -241,7 +241,7 @@ namespace ReplicationCore
                         }
                         catch (Exception ex)
                         {
-                            cmdWork.Rollback();
+                            transaction.Rollback();
                             throw new Exception($"Extract RepairSet Failed - {ex.Message}", ex);
                         }
                     }

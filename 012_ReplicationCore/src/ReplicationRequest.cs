@@ -53,8 +53,8 @@ namespace ReplicationCore
 				LastChange me = this;
 				LastChange you = other;
 				if (me == you) return 0;
-				int sume = me.tablename.CompareTo(you.tablename);
-                if (sume != 0) return sume;
+				int tableOrder = me.tablename.CompareTo(you.tablename);
+                if (tableOrder != 0) return tableOrder;
 				return me.serverno.CompareTo(you.serverno);
 			}
 		}

@@ -61,7 +61,7 @@ namespace ReplicationCore
                 cmd.CommandText = "select " + ColumnNames + " from " + source.Name + " WHERE " + PK + " = @pk";
                 // The first key only seeds the parameter so the statement can be prepared; each
                 // loop pass overwrites the value before executing.
-                var paramsssnoghpk = cmd.Parameters.Add("pk", PrimaryKeys.First());
+                var pkParameter = cmd.Parameters.Add("pk", PrimaryKeys.First());
                 cmd.Prepare();
                 foreach (var currentkey in PrimaryKeys)
                 {
@@ -76,7 +76,7 @@ namespace ReplicationCore
                         sw.Restart();
                         RecordCount = 0;
                     }
-                    paramsssnoghpk.Value = currentkey;
+                    pkParameter.Value = currentkey;
                     using (FbDataReader reader = cmd.ExecuteReader())
                     {
                         // A key that matches no row delivers nothing, and a non-unique key column

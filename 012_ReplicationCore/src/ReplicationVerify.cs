@@ -75,9 +75,9 @@ namespace ReplicationCore
             }
             // Added after the filters, so this table is checked whatever its sync flag says.
             TABLES = TABLES.Append("STOCK_WAREHOUSE_LEVEL");
-            var DatabaseInstanceCache = DatabaseHelpers.Instance(dci);
-            MelreDorContext ddxA = DatabaseInstanceCache.GetDDXForFile(DbA);
-            MelreDorContext ddxB = DatabaseInstanceCache.GetDDXForFile(DbB);
+            var databaseHelpers = DatabaseHelpers.Instance(dci);
+            MelreDorContext ddxA = databaseHelpers.GetDDXForFile(DbA);
+            MelreDorContext ddxB = databaseHelpers.GetDDXForFile(DbB);
             ReplicationSource A = new ReplicationSource(dci.WithDatabase(DbA));
             ReplicationSource B = new ReplicationSource(dci.WithDatabase(DbB));
             var sa = A.GetServerNo();

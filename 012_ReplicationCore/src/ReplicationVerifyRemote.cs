@@ -208,7 +208,7 @@ namespace ReplicationCore {
 
             // Hashes one row by concatenating its column strings in schema column order with no
             // separator, then writes the hash only when it differs.
-            void om(MelreDorContext ddxB, object pk) {
+            void HashRow(MelreDorContext ddxB, object pk) {
                 var result = (ddxB.getSQLvalues(RowDataSQL,new {pk}));
                 var row = result[0];
                 string current_c_hash = (string)row["c_hash"];
@@ -222,7 +222,7 @@ namespace ReplicationCore {
                 if (!string.Equals(newrow_c_hash,current_c_hash,StringComparison.Ordinal)) {
                     // c_hash has changed
                     ddxB.runSQL(UpdateHashSQL,new {rowhash=newrow_c_hash,pk});
-                    // Interlocked because om runs on parallel workers for large key lists.
+                    // Interlocked because HashRow runs on parallel workers for large key lists.
                     Interlocked.Increment(ref ChangeCount);
                 }
                 prgob.IncrementProcessed();
@@ -251,7 +251,7 @@ namespace ReplicationCore {
                     // transaction is saved.
                     if (primarykeys.Count<100) {
                         foreach (var pk in primarykeys) {
-                            om(ddxA,pk);
+                            HashRow(ddxA,pk);
                         }
                     }
 
@@ -261,7 +261,7 @@ namespace ReplicationCore {
                         Callback($"{preamble} Ready To Update {primarykeys.Count} Rows");
                         // Rows processed in this parallel path are not undone by a deadlock retry
                         // of the outer loop.
-                        var prg = new MPCDBTaskList<object>(primarykeys,(dx1,pk) => om(dx1,pk));
+                        var prg = new MPCDBTaskList<object>(primarykeys,(dx1,pk) => HashRow(dx1,pk));
                         prg.ProgressI += (taskperc,taskmsg) => {
                             Callback($"{preamble} {taskmsg}");
                         };

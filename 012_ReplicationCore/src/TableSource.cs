@@ -77,19 +77,19 @@ namespace ReplicationCore
     public HashSet<string> PrimaryKeys { get; set; } = new HashSet<string>();
     public void AddKeyRange(IEnumerable<string> rl)
     {
-      foreach (string gintk in rl)
-        PrimaryKeys.Add(gintk);
+      foreach (string key in rl)
+        PrimaryKeys.Add(key);
     }
     public void AddKeyRange(IEnumerable<long> rl)
     {
-      foreach (long gintk in rl)
-        PrimaryKeys.Add(gintk.ToString());
+      foreach (long key in rl)
+        PrimaryKeys.Add(key.ToString());
     }
 
     public void RemoveKeyRange(IEnumerable<string> rl)
     {
-      foreach (string gintk in rl)
-        PrimaryKeys.Remove(gintk);
+      foreach (string key in rl)
+        PrimaryKeys.Remove(key);
     }
 
     public int ValueIndex(string name)

@@ -52,14 +52,14 @@ namespace ReplicationCore
 
       // ' INSERT ROWS INTO TABLES FROM MEMORY
       int ServerNo_V3 = 1;
-      var csv = new ReplicationLoader(GetDCI(v3path))
+      var loader = new ReplicationLoader(GetDCI(v3path))
       {
         ServerNo = ServerNo_V3,
         PerformV2Transform = true
       };
-      csv.Progress += (msg) => SetStatus("Transfer:" + msg);
+      loader.Progress += (msg) => SetStatus("Transfer:" + msg);
 
-      csv.Run(v2data, 0);
+      loader.Run(v2data, 0);
 
       try
       {
