@@ -174,7 +174,7 @@ namespace ReplicationCore
 			foreach (MergeTableLB lb in MergeTableObs)
 			{
 				Console.WriteLine("Build Name Lookup " + lb.Table);
-				lb.BuildNameLookup(bdx as BasicDBData);
+				lb.BuildNameLookup(bdx);
 			}
 		}
 

@@ -70,8 +70,7 @@ namespace ReplicationCore
             if (pt != pageType)
                 throw new Exception(string.Format("Unexpected PageType was:{0} expected:{1}", pt, pageType));
             byte[] ba = ChangeSetFile.ReadLengthPrefixdByteArray(br);
-            var changeset = MessagePackSerializer.Deserialize<T>(ba.AsMemory(), ChangeSetFile.DefaultOptions);
-            return changeset;
+            return MessagePackSerializer.Deserialize<T>(ba.AsMemory(), ChangeSetFile.DefaultOptions);
         }
         public RepairSetFileFormatV1.PageTypeEnum ReadPageType()
         {

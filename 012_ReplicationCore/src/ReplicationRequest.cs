@@ -98,8 +98,7 @@ namespace ReplicationCore
 		public void UpdateTimeSkewForNow()
         {
             var timediff = DateTimeOffset.Now - CurrentTime;
-            var totmins = Math.Round(Math.Abs(timediff.TotalMinutes), 2);
-            TimeSkewMinutes = totmins;
+            TimeSkewMinutes = Math.Round(Math.Abs(timediff.TotalMinutes), 2);
 		}
 
 		public LastChange FindLastChange(int serverno, string tablename)
