@@ -36,7 +36,7 @@ namespace ReplicationCore
         }
         void WriteHeader(long idxstart)
         {
-            bw.Write("SI-REPAIR");
+            bw.Write(RepairSetFileFormat.MagicByteStart);
             bw.Write(RepairSetFileFormatV1.FormatVersion);
 
             WritePageType(RepairSetFileFormatV1.PageTypeEnum.IndexStart);

@@ -37,7 +37,7 @@ namespace ReplicationCore
 
             //Do a header read
             string tag = br.ReadString();
-            if (tag != "SI-REPAIR")
+            if (tag != RepairSetFileFormat.MagicByteStart)
                 throw new Exception("Unknown File Type " + tag);
             ushort formatversion = br.ReadUInt16();
             if (formatversion != RepairSetFileFormatV1.FormatVersion)
