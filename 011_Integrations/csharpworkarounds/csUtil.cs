@@ -1,5 +1,5 @@
 // The project's own small C# helper library that 011_Integrations imports as csharpworkarounds:
-// text cleaning for XML and HTML (csUtil) and a name/value pair (db).
+// text cleaning for XML and HTML (csUtil) and a name/value pair (NameValue).
 using System.Linq;
 using System.Text;
 using HtmlAgilityPack;
@@ -56,9 +56,9 @@ namespace csharpworkarounds
     }
 
     /// <summary>A name and its value.</summary>
-    public class db<T1, T2>
+    public class NameValue<T1, T2>
     {
-        public db(T1 name, T2 value) { this.name = name; this.value = value; }
+        public NameValue(T1 name, T2 value) { this.name = name; this.value = value; }
         public T1 name { get; set; }
         public T2 value { get; set; }
     }

@@ -92,7 +92,7 @@ Public Class AsbisPricelistImportWS
             Dim attstr As String = ""
             Dim uid2 As String = Nothing
             If sce.Element("AttrList") IsNot Nothing Then
-                Dim attributes As IEnumerable(Of db(Of String, String)) = (From px1 In sce.Element("AttrList").Descendants("element") Select New db(Of String, String)(px1.Attribute("Name").Value,
+                Dim attributes As IEnumerable(Of NameValue(Of String, String)) = (From px1 In sce.Element("AttrList").Descendants("element") Select New NameValue(Of String, String)(px1.Attribute("Name").Value,
                                                                                                                                                                      px1.Attribute("Value").Value))
                 Dim sb As New StringBuilder()
                 sb.AppendLine("<h2>Attributes</h2>")
@@ -101,7 +101,7 @@ Public Class AsbisPricelistImportWS
                 sb.AppendLine("  <th>Name</th>")
                 sb.AppendLine("  <th>Value</th>")
                 sb.AppendLine("</tr>")
-                For Each kx As db(Of String, String) In attributes
+                For Each kx As NameValue(Of String, String) In attributes
                     ' The EAN Code attribute becomes the barcode; without it, the product code is
                     ' used.
                     If kx.name = "EAN Code" Then uid2 = kx.value
