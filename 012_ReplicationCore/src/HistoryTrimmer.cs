@@ -38,18 +38,18 @@ namespace ReplicationCore
                 rather than rolling back huge amounts of history.
              */
 
-            melredor.MelreDorContext br = GetDDX();
+            melredor.MelreDorContext ddx = GetDDX();
             // Example: if the earliest node consensus point is 15 days ago, the delta from now-10
             // is 5 days, so the point moves back to 15 days ago. At 35 days ago the delta is 25
             // and the point stays at now-10.
             int MaximumEndMargin = 20;
-            int MinumumEndMargin = 10;
+            int MinimumEndMargin = 10;
 
-            DateTimeOffset ClusterConsensusPoint = DateTimeOffset.UtcNow.AddDays(-MinumumEndMargin);
+            DateTimeOffset ClusterConsensusPoint = DateTimeOffset.UtcNow.AddDays(-MinimumEndMargin);
 
             // When no node row gives a value, MinValue makes the delta huge, so the 10-day margin
             // is kept.
-            DateTimeOffset FurthestBackHistory = br.getSQLvalue<DateTimeOffset>("SELECT MIN(consensus_point) FROM core_nexus_server") ?? DateTimeOffset.MinValue;
+            DateTimeOffset FurthestBackHistory = ddx.getSQLvalue<DateTimeOffset>("SELECT MIN(consensus_point) FROM core_nexus_server") ?? DateTimeOffset.MinValue;
 
             var delta = ClusterConsensusPoint - FurthestBackHistory;
             if(!(delta.TotalDays > MaximumEndMargin)) // not too far apart
