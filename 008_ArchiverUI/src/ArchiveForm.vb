@@ -9,7 +9,7 @@ Public Class ArchiveForm
         End If
         Dim dbase As ServerDatabase = ComboBox1.SelectedItem
 
-        Dim DaThreshold = Me.DateTimePicker1.Value
+        Dim archiveDate = Me.DateTimePicker1.Value
         Dim success = False
         Try
             bArchive.Enabled = False
@@ -27,7 +27,7 @@ Public Class ArchiveForm
             ' SetProgress only stores the latest message, and the 40 ms timer copies it to
             ' lStatus. Frequent feedback therefore does not repaint the label each time.
             AddHandler Archiver.ProgressFeedback, AddressOf SetProgress
-            Archiver.RunAsyncWait(dbase, DaThreshold)
+            Archiver.RunAsyncWait(dbase, archiveDate)
 
             ' The timer is stopped before lStatus is cleared so that a later tick cannot write the
             ' last progress message back.
