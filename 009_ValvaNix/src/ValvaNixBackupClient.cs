@@ -25,7 +25,7 @@ namespace ValvaNix
             CurrentStatus = new Status();
 
             // Certificates are validated normally.
-            System.Net.ServicePointManager.ServerCertificateValidationCallback = ValidateServerCertificat;
+            System.Net.ServicePointManager.ServerCertificateValidationCallback = ValidateServerCertificate;
             try
             {
                 try
@@ -59,7 +59,7 @@ namespace ValvaNix
         /// request in the process, not just this client. A certificate is accepted only when the
         /// platform reports no policy errors.
         /// </summary>
-        private static bool ValidateServerCertificat(object sender, System.Security.Cryptography.X509Certificates.X509Certificate certificate, System.Security.Cryptography.X509Certificates.X509Chain chain, System.Net.Security.SslPolicyErrors sslPolicyErrors)
+        private static bool ValidateServerCertificate(object sender, System.Security.Cryptography.X509Certificates.X509Certificate certificate, System.Security.Cryptography.X509Certificates.X509Chain chain, System.Net.Security.SslPolicyErrors sslPolicyErrors)
         {
             return sslPolicyErrors == System.Net.Security.SslPolicyErrors.None;
         }
@@ -82,7 +82,7 @@ namespace ValvaNix
         /// This always throws after setting Aborted, so the return statements after each call are
         /// never reached. Callers see the failure as an exception.
         /// </summary>
-        public void isError(string msg)
+        public void AbortWithError(string msg)
         {
             SetState(ValvaNixBackupClient.States.Aborted, msg);
             throw new Exception(msg);
@@ -99,13 +99,13 @@ namespace ValvaNix
             }
 
             CurrentStatus.State = s;
-            CurrentStatus.i = msg;
+            CurrentStatus.Message = msg;
             //Raise Event
             if (StatusUpdatedEvent != null) StatusUpdatedEvent(CurrentStatus);
         }
         public void Update(string msg)
         {
-            CurrentStatus.i = msg;
+            CurrentStatus.Message = msg;
             //Raise Event
             if (StatusUpdatedEvent != null) StatusUpdatedEvent(CurrentStatus);
         }
@@ -130,7 +130,7 @@ namespace ValvaNix
             {
                 State = ValvaNixBackupClient.States.Created;
                 Aborted = false;
-                i = "";
+                Message = "";
             }
             States _State;
             public States State
@@ -147,7 +147,7 @@ namespace ValvaNix
             }
 
             string _Status;
-            public string i
+            public string Message
             {
                 get { return _Status; }
                 set { _Status = value; }
@@ -171,8 +171,7 @@ namespace ValvaNix
                     // A zero maximum would give NaN or Infinity, and casting that to decimal
                     // throws. Example: 512 of 2048 gives 25.00.
                     if (ProgressMax == 0) return 0;
-                    decimal result = (decimal)Math.Round(((double)ProgressValue / (double)ProgressMax) * 100, 2);
-                    return result;
+                    return (decimal)Math.Round(((double)ProgressValue / (double)ProgressMax) * 100, 2);
                 }
             }
             decimal _BytesTransferred;
@@ -272,11 +271,11 @@ namespace ValvaNix
         {
             if (string.IsNullOrEmpty(ClientID))
             {
-                isError("ClientID required");
+                AbortWithError("ClientID required");
                 return;
             }
             if (string.IsNullOrEmpty(ServerUID)) {
-                isError("ServerUID required");
+                AbortWithError("ServerUID required");
                 return;
             }
             SetState(States.Running, "Starting");
@@ -306,13 +305,13 @@ namespace ValvaNix
                 sk = (ServerPublicKey)f.ReadObject(new MemoryStream(_serverkeyresponse.ResponseBytes));
                 if (!sk.success)
                 {
-                    isError(sk.message);
+                    AbortWithError(sk.message);
                     return;
                 }
             }
             catch (Exception ex)
             {
-                isError(ex.Message);
+                AbortWithError(ex.Message);
                 return;
             }
             Update("Detecting Delta or Full upload");
@@ -346,7 +345,7 @@ namespace ValvaNix
                 // held" without aborting, and any other failure aborts the run and throws.
                 if (sk.success == false)
                 {
-                    isError(sk.message);
+                    AbortWithError(sk.message);
                     return false;
                 }
                 result = true;
@@ -359,13 +358,13 @@ namespace ValvaNix
                     result = false;
                 } else
                 {
-                    isError(tex.Message);
+                    AbortWithError(tex.Message);
                     result = false;
                 }
             }
             catch (Exception ex)
             {
-                isError(ex.Message);
+                AbortWithError(ex.Message);
                 result = false;
             }
             return result;
@@ -423,11 +422,11 @@ namespace ValvaNix
                 if (ex.GetType() == typeof(TusClient.TusException))
                 {
                     TusClient.TusException texp = (TusClient.TusException)ex;
-                    isError(texp.FullMessage);
+                    AbortWithError(texp.FullMessage);
                 }
                 else
                 {
-                    isError(ex.Message);
+                    AbortWithError(ex.Message);
                 }
 
             }
@@ -507,14 +506,14 @@ namespace ValvaNix
                 ServerPublicKey sk = (ServerPublicKey)f.ReadObject(new MemoryStream(_serverkeyresponse.ResponseBytes));
                 if (sk.success == false)
                 {
-                    isError(sk.message);
+                    AbortWithError(sk.message);
                     return null;
                 }
                 return sk;
             }
             catch (Exception ex)
             {
-                isError(ex.Message);
+                AbortWithError(ex.Message);
                 return null;
             }
         }
@@ -522,7 +521,7 @@ namespace ValvaNix
         public void GoEncryptFile(string fn)
         {
 
-            // If the key fetch fails, isError throws before EncryptFile is reached. The result is
+            // If the key fetch fails, AbortWithError throws before EncryptFile is reached. The result is
             // written next to the input file as fn + "-enc.json".
             ServerPublicKey pk = GetServerPublicKey();
             EncryptFileResult r = EncryptFile(fn, pk);
@@ -534,11 +533,11 @@ namespace ValvaNix
             }
 
         }
-        EncryptFileResult EncryptFile(string BackupFile1, ServerPublicKey serverkey)
+        EncryptFileResult EncryptFile(string sourceFile, ServerPublicKey serverkey)
         {
             UInt64 currentpos = 0;
             const string encfileextension = ".AES";
-            string BackupFile = BackupFile1 + encfileextension;
+            string encryptedFile = sourceFile + encfileextension;
 
             Update("Encrypting and Compressing");
 
@@ -566,7 +565,7 @@ namespace ValvaNix
 
             // make a buffer
             byte[] bytes = new byte[bufferSize + 1];
-            using (FileStream writeStream = new FileStream(BackupFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize))
+            using (FileStream writeStream = new FileStream(encryptedFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize))
             {
                 // The streams nest as gzip, then AES, then the file. Disposing the gzip stream
                 // flushes its trailer into the cipher, and disposing the cipher writes the final
@@ -577,7 +576,7 @@ namespace ValvaNix
 
                     using (System.IO.Compression.GZipStream dStream = new System.IO.Compression.GZipStream(cStream, System.IO.Compression.CompressionMode.Compress))
                     {
-                        using (FileStream readStream = new FileStream(BackupFile1, FileMode.Open, FileAccess.Read, FileShare.Read, bufferSize))
+                        using (FileStream readStream = new FileStream(sourceFile, FileMode.Open, FileAccess.Read, FileShare.Read, bufferSize))
                         {
                             // at this point we have a stream of bytes that have been compressed,  We are going to read them all into the crypt stream.
                             int bytesRead = readStream.Read(bytes, 0, bytes.Length);
@@ -614,7 +613,7 @@ namespace ValvaNix
                 // corrupt the file by adding 0,1,3 to the stream.
                 // if the end user then tries to backup up the file again,  the server shoudl 
                 // know that the file is corrupted and block
-                using (FileStream writeStream = new FileStream(BackupFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize))
+                using (FileStream writeStream = new FileStream(encryptedFile, FileMode.Create, FileAccess.Write, FileShare.None, bufferSize))
                 {
                     //seert to the end of the file
                     writeStream.Seek(10, SeekOrigin.End);
@@ -637,16 +636,16 @@ namespace ValvaNix
             string EncryptedPayload = Convert.ToBase64String(keybytes) + "." + Convert.ToBase64String(ivbytes);
 
             EncryptFileResult o = new EncryptFileResult();
-            o.encryptedFN = BackupFile;
+            o.encryptedFN = encryptedFile;
             o.EncryptedPayload = EncryptedPayload;
 
             // The hash covers the ciphertext and is taken after the streams close. It names the
             // upload URL, so a retry of the same encrypted file finds the same upload. A fresh key
             // and IV on every call give a new hash even for unchanged input.
-            o.hash = AppCore.Utils.SHA256File(BackupFile);
+            o.hash = AppCore.Utils.SHA256File(encryptedFile);
             // The encrypted file is also queued for CleanupNow, so it is removed on abort or
             // completion even if the delete after the upload never runs.
-            filestodelete.Add(BackupFile);
+            filestodelete.Add(encryptedFile);
             return o;
 
         }
@@ -738,8 +737,7 @@ namespace ValvaNix
 
             try
             {
-                byte[] base64decodedKey = System.Convert.FromBase64String(base64encoded);
-                return base64decodedKey;
+                return System.Convert.FromBase64String(base64encoded);
             }
             catch (FormatException ex)
             {
@@ -915,7 +913,7 @@ namespace ValvaNix
             p.Start();
             p.WaitForExit();
             // A nonzero exit becomes an exception carrying the tool's error output. That exception
-            // is not routed through isError, so the state is left as it was.
+            // is not routed through AbortWithError, so the state is left as it was.
             if (p.ExitCode != 0)
             {
                 string _error = p.StandardError.ReadToEnd();
@@ -978,6 +976,6 @@ namespace ValvaNix
     // 003 (VB) reads the status message as Status, a name C# cannot give a member of class Status.
     public static class StatusExtensions
     {
-        public static string Status(this ValvaNixBackupClient.Status s) { return s.i; }
+        public static string Status(this ValvaNixBackupClient.Status s) { return s.Message; }
     }
 }

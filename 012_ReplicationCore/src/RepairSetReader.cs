@@ -37,7 +37,7 @@ namespace ReplicationCore
 
             //Do a header read
             string tag = br.ReadString();
-            if (tag != "SI-REPAIR")
+            if (tag != RepairSetFileFormat.MagicByteStart)
                 throw new Exception("Unknown File Type " + tag);
             ushort formatversion = br.ReadUInt16();
             if (formatversion != RepairSetFileFormatV1.FormatVersion)
@@ -70,8 +70,7 @@ namespace ReplicationCore
             if (pt != pageType)
                 throw new Exception(string.Format("Unexpected PageType was:{0} expected:{1}", pt, pageType));
             byte[] ba = ChangeSetFile.ReadLengthPrefixdByteArray(br);
-            var changeset = MessagePackSerializer.Deserialize<T>(ba.AsMemory(), ChangeSetFile.DefaultOptions);
-            return changeset;
+            return MessagePackSerializer.Deserialize<T>(ba.AsMemory(), ChangeSetFile.DefaultOptions);
         }
         public RepairSetFileFormatV1.PageTypeEnum ReadPageType()
         {

@@ -53,8 +53,8 @@ namespace ReplicationCore
 				LastChange me = this;
 				LastChange you = other;
 				if (me == you) return 0;
-				int sume = me.tablename.CompareTo(you.tablename);
-                if (sume != 0) return sume;
+				int tableOrder = me.tablename.CompareTo(you.tablename);
+                if (tableOrder != 0) return tableOrder;
 				return me.serverno.CompareTo(you.serverno);
 			}
 		}
@@ -98,8 +98,7 @@ namespace ReplicationCore
 		public void UpdateTimeSkewForNow()
         {
             var timediff = DateTimeOffset.Now - CurrentTime;
-            var totmins = Math.Round(Math.Abs(timediff.TotalMinutes), 2);
-            TimeSkewMinutes = totmins;
+            TimeSkewMinutes = Math.Round(Math.Abs(timediff.TotalMinutes), 2);
 		}
 
 		public LastChange FindLastChange(int serverno, string tablename)
