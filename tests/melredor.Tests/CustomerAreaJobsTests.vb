@@ -5,7 +5,7 @@ Imports melredor.GL
 Imports Xunit
 
 ''' <summary>
-''' One test per customer, invoice, GL and employee job of note 04 that the other files leave
+''' One test per customer, invoice, GL and employee job that the other files leave
 ''' untested, chiefly those the server, the archiver and the integrations call and those that
 ''' post to the ledger.
 ''' </summary>

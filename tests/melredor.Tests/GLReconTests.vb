@@ -3,7 +3,7 @@ Imports melredor.GL
 Imports Xunit
 
 ''' <summary>
-''' The VAT return, the VAT rate change and the bank reconciliation (note 04, G12-G14).
+''' The VAT return, the VAT rate change and the bank reconciliation.
 ''' </summary>
 Public Class GLReconTests
     Implements IClassFixture(Of SalesWorld)

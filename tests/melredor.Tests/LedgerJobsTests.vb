@@ -4,7 +4,7 @@ Imports melredor.Supplier
 Imports Xunit
 
 ''' <summary>
-''' Loans (G16), leave (E5) and supplier statement reconciliation (J51), on the SalesWorld fixture.
+''' Loans, leave and supplier statement reconciliation, on the SalesWorld fixture.
 ''' </summary>
 Public Class LedgerJobsTests
     Implements IClassFixture(Of SalesWorld)
