@@ -779,14 +779,14 @@ t("groupdiffdescr") = Me._groupdiffdescr
     If reader.IsDBNull(i) Then
       Me._dbcode = Nothing
     Else
-      Me._dbcode = CType(reader.GetString(i), System.String)
+      Me._dbcode = reader.GetString(i)
     End If
     End If
     If colidx.TryGetValue("name", i) Then
     If reader.IsDBNull(i) Then
       Me._name = Nothing
     Else
-      Me._name = CType(reader.GetString(i), System.String)
+      Me._name = reader.GetString(i)
     End If
     End If
     If colidx.TryGetValue("aktief", i) Then
@@ -794,7 +794,7 @@ t("groupdiffdescr") = Me._groupdiffdescr
       ' Integer 0 converts to False, the same result _FromDictionary gives for DBNull.
       Me._aktief = 0
     Else
-      Me._aktief = CType(reader.GetBoolean(i), System.Boolean)
+      Me._aktief = reader.GetBoolean(i)
     End If
     End If
     If colidx.TryGetValue("dateaccopen", i) Then
@@ -808,7 +808,7 @@ t("groupdiffdescr") = Me._groupdiffdescr
     If reader.IsDBNull(i) Then
       Me._rep_empcode = Nothing
     Else
-      Me._rep_empcode = CType(reader.GetString(i), System.String)
+      Me._rep_empcode = reader.GetString(i)
     End If
     End If
     If colidx.TryGetValue("rep_empno", i) Then
@@ -829,21 +829,21 @@ t("groupdiffdescr") = Me._groupdiffdescr
     If reader.IsDBNull(i) Then
       Me._display_text = Nothing
     Else
-      Me._display_text = CType(reader.GetString(i), System.String)
+      Me._display_text = reader.GetString(i)
     End If
     End If
     If colidx.TryGetValue("is_won", i) Then
     If reader.IsDBNull(i) Then
       Me._is_won = 0
     Else
-      Me._is_won = CType(reader.GetBoolean(i), System.Boolean)
+      Me._is_won = reader.GetBoolean(i)
     End If
     End If
     If colidx.TryGetValue("is_lost", i) Then
     If reader.IsDBNull(i) Then
       Me._is_lost = 0
     Else
-      Me._is_lost = CType(reader.GetBoolean(i), System.Boolean)
+      Me._is_lost = reader.GetBoolean(i)
     End If
     End If
     If colidx.TryGetValue("lastconvo_date", i) Then
@@ -857,7 +857,7 @@ t("groupdiffdescr") = Me._groupdiffdescr
     If reader.IsDBNull(i) Then
       Me._nota = Nothing
     Else
-      Me._nota = CType(reader.GetString(i), System.String)
+      Me._nota = reader.GetString(i)
     End If
     End If
     If colidx.TryGetValue("firstsalescontact", i) Then
@@ -879,35 +879,35 @@ t("groupdiffdescr") = Me._groupdiffdescr
       ' Nothing assigned to a Decimal gives 0, matching New Decimal in _FromDictionary.
       Me._daysinpipeline = Nothing
     Else
-      Me._daysinpipeline = CType(reader.GetDecimal(i), System.Decimal)
+      Me._daysinpipeline = reader.GetDecimal(i)
     End If
     End If
     If colidx.TryGetValue("daysbeforepipeline", i) Then
     If reader.IsDBNull(i) Then
       Me._daysbeforepipeline = Nothing
     Else
-      Me._daysbeforepipeline = CType(reader.GetDecimal(i), System.Decimal)
+      Me._daysbeforepipeline = reader.GetDecimal(i)
     End If
     End If
     If colidx.TryGetValue("dayssincelastsalescontact", i) Then
     If reader.IsDBNull(i) Then
       Me._dayssincelastsalescontact = Nothing
     Else
-      Me._dayssincelastsalescontact = CType(reader.GetDecimal(i), System.Decimal)
+      Me._dayssincelastsalescontact = reader.GetDecimal(i)
     End If
     End If
     If colidx.TryGetValue("status1descr", i) Then
     If reader.IsDBNull(i) Then
       Me._status1descr = Nothing
     Else
-      Me._status1descr = CType(reader.GetString(i), System.String)
+      Me._status1descr = reader.GetString(i)
     End If
     End If
     If colidx.TryGetValue("groupdiffdescr", i) Then
     If reader.IsDBNull(i) Then
       Me._groupdiffdescr = Nothing
     Else
-      Me._groupdiffdescr = CType(reader.GetString(i), System.String)
+      Me._groupdiffdescr = reader.GetString(i)
     End If
     End If
 

@@ -588,7 +588,7 @@ Namespace Queries
 					' field cannot hold null.
 					_is_override = Nothing
 				Else
-					_is_override = CType(reader.GetBoolean(idx), Boolean)
+					_is_override = reader.GetBoolean(idx)
 				End If
 			End If
 

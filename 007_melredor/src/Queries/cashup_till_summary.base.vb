@@ -770,63 +770,63 @@ Inherits DDBaseGeneric(Of cashup_till_summary)
                 _cash = Nothing
             Else
                 ' A NULL cash sum is stored as 0.00, so it cannot be told apart from a real zero.
-                _cash = CType(reader.GetDecimal(i),Decimal)
+                _cash = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("cheque", i) Then
             If reader.IsDBNull(i) Then
                 _cheque = Nothing
             Else
-                _cheque = CType(reader.GetDecimal(i),Decimal)
+                _cheque = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("creditcard", i) Then
             If reader.IsDBNull(i) Then
                 _creditcard = Nothing
             Else
-                _creditcard = CType(reader.GetDecimal(i),Decimal)
+                _creditcard = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("debitcard", i) Then
             If reader.IsDBNull(i) Then
                 _debitcard = Nothing
             Else
-                _debitcard = CType(reader.GetDecimal(i),Decimal)
+                _debitcard = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("directbank", i) Then
             If reader.IsDBNull(i) Then
                 _directbank = Nothing
             Else
-                _directbank = CType(reader.GetDecimal(i),Decimal)
+                _directbank = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("voucher", i) Then
             If reader.IsDBNull(i) Then
                 _voucher = Nothing
             Else
-                _voucher = CType(reader.GetDecimal(i),Decimal)
+                _voucher = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("other", i) Then
             If reader.IsDBNull(i) Then
                 _other = Nothing
             Else
-                _other = CType(reader.GetDecimal(i),Decimal)
+                _other = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("payout", i) Then
             If reader.IsDBNull(i) Then
                 _payout = Nothing
             Else
-                _payout = CType(reader.GetDecimal(i),Decimal)
+                _payout = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("total", i) Then
             If reader.IsDBNull(i) Then
                 _total = Nothing
             Else
-                _total = CType(reader.GetDecimal(i),Decimal)
+                _total = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("from_date", i) Then
@@ -868,35 +868,35 @@ Inherits DDBaseGeneric(Of cashup_till_summary)
             If reader.IsDBNull(i) Then
                 _branch_name = Nothing
             Else
-                _branch_name = CType(reader.GetString(i),String)
+                _branch_name = reader.GetString(i)
             End If
         End If
         If colidx.TryGetValue("onaccount", i) Then
             If reader.IsDBNull(i) Then
                 _onaccount = Nothing
             Else
-                _onaccount = CType(reader.GetDecimal(i),Decimal)
+                _onaccount = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("invoice_total", i) Then
             If reader.IsDBNull(i) Then
                 _invoice_total = Nothing
             Else
-                _invoice_total = CType(reader.GetDecimal(i),Decimal)
+                _invoice_total = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("creditnote_total", i) Then
             If reader.IsDBNull(i) Then
                 _creditnote_total = Nothing
             Else
-                _creditnote_total = CType(reader.GetDecimal(i),Decimal)
+                _creditnote_total = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("newfloat", i) Then
             If reader.IsDBNull(i) Then
                 _newfloat = Nothing
             Else
-                _newfloat = CType(reader.GetDecimal(i),Decimal)
+                _newfloat = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("cashuptillno", i) Then
@@ -910,7 +910,7 @@ Inherits DDBaseGeneric(Of cashup_till_summary)
             If reader.IsDBNull(i) Then
                 _emp_till_empcode = Nothing
             Else
-                _emp_till_empcode = CType(reader.GetString(i),String)
+                _emp_till_empcode = reader.GetString(i)
             End If
         End If
         If colidx.TryGetValue("cashuptillno_multi", i) Then

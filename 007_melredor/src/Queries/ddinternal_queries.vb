@@ -192,7 +192,7 @@ Namespace Queries
         If reader.IsDBNull(every) Then
           _name = Nothing
         Else
-          _name = CType(reader.GetString(every), System.String)
+          _name = reader.GetString(every)
         End If
       End If
 
@@ -200,7 +200,7 @@ Namespace Queries
         If reader.IsDBNull(every) Then
           _description = Nothing
         Else
-          _description = CType(reader.GetString(every), System.String)
+          _description = reader.GetString(every)
         End If
       End If
 

@@ -607,7 +607,7 @@ Namespace Queries
                 If reader.IsDBNull(Ordinal) Then
                     _acctype = Nothing
                 Else
-                    _acctype = CType(reader.GetString(Ordinal), String)
+                    _acctype = reader.GetString(Ordinal)
                 End If
             End If
 
@@ -615,7 +615,7 @@ Namespace Queries
                 If reader.IsDBNull(Ordinal) Then
                     _allowpost = Nothing
                 Else
-                    _allowpost = CType(reader.GetBoolean(Ordinal), Boolean)
+                    _allowpost = reader.GetBoolean(Ordinal)
                 End If
             End If
 
@@ -623,7 +623,7 @@ Namespace Queries
                 If reader.IsDBNull(Ordinal) Then
                     _c_path = Nothing
                 Else
-                    _c_path = CType(reader.GetString(Ordinal), String)
+                    _c_path = reader.GetString(Ordinal)
                 End If
             End If
 
@@ -631,7 +631,7 @@ Namespace Queries
                 If reader.IsDBNull(Ordinal) Then
                     _description = Nothing
                 Else
-                    _description = CType(reader.GetString(Ordinal), String)
+                    _description = reader.GetString(Ordinal)
                 End If
             End If
 
@@ -640,7 +640,7 @@ Namespace Queries
                     ' A null flag column loads as False, the same as in _FromDictionary.
                     _locked = Nothing
                 Else
-                    _locked = CType(reader.GetBoolean(Ordinal), Boolean)
+                    _locked = reader.GetBoolean(Ordinal)
                 End If
             End If
 
@@ -656,7 +656,7 @@ Namespace Queries
                 If reader.IsDBNull(Ordinal) Then
                     _reconcilable = Nothing
                 Else
-                    _reconcilable = CType(reader.GetBoolean(Ordinal), Boolean)
+                    _reconcilable = reader.GetBoolean(Ordinal)
                 End If
             End If
 
@@ -680,7 +680,7 @@ Namespace Queries
                 If reader.IsDBNull(Ordinal) Then
                     _accountcode = Nothing
                 Else
-                    _accountcode = CType(reader.GetString(Ordinal), String)
+                    _accountcode = reader.GetString(Ordinal)
                 End If
             End If
 
@@ -696,7 +696,7 @@ Namespace Queries
                 If reader.IsDBNull(Ordinal) Then
                     _acctype_description = Nothing
                 Else
-                    _acctype_description = CType(reader.GetString(Ordinal), String)
+                    _acctype_description = reader.GetString(Ordinal)
                 End If
             End If
 
@@ -704,7 +704,7 @@ Namespace Queries
                 If reader.IsDBNull(Ordinal) Then
                     _accountingtype = Nothing
                 Else
-                    _accountingtype = CType(reader.GetString(Ordinal), String)
+                    _accountingtype = reader.GetString(Ordinal)
                 End If
             End If
 
@@ -714,7 +714,7 @@ Namespace Queries
                 Else
                     ' The query always supplies the literal 0 here, so every loaded row starts
                     ' unselected. The flag is only changed afterwards through the selected setter.
-                    _selected = CType(reader.GetBoolean(Ordinal), Boolean)
+                    _selected = reader.GetBoolean(Ordinal)
                 End If
             End If
 

@@ -1432,7 +1432,7 @@ Inherits DDBaseGeneric(Of gl_detail_lookup_s)
             If reader.IsDBNull(i) Then
                 _accountdescr = Nothing
             Else
-                _accountdescr = CType(reader.GetString(i), System.String)
+                _accountdescr = reader.GetString(i)
             End If
         End If
         If colidx.TryGetValue("detailno", i) Then
@@ -1441,28 +1441,28 @@ Inherits DDBaseGeneric(Of gl_detail_lookup_s)
             Else
                 ' GetInt32 needs an integer-compatible column. The Int32 result widens to the
                 ' Nullable field.
-                _detailno = CType(reader.GetInt32(i), System.Int32)
+                _detailno = reader.GetInt32(i)
             End If
         End If
         If colidx.TryGetValue("gldate", i) Then
             If reader.IsDBNull(i) Then
                 _gldate = Nothing
             Else
-                _gldate = CType(reader.GetDateTime(i), System.DateTime)
+                _gldate = reader.GetDateTime(i)
             End If
         End If
         If colidx.TryGetValue("auditno", i) Then
             If reader.IsDBNull(i) Then
                 _auditno = Nothing
             Else
-                _auditno = CType(reader.GetInt32(i), System.Int32)
+                _auditno = reader.GetInt32(i)
             End If
         End If
         If colidx.TryGetValue("module_", i) Then
             If reader.IsDBNull(i) Then
                 _module_ = Nothing
             Else
-                _module_ = CType(reader.GetString(i), System.String)
+                _module_ = reader.GetString(i)
             End If
         End If
         If colidx.TryGetValue("debit", i) Then
@@ -1471,133 +1471,133 @@ Inherits DDBaseGeneric(Of gl_detail_lookup_s)
             Else
                 ' GetDecimal also reads dtmincr, vatrate, vatcalced and vatdiff, which the SQL
                 ' computes rather than reading from a column.
-                _debit = CType(reader.GetDecimal(i), System.Decimal)
+                _debit = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("credit", i) Then
             If reader.IsDBNull(i) Then
                 _credit = Nothing
             Else
-                _credit = CType(reader.GetDecimal(i), System.Decimal)
+                _credit = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("description", i) Then
             If reader.IsDBNull(i) Then
                 _description = Nothing
             Else
-                _description = CType(reader.GetString(i), System.String)
+                _description = reader.GetString(i)
             End If
         End If
         If colidx.TryGetValue("reference", i) Then
             If reader.IsDBNull(i) Then
                 _reference = Nothing
             Else
-                _reference = CType(reader.GetString(i), System.String)
+                _reference = reader.GetString(i)
             End If
         End If
         If colidx.TryGetValue("createdate", i) Then
             If reader.IsDBNull(i) Then
                 _createdate = Nothing
             Else
-                _createdate = CType(reader.GetDateTime(i), System.DateTime)
+                _createdate = reader.GetDateTime(i)
             End If
         End If
         If colidx.TryGetValue("accountno", i) Then
             If reader.IsDBNull(i) Then
                 _accountno = Nothing
             Else
-                _accountno = CType(reader.GetInt32(i), System.Int32)
+                _accountno = reader.GetInt32(i)
             End If
         End If
         If colidx.TryGetValue("vatno", i) Then
             If reader.IsDBNull(i) Then
                 _vatno = Nothing
             Else
-                _vatno = CType(reader.GetInt32(i), System.Int32)
+                _vatno = reader.GetInt32(i)
             End If
         End If
         If colidx.TryGetValue("dbcrno", i) Then
             If reader.IsDBNull(i) Then
                 _dbcrno = Nothing
             Else
-                _dbcrno = CType(reader.GetInt32(i), System.Int32)
+                _dbcrno = reader.GetInt32(i)
             End If
         End If
         If colidx.TryGetValue("docrefno", i) Then
             If reader.IsDBNull(i) Then
                 _docrefno = Nothing
             Else
-                _docrefno = CType(reader.GetInt32(i), System.Int32)
+                _docrefno = reader.GetInt32(i)
             End If
         End If
         If colidx.TryGetValue("seqno", i) Then
             If reader.IsDBNull(i) Then
                 _seqno = Nothing
             Else
-                _seqno = CType(reader.GetInt32(i), System.Int32)
+                _seqno = reader.GetInt32(i)
             End If
         End If
         If colidx.TryGetValue("moddocrefseq", i) Then
             If reader.IsDBNull(i) Then
                 _moddocrefseq = Nothing
             Else
-                _moddocrefseq = CType(reader.GetString(i), System.String)
+                _moddocrefseq = reader.GetString(i)
             End If
         End If
         If colidx.TryGetValue("branchname", i) Then
             If reader.IsDBNull(i) Then
                 _branchname = Nothing
             Else
-                _branchname = CType(reader.GetString(i), System.String)
+                _branchname = reader.GetString(i)
             End If
         End If
         If colidx.TryGetValue("vatrekonno", i) Then
             If reader.IsDBNull(i) Then
                 _vatrekonno = Nothing
             Else
-                _vatrekonno = CType(reader.GetInt32(i), System.Int32)
+                _vatrekonno = reader.GetInt32(i)
             End If
         End If
         If colidx.TryGetValue("vatamount", i) Then
             If reader.IsDBNull(i) Then
                 _vatamount = Nothing
             Else
-                _vatamount = CType(reader.GetDecimal(i), System.Decimal)
+                _vatamount = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("identification", i) Then
             If reader.IsDBNull(i) Then
                 _identification = Nothing
             Else
-                _identification = CType(reader.GetString(i), System.String)
+                _identification = reader.GetString(i)
             End If
         End If
         If colidx.TryGetValue("vatdesc", i) Then
             If reader.IsDBNull(i) Then
                 _vatdesc = Nothing
             Else
-                _vatdesc = CType(reader.GetString(i), System.String)
+                _vatdesc = reader.GetString(i)
             End If
         End If
         If colidx.TryGetValue("acctype", i) Then
             If reader.IsDBNull(i) Then
                 _acctype = Nothing
             Else
-                _acctype = CType(reader.GetString(i), System.String)
+                _acctype = reader.GetString(i)
             End If
         End If
         If colidx.TryGetValue("nota", i) Then
             If reader.IsDBNull(i) Then
                 _nota = Nothing
             Else
-                _nota = CType(reader.GetString(i), System.String)
+                _nota = reader.GetString(i)
             End If
         End If
         If colidx.TryGetValue("imagecount", i) Then
             If reader.IsDBNull(i) Then
                 _imagecount = Nothing
             Else
-                _imagecount = CType(reader.GetInt32(i), System.Int32)
+                _imagecount = reader.GetInt32(i)
             End If
         End If
         If colidx.TryGetValue("dtmincr", i) Then
@@ -1605,42 +1605,42 @@ Inherits DDBaseGeneric(Of gl_detail_lookup_s)
             If reader.IsDBNull(i) Then
                 _dtmincr = Nothing
             Else
-                _dtmincr = CType(reader.GetDecimal(i), System.Decimal)
+                _dtmincr = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("editdate", i) Then
             If reader.IsDBNull(i) Then
                 _editdate = Nothing
             Else
-                _editdate = CType(reader.GetDateTime(i), System.DateTime)
+                _editdate = reader.GetDateTime(i)
             End If
         End If
         If colidx.TryGetValue("edituser", i) Then
             If reader.IsDBNull(i) Then
                 _edituser = Nothing
             Else
-                _edituser = CType(reader.GetInt32(i), System.Int32)
+                _edituser = reader.GetInt32(i)
             End If
         End If
         If colidx.TryGetValue("vatrate", i) Then
             If reader.IsDBNull(i) Then
                 _vatrate = Nothing
             Else
-                _vatrate = CType(reader.GetDecimal(i), System.Decimal)
+                _vatrate = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("vatcalced", i) Then
             If reader.IsDBNull(i) Then
                 _vatcalced = Nothing
             Else
-                _vatcalced = CType(reader.GetDecimal(i), System.Decimal)
+                _vatcalced = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("vatdiff", i) Then
             If reader.IsDBNull(i) Then
                 _vatdiff = Nothing
             Else
-                _vatdiff = CType(reader.GetDecimal(i), System.Decimal)
+                _vatdiff = reader.GetDecimal(i)
             End If
         End If
         If colidx.TryGetValue("reconciled", i) Then
@@ -1648,21 +1648,21 @@ Inherits DDBaseGeneric(Of gl_detail_lookup_s)
                 _reconciled = Nothing
             Else
                 ' GetBoolean needs RECONCILED to come back as a boolean column.
-                _reconciled = CType(reader.GetBoolean(i), System.Boolean)
+                _reconciled = reader.GetBoolean(i)
             End If
         End If
         If colidx.TryGetValue("gld_branchno", i) Then
             If reader.IsDBNull(i) Then
                 _gld_branchno = Nothing
             Else
-                _gld_branchno = CType(reader.GetInt32(i), System.Int32)
+                _gld_branchno = reader.GetInt32(i)
             End If
         End If
         If colidx.TryGetValue("emp_edit_empcode", i) Then
             If reader.IsDBNull(i) Then
                 _emp_edit_empcode = Nothing
             Else
-                _emp_edit_empcode = CType(reader.GetString(i), System.String)
+                _emp_edit_empcode = reader.GetString(i)
             End If
         End If
     End Sub

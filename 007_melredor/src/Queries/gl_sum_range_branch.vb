@@ -448,77 +448,77 @@ Public Overrides Sub _FromSQLReader(reader As IDataReader, colidx As Dictionary(
         If reader.IsDBNull(n_) Then
             _debit = Nothing
         Else
-            _debit = CType(reader.GetDecimal(n_), Decimal)
+            _debit = reader.GetDecimal(n_)
         End If
     End If
     If colidx.TryGetValue("credit", n_) Then
         If reader.IsDBNull(n_) Then
             _credit = Nothing
         Else
-            _credit = CType(reader.GetDecimal(n_), Decimal)
+            _credit = reader.GetDecimal(n_)
         End If
     End If
     If colidx.TryGetValue("description", n_) Then
         If reader.IsDBNull(n_) Then
             _description = Nothing
         Else
-            _description = CType(reader.GetString(n_), String)
+            _description = reader.GetString(n_)
         End If
     End If
     If colidx.TryGetValue("parentaccno", n_) Then
         If reader.IsDBNull(n_) Then
             _parentaccno = Nothing
         Else
-            _parentaccno = CType(reader.GetInt32(n_), Integer)
+            _parentaccno = reader.GetInt32(n_)
         End If
     End If
     If colidx.TryGetValue("accountno", n_) Then
         If reader.IsDBNull(n_) Then
             _accountno = Nothing
         Else
-            _accountno = CType(reader.GetInt32(n_), Integer)
+            _accountno = reader.GetInt32(n_)
         End If
     End If
     If colidx.TryGetValue("acctype", n_) Then
         If reader.IsDBNull(n_) Then
             _acctype = Nothing
         Else
-            _acctype = CType(reader.GetString(n_), String)
+            _acctype = reader.GetString(n_)
         End If
     End If
     If colidx.TryGetValue("c_path", n_) Then
         If reader.IsDBNull(n_) Then
             _c_path = Nothing
         Else
-            _c_path = CType(reader.GetString(n_), String)
+            _c_path = reader.GetString(n_)
         End If
     End If
     If colidx.TryGetValue("acctype_description", n_) Then
         If reader.IsDBNull(n_) Then
             _acctype_description = Nothing
         Else
-            _acctype_description = CType(reader.GetString(n_), String)
+            _acctype_description = reader.GetString(n_)
         End If
     End If
     If colidx.TryGetValue("acctype_accountingtype", n_) Then
         If reader.IsDBNull(n_) Then
             _acctype_accountingtype = Nothing
         Else
-            _acctype_accountingtype = CType(reader.GetString(n_), String)
+            _acctype_accountingtype = reader.GetString(n_)
         End If
     End If
     If colidx.TryGetValue("acctype_sorter", n_) Then
         If reader.IsDBNull(n_) Then
             _acctype_sorter = Nothing
         Else
-            _acctype_sorter = CType(reader.GetInt32(n_), Integer)
+            _acctype_sorter = reader.GetInt32(n_)
         End If
     End If
     If colidx.TryGetValue("accountcode", n_) Then
         If reader.IsDBNull(n_) Then
             _accountcode = Nothing
         Else
-            _accountcode = CType(reader.GetString(n_), String)
+            _accountcode = reader.GetString(n_)
         End If
     End If
 End Sub

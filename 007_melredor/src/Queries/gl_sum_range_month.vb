@@ -383,70 +383,70 @@ Public Overrides Sub _FromSQLReader(reader As IDataReader, colidx As Dictionary(
         If reader.IsDBNull(n_) Then
             _debit = Nothing
         Else
-            _debit = CType(reader.GetDecimal(n_), Decimal)
+            _debit = reader.GetDecimal(n_)
         End If
     End If
     If colidx.TryGetValue("credit", n_) Then
         If reader.IsDBNull(n_) Then
             _credit = Nothing
         Else
-            _credit = CType(reader.GetDecimal(n_), Decimal)
+            _credit = reader.GetDecimal(n_)
         End If
     End If
     If colidx.TryGetValue("gldate", n_) Then
         If reader.IsDBNull(n_) Then
             _gldate = Nothing
         Else
-            _gldate = CType(reader.GetDateTime(n_), DateTime)
+            _gldate = reader.GetDateTime(n_)
         End If
     End If
     If colidx.TryGetValue("description", n_) Then
         If reader.IsDBNull(n_) Then
             _description = Nothing
         Else
-            _description = CType(reader.GetString(n_), String)
+            _description = reader.GetString(n_)
         End If
     End If
     If colidx.TryGetValue("accountno", n_) Then
         If reader.IsDBNull(n_) Then
             _accountno = Nothing
         Else
-            _accountno = CType(reader.GetInt32(n_), Integer)
+            _accountno = reader.GetInt32(n_)
         End If
     End If
     If colidx.TryGetValue("acctype", n_) Then
         If reader.IsDBNull(n_) Then
             _acctype = Nothing
         Else
-            _acctype = CType(reader.GetString(n_), String)
+            _acctype = reader.GetString(n_)
         End If
     End If
     If colidx.TryGetValue("acctype_description", n_) Then
         If reader.IsDBNull(n_) Then
             _acctype_description = Nothing
         Else
-            _acctype_description = CType(reader.GetString(n_), String)
+            _acctype_description = reader.GetString(n_)
         End If
     End If
     If colidx.TryGetValue("acctype_accountingtype", n_) Then
         If reader.IsDBNull(n_) Then
             _acctype_accountingtype = Nothing
         Else
-            _acctype_accountingtype = CType(reader.GetString(n_), String)
+            _acctype_accountingtype = reader.GetString(n_)
         End If
     End If
     If colidx.TryGetValue("acctype_sorter", n_) Then
         If reader.IsDBNull(n_) Then
             _acctype_sorter = Nothing
         Else
-            _acctype_sorter = CType(reader.GetInt32(n_), Integer)
+            _acctype_sorter = reader.GetInt32(n_)
         End If
     End If
     If colidx.TryGetValue("accountcode", n_) Then
         If reader.IsDBNull(n_) Then
             _accountcode = Nothing
         Else
-            _accountcode = CType(reader.GetString(n_), String)
+            _accountcode = reader.GetString(n_)
         End If
     End If
 End Sub

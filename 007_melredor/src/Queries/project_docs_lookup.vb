@@ -278,7 +278,7 @@ Public Class project_docs_lookup : Inherits DDBaseGeneric(Of project_docs_lookup
       If reader.IsDBNull(i) Then
         _module_ = Nothing
       Else
-        _module_ = CType(reader.GetString(i), String)
+        _module_ = reader.GetString(i)
       End If
     End If
     If colidx.TryGetValue("projectno", i) Then
@@ -293,7 +293,7 @@ Public Class project_docs_lookup : Inherits DDBaseGeneric(Of project_docs_lookup
         ' As in _FromDictionary, a NULL amount is stored as 0, not as a missing value.
         _amount = Nothing
       Else
-        _amount = CType(reader.GetDecimal(i), Decimal)
+        _amount = reader.GetDecimal(i)
       End If
     End If
     If colidx.TryGetValue("datum", i) Then
@@ -307,7 +307,7 @@ Public Class project_docs_lookup : Inherits DDBaseGeneric(Of project_docs_lookup
       If reader.IsDBNull(i) Then
         _supplier_name = Nothing
       Else
-        _supplier_name = CType(reader.GetString(i), String)
+        _supplier_name = reader.GetString(i)
       End If
     End If
   End Sub

@@ -1242,7 +1242,7 @@ Public Class quote_lookup
         Dim ordinal As Integer = 0
         If colidx.TryGetValue("selected", ordinal) Then
             ' The select-all query always supplies the constant 0 for this column.
-            If reader.IsDBNull(ordinal) Then _selected = Nothing Else _selected = CType(reader.GetBoolean(ordinal), Boolean)
+            If reader.IsDBNull(ordinal) Then _selected = Nothing Else _selected = reader.GetBoolean(ordinal)
         End If
         If colidx.TryGetValue("quoteno", ordinal) Then
             If reader.IsDBNull(ordinal) Then _quoteno = Nothing Else _quoteno = CType(reader.GetInt32(ordinal), Integer?)
@@ -1254,7 +1254,7 @@ Public Class quote_lookup
             If reader.IsDBNull(ordinal) Then _jobno = Nothing Else _jobno = CType(reader.GetInt32(ordinal), Integer?)
         End If
         If colidx.TryGetValue("contact", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _contact = Nothing Else _contact = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _contact = Nothing Else _contact = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("datequote", ordinal) Then
             If reader.IsDBNull(ordinal) Then _datequote = Nothing Else _datequote = CType(reader.GetDateTime(ordinal), Date?)
@@ -1266,61 +1266,61 @@ Public Class quote_lookup
             If reader.IsDBNull(ordinal) Then _datecompleted = Nothing Else _datecompleted = CType(reader.GetDateTime(ordinal), Date?)
         End If
         If colidx.TryGetValue("completed", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _completed = Nothing Else _completed = CType(reader.GetBoolean(ordinal), Boolean)
+            If reader.IsDBNull(ordinal) Then _completed = Nothing Else _completed = reader.GetBoolean(ordinal)
         End If
         If colidx.TryGetValue("editdate", ordinal) Then
             If reader.IsDBNull(ordinal) Then _editdate = Nothing Else _editdate = CType(reader.GetDateTime(ordinal), Date?)
         End If
         If colidx.TryGetValue("name", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _name = Nothing Else _name = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _name = Nothing Else _name = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("custno", ordinal) Then
             If reader.IsDBNull(ordinal) Then _custno = Nothing Else _custno = CType(reader.GetInt32(ordinal), Integer?)
         End If
         If colidx.TryGetValue("quote_empcode", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _quote_empcode = Nothing Else _quote_empcode = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _quote_empcode = Nothing Else _quote_empcode = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("is_won", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _is_won = Nothing Else _is_won = CType(reader.GetBoolean(ordinal), Boolean)
+            If reader.IsDBNull(ordinal) Then _is_won = Nothing Else _is_won = reader.GetBoolean(ordinal)
         End If
         If colidx.TryGetValue("dbcode", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _dbcode = Nothing Else _dbcode = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _dbcode = Nothing Else _dbcode = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("orderno", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _orderno = Nothing Else _orderno = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _orderno = Nothing Else _orderno = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("qtype", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _qtype = Nothing Else _qtype = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _qtype = Nothing Else _qtype = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("qstatus", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _qstatus = Nothing Else _qstatus = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _qstatus = Nothing Else _qstatus = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("edituser", ordinal) Then
             If reader.IsDBNull(ordinal) Then _edituser = Nothing Else _edituser = CType(reader.GetInt32(ordinal), Integer?)
         End If
         If colidx.TryGetValue("edit_empcode", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _edit_empcode = Nothing Else _edit_empcode = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _edit_empcode = Nothing Else _edit_empcode = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("total_inc", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _total_inc = Nothing Else _total_inc = CType(reader.GetDecimal(ordinal), Decimal)
+            If reader.IsDBNull(ordinal) Then _total_inc = Nothing Else _total_inc = reader.GetDecimal(ordinal)
         End If
         If colidx.TryGetValue("total_exc", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _total_exc = Nothing Else _total_exc = CType(reader.GetDecimal(ordinal), Decimal)
+            If reader.IsDBNull(ordinal) Then _total_exc = Nothing Else _total_exc = reader.GetDecimal(ordinal)
         End If
         If colidx.TryGetValue("is_template", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _is_template = Nothing Else _is_template = CType(reader.GetBoolean(ordinal), Boolean)
+            If reader.IsDBNull(ordinal) Then _is_template = Nothing Else _is_template = reader.GetBoolean(ordinal)
         End If
         If colidx.TryGetValue("nota", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _nota = Nothing Else _nota = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _nota = Nothing Else _nota = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("custom_str_1", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _custom_str_1 = Nothing Else _custom_str_1 = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _custom_str_1 = Nothing Else _custom_str_1 = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("custom_str_2", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _custom_str_2 = Nothing Else _custom_str_2 = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _custom_str_2 = Nothing Else _custom_str_2 = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("requestdescription", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _requestdescription = Nothing Else _requestdescription = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _requestdescription = Nothing Else _requestdescription = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("statusno", ordinal) Then
             If reader.IsDBNull(ordinal) Then _statusno = Nothing Else _statusno = CType(reader.GetInt32(ordinal), Integer?)
@@ -1332,13 +1332,13 @@ Public Class quote_lookup
             If reader.IsDBNull(ordinal) Then _howrequested = Nothing Else _howrequested = CType(reader.GetInt32(ordinal), Integer?)
         End If
         If colidx.TryGetValue("leadrating", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _leadrating = Nothing Else _leadrating = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _leadrating = Nothing Else _leadrating = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("leadsource", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _leadsource = Nothing Else _leadsource = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _leadsource = Nothing Else _leadsource = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("customer_rep_empcode", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _customer_rep_empcode = Nothing Else _customer_rep_empcode = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _customer_rep_empcode = Nothing Else _customer_rep_empcode = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("qempno", ordinal) Then
             If reader.IsDBNull(ordinal) Then _qempno = Nothing Else _qempno = CType(reader.GetInt32(ordinal), Integer?)
@@ -1347,42 +1347,42 @@ Public Class quote_lookup
             If reader.IsDBNull(ordinal) Then _custrepno = Nothing Else _custrepno = CType(reader.GetInt32(ordinal), Integer?)
         End If
         If colidx.TryGetValue("is_proforma", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _is_proforma = Nothing Else _is_proforma = CType(reader.GetBoolean(ordinal), Boolean)
+            If reader.IsDBNull(ordinal) Then _is_proforma = Nothing Else _is_proforma = reader.GetBoolean(ordinal)
         End If
         If colidx.TryGetValue("addresstypeno", ordinal) Then
             If reader.IsDBNull(ordinal) Then _addresstypeno = Nothing Else _addresstypeno = CType(reader.GetInt32(ordinal), Integer?)
         End If
         If colidx.TryGetValue("adresstype", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _adresstype = Nothing Else _adresstype = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _adresstype = Nothing Else _adresstype = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("town", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _town = Nothing Else _town = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _town = Nothing Else _town = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("suburb", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _suburb = Nothing Else _suburb = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _suburb = Nothing Else _suburb = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("province", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _province = Nothing Else _province = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _province = Nothing Else _province = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("countryname", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _countryname = Nothing Else _countryname = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _countryname = Nothing Else _countryname = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("costprice_ext", ordinal) Then
             ' The query sums cost times quantity over the quote's detail lines. A quote with no
             ' detail lines gets NULL, which lands here as 0, so its Markup reads 100.
-            If reader.IsDBNull(ordinal) Then _costprice_ext = Nothing Else _costprice_ext = CType(reader.GetDecimal(ordinal), Decimal)
+            If reader.IsDBNull(ordinal) Then _costprice_ext = Nothing Else _costprice_ext = reader.GetDecimal(ordinal)
         End If
         If colidx.TryGetValue("nota2", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _nota2 = Nothing Else _nota2 = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _nota2 = Nothing Else _nota2 = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("branchno", ordinal) Then
             If reader.IsDBNull(ordinal) Then _branchno = Nothing Else _branchno = CType(reader.GetInt32(ordinal), Integer?)
         End If
         If colidx.TryGetValue("branch_name", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _branch_name = Nothing Else _branch_name = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _branch_name = Nothing Else _branch_name = reader.GetString(ordinal)
         End If
         If colidx.TryGetValue("project_name", ordinal) Then
-            If reader.IsDBNull(ordinal) Then _project_name = Nothing Else _project_name = CType(reader.GetString(ordinal), String)
+            If reader.IsDBNull(ordinal) Then _project_name = Nothing Else _project_name = reader.GetString(ordinal)
         End If
     End Sub
 

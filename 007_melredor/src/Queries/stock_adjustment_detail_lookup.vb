@@ -865,7 +865,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._warehousename = Nothing
 				Else
-					Me._warehousename = CType(reader.GetString(idx),String)
+					Me._warehousename = reader.GetString(idx)
 					
 				End If
 			End If
@@ -874,7 +874,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._stadjno = Nothing
 				Else
-					Me._stadjno = CType(reader.GetInt32(idx),Int32)
+					Me._stadjno = reader.GetInt32(idx)
 					
 				End If
 			End If
@@ -883,7 +883,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._datum = Nothing
 				Else
-					Me._datum = CType(reader.GetDateTime(idx),DateTime)
+					Me._datum = reader.GetDateTime(idx)
 					
 				End If
 			End If
@@ -892,7 +892,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._auditno = Nothing
 				Else
-					Me._auditno = CType(reader.GetInt32(idx),Int32)
+					Me._auditno = reader.GetInt32(idx)
 					
 				End If
 			End If
@@ -901,7 +901,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._warehouseno = Nothing
 				Else
-					Me._warehouseno = CType(reader.GetInt32(idx),Int32)
+					Me._warehouseno = reader.GetInt32(idx)
 					
 				End If
 			End If
@@ -910,7 +910,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._branch_name = Nothing
 				Else
-					Me._branch_name = CType(reader.GetString(idx),String)
+					Me._branch_name = reader.GetString(idx)
 					
 				End If
 			End If
@@ -919,7 +919,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._glaccountname = Nothing
 				Else
-					Me._glaccountname = CType(reader.GetString(idx),String)
+					Me._glaccountname = reader.GetString(idx)
 					
 				End If
 			End If
@@ -928,7 +928,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._empcode = Nothing
 				Else
-					Me._empcode = CType(reader.GetString(idx),String)
+					Me._empcode = reader.GetString(idx)
 					
 				End If
 			End If
@@ -937,7 +937,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._line_description = Nothing
 				Else
-					Me._line_description = CType(reader.GetString(idx),String)
+					Me._line_description = reader.GetString(idx)
 					
 				End If
 			End If
@@ -948,7 +948,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._quantity = Nothing
 				Else
-					Me._quantity = CType(reader.GetDecimal(idx),Decimal)
+					Me._quantity = reader.GetDecimal(idx)
 					
 				End If
 			End If
@@ -957,7 +957,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._quantitydiff = Nothing
 				Else
-					Me._quantitydiff = CType(reader.GetDecimal(idx),Decimal)
+					Me._quantitydiff = reader.GetDecimal(idx)
 					
 				End If
 			End If
@@ -966,7 +966,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._onhand = Nothing
 				Else
-					Me._onhand = CType(reader.GetDecimal(idx),Decimal)
+					Me._onhand = reader.GetDecimal(idx)
 					
 				End If
 			End If
@@ -975,7 +975,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._costprice = Nothing
 				Else
-					Me._costprice = CType(reader.GetDecimal(idx),Decimal)
+					Me._costprice = reader.GetDecimal(idx)
 					
 				End If
 			End If
@@ -984,7 +984,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._current_costprice = Nothing
 				Else
-					Me._current_costprice = CType(reader.GetDecimal(idx),Decimal)
+					Me._current_costprice = reader.GetDecimal(idx)
 					
 				End If
 			End If
@@ -993,7 +993,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._stockno = Nothing
 				Else
-					Me._stockno = CType(reader.GetInt32(idx),Int32)
+					Me._stockno = reader.GetInt32(idx)
 					
 				End If
 			End If
@@ -1002,7 +1002,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._item_description = Nothing
 				Else
-					Me._item_description = CType(reader.GetString(idx),String)
+					Me._item_description = reader.GetString(idx)
 					
 				End If
 			End If
@@ -1011,7 +1011,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._stcode = Nothing
 				Else
-					Me._stcode = CType(reader.GetString(idx),String)
+					Me._stcode = reader.GetString(idx)
 					
 				End If
 			End If
@@ -1020,7 +1020,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._unit_name = Nothing
 				Else
-					Me._unit_name = CType(reader.GetString(idx),String)
+					Me._unit_name = reader.GetString(idx)
 					
 				End If
 			End If
@@ -1029,7 +1029,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._adjustmentcost = Nothing
 				Else
-					Me._adjustmentcost = CType(reader.GetDecimal(idx),Decimal)
+					Me._adjustmentcost = reader.GetDecimal(idx)
 					
 				End If
 			End If
@@ -1038,7 +1038,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._lot_reference = Nothing
 				Else
-					Me._lot_reference = CType(reader.GetString(idx),String)
+					Me._lot_reference = reader.GetString(idx)
 					
 				End If
 			End If
@@ -1047,7 +1047,7 @@ Public Class stock_adjustment_detail_lookup
 				If reader.IsDBNull(idx) Then
 					Me._lotno = Nothing
 				Else
-					Me._lotno = CType(reader.GetInt32(idx),Int32)
+					Me._lotno = reader.GetInt32(idx)
 					
 				End If
 			End If

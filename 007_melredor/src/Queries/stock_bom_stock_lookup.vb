@@ -700,35 +700,35 @@ Namespace Queries
                 If reader.IsDBNull(idx) Then
                     Me._bom = False
                 Else
-                    Me._bom = CType(reader.GetBoolean(idx), Boolean)
+                    Me._bom = reader.GetBoolean(idx)
                 End If
             End If
             If colidx.TryGetValue("stcode", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._stcode = Nothing
                 Else
-                    Me._stcode = CType(reader.GetString(idx), String)
+                    Me._stcode = reader.GetString(idx)
                 End If
             End If
             If colidx.TryGetValue("description1", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._description1 = Nothing
                 Else
-                    Me._description1 = CType(reader.GetString(idx), String)
+                    Me._description1 = reader.GetString(idx)
                 End If
             End If
             If colidx.TryGetValue("component_count", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._component_count = 0
                 Else
-                    Me._component_count = CType(reader.GetInt32(idx), Integer)
+                    Me._component_count = reader.GetInt32(idx)
                 End If
             End If
             If colidx.TryGetValue("has_components", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._has_components = False
                 Else
-                    Me._has_components = CType(reader.GetBoolean(idx), Boolean)
+                    Me._has_components = reader.GetBoolean(idx)
                 End If
             End If
             If colidx.TryGetValue("bomno", idx) Then
@@ -742,98 +742,98 @@ Namespace Queries
                 If reader.IsDBNull(idx) Then
                     Me._has_error = False
                 Else
-                    Me._has_error = CType(reader.GetBoolean(idx), Boolean)
+                    Me._has_error = reader.GetBoolean(idx)
                 End If
             End If
             If colidx.TryGetValue("error_msg", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._error_msg = Nothing
                 Else
-                    Me._error_msg = CType(reader.GetString(idx), String)
+                    Me._error_msg = reader.GetString(idx)
                 End If
             End If
             If colidx.TryGetValue("shortfall", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._shortfall = New Decimal()
                 Else
-                    Me._shortfall = CType(reader.GetDecimal(idx), Decimal)
+                    Me._shortfall = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("qcm", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._qcm = New Decimal()
                 Else
-                    Me._qcm = CType(reader.GetDecimal(idx), Decimal)
+                    Me._qcm = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("recipeitem", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._recipeitem = False
                 Else
-                    Me._recipeitem = CType(reader.GetBoolean(idx), Boolean)
+                    Me._recipeitem = reader.GetBoolean(idx)
                 End If
             End If
             If colidx.TryGetValue("instock", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._instock = New Decimal()
                 Else
-                    Me._instock = CType(reader.GetDecimal(idx), Decimal)
+                    Me._instock = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("stock_available", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._stock_available = New Decimal()
                 Else
-                    Me._stock_available = CType(reader.GetDecimal(idx), Decimal)
+                    Me._stock_available = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("averagesales", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._averagesales = New Decimal()
                 Else
-                    Me._averagesales = CType(reader.GetDecimal(idx), Decimal)
+                    Me._averagesales = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("is_web", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._is_web = False
                 Else
-                    Me._is_web = CType(reader.GetBoolean(idx), Boolean)
+                    Me._is_web = reader.GetBoolean(idx)
                 End If
             End If
             If colidx.TryGetValue("confirmed_demand", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._confirmed_demand = New Decimal()
                 Else
-                    Me._confirmed_demand = CType(reader.GetDecimal(idx), Decimal)
+                    Me._confirmed_demand = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("qty_inprocess", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._qty_inprocess = New Decimal()
                 Else
-                    Me._qty_inprocess = CType(reader.GetDecimal(idx), Decimal)
+                    Me._qty_inprocess = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("isactive", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._isactive = False
                 Else
-                    Me._isactive = CType(reader.GetBoolean(idx), Boolean)
+                    Me._isactive = reader.GetBoolean(idx)
                 End If
             End If
             If colidx.TryGetValue("manufact_needed_conf_demand", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._manufact_needed_conf_demand = New Decimal()
                 Else
-                    Me._manufact_needed_conf_demand = CType(reader.GetDecimal(idx), Decimal)
+                    Me._manufact_needed_conf_demand = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("supplistprice", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._supplistprice = New Decimal()
                 Else
-                    Me._supplistprice = CType(reader.GetDecimal(idx), Decimal)
+                    Me._supplistprice = reader.GetDecimal(idx)
                 End If
             End If
         End Sub

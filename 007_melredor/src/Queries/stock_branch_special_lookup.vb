@@ -632,105 +632,105 @@ Partial Public Class stock_branch_special_lookup : Inherits DDBaseGeneric(Of sto
                 ' A null selection reads as False, the same as the constant 0 the query supplies.
                 _selected = False
             Else
-                _selected = CType(reader.GetBoolean(idx), Boolean)
+                _selected = reader.GetBoolean(idx)
             End If
         End If
         If colidx.TryGetValue("brspecialno", idx) Then
             If reader.IsDBNull(idx) Then
                 _brspecialno = Nothing
             Else
-                _brspecialno = CType(reader.GetInt32(idx), Integer)
+                _brspecialno = reader.GetInt32(idx)
             End If
         End If
         If colidx.TryGetValue("branchno", idx) Then
             If reader.IsDBNull(idx) Then
                 _branchno = Nothing
             Else
-                _branchno = CType(reader.GetInt32(idx), Integer)
+                _branchno = reader.GetInt32(idx)
             End If
         End If
         If colidx.TryGetValue("unitno", idx) Then
             If reader.IsDBNull(idx) Then
                 _unitno = Nothing
             Else
-                _unitno = CType(reader.GetInt32(idx), Integer)
+                _unitno = reader.GetInt32(idx)
             End If
         End If
         If colidx.TryGetValue("special_begin", idx) Then
             If reader.IsDBNull(idx) Then
                 _special_begin = Nothing
             Else
-                _special_begin = CType(reader.GetDateTime(idx), Date)
+                _special_begin = reader.GetDateTime(idx)
             End If
         End If
         If colidx.TryGetValue("special_end", idx) Then
             If reader.IsDBNull(idx) Then
                 _special_end = Nothing
             Else
-                _special_end = CType(reader.GetDateTime(idx), Date)
+                _special_end = reader.GetDateTime(idx)
             End If
         End If
         If colidx.TryGetValue("special_exc", idx) Then
             If reader.IsDBNull(idx) Then
                 _special_exc = Nothing
             Else
-                _special_exc = CType(reader.GetDecimal(idx), Decimal)
+                _special_exc = reader.GetDecimal(idx)
             End If
         End If
         If colidx.TryGetValue("special_inc", idx) Then
             If reader.IsDBNull(idx) Then
                 _special_inc = Nothing
             Else
-                _special_inc = CType(reader.GetDecimal(idx), Decimal)
+                _special_inc = reader.GetDecimal(idx)
             End If
         End If
         If colidx.TryGetValue("unit_name", idx) Then
             If reader.IsDBNull(idx) Then
                 _unit_name = Nothing
             Else
-                _unit_name = CType(reader.GetString(idx), String)
+                _unit_name = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("stockno", idx) Then
             If reader.IsDBNull(idx) Then
                 _stockno = Nothing
             Else
-                _stockno = CType(reader.GetInt32(idx), Integer)
+                _stockno = reader.GetInt32(idx)
             End If
         End If
         If colidx.TryGetValue("stcode", idx) Then
             If reader.IsDBNull(idx) Then
                 _stcode = Nothing
             Else
-                _stcode = CType(reader.GetString(idx), String)
+                _stcode = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("description1", idx) Then
             If reader.IsDBNull(idx) Then
                 _description1 = Nothing
             Else
-                _description1 = CType(reader.GetString(idx), String)
+                _description1 = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("vatnosales", idx) Then
             If reader.IsDBNull(idx) Then
                 _vatnosales = Nothing
             Else
-                _vatnosales = CType(reader.GetInt32(idx), Integer)
+                _vatnosales = reader.GetInt32(idx)
             End If
         End If
         If colidx.TryGetValue("branch_name", idx) Then
             If reader.IsDBNull(idx) Then
                 _branch_name = Nothing
             Else
-                _branch_name = CType(reader.GetString(idx), String)
+                _branch_name = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("special_active", idx) Then
             If reader.IsDBNull(idx) Then
                 _special_active = Nothing
             Else
-                _special_active = CType(reader.GetBoolean(idx), Boolean)
+                _special_active = reader.GetBoolean(idx)
             End If
         End If
     End Sub

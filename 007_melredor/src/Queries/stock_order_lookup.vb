@@ -1173,21 +1173,21 @@ Public Class stock_order_lookup
             If reader.IsDBNull(idx) Then
                 _nametrading = Nothing
             Else
-                _nametrading = DirectCast(reader.GetString(idx), String)
+                _nametrading = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("crcode", idx) Then
             If reader.IsDBNull(idx) Then
                 _crcode = Nothing
             Else
-                _crcode = DirectCast(reader.GetString(idx), String)
+                _crcode = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("telno", idx) Then
             If reader.IsDBNull(idx) Then
                 _telno = Nothing
             Else
-                _telno = DirectCast(reader.GetString(idx), String)
+                _telno = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("orderno", idx) Then
@@ -1208,35 +1208,35 @@ Public Class stock_order_lookup
             If reader.IsDBNull(idx) Then
                 _note = Nothing
             Else
-                _note = DirectCast(reader.GetString(idx), String)
+                _note = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("total_inc", idx) Then
             If reader.IsDBNull(idx) Then
                 _total_inc = Nothing
             Else
-                _total_inc = DirectCast(reader.GetDecimal(idx), Decimal)
+                _total_inc = reader.GetDecimal(idx)
             End If
         End If
         If colidx.TryGetValue("is_ordered", idx) Then
             If reader.IsDBNull(idx) Then
                 _is_ordered = Nothing
             Else
-                _is_ordered = DirectCast(reader.GetBoolean(idx), Boolean)
+                _is_ordered = reader.GetBoolean(idx)
             End If
         End If
         If colidx.TryGetValue("is_arrived", idx) Then
             If reader.IsDBNull(idx) Then
                 _is_arrived = Nothing
             Else
-                _is_arrived = DirectCast(reader.GetBoolean(idx), Boolean)
+                _is_arrived = reader.GetBoolean(idx)
             End If
         End If
         If colidx.TryGetValue("is_arrived_partial", idx) Then
             If reader.IsDBNull(idx) Then
                 _is_arrived_partial = Nothing
             Else
-                _is_arrived_partial = DirectCast(reader.GetBoolean(idx), Boolean)
+                _is_arrived_partial = reader.GetBoolean(idx)
             End If
         End If
         If colidx.TryGetValue("estimated_time_arrival", idx) Then
@@ -1257,77 +1257,77 @@ Public Class stock_order_lookup
             If reader.IsDBNull(idx) Then
                 _empcode = Nothing
             Else
-                _empcode = DirectCast(reader.GetString(idx), String)
+                _empcode = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("empcode_edit", idx) Then
             If reader.IsDBNull(idx) Then
                 _empcode_edit = Nothing
             Else
-                _empcode_edit = DirectCast(reader.GetString(idx), String)
+                _empcode_edit = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("is_supporting_docs_received", idx) Then
             If reader.IsDBNull(idx) Then
                 _is_supporting_docs_received = Nothing
             Else
-                _is_supporting_docs_received = DirectCast(reader.GetBoolean(idx), Boolean)
+                _is_supporting_docs_received = reader.GetBoolean(idx)
             End If
         End If
         If colidx.TryGetValue("is_cancelled", idx) Then
             If reader.IsDBNull(idx) Then
                 _is_cancelled = Nothing
             Else
-                _is_cancelled = DirectCast(reader.GetBoolean(idx), Boolean)
+                _is_cancelled = reader.GetBoolean(idx)
             End If
         End If
         If colidx.TryGetValue("is_approved", idx) Then
             If reader.IsDBNull(idx) Then
                 _is_approved = Nothing
             Else
-                _is_approved = DirectCast(reader.GetBoolean(idx), Boolean)
+                _is_approved = reader.GetBoolean(idx)
             End If
         End If
         If colidx.TryGetValue("custom_bool1", idx) Then
             If reader.IsDBNull(idx) Then
                 _custom_bool1 = Nothing
             Else
-                _custom_bool1 = DirectCast(reader.GetBoolean(idx), Boolean)
+                _custom_bool1 = reader.GetBoolean(idx)
             End If
         End If
         If colidx.TryGetValue("custom_bool2", idx) Then
             If reader.IsDBNull(idx) Then
                 _custom_bool2 = Nothing
             Else
-                _custom_bool2 = DirectCast(reader.GetBoolean(idx), Boolean)
+                _custom_bool2 = reader.GetBoolean(idx)
             End If
         End If
         If colidx.TryGetValue("custom_bool3", idx) Then
             If reader.IsDBNull(idx) Then
                 _custom_bool3 = Nothing
             Else
-                _custom_bool3 = DirectCast(reader.GetBoolean(idx), Boolean)
+                _custom_bool3 = reader.GetBoolean(idx)
             End If
         End If
         If colidx.TryGetValue("internalnote", idx) Then
             If reader.IsDBNull(idx) Then
                 _internalnote = Nothing
             Else
-                _internalnote = DirectCast(reader.GetString(idx), String)
+                _internalnote = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("is_rfq", idx) Then
             If reader.IsDBNull(idx) Then
                 _is_rfq = Nothing
             Else
-                _is_rfq = DirectCast(reader.GetBoolean(idx), Boolean)
+                _is_rfq = reader.GetBoolean(idx)
             End If
         End If
         If colidx.TryGetValue("selected", idx) Then
             If reader.IsDBNull(idx) Then
                 _selected = Nothing
             Else
-                _selected = DirectCast(reader.GetBoolean(idx), Boolean)
+                _selected = reader.GetBoolean(idx)
             End If
         End If
         If colidx.TryGetValue("warehouseno", idx) Then
@@ -1341,7 +1341,7 @@ Public Class stock_order_lookup
             If reader.IsDBNull(idx) Then
                 _warehouse_name = Nothing
             Else
-                _warehouse_name = DirectCast(reader.GetString(idx), String)
+                _warehouse_name = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("created_date", idx) Then
@@ -1355,7 +1355,7 @@ Public Class stock_order_lookup
             If reader.IsDBNull(idx) Then
                 _project_name = Nothing
             Else
-                _project_name = DirectCast(reader.GetString(idx), String)
+                _project_name = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("prodrunno", idx) Then
@@ -1376,7 +1376,7 @@ Public Class stock_order_lookup
             If reader.IsDBNull(idx) Then
                 _branch_name = Nothing
             Else
-                _branch_name = DirectCast(reader.GetString(idx), String)
+                _branch_name = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("supplierno", idx) Then
@@ -1397,7 +1397,7 @@ Public Class stock_order_lookup
             If reader.IsDBNull(idx) Then
                 _supplier_balance = Nothing
             Else
-                _supplier_balance = DirectCast(reader.GetDecimal(idx), Decimal)
+                _supplier_balance = reader.GetDecimal(idx)
             End If
         End If
         If colidx.TryGetValue("creditlimit_after", idx) Then
@@ -1406,7 +1406,7 @@ Public Class stock_order_lookup
             If reader.IsDBNull(idx) Then
                 _creditlimit_after = Nothing
             Else
-                _creditlimit_after = DirectCast(reader.GetDecimal(idx), Decimal)
+                _creditlimit_after = reader.GetDecimal(idx)
             End If
         End If
     End Sub

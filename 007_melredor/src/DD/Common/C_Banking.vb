@@ -519,7 +519,7 @@ Namespace DD.Common
           _bankbranchno = 0
         Else
           ' GetInt32 requires the column to hold a 32-bit integer.
-          _bankbranchno = CType(reader.GetInt32(ord), System.Int32)
+          _bankbranchno = reader.GetInt32(ord)
         End If
       End If
 
@@ -527,7 +527,7 @@ Namespace DD.Common
         If reader.IsDBNull(ord) Then
           _bankno = Nothing
         Else
-          _bankno = CType(reader.GetInt32(ord), System.Int32)
+          _bankno = reader.GetInt32(ord)
         End If
       End If
 
@@ -535,7 +535,7 @@ Namespace DD.Common
         If reader.IsDBNull(ord) Then
           _branchcode = Nothing
         Else
-          _branchcode = CType(reader.GetString(ord), System.String)
+          _branchcode = reader.GetString(ord)
         End If
       End If
 
@@ -543,7 +543,7 @@ Namespace DD.Common
         If reader.IsDBNull(ord) Then
           _branchname = Nothing
         Else
-          _branchname = CType(reader.GetString(ord), System.String)
+          _branchname = reader.GetString(ord)
         End If
       End If
 
@@ -551,7 +551,7 @@ Namespace DD.Common
         If reader.IsDBNull(ord) Then
           _contacts = Nothing
         Else
-          _contacts = CType(reader.GetString(ord), System.String)
+          _contacts = reader.GetString(ord)
         End If
       End If
 
@@ -559,7 +559,7 @@ Namespace DD.Common
         If reader.IsDBNull(ord) Then
           _swiftcode = Nothing
         Else
-          _swiftcode = CType(reader.GetString(ord), System.String)
+          _swiftcode = reader.GetString(ord)
         End If
       End If
 
@@ -567,7 +567,7 @@ Namespace DD.Common
         If reader.IsDBNull(ord) Then
           _telnumbers = Nothing
         Else
-          _telnumbers = CType(reader.GetString(ord), System.String)
+          _telnumbers = reader.GetString(ord)
         End If
       End If
 
@@ -780,7 +780,7 @@ Namespace DD.Common
         If reader.IsDBNull(ord) Then
           _bankno = 0
         Else
-          _bankno = CType(reader.GetInt32(ord), System.Int32)
+          _bankno = reader.GetInt32(ord)
         End If
       End If
 
@@ -788,7 +788,7 @@ Namespace DD.Common
         If reader.IsDBNull(ord) Then
           _description = Nothing
         Else
-          _description = CType(reader.GetString(ord), System.String)
+          _description = reader.GetString(ord)
         End If
       End If
 
@@ -796,7 +796,7 @@ Namespace DD.Common
         If reader.IsDBNull(ord) Then
           _nota = Nothing
         Else
-          _nota = CType(reader.GetString(ord), System.String)
+          _nota = reader.GetString(ord)
         End If
       End If
 

@@ -582,7 +582,7 @@ Public Class C_Currency
             If (reader.IsDBNull(idx)) Then
                 _is_active = CType(0, Boolean)
             Else
-                _is_active = CType(reader.GetBoolean(idx), Boolean)
+                _is_active = reader.GetBoolean(idx)
             End If
         End If
     End Sub

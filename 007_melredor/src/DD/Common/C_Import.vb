@@ -2951,7 +2951,7 @@ LOADDATA:
                 If reader.IsDBNull(idx) Then
                     Me._importno = CType(Nothing, Int32)
                 Else
-                    Me._importno = CType(reader.GetInt32(idx), Int32)
+                    Me._importno = reader.GetInt32(idx)
                 End If
             End If
             If colidx.TryGetValue("extprikey", idx) Then
@@ -2960,28 +2960,28 @@ LOADDATA:
                 Else
                     ' GetString and GetInt32 need columns the reader can return as those types.
                     ' Strings are stored without the setters' length cut.
-                    Me._extprikey = CType(reader.GetString(idx), String)
+                    Me._extprikey = reader.GetString(idx)
                 End If
             End If
             If colidx.TryGetValue("prikey", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._prikey = CType(Nothing, Int32)
                 Else
-                    Me._prikey = CType(reader.GetInt32(idx), Int32)
+                    Me._prikey = reader.GetInt32(idx)
                 End If
             End If
             If colidx.TryGetValue("source", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._source = CType(Nothing, String)
                 Else
-                    Me._source = CType(reader.GetString(idx), String)
+                    Me._source = reader.GetString(idx)
                 End If
             End If
             If colidx.TryGetValue("tbl", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._tbl = CType(Nothing, String)
                 Else
-                    Me._tbl = CType(reader.GetString(idx), String)
+                    Me._tbl = reader.GetString(idx)
                 End If
             End If
             If colidx.TryGetValue("dbcontactdetail_no", idx) Then

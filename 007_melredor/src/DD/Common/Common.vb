@@ -280,14 +280,14 @@ Public Class C_Config
          If reader.IsDBNull(i) Then
             _ckey = Nothing
          Else
-            _ckey = CType(reader.GetString(i), String)
+            _ckey = reader.GetString(i)
          End If
       End If
       If colidx.TryGetValue("cvalue", i) Then
          If reader.IsDBNull(i) Then
             _cvalue = Nothing
          Else
-            _cvalue = CType(reader.GetString(i), String)
+            _cvalue = reader.GetString(i)
          End If
       End If
       If colidx.TryGetValue("glaccno", i) Then
@@ -488,28 +488,28 @@ Public Class C_Config_List
          If reader.IsDBNull(i) Then
             _id = Nothing
          Else
-            _id = CType(reader.GetString(i), String)
+            _id = reader.GetString(i)
          End If
       End If
       If colidx.TryGetValue("tag", i) Then
          If reader.IsDBNull(i) Then
             _tag = Nothing
          Else
-            _tag = CType(reader.GetString(i), String)
+            _tag = reader.GetString(i)
          End If
       End If
       If colidx.TryGetValue("name", i) Then
          If reader.IsDBNull(i) Then
             _name = Nothing
          Else
-            _name = CType(reader.GetString(i), String)
+            _name = reader.GetString(i)
          End If
       End If
       If colidx.TryGetValue("payload", i) Then
          If reader.IsDBNull(i) Then
             _payload = Nothing
          Else
-            _payload = CType(reader.GetString(i), String)
+            _payload = reader.GetString(i)
          End If
       End If
    End Sub
@@ -891,42 +891,42 @@ Public Class C_Country
             ' A NULL countryno becomes 0.
             _countryno = Nothing
          Else
-            _countryno = CType(reader.GetInt32(i), Integer)
+            _countryno = reader.GetInt32(i)
          End If
       End If
       If colidx.TryGetValue("countryname", i) Then
          If reader.IsDBNull(i) Then
             _countryname = Nothing
          Else
-            _countryname = CType(reader.GetString(i), String)
+            _countryname = reader.GetString(i)
          End If
       End If
       If colidx.TryGetValue("isocode2", i) Then
          If reader.IsDBNull(i) Then
             _isocode2 = Nothing
          Else
-            _isocode2 = CType(reader.GetString(i), String)
+            _isocode2 = reader.GetString(i)
          End If
       End If
       If colidx.TryGetValue("isocode3", i) Then
          If reader.IsDBNull(i) Then
             _isocode3 = Nothing
          Else
-            _isocode3 = CType(reader.GetString(i), String)
+            _isocode3 = reader.GetString(i)
          End If
       End If
       If colidx.TryGetValue("phonecode", i) Then
          If reader.IsDBNull(i) Then
             _phonecode = Nothing
          Else
-            _phonecode = CType(reader.GetString(i), String)
+            _phonecode = reader.GetString(i)
          End If
       End If
       If colidx.TryGetValue("uncode", i) Then
          If reader.IsDBNull(i) Then
             _uncode = Nothing
          Else
-            _uncode = CType(reader.GetString(i), String)
+            _uncode = reader.GetString(i)
          End If
       End If
       If colidx.TryGetValue("currencyno", i) Then

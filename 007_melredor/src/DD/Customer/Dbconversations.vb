@@ -1146,28 +1146,28 @@ Public Class Dbconversations
 			If reader.IsDBNull(i) Then
 				Me._conversationsno = 0
 			Else
-				Me._conversationsno = CType(reader.GetInt32(i), Integer)
+				Me._conversationsno = reader.GetInt32(i)
 			End If
 		End If
 		If colidx.TryGetValue("aboutno", i) Then
 			If reader.IsDBNull(i) Then
 				Me._aboutno = Nothing
 			Else
-				Me._aboutno = CType(reader.GetInt32(i), Integer)
+				Me._aboutno = reader.GetInt32(i)
 			End If
 		End If
 		If colidx.TryGetValue("completed", i) Then
 			If reader.IsDBNull(i) Then
 				Me._completed = False
 			Else
-				Me._completed = CType(reader.GetBoolean(i), Boolean)
+				Me._completed = reader.GetBoolean(i)
 			End If
 		End If
 		If colidx.TryGetValue("is_followup", i) Then
 			If reader.IsDBNull(i) Then
 				Me._is_followup = False
 			Else
-				Me._is_followup = CType(reader.GetBoolean(i), Boolean)
+				Me._is_followup = reader.GetBoolean(i)
 			End If
 		End If
 		If colidx.TryGetValue("conversationdate", i) Then
@@ -1181,14 +1181,14 @@ Public Class Dbconversations
 			If reader.IsDBNull(i) Then
 				Me._custno = Nothing
 			Else
-				Me._custno = CType(reader.GetInt32(i), Integer)
+				Me._custno = reader.GetInt32(i)
 			End If
 		End If
 		If colidx.TryGetValue("empno", i) Then
 			If reader.IsDBNull(i) Then
 				Me._empno = Nothing
 			Else
-				Me._empno = CType(reader.GetInt32(i), Integer)
+				Me._empno = reader.GetInt32(i)
 			End If
 		End If
 		If colidx.TryGetValue("followupdate", i) Then
@@ -1202,21 +1202,21 @@ Public Class Dbconversations
 			If reader.IsDBNull(i) Then
 				Me._nota = Nothing
 			Else
-				Me._nota = CType(reader.GetString(i), String)
+				Me._nota = reader.GetString(i)
 			End If
 		End If
 		If colidx.TryGetValue("typeno", i) Then
 			If reader.IsDBNull(i) Then
 				Me._typeno = Nothing
 			Else
-				Me._typeno = CType(reader.GetInt32(i), Integer)
+				Me._typeno = reader.GetInt32(i)
 			End If
 		End If
 		If colidx.TryGetValue("withwhom", i) Then
 			If reader.IsDBNull(i) Then
 				Me._withwhom = Nothing
 			Else
-				Me._withwhom = CType(reader.GetString(i), String)
+				Me._withwhom = reader.GetString(i)
 			End If
 		End If
 		' The column name is "pipeline_stage" here as well, matching the dictionary key rather
@@ -1225,7 +1225,7 @@ Public Class Dbconversations
 			If reader.IsDBNull(i) Then
 				Me._pipeline_stageno = Nothing
 			Else
-				Me._pipeline_stageno = CType(reader.GetInt32(i), Integer)
+				Me._pipeline_stageno = reader.GetInt32(i)
 			End If
 		End If
 		If colidx.TryGetValue("time_begin", i) Then
@@ -1252,14 +1252,14 @@ Public Class Dbconversations
 			If reader.IsDBNull(i) Then
 				Me._duration_minutes = 0
 			Else
-				Me._duration_minutes = CType(reader.GetInt32(i), Integer)
+				Me._duration_minutes = reader.GetInt32(i)
 			End If
 		End If
 		If colidx.TryGetValue("contactno", i) Then
 			If reader.IsDBNull(i) Then
 				Me._contactno = Nothing
 			Else
-				Me._contactno = CType(reader.GetInt32(i), Integer)
+				Me._contactno = reader.GetInt32(i)
 			End If
 		End If
 	End Sub

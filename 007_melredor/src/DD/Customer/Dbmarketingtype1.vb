@@ -244,7 +244,7 @@ Namespace DD.Customer
             If reader.IsDBNull(idx) Then
                 _mtype1no = Nothing
             Else
-                _mtype1no = CType(reader.GetInt32(idx), Integer)
+                _mtype1no = reader.GetInt32(idx)
             End If
         End If
 
@@ -252,7 +252,7 @@ Namespace DD.Customer
             If reader.IsDBNull(idx) Then
                 _description = Nothing
             Else
-                _description = CType(reader.GetString(idx), String)
+                _description = reader.GetString(idx)
             End If
         End If
 
@@ -260,7 +260,7 @@ Namespace DD.Customer
             If reader.IsDBNull(idx) Then
                 _nota = Nothing
             Else
-                _nota = CType(reader.GetString(idx), String)
+                _nota = reader.GetString(idx)
             End If
         End If
 
@@ -268,7 +268,7 @@ Namespace DD.Customer
             If reader.IsDBNull(idx) Then
                 _parentno = Nothing
             Else
-                _parentno = CType(reader.GetInt32(idx), Integer)
+                _parentno = reader.GetInt32(idx)
             End If
         End If
 

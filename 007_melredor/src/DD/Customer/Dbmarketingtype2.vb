@@ -205,7 +205,7 @@ Namespace DD.Customer
             If reader.IsDBNull(idx) Then
                 _mtype2no = Nothing
             Else
-                _mtype2no = CType(reader.GetInt32(idx), Integer)
+                _mtype2no = reader.GetInt32(idx)
             End If
         End If
 
@@ -213,7 +213,7 @@ Namespace DD.Customer
             If reader.IsDBNull(idx) Then
                 _description = Nothing
             Else
-                _description = CType(reader.GetString(idx), String)
+                _description = reader.GetString(idx)
             End If
         End If
 
@@ -221,7 +221,7 @@ Namespace DD.Customer
             If reader.IsDBNull(idx) Then
                 _nota = Nothing
             Else
-                _nota = CType(reader.GetString(idx), String)
+                _nota = reader.GetString(idx)
             End If
         End If
 

@@ -559,7 +559,7 @@ Partial Public Class Emp_Leave_Unpaid
 			Else
 				' GetInt32 and the other typed getters need the column's type to match. They do
 				' not convert.
-				_unpaidleaveno = CType(reader.GetInt32(i), Integer)
+				_unpaidleaveno = reader.GetInt32(i)
 			End If
 		End If
 		If colidx.TryGetValue("employeeno", i) Then
@@ -587,14 +587,14 @@ Partial Public Class Emp_Leave_Unpaid
 			If reader.IsDBNull(i) Then
 				_leavetaken = Nothing
 			Else
-				_leavetaken = CType(reader.GetDecimal(i), Decimal)
+				_leavetaken = reader.GetDecimal(i)
 			End If
 		End If
 		If colidx.TryGetValue("nota", i) Then
 			If reader.IsDBNull(i) Then
 				_nota = Nothing
 			Else
-				_nota = CType(reader.GetString(i), String)
+				_nota = reader.GetString(i)
 			End If
 		End If
 		If colidx.TryGetValue("edit_date", i) Then

@@ -450,7 +450,7 @@ public class Emp_Image
 				' A NULL key column becomes 0, because empimageno is not nullable.
 				Me._empimageno = Nothing
 			Else
-				Me._empimageno =  CType(reader.GetInt32(idx), Integer) 
+				Me._empimageno =  reader.GetInt32(idx) 
 			End If
 		End If
 		

@@ -715,7 +715,7 @@ Public Class Emp_Payslip_Fringebenefit
 			If reader.IsDBNull(i) Then
 				_pkno = 0
 			Else
-				_pkno = CType(reader.GetInt32(i),Integer)
+				_pkno = reader.GetInt32(i)
 			End If
 		End If
 		If colidx.TryGetValue("payslipno", i) Then
@@ -750,14 +750,14 @@ Public Class Emp_Payslip_Fringebenefit
 			If reader.IsDBNull(i) Then
 				_tag = Nothing
 			Else
-				_tag = CType(reader.GetString(i),String)
+				_tag = reader.GetString(i)
 			End If
 		End If
 		If colidx.TryGetValue("description", i) Then
 			If reader.IsDBNull(i) Then
 				_description = Nothing
 			Else
-				_description = CType(reader.GetString(i),String)
+				_description = reader.GetString(i)
 			End If
 		End If
 		If colidx.TryGetValue("amount", i) Then

@@ -2044,7 +2044,7 @@ Public Class Inv_Cashup_Till
 		Dim i As Integer = 0
 		If colidx.TryGetValue("cashuptillno", i) Then
 			' GetInt32 needs an integer column at this ordinal, and DBNull yields 0 for the key.
-			If reader.IsDBNull(i) Then _cashuptillno = Nothing Else _cashuptillno = CType(reader.GetInt32(i), Integer)
+			If reader.IsDBNull(i) Then _cashuptillno = Nothing Else _cashuptillno = reader.GetInt32(i)
 		End If
 		If colidx.TryGetValue("cashup_no", i) Then
 			If reader.IsDBNull(i) Then _cashup_no = Nothing Else _cashup_no = CType(reader.GetInt32(i), Integer?)

@@ -555,21 +555,21 @@ Public Class St_Bill_Of_Material
 			If reader.IsDBNull(idx) then
 				_bomno = nothing
 			Else
-				_bomno = CType(reader.GetInt32(idx),Integer)
+				_bomno = reader.GetInt32(idx)
 			End If
 		End If
 		If colidx.TryGetValue("stockno",idx) then
 			If reader.IsDBNull(idx) then
 				_stockno = nothing
 			Else
-				_stockno = CType(reader.GetInt32(idx),Integer)
+				_stockno = reader.GetInt32(idx)
 			End If
 		End If
 		If colidx.TryGetValue("unitno",idx) then
 			If reader.IsDBNull(idx) then
 				_unitno = nothing
 			Else
-				_unitno = CType(reader.GetInt32(idx),Integer)
+				_unitno = reader.GetInt32(idx)
 			End If
 		End If
 		If colidx.TryGetValue("quantity",idx) then
@@ -577,21 +577,21 @@ Public Class St_Bill_Of_Material
 				_quantity = nothing
 			Else
 				' Only the upper bound is applied when reading from the database.
-				_quantity = Math.Min(CType(reader.GetDecimal(idx),Decimal),melredor.Main.MaxValuePrecisionScale(12, 2))
+				_quantity = Math.Min(reader.GetDecimal(idx),melredor.Main.MaxValuePrecisionScale(12, 2))
 			End If
 		End If
 		If colidx.TryGetValue("breakup_use_comp_costprice",idx) then
 			If reader.IsDBNull(idx) then
 				_breakup_use_comp_costprice = nothing
 			Else
-				_breakup_use_comp_costprice = CType(reader.GetBoolean(idx),Boolean)
+				_breakup_use_comp_costprice = reader.GetBoolean(idx)
 			End If
 		End If
 		If colidx.TryGetValue("receiving_warehouseno",idx) then
 			If reader.IsDBNull(idx) then
 				_receiving_warehouseno = nothing
 			Else
-				_receiving_warehouseno = CType(reader.GetInt32(idx),Integer)
+				_receiving_warehouseno = reader.GetInt32(idx)
 			End If
 		End If
 	End Sub

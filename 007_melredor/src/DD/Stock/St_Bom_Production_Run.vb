@@ -1922,7 +1922,7 @@ Public Class St_Bom_Production_Run
             Else
                 ' The typed getters expect each column in the matching type, such as a 32-bit
                 ' integer for GetInt32.
-                _prodrunno = CType(reader.GetInt32(_ordinal), Integer)
+                _prodrunno = reader.GetInt32(_ordinal)
             End If
         End If
         If colidx.TryGetValue("bomno", _ordinal) Then
@@ -1950,21 +1950,21 @@ Public Class St_Bom_Production_Run
             If (reader.IsDBNull(_ordinal)) Then
                 _description = Nothing
             Else
-                _description = CType(reader.GetString(_ordinal), String)
+                _description = reader.GetString(_ordinal)
             End If
         End If
         If colidx.TryGetValue("mode", _ordinal) Then
             If (reader.IsDBNull(_ordinal)) Then
                 _mode = Nothing
             Else
-                _mode = CType(reader.GetString(_ordinal), String)
+                _mode = reader.GetString(_ordinal)
             End If
         End If
         If colidx.TryGetValue("mode_description", _ordinal) Then
             If (reader.IsDBNull(_ordinal)) Then
                 _mode_description = Nothing
             Else
-                _mode_description = CType(reader.GetString(_ordinal), String)
+                _mode_description = reader.GetString(_ordinal)
             End If
         End If
         If colidx.TryGetValue("quantity", _ordinal) Then
@@ -1996,7 +1996,7 @@ Public Class St_Bom_Production_Run
                 ' DBNull is stored as False.
                 _is_complete = Nothing
             Else
-                _is_complete = CType(reader.GetBoolean(_ordinal), Boolean)
+                _is_complete = reader.GetBoolean(_ordinal)
             End If
         End If
         If colidx.TryGetValue("production_date", _ordinal) Then
@@ -2010,7 +2010,7 @@ Public Class St_Bom_Production_Run
             If (reader.IsDBNull(_ordinal)) Then
                 _lot_reference = Nothing
             Else
-                _lot_reference = CType(reader.GetString(_ordinal), String)
+                _lot_reference = reader.GetString(_ordinal)
             End If
         End If
         If colidx.TryGetValue("lotno", _ordinal) Then
@@ -2039,7 +2039,7 @@ Public Class St_Bom_Production_Run
                 ' DBNull is stored as False.
                 _is_approved = Nothing
             Else
-                _is_approved = CType(reader.GetBoolean(_ordinal), Boolean)
+                _is_approved = reader.GetBoolean(_ordinal)
             End If
         End If
         ' The column is approved_by while the field is _approved_byno, so colidx must carry the

@@ -477,7 +477,7 @@ Public Class Stock_Feature_Value
 			If reader.IsDBNull(ind) Then
 				_feature_value = Nothing
 			Else
-				_feature_value = CType(reader.GetString(ind), String)
+				_feature_value = reader.GetString(ind)
 			End If
 		End If
 		If colidx.TryGetValue("orderer", ind) Then

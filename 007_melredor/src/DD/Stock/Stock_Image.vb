@@ -383,7 +383,7 @@ Public Class Stock_Image
     	If colidx.TryGetValue("stockimageno", idx) Then If reader.IsDBNull(idx) Then _stockimageno = Nothing Else _stockimageno = reader.GetInt32(idx)
     	If colidx.TryGetValue("stockno", idx) Then If reader.IsDBNull(idx) Then _stockno = Nothing Else _stockno = Convert.ToInt32(reader.GetInt32(idx))
     	If colidx.TryGetValue("docimgno", idx) Then If reader.IsDBNull(idx) Then _docimgno = Nothing Else _docimgno = Convert.ToInt32(reader.GetInt32(idx))
-    	If colidx.TryGetValue("ext_url", idx) Then If reader.IsDBNull(idx) Then _ext_url = Nothing Else _ext_url = DirectCast(reader.GetString(idx), String)
+    	If colidx.TryGetValue("ext_url", idx) Then If reader.IsDBNull(idx) Then _ext_url = Nothing Else _ext_url = reader.GetString(idx)
   	End Sub
 	
 End Class

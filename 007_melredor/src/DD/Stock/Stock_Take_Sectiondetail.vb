@@ -400,7 +400,7 @@ Namespace DD.Stock
         Public Overrides Sub _FromSQLReader(reader As IDataReader, colidx As Dictionary(Of String, Integer))
 
             Dim index As Integer = 0
-            If colidx.TryGetValue("sectiondetailno", index) Then If reader.IsDBNull(index) Then _sectiondetailno = Nothing Else _sectiondetailno = CType(reader.GetInt32(index), Int32) ' (STOCK_TAKE_SECTIONDETAIL_ID) [Int32] 
+            If colidx.TryGetValue("sectiondetailno", index) Then If reader.IsDBNull(index) Then _sectiondetailno = Nothing Else _sectiondetailno = reader.GetInt32(index) ' (STOCK_TAKE_SECTIONDETAIL_ID) [Int32] 
             ' Only the upper limit is applied when reading, and it applies even during loading.
             If colidx.TryGetValue("counted", index) Then If reader.IsDBNull(index) Then _counted = Nothing Else _counted = CType(Math.Min(reader.GetDecimal(index), Main.MaxValuePrecisionScale(12, 4)), Decimal) ' [Decimal] 
             If colidx.TryGetValue("sectionno", index) Then If reader.IsDBNull(index) Then _sectionno = Nothing Else _sectionno = reader.GetInt32(index) ' [FK Int32] (STOCK_TAKE_SECTION_ID)

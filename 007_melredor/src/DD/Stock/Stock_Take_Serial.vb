@@ -274,7 +274,7 @@ Namespace DD.Stock
         Public Overrides Sub _FromSQLReader(reader As IDataReader, colidx As Dictionary(Of String, Integer))
 
             Dim index As Integer = 0
-            If colidx.TryGetValue("takeserialno", index) Then If reader.IsDBNull(index) Then _takeserialno = Nothing Else _takeserialno = CType(reader.GetInt32(index), Int32) ' (STOCK_TAKE_SERIAL_ID) [Int32] 
+            If colidx.TryGetValue("takeserialno", index) Then If reader.IsDBNull(index) Then _takeserialno = Nothing Else _takeserialno = reader.GetInt32(index) ' (STOCK_TAKE_SERIAL_ID) [Int32] 
             If colidx.TryGetValue("takedetailno", index) Then If reader.IsDBNull(index) Then _takedetailno = Nothing Else _takedetailno = reader.GetInt32(index) ' [FK Int32] (STOCK_TAKE_DETAIL_ID)
             ' Database values are not truncated here. Columns missing from colidx are skipped.
             If colidx.TryGetValue("serial", index) Then If reader.IsDBNull(index) Then _serial = Nothing Else _serial = reader.GetString(index) ' [String] 

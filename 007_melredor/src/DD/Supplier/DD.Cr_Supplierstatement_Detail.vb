@@ -554,7 +554,7 @@ Namespace DD.Supplier
                 ' As in _FromDictionary, a null column gives 0 for the non-nullable fields.
                 _detailno = Nothing
             Else
-                _detailno = CType(reader.GetInt32(idx), Integer)
+                _detailno = reader.GetInt32(idx)
             End If
         End If
         If colidx.TryGetValue("supplierno", idx) Then
@@ -575,28 +575,28 @@ Namespace DD.Supplier
             If reader.IsDBNull(idx) Then
                 _reference = Nothing
             Else
-                _reference = CType(reader.GetString(idx), String)
+                _reference = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("debit", idx) Then
             If reader.IsDBNull(idx) Then
                 _debit = Nothing
             Else
-                _debit = CType(reader.GetDecimal(idx), Decimal)
+                _debit = reader.GetDecimal(idx)
             End If
         End If
         If colidx.TryGetValue("credit", idx) Then
             If reader.IsDBNull(idx) Then
                 _credit = Nothing
             Else
-                _credit = CType(reader.GetDecimal(idx), Decimal)
+                _credit = reader.GetDecimal(idx)
             End If
         End If
         If colidx.TryGetValue("allocationnote", idx) Then
             If reader.IsDBNull(idx) Then
                 _allocationnote = Nothing
             Else
-                _allocationnote = CType(reader.GetString(idx), String)
+                _allocationnote = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("datum", idx) Then
