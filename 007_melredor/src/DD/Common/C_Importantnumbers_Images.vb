@@ -354,14 +354,14 @@ Public Class C_Importantnumbers_Images
     	If reader.IsDBNull(i) = True Then
       	_importantnumberno = Nothing
     	Else
-      	_importantnumberno = CInt(reader.GetInt32(i))
+      	_importantnumberno = reader.GetInt32(i)
     	End If
     End If
     If colidx.TryGetValue("docimgno", i) = True Then
     	If reader.IsDBNull(i) = True Then
       	_docimgno = Nothing
     	Else
-      	_docimgno = CInt(reader.GetInt32(i))
+      	_docimgno = reader.GetInt32(i)
     	End If
     End If
   End Sub

@@ -478,14 +478,14 @@ Public Class Db_Image
 			If reader.IsDBNull(_tidx) Then
 				_custno = Nothing
 			Else
-				_custno = CInt(reader.GetInt32(_tidx))
+				_custno = reader.GetInt32(_tidx)
 			End If
 		End If
 		If colidx.TryGetValue("docimgno", _tidx) Then
 			If reader.IsDBNull(_tidx) Then
 				_docimgno = Nothing
 			Else
-				_docimgno = CInt(reader.GetInt32(_tidx))
+				_docimgno = reader.GetInt32(_tidx)
 			End If
 		End If
 	End Sub

@@ -1049,7 +1049,7 @@ exitproc:
     Public Overrides Sub _FromSQLReader(ByVal reader As System.Data.IDataReader, ByVal colidx As Dictionary(Of String, Integer))
         Dim ord As Integer = 0
         If colidx.TryGetValue("journalno", ord) Then
-            If reader.IsDBNull(ord) Then _journalno = Nothing Else _journalno = CInt(reader.GetInt32(ord))
+            If reader.IsDBNull(ord) Then _journalno = Nothing Else _journalno = reader.GetInt32(ord)
         End If
         If colidx.TryGetValue("auditno", ord) Then
             If reader.IsDBNull(ord) Then _auditno = Nothing Else _auditno = reader.GetInt32(ord)
@@ -1058,7 +1058,7 @@ exitproc:
             If reader.IsDBNull(ord) Then _branchno = Nothing Else _branchno = reader.GetInt32(ord)
         End If
         If colidx.TryGetValue("completed", ord) Then
-            If reader.IsDBNull(ord) Then _completed = Nothing Else _completed = CBool(reader.GetBoolean(ord))
+            If reader.IsDBNull(ord) Then _completed = Nothing Else _completed = reader.GetBoolean(ord)
         End If
         If colidx.TryGetValue("description", ord) Then
             If reader.IsDBNull(ord) Then _description = Nothing Else _description = reader.GetString(ord)
@@ -1073,7 +1073,7 @@ exitproc:
             If reader.IsDBNull(ord) Then _jtype = Nothing Else _jtype = reader.GetString(ord)
         End If
         If colidx.TryGetValue("serverno", ord) Then
-            If reader.IsDBNull(ord) Then _serverno = Nothing Else _serverno = CInt(reader.GetInt32(ord))
+            If reader.IsDBNull(ord) Then _serverno = Nothing Else _serverno = reader.GetInt32(ord)
         End If
         If colidx.TryGetValue("projectno", ord) Then
             If reader.IsDBNull(ord) Then _projectno = Nothing Else _projectno = reader.GetInt32(ord)

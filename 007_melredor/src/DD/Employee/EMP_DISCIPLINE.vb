@@ -554,13 +554,13 @@ Namespace DD.Employee
             Else
                 ' GetInt32 requires an int column. A column of another type throws instead of
                 ' converting.
-                _disciplineno = CInt(reader.GetInt32(ord))
+                _disciplineno = reader.GetInt32(ord)
             End If
             If Not colidx.TryGetValue("branchno", ord) Then
             ElseIf reader.IsDBNull(ord) Then
                 _branchno = 0
             Else
-                _branchno = CInt(reader.GetInt32(ord))
+                _branchno = reader.GetInt32(ord)
             End If
             If Not colidx.TryGetValue("datediscipline", ord) Then
             ElseIf reader.IsDBNull(ord) Then
@@ -568,25 +568,25 @@ Namespace DD.Employee
             Else
                 ' GetDateTime requires a date-typed column. A null column leaves the field without
                 ' a value rather than a default date.
-                _datediscipline = CDate(reader.GetDateTime(ord))
+                _datediscipline = reader.GetDateTime(ord)
             End If
             If Not colidx.TryGetValue("datereminder", ord) Then
             ElseIf reader.IsDBNull(ord) Then
                 _datereminder = Nothing
             Else
-                _datereminder = CDate(reader.GetDateTime(ord))
+                _datereminder = reader.GetDateTime(ord)
             End If
             If Not colidx.TryGetValue("editdate", ord) Then
             ElseIf reader.IsDBNull(ord) Then
                 _editdate = Nothing
             Else
-                _editdate = CDate(reader.GetDateTime(ord))
+                _editdate = reader.GetDateTime(ord)
             End If
             If Not colidx.TryGetValue("empno", ord) Then
             ElseIf reader.IsDBNull(ord) Then
                 _empno = 0
             Else
-                _empno = CInt(reader.GetInt32(ord))
+                _empno = reader.GetInt32(ord)
             End If
             If Not colidx.TryGetValue("explanation", ord) Then
             ElseIf reader.IsDBNull(ord) Then
@@ -594,37 +594,37 @@ Namespace DD.Employee
             Else
                 ' No truncation on load. Text longer than the setter limits is kept whole until it
                 ' is next assigned through the property.
-                _explanation = CStr(reader.GetString(ord))
+                _explanation = reader.GetString(ord)
             End If
             If Not colidx.TryGetValue("interviewer", ord) Then
             ElseIf reader.IsDBNull(ord) Then
                 _interviewer = Nothing
             Else
-                _interviewer = CStr(reader.GetString(ord))
+                _interviewer = reader.GetString(ord)
             End If
             If Not colidx.TryGetValue("reason", ord) Then
             ElseIf reader.IsDBNull(ord) Then
                 _reason = Nothing
             Else
-                _reason = CStr(reader.GetString(ord))
+                _reason = reader.GetString(ord)
             End If
             If Not colidx.TryGetValue("result", ord) Then
             ElseIf reader.IsDBNull(ord) Then
                 _result = Nothing
             Else
-                _result = CStr(reader.GetString(ord))
+                _result = reader.GetString(ord)
             End If
             If Not colidx.TryGetValue("serverno", ord) Then
             ElseIf reader.IsDBNull(ord) Then
                 _serverno = 0
             Else
-                _serverno = CInt(reader.GetInt32(ord))
+                _serverno = reader.GetInt32(ord)
             End If
             If Not colidx.TryGetValue("useredit", ord) Then
             ElseIf reader.IsDBNull(ord) Then
                 _useredit = 0
             Else
-                _useredit = CInt(reader.GetInt32(ord))
+                _useredit = reader.GetInt32(ord)
             End If
         End Sub
     End Class

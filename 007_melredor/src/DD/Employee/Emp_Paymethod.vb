@@ -205,21 +205,21 @@ Public Class Emp_Paymethod
             Else
                 ' GetInt32 expects an Int32 column, so a column of another numeric type can fail
                 ' here instead of being converted.
-                Me._paymethodno = CInt(reader.GetInt32(idx))
+                Me._paymethodno = reader.GetInt32(idx)
             End If
         End If
         If colidx.TryGetValue("nota", idx) Then
             If reader.IsDBNull(idx) Then
                 Me._nota = Nothing
             Else
-                Me._nota = CStr(reader.GetString(idx))
+                Me._nota = reader.GetString(idx)
             End If
         End If
         If colidx.TryGetValue("paymethod", idx) Then
             If reader.IsDBNull(idx) Then
                 Me._paymethod = Nothing
             Else
-                Me._paymethod = CStr(reader.GetString(idx))
+                Me._paymethod = reader.GetString(idx)
             End If
         End If
     End Sub

@@ -489,21 +489,21 @@ Private _quantity_collected As Decimal
           If reader.IsDBNull(i) Then
              Me._collectiondetailno = Nothing
           Else
-             Me._collectiondetailno = CInt(reader.GetInt32(i))
+             Me._collectiondetailno = reader.GetInt32(i)
           End If
        End If
       If colidx.TryGetValue("collectionno", i) Then
          If reader.IsDBNull(i) Then
             Me._collectionno = Nothing
          Else
-            Me._collectionno = CInt(reader.GetInt32(i))
+            Me._collectionno = reader.GetInt32(i)
          End If
       End If
       If colidx.TryGetValue("inv_invoice_detailno", i) Then
          If reader.IsDBNull(i) Then
             Me._inv_invoice_detailno = Nothing
          Else
-            Me._inv_invoice_detailno = CInt(reader.GetInt32(i))
+            Me._inv_invoice_detailno = reader.GetInt32(i)
          End If
       End If
        If colidx.TryGetValue("quantity_collected", i) Then
