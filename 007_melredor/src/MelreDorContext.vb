@@ -957,8 +957,7 @@ Partial Public Class MelreDorContext
     ''' day 7 ends in "-3-7'".
     ''' </summary>
     Public Function date2dbdatestring(td As Date) As String
-        Dim s As String = String.Format("'{2}-{1}-{0}'", td.Day, td.Month, td.Year)
-        Return s
+        Return String.Format("'{2}-{1}-{0}'", td.Day, td.Month, td.Year)
     End Function
 
 
@@ -1209,8 +1208,7 @@ ORDER BY I.RDB$INDEX_NAME,S.RDB$FIELD_POSITION
     End Function
 
     Public Function asJSON(ob As DDbase) As String
-        Dim result As String = JsonConvert.SerializeObject(ob)
-        Return result
+        Return JsonConvert.SerializeObject(ob)
     End Function
 
     ''' <summary>

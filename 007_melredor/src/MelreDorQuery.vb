@@ -365,8 +365,7 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
     ''' </summary>
     Public Function asPKSubSelect() As String
         Dim obj As New T
-        Dim sql As String = String.Format("SELECT {0} FROM {1} {2}", obj.__pkcolname, obj.__table, GetWhere())
-        Return sql
+        Return String.Format("SELECT {0} FROM {1} {2}", obj.__pkcolname, obj.__table, GetWhere())
     End Function
 
     Public Function asPKList() As List(Of Integer)

@@ -11,8 +11,7 @@ Public Class C_Security_Access_Extra
     ''' </summary>
     Public Function GetTransportableDictionary() As Dictionary(Of String, Object) Implements ITransportableDictionary.GetTransportableDictionary
 
-        Dim d As Dictionary(Of String, Object) = DDbase.TransportDictionary(Me)
-        Return d
+        Return DDbase.TransportDictionary(Me)
 
     End Function
 

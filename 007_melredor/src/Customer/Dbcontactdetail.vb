@@ -106,8 +106,7 @@ Public Class Dbcontactdetail
     End Function
 
     Public Function GetTransportableDictionary() As Generic.Dictionary(Of String, Object) Implements ITransportableDictionary.GetTransportableDictionary
-        Dim d = TransportDictionary(Of Dbcontactdetail)(Me)
-        Return d
+        Return TransportDictionary(Of Dbcontactdetail)(Me)
     End Function
 
     Public Sub LoadFromTransportableDictionary(d As System.Collections.Generic.Dictionary(Of String, Object)) Implements ITransportableDictionary.LoadFromTransportableDictionary

@@ -301,8 +301,7 @@ Public Class Dbmaster
             End If
             total += digit
         Next
-        Dim result As Boolean = total Mod 10 = 0
-        Return result
+        Return total Mod 10 = 0
 
     End Function
 

@@ -65,8 +65,7 @@ AND INV_INVOICE_DETAIL.UNITPRICE_EXC<STMASTER.AVECOPR AND INV_INVOICE_DETAIL.QUA
 
         ' Any ASOF day gives its whole month; BETWEEN includes both the first and last day.
         Dim param = New With {.[from] = AppCore.Utils.DateFirstDayOfMonth(ASOF), .[to] = AppCore.Utils.DateLastDayOfMonth(ASOF)}
-        Dim n = ddx.getSQLvalueInt(sql, param)
-        Return n
+        Return ddx.getSQLvalueInt(sql, param)
 
     End Function
 

@@ -37,8 +37,7 @@ Public Class Gl_Loan_Detail
     ''' For example, principal -900, interest 50 and an inclusive fee of 10 give -960.
     ''' </summary>
     Public Function PaymentAmtCalculated() As Decimal
-        Dim x As Decimal = principal_amount - interest_amount - fee_amount_incl
-        Return x
+        Return principal_amount - interest_amount - fee_amount_incl
     End Function
 
     Public Property fee_amount_incl As Decimal

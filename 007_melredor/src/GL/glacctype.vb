@@ -47,8 +47,7 @@ Public Class Glacctype
     ''' The code is the record key, so this is a direct load by acctype.
     ''' </summary>
     Public Shared Function forCode(ddx As melredor.MelreDorContext, ByVal c As String) As Glacctype
-        Dim r = ddx.Load(Of Glacctype)(c)
-        Return r
+        Return ddx.Load(Of Glacctype)(c)
     End Function
 
     ''' <summary>

@@ -81,8 +81,7 @@ Public Class Inv_Cashup_Bankdeposit
     ''' </summary>
     ReadOnly Property DepositTotal As Decimal
         Get
-            Dim v As Decimal = CashTotal + ChequeTotal
-            Return v
+            Return CashTotal + ChequeTotal
         End Get
     End Property
    

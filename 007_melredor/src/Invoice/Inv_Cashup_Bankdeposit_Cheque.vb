@@ -48,8 +48,7 @@ Public Class Inv_Cashup_Bankdeposit_Cheque
     ReadOnly Property CustomerCode As String
         Get
             If Me.custno.HasValue Then
-                Dim v As String = CStr(_ddx.getObjectSingleProp(Of Customer.Dbmaster)(custno, "dbcode"))
-                Return v
+                Return CStr(_ddx.getObjectSingleProp(Of Customer.Dbmaster)(custno, "dbcode"))
             Else
                 Return "CASH"
             End If

@@ -65,8 +65,7 @@ Public Class quote_lookup
     Public ReadOnly Property Profit As Decimal
         Get
             Dim cost = Me.costprice_ext
-            Dim ret = Me.total_exc - cost
-            Return ret
+            Return Me.total_exc - cost
         End Get
     End Property
 
@@ -80,8 +79,7 @@ Public Class quote_lookup
             If cost = 0 Then Return 100
             ' Markup is profit as a percentage of cost. For example, total_exc 150 and cost 100
             ' give a profit of 50 and a markup of 50. The result goes through SmartRound with 2.
-            Dim ret = AppCore.Utils.SmartRound((profitAmt / cost) * 100, 2)
-            Return ret
+            Return AppCore.Utils.SmartRound((profitAmt / cost) * 100, 2)
         End Get
     End Property
 

@@ -590,8 +590,7 @@ Public Class Qu_Sales_Order_Detail
             Try
                 ' Reserved, available and in-stock figures are for the sending warehouse. Any
                 ' error gives zero.
-                Dim d As Decimal = StMasterStatic.ReservedCached(_ddx, stockno, sending_warehouseno)
-                Return d
+                Return StMasterStatic.ReservedCached(_ddx, stockno, sending_warehouseno)
             Catch ex As Exception
                 Return 0
             End Try
@@ -601,8 +600,7 @@ Public Class Qu_Sales_Order_Detail
     Public ReadOnly Property StockAvailable() As Decimal
         Get
             Try
-                Dim d As Decimal = StMasterStatic.AvailableCached(_ddx, stockno, sending_warehouseno)
-                Return d
+                Return StMasterStatic.AvailableCached(_ddx, stockno, sending_warehouseno)
             Catch ex As Exception
                 Return 0
             End Try
@@ -612,8 +610,7 @@ Public Class Qu_Sales_Order_Detail
     Public ReadOnly Property InStock() As Decimal
         Get
             Try
-                Dim d As Decimal = StMasterStatic.InStockCached(_ddx, stockno, sending_warehouseno)
-                Return d
+                Return StMasterStatic.InStockCached(_ddx, stockno, sending_warehouseno)
             Catch ex As Exception
                 Return 0
             End Try

@@ -211,8 +211,7 @@ Namespace Quote
 											  End If
 										  End Sub
 			qry.Run()
-			Dim dta As MelreDorBindingList(Of Queries.sales_order_detail_lookup) = qry.List
-			Return dta
+			Return qry.List
 		End Function
 
 		Private Shared Sub AutoAllocateOnOrderGlobal(ddx As MelreDorContext, stockno As Integer)

@@ -21,8 +21,7 @@ Public Class CalculateInventoryStatisticsAll
     ''' Runs once per stock number, with the same warehouseno for every item.
     ''' </summary>
     Public Overrides Function ProduceItem(ddx As MelreDorContext, stockno As Integer) As StMasterStatic.InventoryStatistics
-        Dim stat = StMasterStatic.CalculateInventoryStatistics(ddx, stockno, warehouseno, Nothing)
-        Return stat
+        Return StMasterStatic.CalculateInventoryStatistics(ddx, stockno, warehouseno, Nothing)
     End Function
 End Class
 End Namespace

@@ -26,8 +26,7 @@ Public Class PriceMovement
 
     Public ReadOnly Property ListPriceChangePerc As Decimal
         Get
-            Dim d As Decimal = Utils.PercentageChange(ListPriceOld, ListPriceNew)
-            Return d
+            Return Utils.PercentageChange(ListPriceOld, ListPriceNew)
         End Get
     End Property
 

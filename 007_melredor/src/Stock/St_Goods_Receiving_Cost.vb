@@ -170,8 +170,7 @@ Namespace Stock
     End Function
 
     Public Function _Serializable() As Dictionary(Of String, Object)
-      Dim ob = _ToDictionary
-      Return ob
+      Return _ToDictionary
     End Function
   End Class
 

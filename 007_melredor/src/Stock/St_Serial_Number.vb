@@ -156,8 +156,7 @@ Public Class St_Serial_Number
         If dq.List.Count = 0 Then
             Return Nothing
         End If
-        Dim serialno As St_Serial_Number = dq.List(0)
-        Return serialno
+        Return dq.List(0)
     End Function
 
 
@@ -178,8 +177,7 @@ Public Class St_Serial_Number
         If dq.List.Count = 0 Then
             Return Nothing
         End If
-        Dim serialno As St_Serial_Number = dq.List(0)
-        Return serialno
+        Return dq.List(0)
     End Function
     Public Shared Sub OnInvoiceProcess(ddx As MelreDorContext)
     End Sub

@@ -92,8 +92,7 @@ GROUP BY
 
     Public Overridable ReadOnly Property DisplayText() As String Implements AppCore.IDisplayText.DisplayText
         Get
-            Dim dis As String = _display(Me)
-            Return dis
+            Return _display(Me)
         End Get
     End Property
 

@@ -389,8 +389,7 @@ Public Class Stmaster
         Dim supplistcost As Decimal = Me.supplistprice / Me.Buying_Unit.unit_quantity * unit.unit_quantity
         Dim avgcost As Decimal = avecopr * unit.unit_quantity
         Dim lastpcost As Decimal = Me.last_purchase_cost / Me.Buying_Unit.unit_quantity * unit.unit_quantity
-        Dim r = Math.Max(supplistcost, Math.Max(avgcost, lastpcost))
-        Return r
+        Return Math.Max(supplistcost, Math.Max(avgcost, lastpcost))
     End Function
     ''' <summary>
     ''' Cost that selling prices are built on, chosen by pricing_method. The unit defaults to the
@@ -569,8 +568,7 @@ Public Class Stmaster
     Public Function getPriceUnitsForSales() As BindingList(Of Stock_unit_price)
         Dim units = getPriceUnits()
         Dim newunits = units.Select(Function(row) row).Where(Function(row) row.visible_sales)
-        Dim newunits2 = New BindingList(Of Stock_unit_price)(newunits.ToList)
-        Return newunits2
+        Return New BindingList(Of Stock_unit_price)(newunits.ToList)
     End Function
     ''' <summary>
     ''' Ensures at least one unit by creating and saving "Each" when there is none. Main and buying
@@ -1100,8 +1098,7 @@ End
     Public Function Calculated_InStock_Warehouse(ByVal ddx As MelreDorContext, Optional ByVal warehouseno As Integer? = Nothing, Optional Datum As DateTime? = Nothing, Optional ByVal asof_edit As DateTime? = Nothing, Optional ByVal EndAuditno As Integer? = Nothing) As Decimal
         If Me.nsiitem Or Me.serviceitem Or Me.is_discount Then Return 0
 
-        Dim d = StMasterStatic.Calculate_StockOnHand(ddx, Me.stockno, warehouseno, Datum, asof_edit, EndAuditno)
-        Return d
+        Return StMasterStatic.Calculate_StockOnHand(ddx, Me.stockno, warehouseno, Datum, asof_edit, EndAuditno)
     End Function
 
     ''' <summary>
@@ -1148,8 +1145,7 @@ WHERE
         ' Allocation mode "E" reports nothing reserved on order.
         If Me.nsiitem Or Me.serviceitem Then Return 0
         If ddx.Config.SalesOrderStockAllocationMode = "E" Then Return 0
-        Dim r As Decimal = CDec(ddx.getSQLvalue(sqltext, New With {.stockno = Me.stockno}))
-        Return r
+        Return CDec(ddx.getSQLvalue(sqltext, New With {.stockno = Me.stockno}))
 
     End Function
 
@@ -2086,8 +2082,7 @@ ST_ORDER_DETAIL.STOCKNO
         sq.AddWhere("supplierstno", sStCode)
         sq.Run()
         If sq.List.Count = 1 Then
-            Dim s As Stmaster = sq.List(0)
-            Return s
+            Return sq.List(0)
         End If
 
         Dim q1 = ddx.NewQuery(Of Stmaster)()

@@ -70,8 +70,7 @@ Public Class StockValuesOverTime
         MyBase.ReportProgress(progressPercent, String.Format("{0} {1:yyyy-MM-dd} GL", progressMsg, eod))
         Dim gl As Decimal = StockValuator.StockValue_GL(ddx, eod)
         Dim avgcost As Decimal = StockValuator.StockValue_AvgCostInStock(ddx, eod, Nothing, Sub(i As Integer, m As String) Me.ReportProgress(progressPercent, String.Format("{0} {1:yyyy-MM-dd} Avg  {2}", progressMsg, eod, m)), cts)
-        Dim res = New StockValueAtDate With {.Datum = eod, .GL_Value = gl, .AvgCost_Value = avgcost}
-        Return res
+        Return New StockValueAtDate With {.Datum = eod, .GL_Value = gl, .AvgCost_Value = avgcost}
 
     End Function
 

@@ -1076,8 +1076,7 @@ Public Class Stock_Unit_Price
 
     Private Function PriceExclDiscountFromBase10(ByVal discount As Decimal) As Decimal
         ' For example, pr10_exc 200 with discount 25 gives 150.
-        Dim ret As Decimal = pr10_exc * (100 - discount) / 100
-        Return ret
+        Return pr10_exc * (100 - discount) / 100
     End Function
 
     Public Property BaseDiscount9() As Decimal

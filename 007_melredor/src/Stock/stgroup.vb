@@ -417,8 +417,7 @@ Namespace Stock
         End Function
 
         Public Function GetTransportableDictionary() As Dictionary(Of String, Object) Implements ITransportableDictionary.GetTransportableDictionary
-            Dim r As Dictionary(Of String, Object) = DDbase.TransportDictionary(Of Stgroups)(Me)
-            Return r
+            Return DDbase.TransportDictionary(Of Stgroups)(Me)
         End Function
 
         Public Sub LoadFromTransportableDictionary(d As Dictionary(Of String, Object)) Implements ITransportableDictionary.LoadFromTransportableDictionary

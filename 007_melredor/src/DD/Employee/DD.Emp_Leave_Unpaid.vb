@@ -51,8 +51,7 @@ Partial Public Class Emp_Leave_Unpaid
 	End Property
 	Public ReadOnly Property unpaidleaveno_NiceID As String
 	Get
-		Dim val As String = unpaidleaveno.ToString
-		Return val
+		Return unpaidleaveno.ToString
 	End Get
 	End Property
 	<DataMember>
@@ -129,8 +128,7 @@ Partial Public Class Emp_Leave_Unpaid
 	Public ReadOnly Property employeeno_NiceID As String
 	Get
 		If Not employeeno.HasValue Then Return Nothing
-		Dim val As String = employeeno.ToString
-		Return val
+		Return employeeno.ToString
 	End Get
 	End Property
 	Public Function isloadedEmployee() As Boolean
@@ -361,8 +359,7 @@ Partial Public Class Emp_Leave_Unpaid
 	Public ReadOnly Property edit_userno_NiceID As String
 	Get
 		If Not edit_userno.HasValue Then Return Nothing
-		Dim val As String = edit_userno.ToString
-		Return val
+		Return edit_userno.ToString
 	End Get
 	End Property
 	Public Function isloadedEdit_User() As Boolean

@@ -114,8 +114,7 @@ Namespace DD.GL
         Public ReadOnly Property auditno_NiceID As String
             Get
                 If Not auditno.HasValue Then Return Nothing
-                Dim ret As String = auditno.ToString
-                Return ret
+                Return auditno.ToString
             End Get
         End Property
         Public Function isloadedAudit() As Boolean

@@ -19,8 +19,7 @@ Inherits DDbase
   <IgnoreDataMember> _
   Public Overrides ReadOnly Property __table() As String
     Get 
-      Dim tname As String = "QU_SALES_ORDER_IMAGE"
-      Return tname
+      Return "QU_SALES_ORDER_IMAGE"
     End Get
   End Property
 
@@ -41,8 +40,7 @@ Inherits DDbase
   <IgnoreDataMember> _
   Public Overrides ReadOnly Property __pkcolname As String
     Get 
-      Dim tname As String = "salesorderimageno"
-      Return tname
+      Return "salesorderimageno"
     End Get
   End Property
   
