@@ -22,12 +22,12 @@ Public Class SalesLead
         Dim todate As Date = Utils.DateLastDayOfMonth(Date.Today)
 
         ' The current calendar month's range is shared by both counts.
-        Dim ccc = New With {.from = fromdate, .[to] = todate}
-        NewLeads = ddx.getSQLvalueInt("select count(*) from DBMASTER where DATEACCOPEN between @from and @to", ccc)
+        Dim thismonth = New With {.from = fromdate, .[to] = todate}
+        NewLeads = ddx.getSQLvalueInt("select count(*) from DBMASTER where DATEACCOPEN between @from and @to", thismonth)
 
 
         'new customers
-        Dim xeffx = <sql>
+        Dim sqlx = <sql>
                                     select count(*)
 from DBMASTER
 left join (SELECT  Min(dbdate) as firstinvoicedate,custno FROM DBDETAIL where module = 'INV' group by custno) finv ON dbmaster.custno = finv.custno 
@@ -35,8 +35,8 @@ where finv.firstinvoicedate between @from and @to
                                 </sql>
         ' A new customer is one whose first INV detail entry falls in this month, whenever the
         ' account was opened.
-        Dim m As String = xeffx.Value
-        NewCustomers = ddx.getSQLvalueInt(m, ccc)
+        Dim m As String = sqlx.Value
+        NewCustomers = ddx.getSQLvalueInt(m, thismonth)
 
     End Sub
 

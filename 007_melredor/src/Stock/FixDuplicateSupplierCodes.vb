@@ -54,8 +54,8 @@ Public Class FixDuplicateSupplierCodes
                         ' A duplicate is given its item's own stcode only if no row for this
                         ' supplier already uses that code. Because the count is taken after each
                         ' save, a second row for the same item keeps its old code.
-                        Dim ssccc As Long = SupplierCodeCount(ddx, s, ss.Stock.stcode)
-                        If ssccc = 0 Then
+                        Dim itemcodecount As Long = SupplierCodeCount(ddx, s, ss.Stock.stcode)
+                        If itemcodecount = 0 Then
                             ss.supplier_stcode = ss.Stock.stcode
                             ddx.Save(ss)
                         End If
