@@ -654,27 +654,27 @@ Namespace Queries
             ' Capacity 21 matches the number of entries written below. Keep it in step when a
             ' column is added.
             Dim output As Dictionary(Of String, Object) = New Dictionary(Of String, Object)(21)
-            output("stockno") = CType(Me._stockno, System.Nullable(Of Integer))
-            output("bom") = CType(Me._bom, Boolean)
-            output("stcode") = CType(Me._stcode, String)
-            output("description1") = CType(Me._description1, String)
-            output("component_count") = CType(Me._component_count, Integer)
-            output("has_components") = CType(Me._has_components, Boolean)
-            output("bomno") = CType(Me._bomno, System.Nullable(Of Integer))
-            output("has_error") = CType(Me._has_error, Boolean)
-            output("error_msg") = CType(Me._error_msg, String)
-            output("shortfall") = CType(Me._shortfall, Decimal)
-            output("qcm") = CType(Me._qcm, Decimal)
-            output("recipeitem") = CType(Me._recipeitem, Boolean)
-            output("instock") = CType(Me._instock, Decimal)
-            output("stock_available") = CType(Me._stock_available, Decimal)
-            output("averagesales") = CType(Me._averagesales, Decimal)
-            output("is_web") = CType(Me._is_web, Boolean)
-            output("confirmed_demand") = CType(Me._confirmed_demand, Decimal)
-            output("qty_inprocess") = CType(Me._qty_inprocess, Decimal)
-            output("isactive") = CType(Me._isactive, Boolean)
-            output("manufact_needed_conf_demand") = CType(Me._manufact_needed_conf_demand, Decimal)
-            output("supplistprice") = CType(Me._supplistprice, Decimal)
+            output("stockno") = Me._stockno
+            output("bom") = Me._bom
+            output("stcode") = Me._stcode
+            output("description1") = Me._description1
+            output("component_count") = Me._component_count
+            output("has_components") = Me._has_components
+            output("bomno") = Me._bomno
+            output("has_error") = Me._has_error
+            output("error_msg") = Me._error_msg
+            output("shortfall") = Me._shortfall
+            output("qcm") = Me._qcm
+            output("recipeitem") = Me._recipeitem
+            output("instock") = Me._instock
+            output("stock_available") = Me._stock_available
+            output("averagesales") = Me._averagesales
+            output("is_web") = Me._is_web
+            output("confirmed_demand") = Me._confirmed_demand
+            output("qty_inprocess") = Me._qty_inprocess
+            output("isactive") = Me._isactive
+            output("manufact_needed_conf_demand") = Me._manufact_needed_conf_demand
+            output("supplistprice") = Me._supplistprice
             Return output
         End Function
 

@@ -163,7 +163,7 @@ Namespace DD.App
     ' A held object is reused only when reload is False and its primary key equals the stored key.
     ' Otherwise it is fetched again. "Not a <> b" on the next line is the equality test.
     If (Not _Entitytype Is Nothing AndAlso Not reload AndAlso _Entitytype IsNot Nothing) Then
-      If Not CType(_Entitytype, Core_Link_Entitytype).__primarykey <> _entitytypeno Then
+      If Not _Entitytype.__primarykey <> _entitytypeno Then
         Exit Sub
       End If
     End If
@@ -198,12 +198,12 @@ Namespace DD.App
     Else
       ' When the stored key already equals the object's key, no change is raised. This applies
       ' even if a different instance was held before, and it overrides the identity check above.
-      If _entitytypeno.HasValue AndAlso _entitytypeno = CType(ob, Core_Link_Entitytype).__primarykey Then
+      If _entitytypeno.HasValue AndAlso _entitytypeno = ob.__primarykey Then
         changed = False
       Else
         ' The key comes from __primarykey as Object and is converted here. A key that does not fit
         ' Int32 throws OverflowException.
-        _entitytypeno = Convert.ToInt32(CType(ob, Core_Link_Entitytype).__primarykey)
+        _entitytypeno = Convert.ToInt32(ob.__primarykey)
         changed = True
       End If
     End If
@@ -453,7 +453,7 @@ Namespace DD.App
     ' Same reuse rule as loadEntitytype: a held object is kept only when its key matches and
     ' reload is False.
     If (Not _Local_Stock Is Nothing AndAlso Not reload AndAlso _Local_Stock IsNot Nothing) Then
-      If Not CType(_Local_Stock, Stock.Stmaster).__primarykey <> _local_stockno Then
+      If Not _Local_Stock.__primarykey <> _local_stockno Then
         Exit Sub
       End If
     End If
@@ -479,10 +479,10 @@ Namespace DD.App
       _local_stockno = Nothing
     Else
       ' An equal key raises no change, even for a different instance.
-      If _local_stockno.HasValue AndAlso _local_stockno = CType(ob, Stock.Stmaster).__primarykey Then
+      If _local_stockno.HasValue AndAlso _local_stockno = ob.__primarykey Then
         changed = False
       Else
-        _local_stockno = Convert.ToInt32(CType(ob, Stock.Stmaster).__primarykey)
+        _local_stockno = Convert.ToInt32(ob.__primarykey)
         changed = True
       End If
     End If
@@ -565,7 +565,7 @@ Namespace DD.App
     End If
     ' Same reuse rule as loadEntitytype.
     If (Not _Local_Salesorder Is Nothing AndAlso Not reload AndAlso _Local_Salesorder IsNot Nothing) Then
-      If Not CType(_Local_Salesorder, Quote.Qu_Sales_Order).__primarykey <> _local_salesorderno Then
+      If Not _Local_Salesorder.__primarykey <> _local_salesorderno Then
         Exit Sub
       End If
     End If
@@ -590,10 +590,10 @@ Namespace DD.App
     If ob Is Nothing Then
       _local_salesorderno = Nothing
     Else
-      If _local_salesorderno.HasValue AndAlso _local_salesorderno = CType(ob, Quote.Qu_Sales_Order).__primarykey Then
+      If _local_salesorderno.HasValue AndAlso _local_salesorderno = ob.__primarykey Then
         changed = False
       Else
-        _local_salesorderno = Convert.ToInt32(CType(ob, Quote.Qu_Sales_Order).__primarykey)
+        _local_salesorderno = Convert.ToInt32(ob.__primarykey)
         changed = True
       End If
     End If
@@ -676,7 +676,7 @@ Namespace DD.App
     End If
     ' Same reuse rule as loadEntitytype.
     If (Not _Local_Invoice Is Nothing AndAlso Not reload AndAlso _Local_Invoice IsNot Nothing) Then
-      If Not CType(_Local_Invoice, Invoice.Inv_Invoice).__primarykey <> _local_invoiceno Then
+      If Not _Local_Invoice.__primarykey <> _local_invoiceno Then
         Exit Sub
       End If
     End If
@@ -701,10 +701,10 @@ Namespace DD.App
     If ob Is Nothing Then
       _local_invoiceno = Nothing
     Else
-      If _local_invoiceno.HasValue AndAlso _local_invoiceno = CType(ob, Invoice.Inv_Invoice).__primarykey Then
+      If _local_invoiceno.HasValue AndAlso _local_invoiceno = ob.__primarykey Then
         changed = False
       Else
-        _local_invoiceno = Convert.ToInt32(CType(ob, Invoice.Inv_Invoice).__primarykey)
+        _local_invoiceno = Convert.ToInt32(ob.__primarykey)
         changed = True
       End If
     End If
@@ -788,7 +788,7 @@ Namespace DD.App
     End If
     ' Same reuse rule as loadEntitytype.
     If (Not _Local_Creditte Is Nothing AndAlso Not reload AndAlso _Local_Creditte IsNot Nothing) Then
-      If Not CType(_Local_Creditte, Invoice.Inv_Creditnote).__primarykey <> _local_creditnote Then
+      If Not _Local_Creditte.__primarykey <> _local_creditnote Then
         Exit Sub
       End If
     End If
@@ -813,10 +813,10 @@ Namespace DD.App
     If ob Is Nothing Then
       _local_creditnote = Nothing
     Else
-      If _local_creditnote.HasValue AndAlso _local_creditnote = CType(ob, Invoice.Inv_Creditnote).__primarykey Then
+      If _local_creditnote.HasValue AndAlso _local_creditnote = ob.__primarykey Then
         changed = False
       Else
-        _local_creditnote = Convert.ToInt32(CType(ob, Invoice.Inv_Creditnote).__primarykey)
+        _local_creditnote = Convert.ToInt32(ob.__primarykey)
         changed = True
       End If
     End If
@@ -898,7 +898,7 @@ Namespace DD.App
     End If
     ' Same reuse rule as loadEntitytype.
     If (Not _Local_Dbpayment Is Nothing AndAlso Not reload AndAlso _Local_Dbpayment IsNot Nothing) Then
-      If Not CType(_Local_Dbpayment, Customer.Dbpayment).__primarykey <> _local_dbpaymentno Then
+      If Not _Local_Dbpayment.__primarykey <> _local_dbpaymentno Then
         Exit Sub
       End If
     End If
@@ -923,10 +923,10 @@ Namespace DD.App
     If ob Is Nothing Then
       _local_dbpaymentno = Nothing
     Else
-      If _local_dbpaymentno.HasValue AndAlso _local_dbpaymentno = CType(ob, Customer.Dbpayment).__primarykey Then
+      If _local_dbpaymentno.HasValue AndAlso _local_dbpaymentno = ob.__primarykey Then
         changed = False
       Else
-        _local_dbpaymentno = Convert.ToInt32(CType(ob, Customer.Dbpayment).__primarykey)
+        _local_dbpaymentno = Convert.ToInt32(ob.__primarykey)
         changed = True
       End If
     End If

@@ -150,7 +150,7 @@ Namespace DD.Common
                 If (Not reload) Then
                     ' Skips the database call when the held branch already matches the current
                     ' key, unless reload is requested.
-                    If (TypeOf _Branch Is Global.melredor.Common.C_Branches) AndAlso (DirectCast(_Branch, Global.melredor.Common.C_Branches).__primarykey = _branchno) Then Return
+                    If (TypeOf _Branch Is Global.melredor.Common.C_Branches) AndAlso (_Branch.__primarykey = _branchno) Then Return
                 End If
             End If
             If cached Then
@@ -360,7 +360,7 @@ Namespace DD.Common
                 If (Not reload) Then
                     ' Skips the database call when the held employee already matches the current
                     ' key, unless reload is requested.
-                    If (TypeOf _Useredit Is Global.melredor.Employee.Employees) AndAlso (DirectCast(_Useredit, Global.melredor.Employee.Employees).__primarykey = _usereditno) Then Return
+                    If (TypeOf _Useredit Is Global.melredor.Employee.Employees) AndAlso (_Useredit.__primarykey = _usereditno) Then Return
                 End If
             End If
             If cached Then

@@ -518,14 +518,14 @@ Public Class C_Sched_Appointment
 	    ' reference and a non-empty loaded one leave _mustsave True.
 	    If ob Is Nothing Then
 		    Me._customerno = Nothing
-        ElseIf Me._customerno IsNot Nothing AndAlso Me._customerno = CType(ob, Melredor.Customer.Dbmaster).__primarykey Then
+        ElseIf Me._customerno IsNot Nothing AndAlso Me._customerno = ob.__primarykey Then
                 ' Only keys are compared here. A different object carrying the same key as the
                 ' stored one raises no change notification.
                 _mustsave = False
         Else
 		    ' The key is read from the object's __primarykey and converted to Integer. A key that
 		    ' cannot convert throws at this point, after _Customer has already been replaced.
-		    Me._customerno = Convert.ToInt32(CType(ob, Melredor.Customer.Dbmaster).__primarykey)
+		    Me._customerno = Convert.ToInt32(ob.__primarykey)
 		    _mustsave = True
 	    End If
         If _mustsave Then Me.PropertyHasChanged("customerno")
@@ -651,10 +651,10 @@ Public Class C_Sched_Appointment
         Me._Jobcard = ob
 	    If ob Is Nothing Then
 		    Me._jobcardno = Nothing
-        ElseIf Me._jobcardno IsNot Nothing AndAlso Me._jobcardno = CType(ob, Melredor.Jobcard_.Jobcard).__primarykey Then
+        ElseIf Me._jobcardno IsNot Nothing AndAlso Me._jobcardno = ob.__primarykey Then
                 _mustsave = False
         Else
-		    Me._jobcardno = Convert.ToInt32(CType(ob, Melredor.Jobcard_.Jobcard).__primarykey)
+		    Me._jobcardno = Convert.ToInt32(ob.__primarykey)
 		    _mustsave = True
 	    End If
         If _mustsave Then Me.PropertyHasChanged("jobcardno")
@@ -780,10 +780,10 @@ Public Class C_Sched_Appointment
         Me._Salesorder = ob
 	    If ob Is Nothing Then
 		    Me._salesorderno = Nothing
-        ElseIf Me._salesorderno IsNot Nothing AndAlso Me._salesorderno = CType(ob, Melredor.Quote.Qu_Sales_Order).__primarykey Then
+        ElseIf Me._salesorderno IsNot Nothing AndAlso Me._salesorderno = ob.__primarykey Then
                 _mustsave = False
         Else
-		    Me._salesorderno = Convert.ToInt32(CType(ob, Melredor.Quote.Qu_Sales_Order).__primarykey)
+		    Me._salesorderno = Convert.ToInt32(ob.__primarykey)
 		    _mustsave = True
 	    End If
         If _mustsave Then Me.PropertyHasChanged("salesorderno")

@@ -217,10 +217,10 @@ Namespace DD.Common
 		_Appointment = ob
 		If ob Is Nothing Then
 			_appointmentno = Nothing
-		ElseIf _appointmentno.HasValue AndAlso _appointmentno = DirectCast(ob, melredor.Common.C_Sched_Appointment).__primarykey Then
+		ElseIf _appointmentno.HasValue AndAlso _appointmentno = ob.__primarykey Then
 			haschanged = False
 		Else
-			_appointmentno = Convert.ToInt32(DirectCast(ob, melredor.Common.C_Sched_Appointment).__primarykey)
+			_appointmentno = Convert.ToInt32(ob.__primarykey)
 			haschanged = True
 		End If
 

@@ -282,7 +282,7 @@ Namespace DD.Customer
 			If _Cust IsNot Nothing Then
 				' With an object already cached, the load is skipped unless reload is requested or
 				' the cached key no longer matches the current id.
-				If Not reload AndAlso (_Cust Is Nothing OrElse CType(_Cust, melredor.Customer.Dbmaster).__primarykey = _custno) Then Return
+				If Not reload AndAlso (_Cust Is Nothing OrElse _Cust.__primarykey = _custno) Then Return
 			End If
 
 			' The cached flag chooses LoadCached over Load. Either result replaces _Cust, and it
@@ -308,13 +308,13 @@ Namespace DD.Customer
 			Else
 				' The same id as before means no change is reported, even when a different
 				' instance with that key is passed.
-				If _custno IsNot Nothing AndAlso _custno = CType(ob, melredor.Customer.Dbmaster).__primarykey Then
+				If _custno IsNot Nothing AndAlso _custno = ob.__primarykey Then
 					_changed = False
 				Else
 					' Convert.ToInt32 turns the boxed primary key of the customer into the stored
 					' id. A key outside the Integer range throws here, after _Cust has already
 					' been replaced.
-					_custno = Convert.ToInt32(CType(ob, melredor.Customer.Dbmaster).__primarykey)
+					_custno = Convert.ToInt32(ob.__primarykey)
 					_changed = True
 				End If
 			End If
@@ -467,7 +467,7 @@ Namespace DD.Customer
 			End If
 
 			If _Jobfunction IsNot Nothing Then
-				If Not reload AndAlso (_Jobfunction Is Nothing OrElse CType(_Jobfunction, melredor.Common.C_Jobfunction).__primarykey = _jobfunctionno) Then Return
+				If Not reload AndAlso (_Jobfunction Is Nothing OrElse _Jobfunction.__primarykey = _jobfunctionno) Then Return
 			End If
 
 			If cached Then
@@ -488,10 +488,10 @@ Namespace DD.Customer
 			If ob Is Nothing Then
 				_jobfunctionno = Nothing
 			Else
-				If _jobfunctionno IsNot Nothing AndAlso _jobfunctionno = CType(ob, melredor.Common.C_Jobfunction).__primarykey Then
+				If _jobfunctionno IsNot Nothing AndAlso _jobfunctionno = ob.__primarykey Then
 					_changed = False
 				Else
-					_jobfunctionno = Convert.ToInt32(CType(ob, melredor.Common.C_Jobfunction).__primarykey)
+					_jobfunctionno = Convert.ToInt32(ob.__primarykey)
 					_changed = True
 				End If
 			End If
@@ -698,7 +698,7 @@ Namespace DD.Customer
 			End If
 
 			If _Title IsNot Nothing Then
-				If Not reload AndAlso (_Title Is Nothing OrElse CType(_Title, melredor.Common.C_Title).__primarykey = _titleno) Then Return
+				If Not reload AndAlso (_Title Is Nothing OrElse _Title.__primarykey = _titleno) Then Return
 			End If
 
 			If cached Then
@@ -719,10 +719,10 @@ Namespace DD.Customer
 			If ob Is Nothing Then
 				_titleno = Nothing
 			Else
-				If _titleno IsNot Nothing AndAlso _titleno = CType(ob, melredor.Common.C_Title).__primarykey Then
+				If _titleno IsNot Nothing AndAlso _titleno = ob.__primarykey Then
 					_changed = False
 				Else
-					_titleno = Convert.ToInt32(CType(ob, melredor.Common.C_Title).__primarykey)
+					_titleno = Convert.ToInt32(ob.__primarykey)
 					_changed = True
 				End If
 			End If
@@ -826,7 +826,7 @@ Namespace DD.Customer
 			End If
 
 			If _Type IsNot Nothing Then
-				If Not reload AndAlso (_Type Is Nothing OrElse CType(_Type, melredor.Customer.Dbcontactjobdesc).__primarykey = _typeno) Then Return
+				If Not reload AndAlso (_Type Is Nothing OrElse _Type.__primarykey = _typeno) Then Return
 			End If
 
 			If cached Then
@@ -847,10 +847,10 @@ Namespace DD.Customer
 			If ob Is Nothing Then
 				_typeno = Nothing
 			Else
-				If _typeno IsNot Nothing AndAlso _typeno = CType(ob, melredor.Customer.Dbcontactjobdesc).__primarykey Then
+				If _typeno IsNot Nothing AndAlso _typeno = ob.__primarykey Then
 					_changed = False
 				Else
-					_typeno = Convert.ToInt32(CType(ob, melredor.Customer.Dbcontactjobdesc).__primarykey)
+					_typeno = Convert.ToInt32(ob.__primarykey)
 					_changed = True
 				End If
 			End If
@@ -952,7 +952,7 @@ Namespace DD.Customer
 			End If
 
 			If _Jobdescription IsNot Nothing Then
-				If Not reload AndAlso (_Jobdescription Is Nothing OrElse CType(_Jobdescription, melredor.Customer.Dbcontactjobdesc).__primarykey = _jobdescriptionno) Then Return
+				If Not reload AndAlso (_Jobdescription Is Nothing OrElse _Jobdescription.__primarykey = _jobdescriptionno) Then Return
 			End If
 
 			If cached Then
@@ -973,10 +973,10 @@ Namespace DD.Customer
 			If ob Is Nothing Then
 				_jobdescriptionno = Nothing
 			Else
-				If _jobdescriptionno IsNot Nothing AndAlso _jobdescriptionno = CType(ob, melredor.Customer.Dbcontactjobdesc).__primarykey Then
+				If _jobdescriptionno IsNot Nothing AndAlso _jobdescriptionno = ob.__primarykey Then
 					_changed = False
 				Else
-					_jobdescriptionno = Convert.ToInt32(CType(ob, melredor.Customer.Dbcontactjobdesc).__primarykey)
+					_jobdescriptionno = Convert.ToInt32(ob.__primarykey)
 					_changed = True
 				End If
 			End If

@@ -445,7 +445,7 @@ If Not _glaccno.HasValue Then
 End If
 
 
-    If Not (Not _Glacc Is Nothing AndAlso Not reload AndAlso (Not _Glacc Is Nothing AndAlso CType(_Glacc,Glaccount).__primarykey = _glaccno))
+    If Not (Not _Glacc Is Nothing AndAlso Not reload AndAlso (Not _Glacc Is Nothing AndAlso _Glacc.__primarykey = _glaccno))
 		If cached Then
 			_Glacc = ddx.LoadCached(Of Glaccount)(_glaccno)
 		Else
@@ -468,7 +468,7 @@ If ob Is Nothing Then
     _glaccno = Nothing
     Exit Sub
 End If
-If _glaccno.HasValue AndAlso _glaccno = CType(ob, Glaccount).__primarykey Then outdated = false Else  _glaccno = CInt(CType(ob, Glaccount).__primarykey): outdated = True
+If _glaccno.HasValue AndAlso _glaccno = ob.__primarykey Then outdated = false Else  _glaccno = CInt(ob.__primarykey): outdated = True
 If outdated Then PropertyHasChanged("glaccno")
 
 End Sub
@@ -650,7 +650,7 @@ If ob Is Nothing Then
     _vattypeno = Nothing
     Exit Sub
 End If
-If _vattypeno.HasValue AndAlso _vattypeno = CType(ob, C_Vattable).__primarykey Then outdated = false Else  _vattypeno = CInt(CType(ob, C_Vattable).__primarykey): outdated = True
+If _vattypeno.HasValue AndAlso _vattypeno = ob.__primarykey Then outdated = false Else  _vattypeno = CInt(ob.__primarykey): outdated = True
 If outdated Then PropertyHasChanged("vattypeno")
 
 End Sub
@@ -770,7 +770,7 @@ If ob Is Nothing Then
     _invoiceno = Nothing
     Exit Sub
 End If
-If _invoiceno.HasValue AndAlso _invoiceno = CType(ob, Inv_Invoice).__primarykey Then outdated = false Else  _invoiceno = CInt(CType(ob, Inv_Invoice).__primarykey): outdated = True
+If _invoiceno.HasValue AndAlso _invoiceno = ob.__primarykey Then outdated = false Else  _invoiceno = CInt(ob.__primarykey): outdated = True
 If outdated Then PropertyHasChanged("invoiceno")
 
 End Sub

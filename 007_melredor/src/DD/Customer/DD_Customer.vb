@@ -252,12 +252,12 @@ Namespace DD.Customer
             ' already Nothing.
             If ob Is Nothing Then
                 Me._service_contractno = Nothing
-            ElseIf (Not Me._service_contractno Is Nothing) AndAlso Me._service_contractno = CType(ob, Global.melredor.Customer.Db_Service_Contract).__primarykey Then
+            ElseIf (Not Me._service_contractno Is Nothing) AndAlso Me._service_contractno = ob.__primarykey Then
                 changed = False
             Else
                 ' The key is taken from the record's __primarykey through Convert.ToInt32, so that
                 ' key must be convertible to Int32.
-                Me._service_contractno = Convert.ToInt32(CType(ob, Global.melredor.Customer.Db_Service_Contract).__primarykey)
+                Me._service_contractno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
 

@@ -132,7 +132,7 @@ Public Class Db_Serviceitem_Propertyvalue
     ' with a different key is fetched again.
     If Not _Property_ Is Nothing Then
       If Not Reload Then
-        If _Property_ Is Nothing OrElse Not CType(_Property_, Global.melredor.Customer.Db_Serviceitem_Property).__primarykey <> _propertyno Then Return
+        If _Property_ Is Nothing OrElse Not _Property_.__primarykey <> _propertyno Then Return
       End If
     End If
     If cached Then
@@ -158,10 +158,10 @@ Public Class Db_Serviceitem_Propertyvalue
     Else
       ' For a non-null object the change event depends only on whether its key differs from
       ' _propertyno. This path skips PropertyModify and the existence check.
-      If _propertyno.HasValue AndAlso _propertyno = CType(ob, Global.melredor.Customer.Db_Serviceitem_Property).__primarykey Then
+      If _propertyno.HasValue AndAlso _propertyno = ob.__primarykey Then
         hc = False
       Else
-        _propertyno = Convert.ToInt32(CType(ob, Global.melredor.Customer.Db_Serviceitem_Property).__primarykey)
+        _propertyno = Convert.ToInt32(ob.__primarykey)
         hc = True
       End If
     End If
@@ -235,7 +235,7 @@ Public Class Db_Serviceitem_Propertyvalue
     End If
     If Not _Serviceitem Is Nothing Then
       If Not Reload Then
-        If _Serviceitem Is Nothing OrElse Not CType(_Serviceitem, Global.melredor.Customer.Db_Serviceitems).__primarykey <> _serviceitemno Then Return
+        If _Serviceitem Is Nothing OrElse Not _Serviceitem.__primarykey <> _serviceitemno Then Return
       End If
     End If
     If cached Then
@@ -257,10 +257,10 @@ Public Class Db_Serviceitem_Propertyvalue
     Else
       ' As with setProperty_, when ob is set the change event follows the key comparison, and no
       ' existence check or PropertyModify runs.
-      If _serviceitemno.HasValue AndAlso _serviceitemno = CType(ob, Global.melredor.Customer.Db_Serviceitems).__primarykey Then
+      If _serviceitemno.HasValue AndAlso _serviceitemno = ob.__primarykey Then
         hc = False
       Else
-        _serviceitemno = Convert.ToInt32(CType(ob, Global.melredor.Customer.Db_Serviceitems).__primarykey)
+        _serviceitemno = Convert.ToInt32(ob.__primarykey)
         hc = True
       End If
     End If

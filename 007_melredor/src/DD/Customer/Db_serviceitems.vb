@@ -153,7 +153,7 @@ Public Class Db_Serviceitems
 			End If
 			' With auto-load on but no context, loadBranch returns early and this returns Nothing
 			' even though branchno is set.
-			Return CType(_Branch,melredor.Common.C_Branches)
+			Return _Branch
 		End Get
 	End Property
 
@@ -320,7 +320,7 @@ Public Class Db_Serviceitems
 					Throw New Exception("Attempted to access Cust before calling loadCust [DBMASTER]")
 				End If
 			End If
-			Return CType(_Cust,melredor.Customer.Dbmaster)
+			Return _Cust
 		End Get
 	End Property
 
@@ -643,7 +643,7 @@ Public Class Db_Serviceitems
 					Throw New Exception("Attempted to access Location before calling loadLocation [STBINLOCATIONS]")
 				End If
 			End If
-			Return CType(_Location,melredor.Stock.Stbinlocations)
+			Return _Location
 		End Get
 	End Property
 
@@ -1211,7 +1211,7 @@ Public Class Db_Serviceitems
 					Throw New Exception("Attempted to access Condition before calling loadCondition [DB_SERVICEITEM_CONDITION]")
 				End If
 			End If
-			Return CType(_Condition,melredor.Customer.Db_Serviceitem_Condition)
+			Return _Condition
 		End Get
 	End Property
 
@@ -1437,7 +1437,7 @@ Public Class Db_Serviceitems
 					Throw New Exception("Attempted to access Internaljob_Account before calling loadInternaljob_Account [GLACCOUNT]")
 				End If
 			End If
-			Return CType(_Internaljob_Account,melredor.GL.Glaccount)
+			Return _Internaljob_Account
 		End Get
 	End Property
 
@@ -1956,7 +1956,7 @@ Public Class Db_Serviceitems
 					Throw New Exception("Attempted to access Stock before calling loadStock [STMASTER]")
 				End If
 			End If
-			Return CType(_Stock,melredor.Stock.Stmaster)
+			Return _Stock
 		End Get
 	End Property
 

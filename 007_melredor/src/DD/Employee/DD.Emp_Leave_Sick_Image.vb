@@ -171,10 +171,10 @@ Namespace DD.Employee
         _Sickleave = ob
         If ob Is Nothing Then
             _sickleaveno = Nothing
-        ElseIf _sickleaveno = (CType(ob, Global.melredor.Employee.Emp_Leave_Sick)).__primarykey Then
+        ElseIf _sickleaveno = (ob).__primarykey Then
             loadnew = False
         Else
-            _sickleaveno = CType(ob, Global.melredor.Employee.Emp_Leave_Sick).__primarykey
+            _sickleaveno = ob.__primarykey
             loadnew = True
         End If
         If loadnew Then : PropertyHasChanged("sickleaveno") : End If
@@ -274,10 +274,10 @@ Namespace DD.Employee
         _Docimg = ob
         If ob Is Nothing Then
             _docimgno = Nothing
-        ElseIf _docimgno = (CType(ob, C_Document_Image)).__primarykey Then
+        ElseIf _docimgno = (ob).__primarykey Then
             loadnew = False
         Else
-            _docimgno = CType(ob, C_Document_Image).__primarykey
+            _docimgno = ob.__primarykey
             loadnew = True
         End If
         If loadnew Then : PropertyHasChanged("docimgno") : End If

@@ -189,10 +189,10 @@ Partial Public Class Emp_Leave_Unpaid
 		Else
 			' A different object with the same key counts as no change. Setting through here skips
 			' PropertyModify and the existence check.
-			If _employeeno IsNot Nothing AndAlso _employeeno = DirectCast(ob, melredor.Employee.Employees).__primarykey Then
+			If _employeeno IsNot Nothing AndAlso _employeeno = ob.__primarykey Then
 				changed = False
 			Else
-				_employeeno = Convert.ToInt32(DirectCast(ob, melredor.Employee.Employees).__primarykey)
+				_employeeno = Convert.ToInt32(ob.__primarykey)
 				changed = True
 			End If
 		End If
@@ -411,10 +411,10 @@ Partial Public Class Emp_Leave_Unpaid
 		If ob Is Nothing Then
 			_edit_userno = Nothing
 		Else
-			If _edit_userno IsNot Nothing AndAlso _edit_userno = DirectCast(ob, melredor.Employee.Employees).__primarykey Then
+			If _edit_userno IsNot Nothing AndAlso _edit_userno = ob.__primarykey Then
 				changed = False
 			Else
-				_edit_userno = Convert.ToInt32(DirectCast(ob, melredor.Employee.Employees).__primarykey)
+				_edit_userno = Convert.ToInt32(ob.__primarykey)
 				changed = True
 			End If
 		End If

@@ -180,10 +180,10 @@ Namespace DD.Employee
             Else
                 ' Change is decided by key alone: a different object with the same primary key
                 ' raises no change notice, though the cached reference is still replaced.
-                If _unpaidleaveno IsNot Nothing AndAlso _unpaidleaveno = CType(ob, Global.melredor.Employee.Emp_Leave_Unpaid).__primarykey Then
+                If _unpaidleaveno IsNot Nothing AndAlso _unpaidleaveno = ob.__primarykey Then
                     haschanged = False
                 Else
-                    _unpaidleaveno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Leave_Unpaid).__primarykey)
+                    _unpaidleaveno = Convert.ToInt32(ob.__primarykey)
                     haschanged = True
                 End If
             End If

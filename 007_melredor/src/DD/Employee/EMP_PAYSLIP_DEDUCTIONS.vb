@@ -161,7 +161,7 @@ Namespace DD.Employee
       If Not _Payslip Is Nothing Then 'Auto Reload if load data doesn't match
         ' The loaded payslip is kept only while its key still equals payslipno and no reload is
         ' requested; otherwise it is fetched again.
-        If Not reload AndAlso Not _Payslip Is Nothing AndAlso (Not (DirectCast(_Payslip, Global.melredor.Employee.Emp_Payslip).__primarykey <> _payslipno)) Then Return
+        If Not reload AndAlso Not _Payslip Is Nothing AndAlso (Not (_Payslip.__primarykey <> _payslipno)) Then Return
       End If
 
       If cached Then
@@ -189,10 +189,10 @@ Namespace DD.Employee
         _payslipno = Nothing
       Else
         ' The same key on a different instance swaps the object but raises no change.
-        If _payslipno.HasValue AndAlso (_payslipno = DirectCast(ob, Global.melredor.Employee.Emp_Payslip).__primarykey) Then
+        If _payslipno.HasValue AndAlso (_payslipno = ob.__primarykey) Then
           Mod_NeedsUpdate = False
         Else
-          _payslipno = Convert.ToInt32(DirectCast(ob, Global.melredor.Employee.Emp_Payslip).__primarykey)
+          _payslipno = Convert.ToInt32(ob.__primarykey)
           Mod_NeedsUpdate = True
         End If
       End If
@@ -283,7 +283,7 @@ Namespace DD.Employee
         Return
       End If
       If Not _Taxcode Is Nothing Then 'Auto Reload if load data doesn't match
-        If Not reload AndAlso Not _Taxcode Is Nothing AndAlso (Not (DirectCast(_Taxcode, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey <> _taxcodeno)) Then Return
+        If Not reload AndAlso Not _Taxcode Is Nothing AndAlso (Not (_Taxcode.__primarykey <> _taxcodeno)) Then Return
       End If
 
       If cached Then
@@ -309,10 +309,10 @@ Namespace DD.Employee
       If ob Is Nothing Then
         _taxcodeno = Nothing
       Else
-        If _taxcodeno.HasValue AndAlso (_taxcodeno = DirectCast(ob, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey) Then
+        If _taxcodeno.HasValue AndAlso (_taxcodeno = ob.__primarykey) Then
           Mod_NeedsUpdate = False
         Else
-          _taxcodeno = Convert.ToInt32(DirectCast(ob, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey)
+          _taxcodeno = Convert.ToInt32(ob.__primarykey)
           Mod_NeedsUpdate = True
         End If
       End If

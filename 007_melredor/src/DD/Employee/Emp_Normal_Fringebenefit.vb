@@ -187,7 +187,7 @@ Namespace DD.Employee
 			' _employeeno. Otherwise the code falls through and loads again.
 			If _Employee IsNot Nothing Then
 				If Not reload Then
-					If _Employee Is Nothing OrElse CType(_Employee, Global.melredor.Employee.Employees).__primarykey <> _employeeno Then
+					If _Employee Is Nothing OrElse _Employee.__primarykey <> _employeeno Then
 					Else
 						Exit Sub
 					End If
@@ -222,10 +222,10 @@ Namespace DD.Employee
 			Else
 				' Only the keys are compared here. Passing a different instance with the same key
 				' stores that instance but raises no change notification.
-				If _employeeno.HasValue AndAlso _employeeno = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
+				If _employeeno.HasValue AndAlso _employeeno = ob.__primarykey Then
 					triggered = False
 				Else
-					_employeeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
+					_employeeno = Convert.ToInt32(ob.__primarykey)
 					triggered = True
 				End If
 			End If
@@ -313,7 +313,7 @@ Namespace DD.Employee
 
 			If _Taxcode IsNot Nothing Then
 				If Not reload Then
-					If _Taxcode Is Nothing OrElse CType(_Taxcode, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey <> _taxcodeno Then
+					If _Taxcode Is Nothing OrElse _Taxcode.__primarykey <> _taxcodeno Then
 					Else
 						Exit Sub
 					End If
@@ -341,10 +341,10 @@ Namespace DD.Employee
 			If ob Is Nothing Then
 				_taxcodeno = Nothing
 			Else
-				If _taxcodeno.HasValue AndAlso _taxcodeno = CType(ob, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey Then
+				If _taxcodeno.HasValue AndAlso _taxcodeno = ob.__primarykey Then
 					triggered = False
 				Else
-					_taxcodeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey)
+					_taxcodeno = Convert.ToInt32(ob.__primarykey)
 					triggered = True
 				End If
 			End If
@@ -430,7 +430,7 @@ Namespace DD.Employee
 
 			If _Glacc IsNot Nothing Then
 				If Not reload Then
-					If _Glacc Is Nothing OrElse CType(_Glacc, Global.melredor.GL.Glaccount).__primarykey <> _glaccno Then
+					If _Glacc Is Nothing OrElse _Glacc.__primarykey <> _glaccno Then
 					Else
 						Exit Sub
 					End If
@@ -458,10 +458,10 @@ Namespace DD.Employee
 			If ob Is Nothing Then
 				_glaccno = Nothing
 			Else
-				If _glaccno.HasValue AndAlso _glaccno = CType(ob, Global.melredor.GL.Glaccount).__primarykey Then
+				If _glaccno.HasValue AndAlso _glaccno = ob.__primarykey Then
 					triggered = False
 				Else
-					_glaccno = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
+					_glaccno = Convert.ToInt32(ob.__primarykey)
 					triggered = True
 				End If
 			End If
@@ -549,7 +549,7 @@ Namespace DD.Employee
 
 			If _Payment_Glacc IsNot Nothing Then
 				If Not reload Then
-					If _Payment_Glacc Is Nothing OrElse CType(_Payment_Glacc, Global.melredor.GL.Glaccount).__primarykey <> _payment_glaccno Then
+					If _Payment_Glacc Is Nothing OrElse _Payment_Glacc.__primarykey <> _payment_glaccno Then
 					Else
 						Exit Sub
 					End If
@@ -577,10 +577,10 @@ Namespace DD.Employee
 			If ob Is Nothing Then
 				_payment_glaccno = Nothing
 			Else
-				If _payment_glaccno.HasValue AndAlso _payment_glaccno = CType(ob, Global.melredor.GL.Glaccount).__primarykey Then
+				If _payment_glaccno.HasValue AndAlso _payment_glaccno = ob.__primarykey Then
 					triggered = False
 				Else
-					_payment_glaccno = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
+					_payment_glaccno = Convert.ToInt32(ob.__primarykey)
 					triggered = True
 				End If
 			End If

@@ -159,7 +159,7 @@ Public Class Emp_Payslip
          If Not reload Then
             ' Without reload, an already loaded employee whose key equals _employeeno is kept. One
             ' with a different key falls through and is loaded again.
-            If _Employee Is Nothing OrElse Not CType(_Employee, Global.melredor.Employee.Employees).__primarykey <> _employeeno Then
+            If _Employee Is Nothing OrElse Not _Employee.__primarykey <> _employeeno Then
                Exit Sub
             End If
          End If
@@ -194,11 +194,11 @@ Public Class Emp_Payslip
          _employeeno = Nothing
       Else
          ' If the key is the same, no event is raised, even if ob is a different instance.
-         If _employeeno.HasValue AndAlso _employeeno = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
+         If _employeeno.HasValue AndAlso _employeeno = ob.__primarykey Then
             propchanged = False
          Else
             ' The key is taken from ob.__primarykey, converted to Integer.
-            _employeeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
+            _employeeno = Convert.ToInt32(ob.__primarykey)
             propchanged = True
          End If
       End If
@@ -290,7 +290,7 @@ Public Class Emp_Payslip
          If Not reload Then
             ' Without reload, a run already loaded with the current key is kept. One with a
             ' different key is loaded again.
-            If _Paymentrun Is Nothing OrElse Not CType(_Paymentrun, Global.melredor.Employee.Emp_Payment_Run).__primarykey <> _paymentrunno Then
+            If _Paymentrun Is Nothing OrElse Not _Paymentrun.__primarykey <> _paymentrunno Then
                Exit Sub
             End If
          End If
@@ -317,10 +317,10 @@ Public Class Emp_Payslip
       If ob Is Nothing Then
          _paymentrunno = Nothing
       Else
-         If _paymentrunno.HasValue AndAlso _paymentrunno = CType(ob, Global.melredor.Employee.Emp_Payment_Run).__primarykey Then
+         If _paymentrunno.HasValue AndAlso _paymentrunno = ob.__primarykey Then
             propchanged = False
          Else
-            _paymentrunno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Payment_Run).__primarykey)
+            _paymentrunno = Convert.ToInt32(ob.__primarykey)
             propchanged = True
          End If
       End If

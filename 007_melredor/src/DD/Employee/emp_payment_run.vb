@@ -267,11 +267,11 @@ Public Class Emp_Payment_Run
                 ' When ob is not Nothing, the key decides the change flag. A different object
                 ' carrying the same key counts as no change, which overrides the identity test
                 ' above.
-                If _ajno IsNot Nothing AndAlso _ajno = DirectCast(ob, Global.melredor.GL.Gl_Adjustmentjournal).__primarykey Then
+                If _ajno IsNot Nothing AndAlso _ajno = ob.__primarykey Then
                     changed = False
                 Else
                     ' Convert.ToInt32 stores the key whatever numeric type it is boxed as.
-                    _ajno = Convert.ToInt32(DirectCast(ob, Global.melredor.GL.Gl_Adjustmentjournal).__primarykey)
+                    _ajno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             End If
@@ -390,10 +390,10 @@ Public Class Emp_Payment_Run
             If ob Is Nothing Then
                 _payglaccno = Nothing
             Else
-                If _payglaccno IsNot Nothing AndAlso _payglaccno = DirectCast(ob, Global.melredor.GL.Glaccount).__primarykey Then
+                If _payglaccno IsNot Nothing AndAlso _payglaccno = ob.__primarykey Then
                     changed = False
                 Else
-                    _payglaccno = Convert.ToInt32(DirectCast(ob, Global.melredor.GL.Glaccount).__primarykey)
+                    _payglaccno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             End If

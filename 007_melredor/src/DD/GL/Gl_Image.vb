@@ -867,10 +867,10 @@ Namespace DD.GL
             If ob Is Nothing Then
                 _docimgno = Nothing
             Else
-                If _docimgno IsNot Nothing AndAlso _docimgno = CType(ob, C_Document_Image).__primarykey Then
+                If _docimgno IsNot Nothing AndAlso _docimgno = ob.__primarykey Then
                     changed = False
                 Else
-                    _docimgno = Convert.ToInt32(CType(ob, C_Document_Image).__primarykey)
+                    _docimgno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             End If

@@ -209,7 +209,7 @@ Namespace DD.GL
             End If
             ' Load again when reload is passed, and also when the held record's key no longer
             ' matches the stored key.
-            If _Acctype Is Nothing OrElse reload OrElse (_Acctype IsNot Nothing AndAlso CType(_Acctype, Global.melredor.GL.Glacctype).__primarykey <> _acctypeno) Then
+            If _Acctype Is Nothing OrElse reload OrElse (_Acctype IsNot Nothing AndAlso _Acctype.__primarykey <> _acctypeno) Then
                 If cached Then
                     _Acctype = dd.LoadCached(Of Global.melredor.GL.Glacctype)(_acctypeno)
                 Else
@@ -459,7 +459,7 @@ Namespace DD.GL
                 Exit Sub
             End If
             ' Load again when asked, or when the held parent's key differs from parentaccno.
-            If _Parentacc Is Nothing OrElse reload OrElse (_Parentacc IsNot Nothing AndAlso CType(_Parentacc, Global.melredor.GL.Glaccount).__primarykey <> _parentaccno) Then
+            If _Parentacc Is Nothing OrElse reload OrElse (_Parentacc IsNot Nothing AndAlso _Parentacc.__primarykey <> _parentaccno) Then
                 If cached Then
                     _Parentacc = dd.LoadCached(Of Global.melredor.GL.Glaccount)(_parentaccno)
                 Else
@@ -488,10 +488,10 @@ Namespace DD.GL
             Else
                 ' A different instance with the same key raises no change. A new key, or clearing
                 ' with Nothing, always does.
-                If _parentaccno IsNot Nothing AndAlso _parentaccno = CType(ob, Global.melredor.GL.Glaccount).__primarykey Then
+                If _parentaccno IsNot Nothing AndAlso _parentaccno = ob.__primarykey Then
                     changed = False
                 Else
-                    _parentaccno = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
+                    _parentaccno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             End If
@@ -635,7 +635,7 @@ Namespace DD.GL
                 Exit Sub
             End If
             ' Load again when asked, or when the held VAT record's key differs from vatdefaultno.
-            If _Vatdefault Is Nothing OrElse reload OrElse (_Vatdefault IsNot Nothing AndAlso CType(_Vatdefault, Global.melredor.Common.C_Vattable).__primarykey <> _vatdefaultno) Then
+            If _Vatdefault Is Nothing OrElse reload OrElse (_Vatdefault IsNot Nothing AndAlso _Vatdefault.__primarykey <> _vatdefaultno) Then
                 If cached Then
                     _Vatdefault = dd.LoadCached(Of Global.melredor.Common.C_Vattable)(_vatdefaultno)
                 Else
@@ -663,10 +663,10 @@ Namespace DD.GL
                 _vatdefaultno = Nothing
             Else
                 ' Same key means no change notification, even for a different instance.
-                If _vatdefaultno IsNot Nothing AndAlso _vatdefaultno = CType(ob, Global.melredor.Common.C_Vattable).__primarykey Then
+                If _vatdefaultno IsNot Nothing AndAlso _vatdefaultno = ob.__primarykey Then
                     changed = False
                 Else
-                    _vatdefaultno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Vattable).__primarykey)
+                    _vatdefaultno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             End If
@@ -800,7 +800,7 @@ Namespace DD.GL
             End If
             ' Load again when asked, or when the held group's key differs from
             ' restrict_to_securitygroupno.
-            If _Restrict_To_Securitygroup Is Nothing OrElse reload OrElse (_Restrict_To_Securitygroup IsNot Nothing AndAlso CType(_Restrict_To_Securitygroup, Global.melredor.Common.C_Security_Group).__primarykey <> _restrict_to_securitygroupno) Then
+            If _Restrict_To_Securitygroup Is Nothing OrElse reload OrElse (_Restrict_To_Securitygroup IsNot Nothing AndAlso _Restrict_To_Securitygroup.__primarykey <> _restrict_to_securitygroupno) Then
                 If cached Then
                     _Restrict_To_Securitygroup = dd.LoadCached(Of Global.melredor.Common.C_Security_Group)(_restrict_to_securitygroupno)
                 Else
@@ -829,10 +829,10 @@ Namespace DD.GL
             Else
                 ' Same key means no change notification. A new key, or clearing with Nothing,
                 ' always raises one.
-                If _restrict_to_securitygroupno IsNot Nothing AndAlso _restrict_to_securitygroupno = CType(ob, Global.melredor.Common.C_Security_Group).__primarykey Then
+                If _restrict_to_securitygroupno IsNot Nothing AndAlso _restrict_to_securitygroupno = ob.__primarykey Then
                     changed = False
                 Else
-                    _restrict_to_securitygroupno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Security_Group).__primarykey)
+                    _restrict_to_securitygroupno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             End If

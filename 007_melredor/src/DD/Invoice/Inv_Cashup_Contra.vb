@@ -148,7 +148,7 @@ Public Class Inv_Cashup_Contra
    ' Reload when nothing is cached, when forced, or when the cached object's key no longer
    ' matches. The dictionary and reader loaders change the key fields without clearing the cached
    ' object, so this check is what catches a stale link.
-   If _Account Is Nothing OrElse reload OrElse (_Account IsNot Nothing AndAlso CType(_Account, Glaccount).__primarykey <> Me._accountno) Then
+   If _Account Is Nothing OrElse reload OrElse (_Account IsNot Nothing AndAlso _Account.__primarykey <> Me._accountno) Then
     If cached Then _Account = db.LoadCached(Of Glaccount)(_accountno) Else _Account = db.Load(Of Glaccount)(_accountno)
    End If
   End If
@@ -170,12 +170,12 @@ Public Class Inv_Cashup_Contra
   If ob Is Nothing Then
    Me._accountno = Nothing
   Else
-   If Me._accountno IsNot Nothing AndAlso Me._accountno = CType(ob, Glaccount).__primarykey Then
+   If Me._accountno IsNot Nothing AndAlso Me._accountno = ob.__primarykey Then
     wp = False
    Else
     ' __primarykey is an Object, so it is converted to Int32 here. A key that cannot convert
     ' throws after _Account has already been replaced.
-    Me._accountno = Convert.ToInt32(CType(ob, Glaccount).__primarykey)
+    Me._accountno = Convert.ToInt32(ob.__primarykey)
     wp = True
    End If
   End If
@@ -272,7 +272,7 @@ Public Class Inv_Cashup_Contra
    _Cashup_ = Nothing
   Else
    ' Same stale-key check as loadAccount.
-   If _Cashup_ Is Nothing OrElse reload OrElse (_Cashup_ IsNot Nothing AndAlso CType(_Cashup_, Global.melredor.Invoice.Inv_Cashup_Main).__primarykey <> Me._cashup_no) Then
+   If _Cashup_ Is Nothing OrElse reload OrElse (_Cashup_ IsNot Nothing AndAlso _Cashup_.__primarykey <> Me._cashup_no) Then
     If cached Then _Cashup_ = db.LoadCached(Of Global.melredor.Invoice.Inv_Cashup_Main)(_cashup_no) Else _Cashup_ = db.Load(Of Global.melredor.Invoice.Inv_Cashup_Main)(_cashup_no)
    End If
   End If
@@ -292,10 +292,10 @@ Public Class Inv_Cashup_Contra
   If ob Is Nothing Then
    Me._cashup_no = Nothing
   Else
-   If Me._cashup_no IsNot Nothing AndAlso Me._cashup_no = CType(ob, Global.melredor.Invoice.Inv_Cashup_Main).__primarykey Then
+   If Me._cashup_no IsNot Nothing AndAlso Me._cashup_no = ob.__primarykey Then
     wp = False
    Else
-    Me._cashup_no = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_Cashup_Main).__primarykey)
+    Me._cashup_no = Convert.ToInt32(ob.__primarykey)
     wp = True
    End If
   End If
@@ -385,7 +385,7 @@ Public Class Inv_Cashup_Contra
   If Me._vatno Is Nothing Then
    _Vat = Nothing
   Else
-   If _Vat Is Nothing OrElse reload OrElse (_Vat IsNot Nothing AndAlso CType(_Vat, C_Vattable).__primarykey <> Me._vatno) Then
+   If _Vat Is Nothing OrElse reload OrElse (_Vat IsNot Nothing AndAlso _Vat.__primarykey <> Me._vatno) Then
     If cached Then _Vat = db.LoadCached(Of C_Vattable)(_vatno) Else _Vat = db.Load(Of C_Vattable)(_vatno)
    End If
   End If
@@ -402,10 +402,10 @@ Public Class Inv_Cashup_Contra
   If ob Is Nothing Then
    Me._vatno = Nothing
   Else
-   If Me._vatno IsNot Nothing AndAlso Me._vatno = CType(ob, C_Vattable).__primarykey Then
+   If Me._vatno IsNot Nothing AndAlso Me._vatno = ob.__primarykey Then
     wp = False
    Else
-    Me._vatno = Convert.ToInt32(CType(ob, C_Vattable).__primarykey)
+    Me._vatno = Convert.ToInt32(ob.__primarykey)
     wp = True
    End If
   End If

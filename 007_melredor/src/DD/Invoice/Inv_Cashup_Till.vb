@@ -221,12 +221,12 @@ Public Class Inv_Cashup_Till
 		Else
 			' A matching key suppresses the change notification even when ob is a different
 			' instance from the cached one. The new instance still replaces the cache.
-			If Me._cashup_no.HasValue AndAlso Me._cashup_no = CType(ob, Global.melredor.Invoice.Inv_Cashup_Main).__primarykey Then
+			If Me._cashup_no.HasValue AndAlso Me._cashup_no = ob.__primarykey Then
 				nv = False
 			Else
 				' Convert.ToInt32 throws if ob's primary key cannot become an Integer. By then the
 				' cache already holds ob while cashup_no still has its old value.
-				Me._cashup_no = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_Cashup_Main).__primarykey)
+				Me._cashup_no = Convert.ToInt32(ob.__primarykey)
 				nv = True
 			End If
 		End If
@@ -342,12 +342,12 @@ Public Class Inv_Cashup_Till
 		If ob Is Nothing Then
 			Me._tillno = Nothing
 		Else
-			If Me._tillno.HasValue AndAlso Me._tillno = CType(ob, Invoice.Inv_Tillno).__primarykey Then
+			If Me._tillno.HasValue AndAlso Me._tillno = ob.__primarykey Then
 				nv = False
 			Else
 				' The cache is already set to ob before this conversion, so a failure here leaves
 				' Till and tillno out of step.
-				Me._tillno = Convert.ToInt32(CType(ob, Invoice.Inv_Tillno).__primarykey)
+				Me._tillno = Convert.ToInt32(ob.__primarykey)
 				nv = True
 			End If
 		End If
@@ -458,10 +458,10 @@ Public Class Inv_Cashup_Till
 		If ob Is Nothing Then
 			Me._branchno = Nothing
 		Else
-			If Me._branchno.HasValue AndAlso Me._branchno = CType(ob, Global.melredor.Common.C_Branches).__primarykey Then
+			If Me._branchno.HasValue AndAlso Me._branchno = ob.__primarykey Then
 				nv = False
 			Else
-				Me._branchno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Branches).__primarykey)
+				Me._branchno = Convert.ToInt32(ob.__primarykey)
 				nv = True
 			End If
 		End If
@@ -771,10 +771,10 @@ Public Class Inv_Cashup_Till
 		If ob Is Nothing Then
 			Me._edit_userno = Nothing
 		Else
-			If Me._edit_userno.HasValue AndAlso Me._edit_userno = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
+			If Me._edit_userno.HasValue AndAlso Me._edit_userno = ob.__primarykey Then
 				nv = False
 			Else
-				Me._edit_userno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
+				Me._edit_userno = Convert.ToInt32(ob.__primarykey)
 				nv = True
 			End If
 		End If

@@ -1334,7 +1334,7 @@ Public Class Inv_Recur_Invoice
 		End If
 		
 		If _Last_Invoice IsNot Nothing Then
-			If Not reload Then If (_Last_Invoice Is Nothing OrElse CType(_Last_Invoice,Global.melredor.Invoice.Inv_Invoice).__primarykey = _last_invoiceno) Then Return
+			If Not reload Then If (_Last_Invoice Is Nothing OrElse _Last_Invoice.__primarykey = _last_invoiceno) Then Return
 		End If
 		If cached Then
 			_Last_Invoice = ddx.LoadCached(Of Global.melredor.Invoice.Inv_Invoice)(_last_invoiceno)
@@ -1357,10 +1357,10 @@ Public Class Inv_Recur_Invoice
 		If ob Is Nothing Then
 			_last_invoiceno = Nothing
 		Else
-			If _last_invoiceno.HasValue AndAlso _last_invoiceno = CType(ob,Global.melredor.Invoice.Inv_Invoice).__primarykey Then
+			If _last_invoiceno.HasValue AndAlso _last_invoiceno = ob.__primarykey Then
 				changed = False
 			Else
-				_last_invoiceno = Convert.ToInt32(CType(ob,Global.melredor.Invoice.Inv_Invoice).__primarykey)
+				_last_invoiceno = Convert.ToInt32(ob.__primarykey)
 				changed = True
 			End If
 		End If

@@ -584,10 +584,10 @@ Partial Public Class Inv_Recur_Invoice_Detail
     Else 
       ' A matching key means no change is raised. PropertyModify and the existence check are
       ' bypassed.
-      If _stock_unitno.HasValue AndAlso _stock_unitno = CType(ob,Stock_Unit_Price).__primarykey Then
+      If _stock_unitno.HasValue AndAlso _stock_unitno = ob.__primarykey Then
         changed = False 
       Else
-        _stock_unitno = Convert.ToInt32(CType(ob,Stock_Unit_Price).__primarykey)
+        _stock_unitno = Convert.ToInt32(ob.__primarykey)
         changed = True
       End If
     End If
@@ -710,10 +710,10 @@ Partial Public Class Inv_Recur_Invoice_Detail
       _stockno = Nothing
     Else 
       ' A matching key raises no change. This path skips PropertyModify and the existence check.
-      If _stockno.HasValue AndAlso _stockno = CType(ob,Stmaster).__primarykey Then
+      If _stockno.HasValue AndAlso _stockno = ob.__primarykey Then
         changed = False 
       Else
-        _stockno = Convert.ToInt32(CType(ob,Stmaster).__primarykey)
+        _stockno = Convert.ToInt32(ob.__primarykey)
         changed = True
       End If
     End If
@@ -927,10 +927,10 @@ Partial Public Class Inv_Recur_Invoice_Detail
       _vattypeno = Nothing
     Else 
       ' A matching key raises no change. This path skips PropertyModify and the existence check.
-      If _vattypeno.HasValue AndAlso _vattypeno = CType(ob,C_Vattable).__primarykey Then
+      If _vattypeno.HasValue AndAlso _vattypeno = ob.__primarykey Then
         changed = False 
       Else
-        _vattypeno = Convert.ToInt32(CType(ob,C_Vattable).__primarykey)
+        _vattypeno = Convert.ToInt32(ob.__primarykey)
         changed = True
       End If
     End If

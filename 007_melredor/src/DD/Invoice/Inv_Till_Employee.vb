@@ -179,7 +179,7 @@ Private _Till As Inv_Tillno = Nothing
         If Not _tillno Is Nothing Then
 
             ' A loaded Till whose key still matches is kept unless reload is True.
-            If Not Me._Till Is Nothing AndAlso Not reload AndAlso Me._Till IsNot Nothing AndAlso CType(Me._Till, Inv_Tillno).__primarykey = _tillno Then Exit Sub
+            If Not Me._Till Is Nothing AndAlso Not reload AndAlso Me._Till IsNot Nothing AndAlso Me._Till.__primarykey = _tillno Then Exit Sub
 
             If cached Then
                 Me._Till = xdb.LoadCached(Of Inv_Tillno)(_tillno)
@@ -217,10 +217,10 @@ Private _Till As Inv_Tillno = Nothing
           _tillno = Nothing
       Else
           ' A matching key suppresses the event even when ob is another instance.
-          If _tillno IsNot Nothing AndAlso _tillno = CType(ob, Inv_Tillno).__primarykey Then
+          If _tillno IsNot Nothing AndAlso _tillno = ob.__primarykey Then
           changed = False
         Else
-            _tillno = Convert.ToInt32(CType(ob, Inv_Tillno).__primarykey)
+            _tillno = Convert.ToInt32(ob.__primarykey)
         changed = True
       End If
     End If 
@@ -333,7 +333,7 @@ Private _Employee As Global.melredor.Employee.Employees = Nothing
         If Not _employeeno Is Nothing Then
 
             ' Keeps the loaded Employee while its key equals _employeeno and reload is False.
-            If Not Me._Employee Is Nothing AndAlso Not reload AndAlso Me._Employee IsNot Nothing AndAlso CType(Me._Employee, Global.melredor.Employee.Employees).__primarykey = _employeeno Then Exit Sub
+            If Not Me._Employee Is Nothing AndAlso Not reload AndAlso Me._Employee IsNot Nothing AndAlso Me._Employee.__primarykey = _employeeno Then Exit Sub
 
             If cached Then
                 Me._Employee = xdb.LoadCached(Of Global.melredor.Employee.Employees)(_employeeno)
@@ -370,10 +370,10 @@ Private _Employee As Global.melredor.Employee.Employees = Nothing
           _employeeno = Nothing
       Else
           ' Same key, no event. For example, swapping in another copy of employee 12 stays silent.
-          If _employeeno IsNot Nothing AndAlso _employeeno = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
+          If _employeeno IsNot Nothing AndAlso _employeeno = ob.__primarykey Then
           changed = False
         Else
-            _employeeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
+            _employeeno = Convert.ToInt32(ob.__primarykey)
         changed = True
       End If
     End If 

@@ -183,7 +183,7 @@ Private _Till As Inv_Tillno = Nothing
         If Not _tillno Is Nothing Then
 
             ' Keeps the loaded object when its key still matches _tillno, unless reload is True.
-            If Not Me._Till Is Nothing AndAlso Not reload AndAlso Me._Till IsNot Nothing AndAlso CType(Me._Till, Inv_Tillno).__primarykey = _tillno Then Exit Sub
+            If Not Me._Till Is Nothing AndAlso Not reload AndAlso Me._Till IsNot Nothing AndAlso Me._Till.__primarykey = _tillno Then Exit Sub
 
             If cached Then
                 Me._Till = xdb.LoadCached(Of Inv_Tillno)(_tillno)
@@ -224,10 +224,10 @@ Private _Till As Inv_Tillno = Nothing
       Else
           ' Same key means no event, even if ob is a different instance. For example, replacing
           ' till 7 with another copy of till 7 stays silent.
-          If _tillno IsNot Nothing AndAlso _tillno = CType(ob, Inv_Tillno).__primarykey Then
+          If _tillno IsNot Nothing AndAlso _tillno = ob.__primarykey Then
           changed = False
         Else
-            _tillno = Convert.ToInt32(CType(ob, Inv_Tillno).__primarykey)
+            _tillno = Convert.ToInt32(ob.__primarykey)
         changed = True
       End If
     End If 
@@ -340,7 +340,7 @@ Private _Machine As Global.melredor.Common.C_Computerclients = Nothing
         If Not _machineno Is Nothing Then
 
             ' Reuses the loaded Machine only while its key equals _machineno and reload is False.
-            If Not Me._Machine Is Nothing AndAlso Not reload AndAlso Me._Machine IsNot Nothing AndAlso CType(Me._Machine, Global.melredor.Common.C_Computerclients).__primarykey = _machineno Then Exit Sub
+            If Not Me._Machine Is Nothing AndAlso Not reload AndAlso Me._Machine IsNot Nothing AndAlso Me._Machine.__primarykey = _machineno Then Exit Sub
 
             If cached Then
                 Me._Machine = xdb.LoadCached(Of Global.melredor.Common.C_Computerclients)(_machineno)
@@ -377,10 +377,10 @@ Private _Machine As Global.melredor.Common.C_Computerclients = Nothing
       If ob Is Nothing Then
           _machineno = Nothing
       Else
-          If _machineno IsNot Nothing AndAlso _machineno = CType(ob, Global.melredor.Common.C_Computerclients).__primarykey Then
+          If _machineno IsNot Nothing AndAlso _machineno = ob.__primarykey Then
           changed = False
         Else
-            _machineno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Computerclients).__primarykey)
+            _machineno = Convert.ToInt32(ob.__primarykey)
         changed = True
       End If
     End If 

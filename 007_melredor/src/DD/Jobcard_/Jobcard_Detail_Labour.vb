@@ -189,7 +189,7 @@ Public Class Jobcard_Detail_Labour
         If Me._jobcardetailno.HasValue = False Then Me._Jobcardetail = Nothing : Return
         ' Without reload, a cached object whose key still equals _jobcardetailno is kept and no
         ' query is made. A cached object with a different key is replaced.
-        If Me._Jobcardetail IsNot Nothing Then If reload = False Then If Me._Jobcardetail Is Nothing OrElse CObj(CType(Me._Jobcardetail, melredor.Jobcard_.Jobdetails).__primarykey) = _jobcardetailno Then Return
+        If Me._Jobcardetail IsNot Nothing Then If reload = False Then If Me._Jobcardetail Is Nothing OrElse CObj(Me._Jobcardetail.__primarykey) = _jobcardetailno Then Return
 
         If cached Then
             Me._Jobcardetail = ctx.LoadCached(Of melredor.Jobcard_.Jobdetails)(_jobcardetailno)
@@ -216,11 +216,11 @@ Public Class Jobcard_Detail_Labour
         Else
             ' When the key already matches, the new instance is cached but no change is raised,
             ' because the stored key is the same.
-            If Me._jobcardetailno.HasValue AndAlso Me._jobcardetailno = CObj(CType(ob, melredor.Jobcard_.Jobdetails).__primarykey) Then Return
+            If Me._jobcardetailno.HasValue AndAlso Me._jobcardetailno = CObj(ob.__primarykey) Then Return
 
             ' Convert.ToInt32 throws if the object's __primarykey cannot be converted to an
             ' Integer.
-            Me._jobcardetailno = Convert.ToInt32(CType(ob, melredor.Jobcard_.Jobdetails).__primarykey)
+            Me._jobcardetailno = Convert.ToInt32(ob.__primarykey)
 
             _changed = True
         End If
@@ -313,7 +313,7 @@ Public Class Jobcard_Detail_Labour
         End If
 
         If Me._jobcardno.HasValue = False Then Me._Jobcard = Nothing : Return
-        If Me._Jobcard IsNot Nothing Then If reload = False Then If Me._Jobcard Is Nothing OrElse CObj(CType(Me._Jobcard, melredor.Jobcard_.Jobcard).__primarykey) = _jobcardno Then Return
+        If Me._Jobcard IsNot Nothing Then If reload = False Then If Me._Jobcard Is Nothing OrElse CObj(Me._Jobcard.__primarykey) = _jobcardno Then Return
 
         If cached Then
             Me._Jobcard = ctx.LoadCached(Of melredor.Jobcard_.Jobcard)(_jobcardno)
@@ -331,9 +331,9 @@ Public Class Jobcard_Detail_Labour
         If ob Is Nothing Then
             Me._jobcardno = Nothing
         Else
-            If Me._jobcardno.HasValue AndAlso Me._jobcardno = CObj(CType(ob, melredor.Jobcard_.Jobcard).__primarykey) Then Return
+            If Me._jobcardno.HasValue AndAlso Me._jobcardno = CObj(ob.__primarykey) Then Return
 
-            Me._jobcardno = Convert.ToInt32(CType(ob, melredor.Jobcard_.Jobcard).__primarykey)
+            Me._jobcardno = Convert.ToInt32(ob.__primarykey)
 
             _changed = True
         End If
@@ -426,7 +426,7 @@ Public Class Jobcard_Detail_Labour
         End If
 
         If Me._employeeno.HasValue = False Then Me._Employee = Nothing : Return
-        If Me._Employee IsNot Nothing Then If reload = False Then If Me._Employee Is Nothing OrElse CObj(CType(Me._Employee, melredor.Employee.Employees).__primarykey) = _employeeno Then Return
+        If Me._Employee IsNot Nothing Then If reload = False Then If Me._Employee Is Nothing OrElse CObj(Me._Employee.__primarykey) = _employeeno Then Return
 
         If cached Then
             Me._Employee = ctx.LoadCached(Of melredor.Employee.Employees)(_employeeno)
@@ -444,9 +444,9 @@ Public Class Jobcard_Detail_Labour
         If ob Is Nothing Then
             Me._employeeno = Nothing
         Else
-            If Me._employeeno.HasValue AndAlso Me._employeeno = CObj(CType(ob, melredor.Employee.Employees).__primarykey) Then Return
+            If Me._employeeno.HasValue AndAlso Me._employeeno = CObj(ob.__primarykey) Then Return
 
-            Me._employeeno = Convert.ToInt32(CType(ob, melredor.Employee.Employees).__primarykey)
+            Me._employeeno = Convert.ToInt32(ob.__primarykey)
 
             _changed = True
         End If

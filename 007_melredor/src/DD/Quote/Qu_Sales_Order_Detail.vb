@@ -448,7 +448,7 @@ Inherits DDBase
 			If Not reload Then
 				' Skips the query only when the loaded order's primary key still equals
 				' salesorderno. Otherwise, or when reload is set, the order is fetched again.
-				If Not (_Salesorder IsNot Nothing AndAlso DirectCast(_Salesorder,melredor.Quote.Qu_Sales_Order).__primarykey <> _salesorderno) Then
+				If Not (_Salesorder IsNot Nothing AndAlso _Salesorder.__primarykey <> _salesorderno) Then
 					Exit Sub
 				End If
 			End If
@@ -479,12 +479,12 @@ Inherits DDBase
 		Else
 			' The same key counts as no change, even when ob is a different instance from the one
 			' loaded.
-			If _salesorderno.HasValue AndAlso _salesorderno=DirectCast(ob,melredor.Quote.Qu_Sales_Order).__primarykey Then
+			If _salesorderno.HasValue AndAlso _salesorderno=ob.__primarykey Then
 				haschanged = False
 			Else
 				' Convert.ToInt32 throws if ob's primary key cannot convert. A Nothing key
 				' converts to 0, and that 0 is stored as it is.
-				_salesorderno = Convert.ToInt32(DirectCast(ob,melredor.Quote.Qu_Sales_Order).__primarykey)
+				_salesorderno = Convert.ToInt32(ob.__primarykey)
 				haschanged = True
 			End If
 		End If

@@ -225,7 +225,7 @@ Namespace DD.Stock
 
 			If Me._stockno Is Nothing Then
 				Me._Stock = Nothing
-			ElseIf Me._Stock Is Nothing OrElse reload OrElse (Me._Stock IsNot Nothing AndAlso CType(Me._Stock, Stmaster).__primarykey <> Me._stockno) Then ' foreign load
+			ElseIf Me._Stock Is Nothing OrElse reload OrElse (Me._Stock IsNot Nothing AndAlso Me._Stock.__primarykey <> Me._stockno) Then ' foreign load
 				If cached Then
 					Me._Stock = loadctx.LoadCached(Of Global.melredor.Stock.Stmaster)(Me._stockno)
 				Else
@@ -371,7 +371,7 @@ Namespace DD.Stock
 
 			If Me._unitno Is Nothing Then
 				Me._Unit = Nothing
-			ElseIf Me._Unit Is Nothing OrElse reload OrElse (Me._Unit IsNot Nothing AndAlso CType(Me._Unit, Stock_Unit_Price).__primarykey <> Me._unitno) Then ' foreign load
+			ElseIf Me._Unit Is Nothing OrElse reload OrElse (Me._Unit IsNot Nothing AndAlso Me._Unit.__primarykey <> Me._unitno) Then ' foreign load
 				If cached Then
 					Me._Unit = loadctx.LoadCached(Of Global.melredor.Stock.Stock_Unit_Price)(Me._unitno)
 				Else
@@ -550,7 +550,7 @@ Namespace DD.Stock
 
 			If Me._lotno Is Nothing Then
 				Me._Lot = Nothing
-			ElseIf Me._Lot Is Nothing OrElse reload OrElse (Me._Lot IsNot Nothing AndAlso CType(Me._Lot, Stock_Lot).__primarykey <> Me._lotno) Then ' foreign load
+			ElseIf Me._Lot Is Nothing OrElse reload OrElse (Me._Lot IsNot Nothing AndAlso Me._Lot.__primarykey <> Me._lotno) Then ' foreign load
 				If cached Then
 					Me._Lot = loadctx.LoadCached(Of Global.melredor.Stock.Stock_Lot)(Me._lotno)
 				Else

@@ -225,7 +225,7 @@ Namespace DD.Stock
             ' Without reload, an object already loaded for the current key is kept. An object
             ' loaded under a different key is replaced.
             If _Branch IsNot Nothing AndAlso reload = False Then
-                If _Branch Is Nothing = False AndAlso CType(_Branch, C_Branches).__primarykey = _branchno Then Exit Sub
+                If _Branch Is Nothing = False AndAlso _Branch.__primarykey = _branchno Then Exit Sub
             End If
             ' The cached argument chooses LoadCached over Load. Neither path is used when the key
             ' is Nothing.
@@ -375,7 +375,7 @@ Namespace DD.Stock
             ' Without reload, the loaded warehouse is kept only while its key matches
             ' packing_warehouseno.
             If _Packing_Warehouse IsNot Nothing AndAlso reload = False Then
-                If _Packing_Warehouse Is Nothing = False AndAlso DirectCast(_Packing_Warehouse, Stock_Warehouse).__primarykey = _packing_warehouseno Then Exit Sub
+                If _Packing_Warehouse Is Nothing = False AndAlso _Packing_Warehouse.__primarykey = _packing_warehouseno Then Exit Sub
             End If
             If cached = True Then
                 _Packing_Warehouse = _DD.LoadCached(Of Global.melredor.Stock.Stock_Warehouse)(_packing_warehouseno)

@@ -272,7 +272,7 @@ Public Class Crdetail
                 If _Audit IsNot Nothing Then
                     ' The cached object is kept only if its own key equals the current _auditno.
                     ' An object cached for another number is fetched again.
-                    If DirectCast(_Audit, Common.C_Audit_Trail).__primarykey = _auditno Then
+                    If _Audit.__primarykey = _auditno Then
                         Exit Sub
                     End If
                 End If
@@ -437,7 +437,7 @@ Public Class Crdetail
             If Not reload Then
                 If _Branch IsNot Nothing Then
                     ' The cached branch is kept only while its key matches _branchno.
-                    If DirectCast(_Branch, Common.C_Branches).__primarykey = _branchno Then
+                    If _Branch.__primarykey = _branchno Then
                         Exit Sub
                     End If
                 End If
@@ -565,7 +565,7 @@ Public Class Crdetail
             If Not reload Then
                 If _Clerk IsNot Nothing Then
                     ' The cached clerk is kept only while its key matches _clerkno.
-                    If DirectCast(_Clerk, Employee.Employees).__primarykey = _clerkno Then
+                    If _Clerk.__primarykey = _clerkno Then
                         Exit Sub
                     End If
                 End If
@@ -725,7 +725,7 @@ Public Class Crdetail
             If Not reload Then
                 If _Creditor IsNot Nothing Then
                     ' The cached creditor is kept only while its key matches _creditorno.
-                    If DirectCast(_Creditor, Crmaster).__primarykey = _creditorno Then
+                    If _Creditor.__primarykey = _creditorno Then
                         Exit Sub
                     End If
                 End If
@@ -851,7 +851,7 @@ Public Class Crdetail
             If Not reload Then
                 If _Crrekon IsNot Nothing Then
                     ' The cached object is kept only while its key matches _crrekonno.
-                    If DirectCast(_Crrekon, Crrecondescriptions).__primarykey = _crrekonno Then
+                    If _Crrekon.__primarykey = _crrekonno Then
                         Exit Sub
                     End If
                 End If
@@ -1089,7 +1089,7 @@ Public Class Crdetail
             If Not reload Then
                 If _Emp IsNot Nothing Then
                     ' The cached employee is kept only while its key matches _empno.
-                    If DirectCast(_Emp, Employee.Employees).__primarykey = _empno Then
+                    If _Emp.__primarykey = _empno Then
                         Exit Sub
                     End If
                 End If
@@ -1419,7 +1419,7 @@ Public Class Crdetail
             If Not reload Then
                 If _Useredit IsNot Nothing Then
                     ' The cached employee is kept only while its key matches _usereditno.
-                    If DirectCast(_Useredit, Employee.Employees).__primarykey = _usereditno Then
+                    If _Useredit.__primarykey = _usereditno Then
                         Exit Sub
                     End If
                 End If
@@ -1576,7 +1576,7 @@ Public Class Crdetail
             If Not reload Then
                 If _Cr_Recon_Detail IsNot Nothing Then
                     ' The cached object is kept only while its key matches _cr_recon_detailno.
-                    If DirectCast(_Cr_Recon_Detail, Cr_Recon_Detail).__primarykey = _cr_recon_detailno Then
+                    If _Cr_Recon_Detail.__primarykey = _cr_recon_detailno Then
                         Exit Sub
                     End If
                 End If
@@ -1702,7 +1702,7 @@ Public Class Crdetail
             If Not reload Then
                 If _Cr_Recon IsNot Nothing Then
                     ' The cached object is kept only while its key matches _cr_reconno.
-                    If DirectCast(_Cr_Recon, Cr_Recon).__primarykey = _cr_reconno Then
+                    If _Cr_Recon.__primarykey = _cr_reconno Then
                         Exit Sub
                     End If
                 End If
@@ -1945,7 +1945,7 @@ Public Class Crdetail
             If Not reload Then
                 If _Payment_Journal IsNot Nothing Then
                     ' The cached journal is kept only while its key matches _payment_journalno.
-                    If DirectCast(_Payment_Journal, Cr_Journal).__primarykey = _payment_journalno Then
+                    If _Payment_Journal.__primarykey = _payment_journalno Then
                         Exit Sub
                     End If
                 End If
