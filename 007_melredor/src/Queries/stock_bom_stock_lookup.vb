@@ -654,27 +654,27 @@ Namespace Queries
             ' Capacity 21 matches the number of entries written below. Keep it in step when a
             ' column is added.
             Dim output As Dictionary(Of String, Object) = New Dictionary(Of String, Object)(21)
-            output("stockno") = CType(Me._stockno, System.Nullable(Of Integer))
-            output("bom") = CType(Me._bom, Boolean)
-            output("stcode") = CType(Me._stcode, String)
-            output("description1") = CType(Me._description1, String)
-            output("component_count") = CType(Me._component_count, Integer)
-            output("has_components") = CType(Me._has_components, Boolean)
-            output("bomno") = CType(Me._bomno, System.Nullable(Of Integer))
-            output("has_error") = CType(Me._has_error, Boolean)
-            output("error_msg") = CType(Me._error_msg, String)
-            output("shortfall") = CType(Me._shortfall, Decimal)
-            output("qcm") = CType(Me._qcm, Decimal)
-            output("recipeitem") = CType(Me._recipeitem, Boolean)
-            output("instock") = CType(Me._instock, Decimal)
-            output("stock_available") = CType(Me._stock_available, Decimal)
-            output("averagesales") = CType(Me._averagesales, Decimal)
-            output("is_web") = CType(Me._is_web, Boolean)
-            output("confirmed_demand") = CType(Me._confirmed_demand, Decimal)
-            output("qty_inprocess") = CType(Me._qty_inprocess, Decimal)
-            output("isactive") = CType(Me._isactive, Boolean)
-            output("manufact_needed_conf_demand") = CType(Me._manufact_needed_conf_demand, Decimal)
-            output("supplistprice") = CType(Me._supplistprice, Decimal)
+            output("stockno") = Me._stockno
+            output("bom") = Me._bom
+            output("stcode") = Me._stcode
+            output("description1") = Me._description1
+            output("component_count") = Me._component_count
+            output("has_components") = Me._has_components
+            output("bomno") = Me._bomno
+            output("has_error") = Me._has_error
+            output("error_msg") = Me._error_msg
+            output("shortfall") = Me._shortfall
+            output("qcm") = Me._qcm
+            output("recipeitem") = Me._recipeitem
+            output("instock") = Me._instock
+            output("stock_available") = Me._stock_available
+            output("averagesales") = Me._averagesales
+            output("is_web") = Me._is_web
+            output("confirmed_demand") = Me._confirmed_demand
+            output("qty_inprocess") = Me._qty_inprocess
+            output("isactive") = Me._isactive
+            output("manufact_needed_conf_demand") = Me._manufact_needed_conf_demand
+            output("supplistprice") = Me._supplistprice
             Return output
         End Function
 
@@ -700,35 +700,35 @@ Namespace Queries
                 If reader.IsDBNull(idx) Then
                     Me._bom = False
                 Else
-                    Me._bom = CType(reader.GetBoolean(idx), Boolean)
+                    Me._bom = reader.GetBoolean(idx)
                 End If
             End If
             If colidx.TryGetValue("stcode", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._stcode = Nothing
                 Else
-                    Me._stcode = CType(reader.GetString(idx), String)
+                    Me._stcode = reader.GetString(idx)
                 End If
             End If
             If colidx.TryGetValue("description1", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._description1 = Nothing
                 Else
-                    Me._description1 = CType(reader.GetString(idx), String)
+                    Me._description1 = reader.GetString(idx)
                 End If
             End If
             If colidx.TryGetValue("component_count", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._component_count = 0
                 Else
-                    Me._component_count = CType(reader.GetInt32(idx), Integer)
+                    Me._component_count = reader.GetInt32(idx)
                 End If
             End If
             If colidx.TryGetValue("has_components", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._has_components = False
                 Else
-                    Me._has_components = CType(reader.GetBoolean(idx), Boolean)
+                    Me._has_components = reader.GetBoolean(idx)
                 End If
             End If
             If colidx.TryGetValue("bomno", idx) Then
@@ -742,98 +742,98 @@ Namespace Queries
                 If reader.IsDBNull(idx) Then
                     Me._has_error = False
                 Else
-                    Me._has_error = CType(reader.GetBoolean(idx), Boolean)
+                    Me._has_error = reader.GetBoolean(idx)
                 End If
             End If
             If colidx.TryGetValue("error_msg", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._error_msg = Nothing
                 Else
-                    Me._error_msg = CType(reader.GetString(idx), String)
+                    Me._error_msg = reader.GetString(idx)
                 End If
             End If
             If colidx.TryGetValue("shortfall", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._shortfall = New Decimal()
                 Else
-                    Me._shortfall = CType(reader.GetDecimal(idx), Decimal)
+                    Me._shortfall = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("qcm", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._qcm = New Decimal()
                 Else
-                    Me._qcm = CType(reader.GetDecimal(idx), Decimal)
+                    Me._qcm = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("recipeitem", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._recipeitem = False
                 Else
-                    Me._recipeitem = CType(reader.GetBoolean(idx), Boolean)
+                    Me._recipeitem = reader.GetBoolean(idx)
                 End If
             End If
             If colidx.TryGetValue("instock", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._instock = New Decimal()
                 Else
-                    Me._instock = CType(reader.GetDecimal(idx), Decimal)
+                    Me._instock = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("stock_available", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._stock_available = New Decimal()
                 Else
-                    Me._stock_available = CType(reader.GetDecimal(idx), Decimal)
+                    Me._stock_available = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("averagesales", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._averagesales = New Decimal()
                 Else
-                    Me._averagesales = CType(reader.GetDecimal(idx), Decimal)
+                    Me._averagesales = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("is_web", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._is_web = False
                 Else
-                    Me._is_web = CType(reader.GetBoolean(idx), Boolean)
+                    Me._is_web = reader.GetBoolean(idx)
                 End If
             End If
             If colidx.TryGetValue("confirmed_demand", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._confirmed_demand = New Decimal()
                 Else
-                    Me._confirmed_demand = CType(reader.GetDecimal(idx), Decimal)
+                    Me._confirmed_demand = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("qty_inprocess", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._qty_inprocess = New Decimal()
                 Else
-                    Me._qty_inprocess = CType(reader.GetDecimal(idx), Decimal)
+                    Me._qty_inprocess = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("isactive", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._isactive = False
                 Else
-                    Me._isactive = CType(reader.GetBoolean(idx), Boolean)
+                    Me._isactive = reader.GetBoolean(idx)
                 End If
             End If
             If colidx.TryGetValue("manufact_needed_conf_demand", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._manufact_needed_conf_demand = New Decimal()
                 Else
-                    Me._manufact_needed_conf_demand = CType(reader.GetDecimal(idx), Decimal)
+                    Me._manufact_needed_conf_demand = reader.GetDecimal(idx)
                 End If
             End If
             If colidx.TryGetValue("supplistprice", idx) Then
                 If reader.IsDBNull(idx) Then
                     Me._supplistprice = New Decimal()
                 Else
-                    Me._supplistprice = CType(reader.GetDecimal(idx), Decimal)
+                    Me._supplistprice = reader.GetDecimal(idx)
                 End If
             End If
         End Sub

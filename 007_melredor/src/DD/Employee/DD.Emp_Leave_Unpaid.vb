@@ -51,8 +51,7 @@ Partial Public Class Emp_Leave_Unpaid
 	End Property
 	Public ReadOnly Property unpaidleaveno_NiceID As String
 	Get
-		Dim val As String = unpaidleaveno.ToString
-		Return val
+		Return unpaidleaveno.ToString
 	End Get
 	End Property
 	<DataMember>
@@ -129,8 +128,7 @@ Partial Public Class Emp_Leave_Unpaid
 	Public ReadOnly Property employeeno_NiceID As String
 	Get
 		If Not employeeno.HasValue Then Return Nothing
-		Dim val As String = employeeno.ToString
-		Return val
+		Return employeeno.ToString
 	End Get
 	End Property
 	Public Function isloadedEmployee() As Boolean
@@ -191,10 +189,10 @@ Partial Public Class Emp_Leave_Unpaid
 		Else
 			' A different object with the same key counts as no change. Setting through here skips
 			' PropertyModify and the existence check.
-			If _employeeno IsNot Nothing AndAlso _employeeno = DirectCast(ob, melredor.Employee.Employees).__primarykey Then
+			If _employeeno IsNot Nothing AndAlso _employeeno = ob.__primarykey Then
 				changed = False
 			Else
-				_employeeno = Convert.ToInt32(DirectCast(ob, melredor.Employee.Employees).__primarykey)
+				_employeeno = Convert.ToInt32(ob.__primarykey)
 				changed = True
 			End If
 		End If
@@ -361,8 +359,7 @@ Partial Public Class Emp_Leave_Unpaid
 	Public ReadOnly Property edit_userno_NiceID As String
 	Get
 		If Not edit_userno.HasValue Then Return Nothing
-		Dim val As String = edit_userno.ToString
-		Return val
+		Return edit_userno.ToString
 	End Get
 	End Property
 	Public Function isloadedEdit_User() As Boolean
@@ -414,10 +411,10 @@ Partial Public Class Emp_Leave_Unpaid
 		If ob Is Nothing Then
 			_edit_userno = Nothing
 		Else
-			If _edit_userno IsNot Nothing AndAlso _edit_userno = DirectCast(ob, melredor.Employee.Employees).__primarykey Then
+			If _edit_userno IsNot Nothing AndAlso _edit_userno = ob.__primarykey Then
 				changed = False
 			Else
-				_edit_userno = Convert.ToInt32(DirectCast(ob, melredor.Employee.Employees).__primarykey)
+				_edit_userno = Convert.ToInt32(ob.__primarykey)
 				changed = True
 			End If
 		End If
@@ -559,7 +556,7 @@ Partial Public Class Emp_Leave_Unpaid
 			Else
 				' GetInt32 and the other typed getters need the column's type to match. They do
 				' not convert.
-				_unpaidleaveno = CType(reader.GetInt32(i), Integer)
+				_unpaidleaveno = reader.GetInt32(i)
 			End If
 		End If
 		If colidx.TryGetValue("employeeno", i) Then
@@ -587,14 +584,14 @@ Partial Public Class Emp_Leave_Unpaid
 			If reader.IsDBNull(i) Then
 				_leavetaken = Nothing
 			Else
-				_leavetaken = CType(reader.GetDecimal(i), Decimal)
+				_leavetaken = reader.GetDecimal(i)
 			End If
 		End If
 		If colidx.TryGetValue("nota", i) Then
 			If reader.IsDBNull(i) Then
 				_nota = Nothing
 			Else
-				_nota = CType(reader.GetString(i), String)
+				_nota = reader.GetString(i)
 			End If
 		End If
 		If colidx.TryGetValue("edit_date", i) Then
