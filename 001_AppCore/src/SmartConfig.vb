@@ -134,11 +134,11 @@ Public Class SmartConfig
 
         ' This one printer name becomes the default for every local printer setting below. It is
         ' fixed when the object is created.
-        Dim deafultp = GetDefaultPrinterName()
+        Dim defaultPrinter = GetDefaultPrinterName()
 
         addServer("app.hide_branding", "hide belbetra name, etc", False)
-        addLocal("app.printer.card", "card printer", deafultp)
-        addLocal("app.printer.label", "label printer", deafultp)
+        addLocal("app.printer.card", "card printer", defaultPrinter)
+        addLocal("app.printer.label", "label printer", defaultPrinter)
         addServer("app.currency.default", "default currency", 1)
         addServer("app.currency.exchangebase", "default currency", 1)
         addServer("app.currency.usemultiple", "Use Multiple Currencies", False)
@@ -327,7 +327,7 @@ Public Class SmartConfig
         addLocal("customer.receipt.report", "a4 or slip or custom", "a4")
         addLocal("customer.receipt.report.autoprint", "AutoPrint", True)
         addItem("customer.receipt.custom", ConfigSettingTypes.int, "Custom Customer Label", Nothing, False) '<ReportID>
-        addLocal("customer.receipt.printer", "Receipt Printer", deafultp)
+        addLocal("customer.receipt.printer", "Receipt Printer", defaultPrinter)
 
         addItem("customer.salesorderrefund.report", ConfigSettingTypes.int, "", Nothing, False) '<ReportID>
 
@@ -408,8 +408,8 @@ Public Class SmartConfig
         addServer("invoice.markup.use_last_purchase_cost", "", False)
         addLocal("invoice.cashout.autoprint", "", False)
         ''printer
-        addLocal("invoice.printer.slip", "Slip Printer", deafultp)
-        addLocal("invoice.printer.a4", "A4 Printer", deafultp)
+        addLocal("invoice.printer.slip", "Slip Printer", defaultPrinter)
+        addLocal("invoice.printer.a4", "A4 Printer", defaultPrinter)
         ''report
         addLocal("invoice.report", "Invoice Report:slip,a4,slip40col", "a4") 'a4 or slip40col
         addLocal("invoice.report.account", "Invoice Report:slip,a4,slip40col", "a4") 'a4 or slip40col
@@ -417,15 +417,15 @@ Public Class SmartConfig
         addLocal("invoice.report.onaccount.copies", "Copies to print", 1)
         addLocal("invoice.report.cash.copies", "Copies to print", 1)
         addItem("invoice.report.cash.custom", ConfigSettingTypes.int, "", Nothing, True)
-        addLocal("invoice.printer.custom.cash", "Custom Cash Printer", deafultp)
+        addLocal("invoice.printer.custom.cash", "Custom Cash Printer", defaultPrinter)
 
         addItem("invoice.report.account.custom", ConfigSettingTypes.int, "", Nothing, True)
-        addLocal("invoice.printer.custom.account", "Custom Account Printer", deafultp)
+        addLocal("invoice.printer.custom.account", "Custom Account Printer", defaultPrinter)
 
         addItem("invoice.report.email.custom", ConfigSettingTypes.int, "", Nothing, True)
         addItem("invoice.report.label.custom", ConfigSettingTypes.int, "", Nothing, True)
         addLocal("invoice.report.label.autoprint", "Automatically print label", False)
-        addLocal("invoice.report.label.printer", "Invoice Label Printer", deafultp)
+        addLocal("invoice.report.label.printer", "Invoice Label Printer", defaultPrinter)
 
         addLocal("invoice.report.showpaidinfull", "Show Paid In Full", True)
         addItem("invoice.report.printer2.report", ConfigSettingTypes.int, "", Nothing, True)
@@ -479,7 +479,7 @@ Public Class SmartConfig
 
         addLocal("invoice.deliverynote.report", "", 0)
         addLocal("invoice.deliverynote.autoprint", "Automatically print", False)
-        addLocal("invoice.deliverynote.printer", "Printer", deafultp)
+        addLocal("invoice.deliverynote.printer", "Printer", defaultPrinter)
         addServer("invoice.change.max.check", "", False)
         addServer("invoice.change.max.value", "", 0)
 
@@ -633,7 +633,7 @@ Public Class SmartConfig
         addLocal("stock.import.csv.settings", "", "") '{}
 
         addItem("stock.report.serial.custom", ConfigSettingTypes.int, "Custom Serial Number Label", Nothing, False)
-        addLocal("stock.report.serial.custom.printer", "Serial Number Label Printer", deafultp)
+        addLocal("stock.report.serial.custom.printer", "Serial Number Label Printer", defaultPrinter)
 
         addItem("stock.puchaseorder.report.custom", ConfigSettingTypes.int, "Custom Purchase Order", Nothing, False)
         addServer("stock.puchaseorder.label.custom_bool1", "", "Custom Bool 1")
@@ -839,12 +839,12 @@ Public Class SmartConfig
         addItem("jobcard.report.workcard", ConfigSettingTypes.int, "Jobcard Workcard Report", Nothing, False)
         addItem("jobcard.report.proforma", ConfigSettingTypes.int, "Jobcard Workcard Report", Nothing, False)
 
-        addLocal("jobcard.printer.invoice", "Printer", deafultp)
-        addLocal("jobcard.printer.label", "Printer", deafultp)
-        addLocal("jobcard.printer.report", "Printer", deafultp)
-        addLocal("jobcard.printer.workcard", "Printer", deafultp)
-        addLocal("jobcard.printer.proforma", "Printer", deafultp)
-        addLocal("jobcard.printer.pickinglist", "Printer", deafultp)
+        addLocal("jobcard.printer.invoice", "Printer", defaultPrinter)
+        addLocal("jobcard.printer.label", "Printer", defaultPrinter)
+        addLocal("jobcard.printer.report", "Printer", defaultPrinter)
+        addLocal("jobcard.printer.workcard", "Printer", defaultPrinter)
+        addLocal("jobcard.printer.proforma", "Printer", defaultPrinter)
+        addLocal("jobcard.printer.pickinglist", "Printer", defaultPrinter)
 
         addItem("jobcard.report.pickinglist", ConfigSettingTypes.int, "Jobcard Picking List Report", Nothing, False)
 
@@ -1003,8 +1003,8 @@ Public Class SmartConfig
         addItem("salesorder.report.custom.pickingslip", ConfigSettingTypes.int, "Custom Sales Order Report", Nothing, False)
         addLocal("salesorder.report.pickingslip.filter_lefttopack", "", False)
         addLocal("salesorder.report.pickingslip.copycount", "", 1)
-        addLocal("salesorder.report.printer", "Report Printer", deafultp) 'FromQcode
-        addLocal("salesorder.pickingslip.printer", "Report Printer", deafultp) 'FromQcode
+        addLocal("salesorder.report.printer", "Report Printer", defaultPrinter) 'FromQcode
+        addLocal("salesorder.pickingslip.printer", "Report Printer", defaultPrinter) 'FromQcode
 
         addServer("salesorder.stock.allocation.mode", "", "oldest")
         addServer("salesorder.stock.allocation.onlydepositpaid", "", False)
@@ -1380,7 +1380,7 @@ Public Class SmartConfig
         addServer("point-s.purchasereport.excluded_suppliers", "", "")
         '------employee
         addItem("employee.payslip.custom", ConfigSettingTypes.int, "", 0, False)
-        addLocal("employee.payslip.printer", "Printer", deafultp)
+        addLocal("employee.payslip.printer", "Printer", defaultPrinter)
         addServer("employee.label.custom_bool1", "", "Custom Tick 1")
         addServer("employee.label.custom_bool2", "", "Custom Tick 2")
         addServer("employee.label.custom_bool3", "", "Custom Tick 3")

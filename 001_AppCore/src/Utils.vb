@@ -53,9 +53,9 @@ Public Module Utils
 
     Public Function GZipDecompress(s As Byte()) As Byte()
         Using ms As IO.MemoryStream = New IO.MemoryStream(s)
-            Using Myz64 As IO.Compression.GZipStream = New IO.Compression.GZipStream(ms, IO.Compression.CompressionMode.Decompress)
+            Using zip As IO.Compression.GZipStream = New IO.Compression.GZipStream(ms, IO.Compression.CompressionMode.Decompress)
                 Using outMemoryStream As IO.MemoryStream = New IO.MemoryStream()
-                    Myz64.CopyTo(outMemoryStream)
+                    zip.CopyTo(outMemoryStream)
                     Return outMemoryStream.ToArray()
                 End Using
             End Using
@@ -1361,8 +1361,8 @@ Public Module Utils
     End Function
 
     Public Function DateFirstDayOfWeek(dt As Date, Optional WeekStartDay As DayOfWeek = DayOfWeek.Monday) As Date
-        Dim remulticla = System.Threading.Thread.CurrentThread.CurrentCulture
-        Dim WkStartDay = remulticla.DateTimeFormat.FirstDayOfWeek
+        Dim culture = System.Threading.Thread.CurrentThread.CurrentCulture
+        Dim WkStartDay = culture.DateTimeFormat.FirstDayOfWeek
         'found on the web too, looks convoluted
         Dim diff As Integer = dt.DayOfWeek - WkStartDay
         ' The start day comes from the current culture. Worked: with Monday (1) as the start and

@@ -131,7 +131,7 @@ Public Class BackupScheduledTask
         End If
 
         Dim backupcompressed = p.CompressBackup(originalFn, brq.Database)
-        Dim withimagesWasUsed As Boolean = False
+        Dim noImageBackupNeeded As Boolean = False
         ' Locations without images are skipped here and trigger the second pass below.
         For Each loc As ServerBackupLocation In _bc.Settings.Backup.Locations
             If loc.WithImages Then
@@ -148,7 +148,7 @@ Public Class BackupScheduledTask
                     _bc.AddTask(New BackendService.FailureTask(String.Format("Could not copy backup {0}", ex.Message)), True)
                 End Try
             Else
-                withimagesWasUsed = True
+                noImageBackupNeeded = True
             End If
         Next
         p.DeleteUneededBackupVersion(originalFn)
@@ -156,10 +156,10 @@ Public Class BackupScheduledTask
         ' An oversize database needs the no-image backup for the cloud even when every location
         ' takes images.
         If _bc.Settings.ServerInfo.ValvaNixBackup And dbOversize Then
-            withimagesWasUsed = True
+            noImageBackupNeeded = True
         End If
         'now run backup for all locations without images
-        If withimagesWasUsed Then
+        If noImageBackupNeeded Then
             ReportStatus("No Image Backups", 50)
             brq = New BackendServiceClient.BackupOneRequest
             brq.Database = db

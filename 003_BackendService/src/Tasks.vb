@@ -560,11 +560,11 @@ Public Class MasterScheduleTask
 
     Public Overrides Sub Run()
         Dim tasks = GetTasks()
-        Dim nowNowhh = Date.Now
+        Dim current = Date.Now
 
         ' Seconds are dropped, so 14:37:52 becomes 14:37:00. A task due at 14:37:30 is only picked
         ' up by the 14:38 pass. CheckDatabaseSchedule truncates the same way.
-        Dim nowhh As New Date(nowNowhh.Year, nowNowhh.Month, nowNowhh.Day, nowNowhh.Hour, nowNowhh.Minute, 0)
+        Dim nowhh As New Date(current.Year, current.Month, current.Day, current.Hour, current.Minute, 0)
         For Each tsk In tasks
             If CancelRequested Then
                 Exit For
