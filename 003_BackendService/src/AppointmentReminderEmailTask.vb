@@ -9,8 +9,8 @@ Imports melredor.Common
 Public Class AppointmentReminderEmailTask
     Inherits ScheduledDatabaseTask
 
-    Public Sub New(_db As ServerDatabase)
-        MyBase.New(_db)
+    Public Sub New(db As ServerDatabase)
+        MyBase.New(db)
     End Sub
 
     Private Function GetDueReminders(ddx As MelreDorContext) As MelreDorBindingList(Of C_Sched_Reminder)

@@ -2,8 +2,8 @@ Imports BackendServiceClient
 
 Public Class DatabaseExclusiveUseTask
     Inherits DatabaseTaskBase
-    Public Sub New(_db As ServerDatabase)
-        MyBase.New(_db)
+    Public Sub New(db As ServerDatabase)
+        MyBase.New(db)
     End Sub
 
     Public Overrides Sub Run()

@@ -117,8 +117,8 @@ Public Class DatabaseSweepTask
         Return "Database Sweep And Index Selectivity Update"
     End Function
 
-    Public Sub New(_db As ServerDatabase)
-        MyBase.New(_db)
+    Public Sub New(db As ServerDatabase)
+        MyBase.New(db)
     End Sub
 
     Public Overrides Function EnabledDB(ddx As MelreDorContext) As Boolean
