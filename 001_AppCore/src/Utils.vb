@@ -1353,7 +1353,7 @@ Public Module Utils
 
     Public Function DateDiffInMonths(dFrom As Date, dTo As Date) As Integer
         Dim dYears = New Decimal(dTo.Year - dFrom.Year)
-        Dim dMonths = New Decimal(CInt(dTo.Month - dFrom.Month))
+        Dim dMonths = New Decimal(dTo.Month - dFrom.Month)
         ' Counts calendar months and ignores the day. 31 January to 1 February gives 1; 1 January
         ' to 31 January gives 0. An earlier dTo gives a negative count.
         Dim ResultMonths As Decimal = dYears * 12 + dMonths
