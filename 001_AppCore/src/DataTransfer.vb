@@ -19,8 +19,7 @@ Public Class DataTransfer
         End If
         Dim format As Formatting = Formatting.Indented
         If Not Pretty Then format = Formatting.None
-        Dim res As String = JsonConvert.SerializeObject(d, format, s)
-        Return res
+        Return JsonConvert.SerializeObject(d, format, s)
     End Function
 
     ''' <summary>
@@ -28,14 +27,11 @@ Public Class DataTransfer
     ''' defaults changes every hash.
     ''' </summary>
     Shared Function SerializeJsonSHA1(Of T)(d As T) As String
-        Dim s As String = SerializeJson(Of T)(d)
-        Return Utils.SHA1string(s)
+        Return Utils.SHA1string(SerializeJson(Of T)(d))
     End Function
 
     Shared Function DeSerializeJson(Of T)(s As String) As T
-        Dim js As String = s
-        Dim res As T = JsonConvert.DeserializeObject(Of T)(js, New IsoDateTimeConverter)
-        Return res
+        Return JsonConvert.DeserializeObject(Of T)(s, New IsoDateTimeConverter)
     End Function
 
     ''' <summary>
@@ -53,8 +49,7 @@ Public Class DataTransfer
     ''' </summary>
     Public Shared Function JsonStorableObject(Of T)(d As T) As String
         Dim pre As String = "json|"
-        Dim res As String = pre & SerializeJson(Of T)(d)
-        Return res
+        Return pre & SerializeJson(Of T)(d)
     End Function
 
     ''' <summary>

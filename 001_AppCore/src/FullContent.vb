@@ -85,8 +85,7 @@ Public Class UtilClasses2
 
     Shared Function TruncateDateTimeToMinute(ByVal s As DateTime) As DateTime
         ' Seconds and milliseconds are dropped, and the result's Kind is always Unspecified.
-        Dim o As New DateTime(s.Year, s.Month, s.Day, s.Hour, s.Minute, 0)
-        Return o
+        Return New DateTime(s.Year, s.Month, s.Day, s.Hour, s.Minute, 0)
     End Function
 
 
@@ -94,8 +93,7 @@ Public Class UtilClasses2
         ' CObj makes the call bind to the Object overload, which returns the list unchanged. Dates
         ' inside the dictionaries are then written by Json.NET's own date settings, not in the
         ' dd-MM-yyyy style.
-        Dim v = NNJ.JsonConvert.SerializeObject(SerializeTransform(CObj(m)), NNJ.Formatting.Indented)
-        Return v
+        Return NNJ.JsonConvert.SerializeObject(SerializeTransform(CObj(m)), NNJ.Formatting.Indented)
     End Function
 
 
@@ -148,8 +146,7 @@ Public Class UtilClasses2
         Dim x = Regex.Match(content, Form_pattern)
 
         If x.Success Then
-            Dim b = x.Groups("num").Value
-            Return b
+            Return x.Groups("num").Value
         End If
         Return Nothing
     End Function

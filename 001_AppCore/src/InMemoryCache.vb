@@ -27,9 +27,7 @@ Public Class InMemoryCache
 
     Public Function getC(key As String) As Object
         key = String.Format("{0}:{1}", _name, key)
-        Dim ans As Object = Nothing
-        ans = _memory.getC(key)
-        Return ans
+        Return _memory.getC(key)
     End Function
 
     Public Sub Clear()

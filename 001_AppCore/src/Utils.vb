@@ -1120,8 +1120,7 @@ Public Module Utils
         Try
             ' The stream is not disposed on success, because an Image from FromStream needs its
             ' stream open for its whole lifetime. It is closed only when decoding fails.
-            Dim tods = Image.FromStream(ms)
-            Return tods
+            Return Image.FromStream(ms)
         Catch ex As Exception
             ms.Close()
             ms.Dispose()

@@ -84,9 +84,7 @@ Public Class BackendCore
 		End If
 		' Set before queueing so the task can reach this core when the bus runs it.
 		t._bc = Me
-		Dim evc As EventBus
-		evc = EventBusses(t._db.ID)
-		evc.AddTask(t)
+		EventBusses(t._db.ID).AddTask(t)
 	End Sub
 
 	Public Sub AddTask(t As DatabaseTaskBase, HighPriority As Boolean)

@@ -251,9 +251,7 @@ Public Class BackupScheduledTask
         If pdt > next1 Then next1 = next1.AddDays(1)
         If pdt > next2 Then next2 = next2.AddDays(1)
 
-        Dim xnext = Utils.DateMin(next1, next2)
-
-        Return xnext
+        Return Utils.DateMin(next1, next2)
     End Function
 
     Public Overrides Function LastRun() As Date

@@ -221,10 +221,8 @@ Public Class BackendClient
         Return srvt.TaskID
     End Function
     Function DatabaseSchedule(databaseID As String) As List(Of ScheduledTaskInfo)
-        Dim l As List(Of BackendServiceClient.ScheduledTaskInfo)
         ' databaseID goes into the path unescaped, so it must be URL-safe.
-        l = _service_client.Get(Of List(Of BackendServiceClient.ScheduledTaskInfo))(String.Format("/database/{0}/schedule", databaseID))
-        Return l
+        Return _service_client.Get(Of List(Of BackendServiceClient.ScheduledTaskInfo))(String.Format("/database/{0}/schedule", databaseID))
 
     End Function
     Function DatabaseActiveQueries(databaseID As String) As List(Of api_DatabaseActiveQueries_Response)
@@ -239,9 +237,7 @@ Public Class BackendClient
         Return srvt.TaskID
     End Function
     Public Function getBackupSettings() As ServerBackupSettings
-        Dim ob As ServerBackupSettings
-        ob = _service_client.Get(Of ServerBackupSettings)("/backup")
-        Return ob
+        Return _service_client.Get(Of ServerBackupSettings)("/backup")
 
     End Function
 

@@ -10,9 +10,7 @@ Public Class Queue
     ''' </summary>
     ReadOnly Property IDent As String
         Get
-            Dim s As String
-            s = String.Format("{0}-{1}-{2}-{3}", queue_name, qkey, qvalue, database.ID)
-            Return s
+            Return String.Format("{0}-{1}-{2}-{3}", queue_name, qkey, qvalue, database.ID)
         End Get
     End Property
 End Class
