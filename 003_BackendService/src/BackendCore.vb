@@ -124,9 +124,7 @@ Public Class BackendCore
 	Private Sub TimerThread()
 		Dim Running As Boolean = True
 		While Running
-			Dim tok As CancellationToken
-			tok  = cts.Token
-			tok.WaitHandle.WaitOne(1000)
+			cts.Token.WaitHandle.WaitOne(1000)
 			Running = False
 			If Not evbServer.IsIdle Then
 				Running = True
@@ -153,9 +151,7 @@ Public Class BackendCore
 					NextRunTimer = NowDate.AddHours(1)
 					AddTask(New MasterScheduleTask, False)
 				End If
-				Dim token As CancellationToken
-				token = cts.Token
-				token.WaitHandle.WaitOne(_timeout )
+				cts.Token.WaitHandle.WaitOne(_timeout )
 			Loop
 		Catch ex As Exception
 			' Any exception ends the loop, and a fresh task takes over. That task again waits for

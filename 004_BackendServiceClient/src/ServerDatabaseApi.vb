@@ -53,10 +53,7 @@ Public Class DatabaseSafeCopyRequest
         Dim s As String = "{0} at {1}.FDB"
         Dim fn As String
         fn = String.Format(s, Database.DatabaseName, Requested.ToString("ddMMMyy_HH-mm"))
-        Dim scf As String
-        scf = IO.Path.Combine(fi.DirectoryName, fn)
-
-        Return scf
+        Return IO.Path.Combine(fi.DirectoryName, fn)
 
     End Function
 End Class
@@ -73,9 +70,7 @@ Public Class ServerDatabasesClient
     End Sub
 
     Public Function Retrieve(id As String) As ServerDatabase
-        Dim addr As String
-        addr = "/database/" & id
-        Return (_service_client.Get(Of ServerDatabase)(addr))
+        Return (_service_client.Get(Of ServerDatabase)("/database/" & id))
     End Function
 
     Public Function Attach(sdb As ServerDatabase) As ServerDatabase
