@@ -336,6 +336,24 @@ namespace ReplicationCore
         }
         /*schemaalign<*/
         /// <summary>
+        /// A V2 parent key was remapped: the merged row takes the V3 key in the given column and is
+        /// stored as a new U history row, so the requeued key is applied with the remapped parent.
+        /// </summary>
+        private void RecordV2Remap(MelreDorContext I, ddTable tdef, ddTable ftbl, Dictionary<string, object> newrow, string fkcol, V2RemapException rex)
+        {
+            LogStatus(string.Format("V2 Remap: {0}#{1} to #{2}", ftbl.tblname, rex.V2PrimaryKey, rex.V3PrimaryKey));
+            newrow[fkcol] = rex.V3PrimaryKey;
+            // recreate history row as being the new version
+            newrow["c_base"] = newrow["pkm"];
+            newrow["pkm"] = null;
+            newrow["server_idno"] = null;
+            newrow["server_pk"] = null;
+            newrow["c_version"] = null;
+            newrow["c_action"] = "U";
+            newrow["c_modified"] = DateTime.Now;
+            I.runSQL("INSERT INTO " + tdef.HistoryChangeTable.tblname + " (" + string.Join(",", newrow.Keys) + ") VALUES (@" + string.Join(",@", newrow.Keys) + ")", newrow);
+        }
+        /// <summary>
         /// Apply Queued Changes to Primary Records
         /// </summary>
         /// <param name="FullReplay">Read the full history of every key and clear c_hash on updated records</param>
@@ -916,18 +934,7 @@ order by c_modified desc," + tdef.HistoryChangeTable._global_primarykeycolumn._c
                                                         }
                                                         catch (V2RemapException rex)
                                                         {
-                                                            // V2 remap happening
-                                                            LogStatus(string.Format("V2 Remap: {0}#{1} to #{2}", ftbl.tblname, rex.V2PrimaryKey, rex.V3PrimaryKey));
-                                                            newrow[fsrccol] = rex.V3PrimaryKey;
-                                                            // recreate history row as being the new version
-                                                            newrow["c_base"] = newrow["pkm"];
-                                                            newrow["pkm"] = null;
-                                                            newrow["server_idno"] = null;
-                                                            newrow["server_pk"] = null;
-                                                            newrow["c_version"] = null;
-                                                            newrow["c_action"] = "U";
-                                                            newrow["c_modified"] = DateTime.Now;
-                                                            I.runSQL("INSERT INTO " + tdef.HistoryChangeTable.tblname + " (" + string.Join(",", newrow.Keys) + ") VALUES (@" + string.Join(",@", newrow.Keys) + ")", newrow);
+                                                            RecordV2Remap(I, tdef, ftbl, newrow, fsrccol, rex);
                                                         }
                                                         catch (HistoryMissingException)
                                                         {
@@ -1029,18 +1036,7 @@ order by c_modified desc," + tdef.HistoryChangeTable._global_primarykeycolumn._c
                                                             }
                                                             catch (V2RemapException rex)
                                                             {
-                                                                // V2 remap happening
-                                                                LogStatus(string.Format("V2 Remap: {0}#{1} to #{2}", ftbl.tblname, rex.V2PrimaryKey, rex.V3PrimaryKey));
-                                                                newrow[srccol.ToLowerInvariant()] = rex.V3PrimaryKey;
-                                                                // recreate history row as being the new version
-                                                                newrow["c_base"] = newrow["pkm"];
-                                                                newrow["pkm"] = null;
-                                                                newrow["server_idno"] = null;
-                                                                newrow["server_pk"] = null;
-                                                                newrow["c_version"] = null;
-                                                                newrow["c_action"] = "U";
-                                                                newrow["c_modified"] = DateTime.Now;
-                                                                I.runSQL("INSERT INTO " + tdef.HistoryChangeTable.tblname + " (" + string.Join(",", newrow.Keys) + ") VALUES (@" + string.Join(",@", newrow.Keys) + ")", newrow);
+                                                                RecordV2Remap(I, tdef, ftbl, newrow, srccol.ToLowerInvariant(), rex);
                                                             }
                                                             catch (HistoryMissingException)
                                                             {
@@ -1078,20 +1074,7 @@ order by c_modified desc," + tdef.HistoryChangeTable._global_primarykeycolumn._c
                                                                     }
                                                                     catch (V2RemapException rex)
                                                                     {
-                                                                        // V2 remap happening
-                                                                        LogStatus(string.Format("V2 Remap: {0}#{1} to #{2}", ftbl.tblname, rex.V2PrimaryKey, rex.V3PrimaryKey));
-                                                                        newrow[fk.ToLowerInvariant()] = rex.V3PrimaryKey;
-                                                                        // recreate history row as being the new version
-
-                                                                        newrow["c_base"] = newrow["pkm"];
-                                                                        newrow["pkm"] = null;
-                                                                        newrow["server_idno"] = null;
-                                                                        newrow["server_pk"] = null;
-                                                                        newrow["c_version"] = null;
-                                                                        newrow["c_action"] = "U";
-                                                                        newrow["c_modified"] = DateTime.Now;
-                                                                        I.runSQL("INSERT INTO " + tdef.HistoryChangeTable.tblname + " (" + string.Join(",", newrow.Keys) + ") VALUES (@" + string.Join(",@", newrow.Keys) + ")", newrow);
-
+                                                                        RecordV2Remap(I, tdef, ftbl, newrow, fk.ToLowerInvariant(), rex);
                                                                         // done - move on
                                                                     }
                                                                     catch (HistoryMissingException)
