@@ -170,6 +170,7 @@ Public Class BasicDBData
         End If
         If doInternalTrans Then
             BeginTransaction()
+            cmd.Connection = _connection
         End If
         cmd.Transaction = _transaction
         Try
@@ -209,6 +210,7 @@ Public Class BasicDBData
         Dim res = New List(Of Dictionary(Of String, Object))
         If doInternalTrans Then
             BeginTransaction()
+            cmd.Connection = _connection
         End If
         cmd.Transaction = _transaction
         Try
@@ -276,6 +278,7 @@ Public Class BasicDBData
         End If
         If doInternalTrans Then
             BeginTransaction()
+            cmd.Connection = _connection
         End If
 
         Try
@@ -316,7 +319,15 @@ Public Class BasicDBData
         cmd = SQLCommand(String.Format("select count({1}) from {0} where {1} = @colname rows 1", tablename, colname))
         cmd.Parameters.Add(New FbParameter("colname", colvalue))
         Dim t As Timeo = Timeo.Start
-        Dim res_num As Integer = CInt(cmd.ExecuteScalar)
+        Dim res_num As Integer
+        Try
+            res_num = CInt(cmd.ExecuteScalar)
+        Catch
+            If doInternalTrans Then
+                RollbackTransaction()
+            End If
+            Throw
+        End Try
         t.StopAndLogAsSQL(cmd.CommandText)
 
         If res_num = 0 Then
@@ -392,8 +403,10 @@ Public Class BasicDBData
             If ex.Message.Contains("Error reading data from the connection") Then
                 CloseConnection()
                 _transaction = Connection.BeginTransaction(bt)
-            Else
+            ElseIf TypeOf ex Is FbException Then
                 FbExceptionConverterThrower(DirectCast(ex, FbException), Nothing, "Start Transaction")
+            Else
+                Throw
             End If
         End Try
     End Sub
@@ -473,6 +486,7 @@ Public Class BasicDBData
         Dim tab = New DataSchema.ddTable("")
         If doInternalTrans Then
             BeginTransaction()
+            cmd.Connection = _connection
         End If
         cmd.Transaction = _transaction
         Try
