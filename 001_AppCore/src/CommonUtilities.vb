@@ -43,7 +43,7 @@ Public Class XLSWriter
 
         For Each col In cols
             Dim existingRange = ws.Cells(_rowStart, _colstart)
-            existingRange.LoadFromText(col)
+            existingRange.Value = col
             existingRange.Style.Border.Bottom.Style = OfficeOpenXml.Style.ExcelBorderStyle.Thick
             existingRange.Style.Font.Bold = True
             xcol.Item(col) = _colstart
@@ -313,7 +313,7 @@ Public Class XLSSheetWriter
 
     Public Sub WriteHeadingRow(ByVal h As String)
         Dim cell As OfficeOpenXml.ExcelRange = ws.Cells(CurrentRow, 1)
-        cell.LoadFromText(h)
+        cell.Value = h
         cell.Style.Border.Bottom.Style = OfficeOpenXml.Style.ExcelBorderStyle.Thick
         cell.Style.Font.Bold = True
         CurrentRow += 1
@@ -340,7 +340,7 @@ Public Class XLSSheetWriter
             System.GC.Collect()
         End If
 
-        Return ws.Cells(CurrentRow - 1, 1, CurrentRow - 1, i)
+        Return ws.Cells(CurrentRow - 1, 1, CurrentRow - 1, Math.Max(i - 1, 1))
     End Function
 
     ''' <summary>
@@ -549,7 +549,7 @@ Public Class ConsoleTableBuilder
                 ' Each open section indents the first column by two dots and narrows it by the
                 ' same amount, so the row width stays the same. For example, Length 10 with two
                 ' sections gives "...." followed by 6 characters.
-                colLength = colLength - ((SectionCounter) * 2)
+                colLength = Math.Max(0, colLength - ((SectionCounter) * 2))
             End If
 
 
