@@ -1845,6 +1845,9 @@ Public Class SmartConfig
     ''' </summary>
     Public Sub ResetToDefault(key As String)
         Dim defaultvalue = getDefault(key)
+        If _configuration(key).type = ConfigSettingTypes.timespan Then
+            defaultvalue = New TimeSpan(Long.Parse(defaultvalue)).ToString
+        End If
         setConfig(key, defaultvalue)
     End Sub
 
@@ -2014,7 +2017,8 @@ Public Class SmartConfig
     ''' <summary>
     ''' This loads every row of C_CONFIG in one query and fills the cache for every server setting.
     ''' It then returns the value for okey. A setting with no row, or an empty value, gets its
-    ''' registered default from _configuration. Inherited defaults are not resolved here.
+    ''' registered default from _configuration, except an inheriting setting, which keeps an empty
+    ''' value. Inherited defaults are not resolved here.
     ''' </summary>
     Private Function _BulkLoadFromDB(okey As String) As String
         Dim key As String
@@ -2034,10 +2038,10 @@ Public Class SmartConfig
                 End If
             Next
             If IsDBNull(textResult) Then
-                textResult = c.defaultvalue
+                textResult = If(c.isDefaultFromOtherSetting, "", c.defaultvalue)
             End If
             If String.IsNullOrEmpty(textResult) Then
-                textResult = c.defaultvalue
+                textResult = If(c.isDefaultFromOtherSetting, "", c.defaultvalue)
             End If
             ' Local settings are never cached, because their values live in the XML settings, not
             ' in C_CONFIG.
