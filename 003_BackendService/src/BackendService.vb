@@ -58,6 +58,7 @@ Public Class ServerDiscoveryUDP
                     ' given the 4-byte address of this adapter.
                     If (host.AddressFamily = AddressFamily.InterNetwork) Then
                         Dim s = New UdpClient()
+                        Try
                         ' Sends this packet out through this adapter, so every IPv4 interface
                         ' on the machine announces itself on its own network.
                         s.Client.SetSocketOption(SocketOptionLevel.IP, SocketOptionName.MulticastInterface, host.GetAddressBytes)
@@ -83,7 +84,9 @@ Public Class ServerDiscoveryUDP
 
                         Dim bytes = System.Text.Encoding.Unicode.GetBytes(msg)
                         s.Send(bytes, bytes.Length, end_point)
-                        s.Close()
+                        Finally
+                            s.Close()
+                        End Try
                     End If
                 Next
                 ' One round of announcements every 5 seconds.
@@ -162,9 +165,11 @@ Public Class ServerPublisher
                 End Using
             End Using
         Catch ex As Exception
-            ' Restarts at once on a new thread. The queue is a field, so events not yet sent
-            ' are kept.
-            Start()
+            ' Waits 10 seconds and, unless stopped, restarts on a new thread. The queue is a
+            ' field, so events not yet sent are kept.
+            ServiceStack.Logging.LogManager.GetLogger(GetType(ServerPublisher)).Error("Pub/Sub failed", ex)
+            Threading.Thread.Sleep(10000)
+            If _running Then Start()
         End Try
     End Sub
 
@@ -223,14 +228,21 @@ ORDER BY MON$ATTACHMENTS.MON$TIMESTAMP asc,MON$STATEMENTS.MON$ATTACHMENT_ID asc,
         For Each r In result
             ' Rows without a remote address get no host name.
             If r.CONNECTION_IP Is Nothing Then Continue For
-            If HostnameCache.ContainsKey(r.CONNECTION_IP) Then
-                r.CONNECTION_HOSTNAME = HostnameCache(r.CONNECTION_IP)
+            Dim cached As String = Nothing
+            Dim found As Boolean
+            SyncLock HostnameCache
+                found = HostnameCache.TryGetValue(r.CONNECTION_IP, cached)
+            End SyncLock
+            If found Then
+                r.CONNECTION_HOSTNAME = cached
             Else
                 Try
                     ' A reverse DNS lookup can block the request. If it fails, the host name
                     ' stays unset and nothing is cached.
                     r.CONNECTION_HOSTNAME = Net.Dns.GetHostEntry(r.CONNECTION_IP).HostName
-                    HostnameCache(r.CONNECTION_IP) = r.CONNECTION_HOSTNAME
+                    SyncLock HostnameCache
+                        HostnameCache(r.CONNECTION_IP) = r.CONNECTION_HOSTNAME
+                    End SyncLock
                 Catch ex As Exception
                 End Try
             End If
@@ -398,7 +410,7 @@ Public Class DatabaseService
                 Dim _db = New ServerDatabase
                 _db.ID = database.ID
                 _db.Description = database.Description
-                _db.DatabaseName = database.Description
+                _db.DatabaseName = database.DatabaseName
                 _db.DatabasePath = database.DatabasePath
                 result.Add(_db)
             Next
