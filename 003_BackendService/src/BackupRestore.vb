@@ -40,6 +40,7 @@ Public Class BackupRestore
 
 	Public Sub CopyDatabase(database As ServerDatabase, targetfn As String, Optional IsDatabaseReadOnly As Boolean = False)
 		Dim tmpdc As New melredor.MelreDorContext(Nothing, _settings.connectionStringBuilderForDatabase(database).ToString)
+		Try
 		' Ends any backup state left open so that BEGIN BACKUP below can succeed.
 		Try
 			tmpdc.runSQL("alter database end backup")
@@ -64,6 +65,9 @@ Public Class BackupRestore
 			UnlockCopiedDatabase(targetfn)
 		Finally
 			If Not IsDatabaseReadOnly Then tmpdc.runSQL("alter database end backup")
+		End Try
+		Finally
+			tmpdc.Shutdown()
 		End Try
 	End Sub
 
@@ -225,7 +229,7 @@ Public Class BackupRestore
 		If Not brq.BackupLocation.NewestOnly Then
 			Dim storicocopy = Path.Combine(brq.BackupLocation.Path, bkpfn)
 			If File.Exists(storicocopy) Then File.SetAttributes(storicocopy, FileAttributes.Normal)
-			File.Copy(currentCopy, storicocopy)
+			File.Copy(currentCopy, storicocopy, True)
 
 			RaiseEvent BackupProgressEvent(String.Format("Rolling backup maintenance: {0}", brq.Database.DatabaseName), 99)
 			RollingBackupMaintenance(brq)
@@ -244,7 +248,8 @@ Public Class BackupRestore
 				If file.Contains("_beforeRestore_") Then Continue For
 				If file.Contains("_Latest") Then Continue For
 				Dim fn = Path.GetFileName(file).ToLowerInvariant.Trim
-				If fn.StartsWith(databasename) Then
+				Dim bkpdbname = _databasename_from_backup_filename(fn)
+				If bkpdbname = SharedTaskFunctions._database_name_sanitize(databasename) OrElse bkpdbname = SharedTaskFunctions._database_name_sanitize(databasename & "_NI") Then
 					oldbackups.Add(New FileInfo(file))
 				End If
 			End If
@@ -253,7 +258,7 @@ Public Class BackupRestore
 		' skipped.
 		sortedbkplist = (From b As FileInfo In oldbackups Order By b.CreationTime Descending Select b).ToList()
 		For Each bkp As FileInfo In sortedbkplist
-			If sortedbkplist.IndexOf(bkp) > _settings.Backup.backups2keep Then
+			If sortedbkplist.IndexOf(bkp) >= _settings.Backup.backups2keep Then
 				Try
 					File.SetAttributes(bkp.FullName, FileAttributes.Normal)
 					File.Delete(bkp.FullName)
@@ -304,7 +309,7 @@ Public Class BackupRestore
 			' Only the first entry of the archive is extracted.
 			Using backupex As New SevenZipExtractor(fn)
 				If backupex.Format = InArchiveFormat.GZip Then
-					tmpfnfordelete = Path.Combine(_settings.Backup.DefaultBackupPath, fn.Replace(".gz", ""))
+					tmpfnfordelete = Path.Combine(_settings.Backup.DefaultBackupPath, Path.GetFileName(fn).Replace(".gz", ""))
 					Using fb As New FileStream(tmpfnfordelete, FileMode.Create, FileAccess.Write)
 						backupex.ExtractFile(0, fb)
 					End Using
