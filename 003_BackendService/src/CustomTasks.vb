@@ -29,8 +29,11 @@ Public Class NewDatabaseTask
         ReportStatus("Creating database structure" & dbdesc, 80)
         ' Structure progress is scaled into 0-80% of the whole task, for example 50% becomes 40.
         AddHandler dd.Progress, Sub(perc, msg) ReportStatus(dbdesc & " Creating database structure: " & msg, perc * 0.8)
-        dd.CreateDB()
-        dd.CloseConnection()
+        Try
+            dd.CreateDB()
+        Finally
+            dd.CloseConnection()
+        End Try
 
         ReportStatus(dbdesc & " Adding to DB Registry", 85)
         ' Registered only after the structure was created, so a failed create leaves no registry
@@ -40,6 +43,7 @@ Public Class NewDatabaseTask
 
         ReportStatus(dbdesc & " Connecting to database", 90)
         Dim ddx = getDDX(db)
+        Try
         ReportStatus(dbdesc & " Creating company", 95)
 
         branch = New melredor.Common.C_Branches
@@ -55,8 +59,10 @@ Public Class NewDatabaseTask
         ddx.Config.Branch_Default_No = branch.branchno
         ddx.Config.SetNewDatabaseDefaults()
 
-        ddx.Shutdown()
-        ddx = Nothing
+        Finally
+            ddx.Shutdown()
+            ddx = Nothing
+        End Try
     End Sub
 End Class
 #End Region
