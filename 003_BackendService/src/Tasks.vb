@@ -168,10 +168,10 @@ Public Class DatabaseSweepTask
         val.ConnectionString = Me._bc.Settings.connectionStringBuilderForDatabase(Me._db).ToString
         val.Options = FirebirdSql.Data.Services.FbValidationFlags.SweepDatabase
 
-        val.Execute()
         'This is required to prevent reconnecting, etc
         AddHandler val.ServiceOutput, Sub(sender As Object, e As FirebirdSql.Data.Services.ServiceOutputEventArgs)
                                       End Sub
+        val.Execute()
 
         'Sweep is done, rebuild index selectivity
         Me.ReportStatus("Updating Index Selectivity...", 50)
