@@ -196,9 +196,9 @@ Public Class ServerDiscoveryClientUDP
             Exit Sub
         End If
         Dim baseurl As String = Nothing
-        If sn.Contains(":") And sn.Contains("http:") Then
+        If sn.Contains(":") And (sn.Contains("http:") Or sn.Contains("https:")) Then
             baseurl = sn
-        ElseIf sn.Contains(":") And Not sn.Contains("http:") Then
+        ElseIf sn.Contains(":") And Not (sn.Contains("http:") Or sn.Contains("https:")) Then
             ' host with port, no protocol
             baseurl = String.Format("http://{0}", sn)
         Else
