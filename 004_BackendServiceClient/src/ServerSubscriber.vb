@@ -78,6 +78,7 @@ Public Class ServerSubscriberZMQ
         MyBase.New()
     End Sub
     Public Overrides Sub _loop()
+        While _running
         Try
 
             Dim serveraddress As String
@@ -112,10 +113,10 @@ Public Class ServerSubscriberZMQ
             End Using
 
         Catch ex As Exception
-            ' Retries after 500 ms by calling itself with a new context and socket.
+            ' Retries after 500 ms with a new context and socket.
             Threading.Thread.Sleep(500)
-            _loop()
         End Try
+        End While
     End Sub
 
 End Class
