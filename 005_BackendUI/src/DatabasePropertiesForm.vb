@@ -98,10 +98,14 @@ Public Class DatabasePropertiesForm
     Private Sub bSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bSave.Click
         ' Commits the focused box's pending text and ends the edit, so _db holds it before
         ' sending.
-        Me.Validate()
-        bsDatabase.EndEdit()
-        _bc.DatabaseUpdate(_db)
-        LoadData()
+        Try
+            Me.Validate()
+            bsDatabase.EndEdit()
+            _bc.DatabaseUpdate(_db)
+            LoadData()
+        Catch ex As Exception
+            msgboxerror(ex)
+        End Try
     End Sub
 
     Private Sub DatabasePropertiesForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -166,6 +170,7 @@ Public Class DatabasePropertiesForm
         r = CType(DataGridViewActiveQueries.CurrentRow.DataBoundItem, api_DatabaseActiveQueries_Response)
 
         If r Is Nothing Then Return
+        If String.IsNullOrEmpty(r.SQLTEXT) Then Return
         Windows.Forms.Clipboard.SetText(r.SQLTEXT)
     End Sub
 End Class
