@@ -11,14 +11,14 @@ Public Class LoadingForm
         If Not My.Forms.m_MainForm Is Nothing AndAlso My.Forms.MainForm.InvokeRequired Then
             My.Forms.MainForm.Invoke(Sub()
                                          Me.Show(parentform)
+                                         setBigStatus(BigStatus)
+                                         setStatus(Status)
                                      End Sub)
         Else
             If parentform IsNot Nothing AndAlso Not parentform.IsDisposed Then Me.Show(parentform)
+            setBigStatus(BigStatus)
+            setStatus(Status)
         End If
-
-
-        setBigStatus(BigStatus)
-        setStatus(Status)
     End Sub
     ''' <summary>
     ''' Shadows applies only when called through a LoadingForm reference.
