@@ -638,17 +638,31 @@ Public Class MainForm
     End Sub
 
     Private Sub MonitorLoop()
+        Dim lasterror As String = Nothing
         While _monitoring
             Try
                 If Not _databases Is Nothing Then
-                    For Each _database As DatabaseExt In _databases
+                    Dim dbs As List(Of DatabaseExt) = Nothing
+                    Me.Invoke(Sub() dbs = New List(Of DatabaseExt)(_databases))
+                    For Each _database As DatabaseExt In dbs
                         Dim srvdb As ServerDatabase = _bc.DatabaseClient.Retrieve(_database.ID)
-                        _database.TransactionBacklog = srvdb.TransactionBacklog
-                        _database.ActiveUsers = srvdb.ActiveUsers
+                        Dim target As DatabaseExt = _database
+                        Me.Invoke(Sub()
+                                      target.TransactionBacklog = srvdb.TransactionBacklog
+                                      target.ActiveUsers = srvdb.ActiveUsers
+                                  End Sub)
                     Next
                 End If
+                lasterror = Nothing
             Catch ex As Exception
-
+                If ex.Message <> lasterror Then
+                    lasterror = ex.Message
+                    Dim errmsg As String = System.String.Format("Monitoring: {0}", ex.Message)
+                    Try
+                        Me.BeginInvoke(Sub() ErrorWindow.ShowError(errmsg))
+                    Catch
+                    End Try
+                End If
             End Try
 
             System.Threading.Thread.Sleep(2000)
