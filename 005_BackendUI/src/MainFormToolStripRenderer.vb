@@ -17,6 +17,7 @@ Public Class MainFormToolStripRenderer
         Dim g As Graphics = e.Graphics
         Dim topPen As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.ColorTranslator.FromHtml("#DCD9C9"), 1)
         g.DrawLine(topPen, New Point(0, 0), New Point(e.ToolStrip.Width, 0))
+        topPen.Dispose()
 
         ' The last visible row is Height - 1; a strip 25 pixels high gets its bottom line on row
         ' 24.
@@ -25,6 +26,7 @@ Public Class MainFormToolStripRenderer
         Dim g1 As Graphics = e.Graphics
         Dim bottomPen As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.ColorTranslator.FromHtml("#CDCABC"), 1)
         g1.DrawLine(bottomPen, New Point(0, height), New Point(e.ToolStrip.Width, height))
+        bottomPen.Dispose()
 
     End Sub
 
@@ -37,6 +39,7 @@ Public Class MainFormToolStripRenderer
         ' The gradient is vertical, from the top edge down to the height of the affected area.
         myBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, e.AffectedBounds.Height), stopColor1, stopColor2)
         e.Graphics.FillRectangle(myBrush, e.AffectedBounds)
+        myBrush.Dispose()
 
     End Sub
 End Class
