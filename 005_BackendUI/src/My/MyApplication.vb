@@ -87,7 +87,7 @@ Partial Class MyApplication
 
 
             RunAndWait(IO.Path.Combine(binPath, "uninstall.bat"), "sifirebird")
-            RunAndWait(IO.Path.Combine(binPath, "install_superclassic"), "sifirebird")
+            RunAndWait(IO.Path.Combine(binPath, "install_superclassic.bat"), "sifirebird")
             StartBackendService()
         Catch ex As Exception
             Utils.msgboxerror(ex)
