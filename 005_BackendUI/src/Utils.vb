@@ -3,6 +3,8 @@ Imports System.IO
 Imports System.Net
 
 Module Utils
+    Private helpParent As Form
+
     Public Sub msgboxerror(ByVal ex As Exception)
         Dim e As String = ex.Message
         e &= vbNewLine
@@ -78,13 +80,15 @@ Module Utils
         ' No proxy is used, so any system proxy setting is bypassed.
         request.Proxy = Nothing
         Try
-            Dim webResponse As HttpWebResponse = request.GetResponse()
-            Dim responseStream As Stream = webResponse.GetResponseStream()
-            Dim responseReader As New StreamReader(responseStream)
-            GetWebPageAsString = responseReader.ReadToEnd()
-            responseReader.Close()
-            responseStream.Close()
-            webResponse.Close()
+            Using webResponse As HttpWebResponse = request.GetResponse()
+                Using responseStream As Stream = webResponse.GetResponseStream()
+                    Dim responseReader As New StreamReader(responseStream)
+                    GetWebPageAsString = responseReader.ReadToEnd()
+                    responseReader.Close()
+                    responseStream.Close()
+                    webResponse.Close()
+                End Using
+            End Using
         Catch ex As Exception
             ' Any failure is retried, including the exception a 304 reply to If-None-Match raises;
             ' retriesleft = 2 means up to three attempts before the last error is rethrown.
@@ -138,8 +142,10 @@ Module Utils
             Else
                 s = String.Format("/{0}.htm#{1}", topicID, bookmark)
             End If
-            Dim f As New Form
-            Help.ShowHelp(f, p, HelpNavigator.Topic, s)
+            If helpParent Is Nothing Then
+                helpParent = New Form
+            End If
+            Help.ShowHelp(helpParent, p, HelpNavigator.Topic, s)
         Catch ex As Exception
 
         End Try
