@@ -41,14 +41,14 @@ Public Class dbversion169
                 cmd.Parameters.Add("auditno", i)
                 cmd.ExecuteNonQuery()
             Catch ex As FbException
-                ' A database error restarts the transaction so the loop continues.
-                _sync.RollbackTransaction()
-                _sync.BeginTransaction()
+                ' A database error skips this number; the transaction and its earlier inserts are kept so the loop continues.
             Catch ex As Exception
 
             End Try
 
         Next
+
+        cmd.Dispose()
 
     End Sub
 
