@@ -11,7 +11,9 @@ Public Class dbversion187
         ' Notes are parked in temp columns; the copy must precede the drops.
         _sync.ExecuteSQL("ALTER TABLE jobcard ADD note1_temp varchar(255)")
         _sync.ExecuteSQL("ALTER TABLE jobcard ADD note2_temp varchar(255)")
+        Err.Clear()
         _sync.ExecuteSQL("UPDATE jobcard SET note1_temp = note1,note2_temp = note2")
+        If Err.Number <> 0 Then Exit Sub
         _sync.ExecuteSQL("ALTER TABLE jobcard DROP note1")
         _sync.ExecuteSQL("ALTER TABLE jobcard DROP note2")
     End Sub
@@ -19,7 +21,7 @@ Public Class dbversion187
     Public Overrides Sub Up()
         On Error Resume Next
         ' Copies the parked notes back, then removes the temp columns.
-        _sync.ExecuteSQL("UPDATE jobcard SET note1 = note1_temp,note2= note2_temp")
+        _sync.ExecuteSQL("UPDATE jobcard SET note1 = note1_temp,note2= note2_temp WHERE note1_temp IS NOT NULL OR note2_temp IS NOT NULL")
         _sync.ExecuteSQL("ALTER TABLE jobcard DROP note1_temp")
         _sync.ExecuteSQL("ALTER TABLE jobcard DROP note2_temp")
     End Sub
