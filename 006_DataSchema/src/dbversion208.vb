@@ -11,17 +11,25 @@ Public Class dbversion208
         Try
             ' Commits first so the column drops run outside the open transaction.
             _sync.CommitTransaction()
-            ' A failing drop skips the remaining drops, since all share one Try.
-            _sync.__ExecuteSQLNoTransaction("ALTER TABLE quote DROP auditno")
-            _sync.__ExecuteSQLNoTransaction("ALTER TABLE quote DROP quote")
-            _sync.__ExecuteSQLNoTransaction("ALTER TABLE quote DROP serverno")
-            _sync.__ExecuteSQLNoTransaction("ALTER TABLE quote DROP PROFORMA")
+            ' Each drop runs on its own, so a failing drop does not skip the others.
+            DropNoTransaction("ALTER TABLE quote DROP auditno")
+            DropNoTransaction("ALTER TABLE quote DROP quote")
+            DropNoTransaction("ALTER TABLE quote DROP serverno")
+            DropNoTransaction("ALTER TABLE quote DROP PROFORMA")
 
-            _sync.__ExecuteSQLNoTransaction("ALTER TABLE quote DROP WONORLOST")
+            DropNoTransaction("ALTER TABLE quote DROP WONORLOST")
         Catch ex As Exception
 
         End Try
 
+    End Sub
+
+    Private Sub DropNoTransaction(sql As String)
+        Try
+            _sync.__ExecuteSQLNoTransaction(sql)
+        Catch ex As Exception
+
+        End Try
     End Sub
 
 End Class
