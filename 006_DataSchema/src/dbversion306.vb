@@ -20,7 +20,7 @@ Public Class dbversion306
         xSQL = <sql>
 SELECT crcode,creditorno,(select count(*) from crMASTER as crm where lower(crm.crcode) = lower(crmaster.crcode) ) as dupcount FROM crmaster 
 where (select count(*) from crMASTER as crm where lower(crm.crcode) = lower(crmaster.crcode) ) > 1
-order by crmaster.crCODE
+order by lower(crmaster.crCODE)
               </sql>
         SQL = xSQL.Value
         values = New List(Of Dictionary(Of String, Object))
@@ -40,7 +40,7 @@ order by crmaster.crCODE
 
             ' Code kept to 18 characters plus space and counter, e.g. 'ABC' and 'abc' become 'abc
             ' 0' and 'abc 1'.
-            crcode = String.Format(Left(CStr(row("crcode")), 18) + " {0}", c)
+            crcode = String.Format("{0} {1}", Left(CStr(row("crcode")), 18), c)
 
             cmd = _sync.SQLcommand("UPDATE crmaster SET crcode = @crcode WHERE creditorno = @creditorno")
             cmd.Parameters.Add("crcode", crcode)
