@@ -46,20 +46,22 @@ Public Class Core_Brisavex_SubscribeLookup
         Else
             q.Run()
         End If
-        _supplierno = supplierno
-        _ent = ent
-        _list = q.List
+        SyncLock Me._lock
+            _supplierno = supplierno
+            _ent = ent
+            _list = q.List
 
-        'Keep a lookup each way
-        _localKeyMap.Clear()
-        _remoteKeyMap.Clear()
-        Dim b As Core_Brisavex_Subscribe
-        ' The list is ordered by subno descending and later rows overwrite earlier ones. So when a
-        ' key repeats, the map keeps the row with the lowest subno.
-        For Each b In _list
-            _localKeyMap(b.local_id) = b
-            _remoteKeyMap(b.remote_id) = b
-        Next
+            'Keep a lookup each way
+            _localKeyMap.Clear()
+            _remoteKeyMap.Clear()
+            Dim b As Core_Brisavex_Subscribe
+            ' The list is ordered by subno descending and later rows overwrite earlier ones. So when a
+            ' key repeats, the map keeps the row with the lowest subno.
+            For Each b In _list
+                _localKeyMap(b.local_id) = b
+                _remoteKeyMap(b.remote_id) = b
+            Next
+        End SyncLock
     End Sub
 
     ''' <summary>
