@@ -200,6 +200,7 @@ Namespace App
 
             lnk = getLinkOb(ddx, local_id)
 
+            If lnk Is Nothing Then Exit Sub
             lnk.payload = payloadP
             Try
                 ddx.Save(lnk)
@@ -214,6 +215,7 @@ Namespace App
 
             lnk = getLinkOb(ddx, local_id)
 
+            If lnk Is Nothing Then Exit Sub
             lnk.server_content = payloadP
             Try
                 ddx.Save(lnk)
