@@ -92,6 +92,7 @@ Namespace App
                     y2 = Math.Max(p.Y, y2)
                 Next
             Next
+            If x > x2 Then x = 0 : y = 0 : x2 = 0 : y2 = 0
             glyphExtent.X = x
             glyphExtent.Y = y
             glyphExtent.Width = x2 - x
@@ -197,7 +198,7 @@ Namespace App
                 Dim ptwopx As Single = (_90 / 25.4) * g.DpiX
 
                 Dim _g As List(Of Glyph)
-                Dim _scale As Decimal
+                Dim _scale As Decimal = 1
 
                 If crop Then
                     _g = CroppedGlyphs(w, h)
@@ -254,6 +255,7 @@ Namespace App
 
                 ' Clears the scale and offset so the caller's Graphics is not left transformed.
                 g.ResetTransform()
+                pen.Dispose()
 
 
             Catch ex As Exception
@@ -265,6 +267,7 @@ Namespace App
                              Drawing.SystemFonts.DefaultFont, _
                              Drawing.Brushes.DarkRed, _
                              New Drawing.Rectangle(0, 0, w, h), sf)
+                sf.Dispose()
             End Try
 
         End Sub
@@ -279,8 +282,9 @@ Namespace App
             Dim ih = 150
 
             GetImage = New Bitmap(iw, ih)
-            Dim g As Graphics = Graphics.FromImage(GetImage)
-            Me.Render(g, GetImage.Width, GetImage.Height, True, True)
+            Using g As Graphics = Graphics.FromImage(GetImage)
+                Me.Render(g, GetImage.Width, GetImage.Height, True, True)
+            End Using
 
         End Function
 
