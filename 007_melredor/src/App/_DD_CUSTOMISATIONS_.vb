@@ -422,6 +422,11 @@ Namespace App
 					ddx.EndSave(True)
 
 					' there is more than one.. experimenting wth concurrency here
+					If Not mylocks.Any(Function(m) m.lockname = lockname) Then
+						Dim other = Q.List.Item(0)
+						other.IsMine = False
+						Return other
+					End If
 					ReleaseLock(ddx, lockname)
 					' ReleaseLock removes only duplicates held in mylocks by this process, then
 					' the lookup is repeated. SyncLock is reentrant on the same thread, so this
