@@ -18,8 +18,8 @@ Public Class AccessRight
         End Get
         Set(value As Boolean)
             _granted = value
-            ' The event reports the lower-case name "granted", not the property name.
-            RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("granted"))
+            ' The event reports the property name "Granted".
+            RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("Granted"))
         End Set
     End Property
     Dim _key As String
