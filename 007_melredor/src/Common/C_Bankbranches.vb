@@ -67,6 +67,7 @@ Public Class C_Bankbranches
             ' within that bank.
             Dim nb = New C_Banks
             Dim bno = nb.GetLocalIDByTransportID(ddx, bankid)
+            If bno Is Nothing Then Return Nothing
             Dim x = findBy(ddx, brcode, bno)
             If x Is Nothing Then Return Nothing Else Return x.bankbranchno
         End If
