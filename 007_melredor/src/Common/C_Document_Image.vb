@@ -185,6 +185,7 @@ Namespace Common
             myEncoderParameters.Param(0) =
                 New EncoderParameter(System.Drawing.Imaging.Encoder.Quality, 80L)
             img.Save(fn, GetEncoder(ImageFormat.Jpeg), myEncoderParameters)
+            If img IsNot DocImage Then img.Dispose()
 
             Return fn
         End Function
@@ -478,6 +479,7 @@ Namespace Common
             bits = img.bits
 
             _DocImage = Nothing
+            _DocImageThumb = Nothing
         End Sub
 
         Public Function ScannedDocumentOptimizedHQ() As Image
@@ -486,14 +488,20 @@ Namespace Common
 
             Dim bm As Drawing.Bitmap = CType(Me.DocImage, Drawing.Bitmap)
 
-            bm = MakeGrayscale(bm)
-            bm = AutoDoc(bm)
+            Dim grayBm As Drawing.Bitmap = MakeGrayscale(bm)
+            bm = AutoDoc(grayBm)
+            grayBm.Dispose()
+            Dim autoBm As Drawing.Bitmap = bm
             bm = GetResizedProportional(bm, targetWight, targetHeight)
+            If bm IsNot autoBm Then autoBm.Dispose()
+            Dim resizedBm As Drawing.Bitmap = bm
             ' The 4bpp clone limits the page to a 16-colour palette before encoding.
             bm = bm.Clone(New Rectangle(0, 0, bm.Width, bm.Height), PixelFormat.Format4bppIndexed)
+            resizedBm.Dispose()
 
             Dim ms As New MemoryStream
             bm.Save(ms, ImageFormat.Png)
+            bm.Dispose()
             ms.Flush()
             ms.Seek(0, System.IO.SeekOrigin.Begin)
 
@@ -543,7 +551,7 @@ Namespace Common
                 ' narrow image is only recompressed.
                 If bm.Width > width And bm.Height > height Then
                     Dim newbm As Image = GetResizedProportional(bm, width, height)
-                    bm.Dispose()
+                    If bm IsNot _DocImage Then bm.Dispose()
                     bm = newbm
                 End If
 
@@ -578,7 +586,7 @@ Namespace Common
             If Not ms Is Nothing Then
                 ms.Flush()
                 ms.Seek(0, System.IO.SeekOrigin.Begin)
-                bm.Dispose()
+                If bm IsNot _DocImage Then bm.Dispose()
                 ' Reloading from the last encoded stream makes RawFormat JPEG or PNG, which
                 ' fromImage reads to choose the stored format.
                 bm = New Bitmap(ms)
@@ -686,9 +694,9 @@ Namespace Common
 
         Public Overridable Function writeToTempFile() As String
 
-            ' GetTempFileName already creates an empty file at the name without the extension; the
-            ' data goes to a second path with the type appended.
-            Dim fn As String = Path.GetTempFileName & "." & type
+            ' A random name in the temp folder is used, so no empty placeholder file is created;
+            ' the data goes to that path with the type appended.
+            Dim fn As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & "." & type
             writeToFile(fn)
 
             Return fn
@@ -697,7 +705,7 @@ Namespace Common
 
         Public Overridable Function writeToTempFileJpg() As String
 
-            Dim fn As String = Path.GetTempFileName & ".jpg"
+            Dim fn As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) & ".jpg"
             writeToFileJpg(fn)
 
             Return fn
@@ -891,7 +899,13 @@ Namespace Common
             End With
             WebPConverter.Start()
             WebPConverter.WaitForExit()
-            If Not (WebPConverter.ExitCode = 0) Then
+            Dim exitCode As Integer = WebPConverter.ExitCode
+            WebPConverter.Dispose()
+            If Not (exitCode = 0) Then
+                Try
+                    File.Delete(tmpPath)
+                Catch ex As Exception
+                End Try
                 Return Nothing
             End If
 
@@ -970,6 +984,7 @@ Namespace Common
             Get
                 Try
                     Dim bm As Image = Utils.ImageFromByteArray(bits)
+                    bm.Dispose()
                     Return True
                 Catch ex As Exception
                     Return False
@@ -999,7 +1014,9 @@ Namespace Common
                     Try
                         ' Both bounds are 200, so height drives the ratio: a 4000x1000 image
                         ' becomes 800x200.
-                        _DocImageThumb = GetResizedProportional(Utils.ImageFromByteArray(bits), 200, 200)
+                        Dim thumbSource As Image = Utils.ImageFromByteArray(bits)
+                        _DocImageThumb = GetResizedProportional(thumbSource, 200, 200)
+                        If _DocImageThumb IsNot thumbSource Then thumbSource.Dispose()
                     Catch ex As ArgumentException
                         'Note: A generic out of memory exception occurs if the format of the image is invallid
                         _DocImageThumb = My.Resources._error
