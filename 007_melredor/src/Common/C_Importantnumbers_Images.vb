@@ -22,7 +22,7 @@ Public Class C_Importantnumbers_Images
             Return MyBase.docimgno
         End Get
         Set(value As Integer?)
-            MyBase.docimgno = 0
+            MyBase.docimgno = value
         End Set
     End Property
 
