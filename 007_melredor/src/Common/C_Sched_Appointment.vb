@@ -219,7 +219,7 @@ Partial Public Class C_Sched_Appointment
                 ' resources are left out.
                 If .employeeno.HasValue Then
                     If .Employee.IsEmailValid Then
-                        lst.Add(String.Format(String.Format("ORGANIZER;CN={0}:MAILTO:{1}", .Employee.DisplayName, .Employee.email)))
+                        lst.Add(String.Format("ORGANIZER;CN={0}:MAILTO:{1}", .Employee.DisplayName, .Employee.email))
                     End If
                 End If
             End With
@@ -273,9 +273,9 @@ Partial Public Class C_Sched_Appointment
             If endtime.HasValue Then
                 If starttime > endtime Then
                     Dim tmp = starttime
+                    starttime = endtime
                     endtime = tmp
-                    starttime = tmp
-                    ddx.Save(Me)
+                    If DoSave Then ddx.Save(Me)
                 End If
             End If
         End If
