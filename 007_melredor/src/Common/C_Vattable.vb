@@ -97,6 +97,9 @@ Public Class C_Vattable
 
     Public Overridable Function ExclusiveFromInclusive(inc_amount As Decimal, Optional doround As Boolean = True, Optional decimalplaces As Integer = 3) As Decimal
         'any amount can be Sent In?? least the ui thinks that.
+        If is_levy Then
+            Return inc_amount
+        End If
         inc_amount = (inc_amount * 100) / (100 + Me.rate_per)
 
         If doround Then
@@ -154,22 +157,23 @@ Public Class C_Vattable
 #Region "  Cacheing   "
 
     Private Shared _lock As New Object
-    Private Shared _cache_Load As New Dictionary(Of Integer, C_Vattable)
+    Private Shared _cache_Load As New Dictionary(Of String, C_Vattable)
     Private Shared _cache_LoadViaKode As New Dictionary(Of String, C_Vattable)
 
     Public Shared Function Load(ByVal ddx As MelreDorContext, vatno As Integer) As C_Vattable
         SyncLock _lock
             'we will cache Vattable
 
-            If _cache_Load.ContainsKey(vatno) Then
-                Return _cache_Load(vatno)
+            Dim h = $"{ddx.Application.DatabaseName}-{vatno}"
+            If _cache_Load.ContainsKey(h) Then
+                Return _cache_Load(h)
             End If
 
             Dim r As C_Vattable
             r = ddx.Load(Of C_Vattable)(vatno)
-            ' The entry is keyed by vatno alone and the same instance is returned to every later
-            ' caller. ClearCache does not empty this dictionary.
-            _cache_Load(vatno) = r
+            ' The entry is keyed by database name and vatno, and the same instance is returned to
+            ' every later caller until ClearCache empties this dictionary.
+            _cache_Load(h) = r
 
             Return r
         End SyncLock
@@ -429,21 +433,21 @@ Public Class C_Vattable
 
 
     Public Shared Function ForAccess(ddx As MelreDorContext, accessno As Integer) As Integer?
-        ' Every one of the ten codes is loaded and dereferenced on each call, whatever accessno
-        ' is, so all of them must exist in the current tax system. An accessno outside 1 to 10
+        ' Every one of the ten codes is loaded on each call, whatever accessno is. A code missing
+        ' from the current tax system maps to Nothing. An accessno outside 1 to 10
         ' returns Nothing.
-        Dim d As New Dictionary(Of Integer, Integer)
-        d(1) = C_Vattable.VAToutputStandard(ddx).vatno
-        d(2) = C_Vattable.VAToutputOther(ddx).vatno
+        Dim d As New Dictionary(Of Integer, Integer?)
+        d(1) = C_Vattable.VAToutputStandard(ddx)?.vatno
+        d(2) = C_Vattable.VAToutputOther(ddx)?.vatno
         'VAToutputAdj is only used in invoices
-        d(3) = C_Vattable.VATinput(ddx).vatno
-        d(4) = C_Vattable.VATinputCapital(ddx).vatno
-        d(5) = C_Vattable.VATinputAdj(ddx).vatno
-        d(6) = C_Vattable.VATzero(ddx).vatno
-        d(7) = C_Vattable.VATexempt(ddx).vatno
-        d(8) = C_Vattable.VATnotapplicable(ddx).vatno
-        d(9) = C_Vattable.VATbaddebt(ddx).vatno
-        d(10) = C_Vattable.VATimportNamibie(ddx).vatno
+        d(3) = C_Vattable.VATinput(ddx)?.vatno
+        d(4) = C_Vattable.VATinputCapital(ddx)?.vatno
+        d(5) = C_Vattable.VATinputAdj(ddx)?.vatno
+        d(6) = C_Vattable.VATzero(ddx)?.vatno
+        d(7) = C_Vattable.VATexempt(ddx)?.vatno
+        d(8) = C_Vattable.VATnotapplicable(ddx)?.vatno
+        d(9) = C_Vattable.VATbaddebt(ddx)?.vatno
+        d(10) = C_Vattable.VATimportNamibie(ddx)?.vatno
 
         If d.ContainsKey(accessno) Then
             Return d(accessno)
@@ -456,22 +460,24 @@ Public Class C_Vattable
 
 #Region "  DisplayText   "
 
-    Private Shared _DisplayText_cache As New Dictionary(Of Integer, String)
+    Private Shared _DisplayText_cache As New Dictionary(Of String, String)
     Public Shared Function DisplayText(ByVal ddx As MelreDorContext, ByVal vatno As Integer?, Optional NullText As String = "[ Select ]") As String
         If vatno Is Nothing Then
             Return NullText
         End If
 
-        ' Descriptions are cached by vatno for the life of the process. An edited description is
-        ' not picked up by this dictionary, which ClearCache does not empty.
-        If _DisplayText_cache.ContainsKey(vatno) Then
-            Return _DisplayText_cache(vatno)
-        End If
+        ' Descriptions are cached by database name and vatno until ClearCache empties this dictionary.
+        SyncLock _lock
+            Dim h = $"{ddx.Application.DatabaseName}-{vatno}"
+            If _DisplayText_cache.ContainsKey(h) Then
+                Return _DisplayText_cache(h)
+            End If
 
-        Dim c = ddx.Load(Of C_Vattable)(vatno)
-        _DisplayText_cache(vatno) = c.description
+            Dim c = ddx.Load(Of C_Vattable)(vatno)
+            _DisplayText_cache(h) = c.description
 
-        Return _DisplayText_cache(vatno)
+            Return _DisplayText_cache(h)
+        End SyncLock
 
     End Function
 
@@ -512,7 +518,11 @@ Public Class C_Vattable
     ''' Clears all caches
     ''' </summary>
     Public Shared Sub ClearCache()
-        _cache_LoadViaKode.Clear()
+        SyncLock _lock
+            _cache_Load.Clear()
+            _cache_LoadViaKode.Clear()
+            _DisplayText_cache.Clear()
+        End SyncLock
     End Sub
     ''' <summary>
     ''' Clear up any cache after save!
