@@ -80,6 +80,7 @@ Public Class OfflinePostcodeLookup
             Return result
         End If
 
+        If adr Is Nothing Then Return New AddressEntry
         adr = adr.Replace(vbCrLf, vbCr)
         adr = adr.Replace(vbLf, vbCr)
 
