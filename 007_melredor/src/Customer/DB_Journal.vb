@@ -294,6 +294,7 @@ Public Class Db_Journal
             End If
             lgld.dbcrno = dbj.customerno
             ddx.Save(lgld)
+            Dim cashgld As GL.Gldetail = lgld
 
             If dbj.settlement_discount_amt <> 0 Then
                 ' Need to create an GL credit entry for any settlement discounts
@@ -424,6 +425,7 @@ Public Class Db_Journal
 
             End If
 
+            lgld = cashgld
             Dim ctrlcashaccno = ddx.Config.getConfigInt("gl.acc.cashcontrol")
             ' A till transaction is written only when the line posts to the cash control account.
             ' A debit becomes a positive cash amount, and a credit becomes a negative one.
