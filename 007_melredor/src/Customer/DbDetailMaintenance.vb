@@ -24,11 +24,17 @@ and sum(inv_invoice.change) > 0
  
                                ]]></sql>.Value
         Dim lx As List(Of Dictionary(Of String, Object)) = ddx.getSQLvalues(sqls)
+        Dim invRefs As New HashSet(Of String)
+        For Each rx In ddx.getSQLvalues("select distinct DBDETAIL.DOCREFNO as docrefno from DBDETAIL INNER JOIN INV_INVOICE ON INV_INVOICE.INVOICENO = DBDETAIL.DOCREFNO where module = 'INV'")
+            invRefs.Add(CStr(rx("docrefno")))
+        Next
         For Each px In lx
             Dim ddq As New MelreDorQuery(Of Dbdetail)(ddx)
             ddq.AddWhere("auditno", px("auditno"))
+            ddq.AddWhere("module", "INV")
             ddq.Run()
             For Each dbd In ddq.List
+                If Not invRefs.Contains(CStr(dbd.docrefno)) Then Continue For
                 If dbd.credit > 0 Then
                     dbd.credit = CDec(px("sd"))
                 End If
