@@ -359,13 +359,14 @@ Public Class DbMasterExtended
         For Each fldname In fldnames
             ' Each field is lowercased on both sides and the conditions are joined with OR, so any
             ' single field matching is enough.
+            If (fldname = "name" OrElse fldname = "dbcode") AndAlso String.IsNullOrWhiteSpace(dict(fldname)) Then Continue For
             w.Add(String.Format("lower({0}) LIKE lower(@{0})", fldname))
         Next
         q += " WHERE " & String.Join(" OR ", w)
 
         ' name and dbcode are wrapped in % for substring matching. tel and vatregistration have no
         ' wildcards, so they match the whole value regardless of case. An empty or null name or
-        ' dbcode becomes "%%" and matches every customer whose field is not null.
+        ' dbcode is left out of the conditions.
         Dim p = New With {.name = String.Format("%{0}%", dict("name")), .dbcode = String.Format("%{0}%", dict("dbcode")), .tel = dict("tel"), .vatregistration = dict("vatregistration")}
 
         Dim found_customer_nos = ddx.getSQLScalarValuesInteger(q, p)
@@ -481,25 +482,25 @@ Public Class DbMasterExtended
                 If String.IsNullOrEmpty(valu) Then
                     Return String.Empty
                 Else
-                    ' Only the stored value is stripped of spaces and upper-cased. The new
-                    ' customer's value is passed to MatchPercentage as it is.
+                    ' Both the stored value and the new customer's or contact's value are
+                    ' stripped of spaces and upper-cased.
                     Return valu.Replace(" ", String.Empty).ToUpperInvariant
                 End If
             End Function
             Private Function GetMatchScore(a As Dbmaster) As Double
                 Dim score As Double
-                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.dbcode), NewMatchCustomer.dbcode)
-                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.name), NewMatchCustomer.name)
-                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.tel), NewMatchCustomer.tel)
-                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.vatregistration), NewMatchCustomer.vatregistration)
+                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.dbcode), nf(NewMatchCustomer.dbcode))
+                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.name), nf(NewMatchCustomer.name))
+                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.tel), nf(NewMatchCustomer.tel))
+                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.vatregistration), nf(NewMatchCustomer.vatregistration))
                 Return score
             End Function
 
             Private Function GetMatchScore(a As Dbcontactdetail) As Double
                 Dim score As Double
-                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.name), NewMatchContact.name)
-                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.cellno), NewMatchContact.cellno)
-                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.emailaddress), NewMatchContact.emailaddress)
+                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.name), nf(NewMatchContact.name))
+                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.cellno), nf(NewMatchContact.cellno))
+                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.emailaddress), nf(NewMatchContact.emailaddress))
                 Return score
             End Function
 
@@ -571,6 +572,9 @@ Public Class DbMasterExtended
             End If
             If row.terms_days >= 120 Then
                 due_amt -= row.b_120
+            End If
+            If row.terms_days >= 150 Then
+                due_amt -= row.b_150
             End If
             If row.terms_days >= 180 Then
                 due_amt -= row.b_180
