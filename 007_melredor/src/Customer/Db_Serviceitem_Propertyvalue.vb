@@ -22,6 +22,7 @@ Public Class Db_Serviceitem_Propertyvalue : Inherits DD.Customer.Db_Serviceitem_
     ''' </summary>
     Public Property CastedPropertyValue
         Get
+            loadProperty_(False, False)
             Return Property_.CastValue(propvalue)
         End Get
         Set(value)
