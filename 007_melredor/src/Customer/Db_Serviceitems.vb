@@ -148,7 +148,7 @@ Public Class Db_Serviceitems
             Return False
         End If
         If _ddx.Config.getConfigBool("dbserviceitem.weight.required", True) AndAlso
-            String.IsNullOrEmpty(Me.weight) Then
+            Me.weight = 0 Then
             Me.SetColumnError("weight",
                               String.Format("{0} Required",
                                             _ddx.Config.getConfigStr("dbserviceitem.label.weight", True)))
