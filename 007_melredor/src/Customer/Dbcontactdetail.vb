@@ -48,8 +48,8 @@ Public Class Dbcontactdetail
     Public Overloads Function isValid() As Boolean
         Me.ClearErrors()
 
-        ' Email is optional: Nothing skips the format check entirely.
-        If Me.emailaddress IsNot Nothing Then
+        ' Email is optional: Nothing or an empty string skips the format check entirely.
+        If Not String.IsNullOrEmpty(Me.emailaddress) Then
             If Not AppCore.Utils.isValidEmail(Me.emailaddress) Then
                 Me.SetColumnError("emailaddress", "Invalid Email Address")
                 Return False
