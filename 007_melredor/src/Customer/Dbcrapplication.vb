@@ -133,6 +133,8 @@ Public Class Dbcrapplication
         Me.edit_date = Date.Today
     End Sub
 
+    Private _settingPaydateFromPayday As Boolean
+
     ''' <summary>
     ''' Keeps the salary paydate and payday in step. A date sets the day, and a positive day sets a
     ''' date in the current month.
@@ -142,12 +144,17 @@ Public Class Dbcrapplication
             checkCreditCardNo()
         End If
 
-        If e.PropertyName = "employer_salary_paydate" And Me.employer_salary_paydate IsNot Nothing Then
+        If e.PropertyName = "employer_salary_paydate" And Me.employer_salary_paydate IsNot Nothing And Not _settingPaydateFromPayday Then
             Me.employer_salary_payday = Me.employer_salary_paydate.Value.Day
         End If
 
         If e.PropertyName = "employer_salary_payday" And Me.employer_salary_payday > 0 Then
-            Me.employer_salary_paydate = DateSerial(Date.Today.Year, Date.Today.Month, Me.employer_salary_payday)
+            _settingPaydateFromPayday = True
+            Try
+                Me.employer_salary_paydate = DateSerial(Date.Today.Year, Date.Today.Month, Math.Min(CInt(Me.employer_salary_payday), Date.DaysInMonth(Date.Today.Year, Date.Today.Month)))
+            Finally
+                _settingPaydateFromPayday = False
+            End Try
         End If
     End Sub
 
