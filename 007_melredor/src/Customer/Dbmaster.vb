@@ -783,7 +783,7 @@ Public Class Dbmaster
 
     Public Function BalanceAtDate(ddx As MelreDorContext, endDate As Date) As Decimal
         ' Rows dated on endDate itself are included.
-        Dim balance = Me._ddx.getSQLvalueDecimal("SELECT sum(DEBIT-credit) FROM dbdetail WHERE custno = @custno and dbdate <= @datum", New With {.custno = Me.custno, .datum = endDate})
+        Dim balance = If(ddx, Me._ddx).getSQLvalueDecimal("SELECT sum(DEBIT-credit) FROM dbdetail WHERE custno = @custno and dbdate <= @datum", New With {.custno = Me.custno, .datum = endDate})
         If (balance Is Nothing) Then
             Return Decimal.Zero
         End If
