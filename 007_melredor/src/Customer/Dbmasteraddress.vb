@@ -193,13 +193,13 @@ Public Class Dbmasteraddress
     Function asDictionary() As Dictionary(Of String, Object)
         Dim d As New Dictionary(Of String, Object)
         d.Add("address1", add1)
-        d.Add("address2", add1)
-        d.Add("address3", add1)
-        d.Add("subburb", add1)
-        d.Add("city", add1)
-        d.Add("province", add1)
-        d.Add("postcode", add1)
-        d.Add("country", add1)
+        d.Add("address2", add2)
+        d.Add("address3", add3)
+        d.Add("subburb", SuburbName)
+        d.Add("city", CityName)
+        d.Add("province", ProvinceName)
+        d.Add("postcode", zipcode)
+        d.Add("country", If(Me.countryno IsNot Nothing, Me.Country.countryname, Nothing))
         Return d
     End Function
 #End Region
