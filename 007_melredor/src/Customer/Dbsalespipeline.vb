@@ -134,6 +134,7 @@ Public Class Dbsalespipeline
     ''' </summary>
     Public Function TransportID() As String Implements ITransportable.TransportID
         If Not parentno Is Nothing Then
+            loadParent()
             Return TransportableHelper.CompoundIDBuild({description, Parent.TransportID()})
         Else
             Return TransportableHelper.CompoundIDBuild({description, Nothing})
