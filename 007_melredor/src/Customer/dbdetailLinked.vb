@@ -82,7 +82,7 @@ Public Class dbdetailLinked
         Me.Credit = sourceDetail.credit
         Me.Modu = sourceDetail.module_
         Me.Description = sourceDetail.description
-        Me.Datum = sourceDetail.dbdate
+        Me.Datum = sourceDetail.dbdate.GetValueOrDefault()
         Me.DocRefNo = sourceDetail.docrefno
         Me.Reference = sourceDetail.reference
         ' An empty reference falls back to the order number, e.g. orderno:123.
