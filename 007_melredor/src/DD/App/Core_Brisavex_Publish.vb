@@ -118,7 +118,7 @@ Public Sub loadEntity(Optional ByVal reload As Boolean = False, Optional ByVal c
 Dim myddx As MelreDorContext = _ddx
 If myddx Is Nothing Then If __AutoLoad Then Exit Sub Else Throw New Exception("_ddx DataContext not set - loadEntity")
 If Not _entityno.HasValue Then _Entity = Nothing : Exit Sub
-If Not _Entity Is Nothing AndAlso Not reload AndAlso (_Entity Is Nothing OrElse _Entity.__primarykey <> _entityno) Then Exit Sub
+If Not _Entity Is Nothing AndAlso Not reload AndAlso _Entity.__primarykey = _entityno Then Exit Sub
 If cached Then
 _Entity = myddx.LoadCached(Of Global.melredor.App.Core_Brisavex_Entitytype)(_entityno)
 Else
