@@ -230,7 +230,9 @@ Else
 End If
 _Custjournal = ob
 If ob Is Nothing Then
+    outdated = _custjournalno.HasValue
     _custjournalno = Nothing
+    If outdated Then PropertyHasChanged("custjournalno")
     Exit Sub
 End If
 ' A different object carrying the same key as the current one raises no change.
@@ -321,7 +323,9 @@ Else
 End If
 _Customer = ob
 If ob Is Nothing Then
+    outdated = _customerno.HasValue
     _customerno = Nothing
+    If outdated Then PropertyHasChanged("customerno")
     Exit Sub
 End If
 If _customerno.HasValue AndAlso _customerno = CType(ob, Global.melredor.Customer.Dbmaster).__primarykey Then outdated = false Else  _customerno = CInt(CType(ob, Global.melredor.Customer.Dbmaster).__primarykey): outdated = True
@@ -465,7 +469,9 @@ Else
 End If
 _Glacc = ob
 If ob Is Nothing Then
+    outdated = _glaccno.HasValue
     _glaccno = Nothing
+    If outdated Then PropertyHasChanged("glaccno")
     Exit Sub
 End If
 If _glaccno.HasValue AndAlso _glaccno = ob.__primarykey Then outdated = false Else  _glaccno = CInt(ob.__primarykey): outdated = True
@@ -647,7 +653,9 @@ Else
 End If
 _Vattype = ob
 If ob Is Nothing Then
+    outdated = _vattypeno.HasValue
     _vattypeno = Nothing
+    If outdated Then PropertyHasChanged("vattypeno")
     Exit Sub
 End If
 If _vattypeno.HasValue AndAlso _vattypeno = ob.__primarykey Then outdated = false Else  _vattypeno = CInt(ob.__primarykey): outdated = True
@@ -767,7 +775,9 @@ Else
 End If
 _Invoice = ob
 If ob Is Nothing Then
+    outdated = _invoiceno.HasValue
     _invoiceno = Nothing
+    If outdated Then PropertyHasChanged("invoiceno")
     Exit Sub
 End If
 If _invoiceno.HasValue AndAlso _invoiceno = ob.__primarykey Then outdated = false Else  _invoiceno = CInt(ob.__primarykey): outdated = True
