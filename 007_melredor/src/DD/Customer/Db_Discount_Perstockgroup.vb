@@ -441,6 +441,7 @@ Public Overrides Sub _FromDictionary(dict as Dictionary(Of String,Object), Optio
 		Else
 			_stockgroupno = CType(o, Integer?)
 		End If
+		If _Stockgroup IsNot Nothing AndAlso (_stockgroupno Is Nothing OrElse _Stockgroup.__primarykey <> _stockgroupno) Then _Stockgroup = Nothing
 	End If
 	If dict.TryGetValue("customerno", o) Then
 		If o Is DBNull.Value Then
@@ -448,6 +449,7 @@ Public Overrides Sub _FromDictionary(dict as Dictionary(Of String,Object), Optio
 		Else
 			_customerno = CType(o, Integer?)
 		End If
+		If _Customer IsNot Nothing AndAlso (_customerno Is Nothing OrElse _Customer.__primarykey <> _customerno) Then _Customer = Nothing
 	End If
 End Sub
 ''' <summary>
@@ -493,6 +495,7 @@ Public Overrides Sub _FromSQLReader(reader As IDataReader, colidx As Dictionary(
         Else
 	        _stockgroupno = reader.GetInt32(ordinal)
         End If
+        If _Stockgroup IsNot Nothing AndAlso (_stockgroupno Is Nothing OrElse _Stockgroup.__primarykey <> _stockgroupno) Then _Stockgroup = Nothing
     End If
 	    
     If colidx.TryGetValue("customerno", ordinal) Then
@@ -501,6 +504,7 @@ Public Overrides Sub _FromSQLReader(reader As IDataReader, colidx As Dictionary(
         Else
 	        _customerno = reader.GetInt32(ordinal)
         End If
+        If _Customer IsNot Nothing AndAlso (_customerno Is Nothing OrElse _Customer.__primarykey <> _customerno) Then _Customer = Nothing
     End If
 	    
 End Sub
