@@ -345,6 +345,7 @@ Public Class Dbgroups
                 ' InvalidCastException. A 0 is kept as 0, unlike in the setter.
                 _parentno = DirectCast(objVal, Nullable(Of System.Int32))
             End If
+            If _Parent IsNot Nothing AndAlso Not _parentno.Equals(_Parent.__primarykey) Then _Parent = Nothing
         End If
         If dict.TryGetValue("sarscode", objVal) Then
             If objVal Is DBNull.Value Then
@@ -402,6 +403,7 @@ Public Class Dbgroups
             Else
                 _parentno = reader.GetInt32(fieldIDX)
             End If
+            If _Parent IsNot Nothing AndAlso Not _parentno.Equals(_Parent.__primarykey) Then _Parent = Nothing
         End If
         If colidx.TryGetValue("sarscode", fieldIDX) Then
             If reader.IsDBNull(fieldIDX) Then
