@@ -172,6 +172,7 @@ Namespace DD.GL
 
         Public ReadOnly Property acctypeno_NiceID() As String
             Get
+                If acctypeno Is Nothing Then Return Nothing
                 Return acctypeno.ToString
             End Get
         End Property
@@ -243,7 +244,7 @@ Namespace DD.GL
                 If _acctypeno IsNot Nothing AndAlso _acctypeno = ob.__primarykey Then
                     changed = False
                 Else
-                    _acctypeno = Convert.ToInt32(ob.__primarykey)
+                    _acctypeno = Convert.ToString(ob.__primarykey)
                     changed = True
                 End If
             End If
