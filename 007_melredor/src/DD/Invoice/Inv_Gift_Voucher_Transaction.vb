@@ -644,7 +644,7 @@ Namespace DD.Invoice
                 If _giftvoucherno.HasValue AndAlso (_giftvoucherno = ob.__primarykey) Then
                     changed = False
                 Else
-                    _giftvoucherno = Convert.ToInt32(ob.__primarykey)
+                    _giftvoucherno = Convert.ToInt64(ob.__primarykey)
                     changed = True
                 End If
 
