@@ -143,7 +143,7 @@ Public Class Inv_Invoice_Detail_Serial
             _Inv_Invoice_Detail = Nothing
             Exit Sub
         End If
-        If _Inv_Invoice_Detail IsNot Nothing AndAlso reload = False AndAlso _Inv_Invoice_Detail.__primarykey <> _inv_invoice_detailno Then Exit Sub 'we have this item already loaded
+        If _Inv_Invoice_Detail IsNot Nothing AndAlso reload = False AndAlso _Inv_Invoice_Detail.__primarykey = _inv_invoice_detailno Then Exit Sub 'we have this item already loaded
         If cached Then _Inv_Invoice_Detail = __ddcontext.LoadCached(Of Global.melredor.Invoice.Inv_Invoice_Detail)(_inv_invoice_detailno) Else _Inv_Invoice_Detail = __ddcontext.Load(Of Global.melredor.Invoice.Inv_Invoice_Detail)(_inv_invoice_detailno)
     End Sub
     ''' <summary>
