@@ -142,7 +142,7 @@ Public Class Inv_Invoice_Detaillot
             _Invoicedetail = Nothing
             Exit Sub
         End If
-        If _Invoicedetail IsNot Nothing AndAlso reload = False AndAlso _Invoicedetail.__primarykey <> _invoicedetailno Then Exit Sub 'we have this item already loaded
+        If _Invoicedetail IsNot Nothing AndAlso reload = False AndAlso _Invoicedetail.__primarykey = _invoicedetailno Then Exit Sub 'we have this item already loaded
         If cached Then _Invoicedetail = __ddcontext.LoadCached(Of Global.melredor.Invoice.Inv_Invoice_Detail)(_invoicedetailno) Else _Invoicedetail = __ddcontext.Load(Of Global.melredor.Invoice.Inv_Invoice_Detail)(_invoicedetailno)
     End Sub
     ''' <summary>
@@ -277,7 +277,7 @@ propch:
             _Lot = Nothing
             Exit Sub
         End If
-        If _Lot IsNot Nothing AndAlso reload = False AndAlso _Lot.__primarykey <> _lotno Then Exit Sub 'we have this item already loaded
+        If _Lot IsNot Nothing AndAlso reload = False AndAlso _Lot.__primarykey = _lotno Then Exit Sub 'we have this item already loaded
         If cached Then _Lot = __ddcontext.LoadCached(Of melredor.DD.Stock.Stock_Lot)(_lotno) Else _Lot = __ddcontext.Load(Of melredor.DD.Stock.Stock_Lot)(_lotno)
     End Sub
     ''' <summary>
