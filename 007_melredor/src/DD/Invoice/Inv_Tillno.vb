@@ -188,7 +188,7 @@ End Property
 			_Machine = nothing
 			Exit Sub
 		End If
-		if _Machine IsNot nothing AndAlso NOT reload AndAlso (_Machine Is Nothing OrElse _Machine.__primarykey <> _machineno) Then
+		if _Machine IsNot nothing AndAlso NOT reload AndAlso (_Machine Is Nothing OrElse _Machine.__primarykey = _machineno) Then
 			Exit Sub
 		End If
 		If cached Then
@@ -319,7 +319,7 @@ End Property
 			_Employee = nothing
 			Exit Sub
 		End If
-		if _Employee IsNot nothing AndAlso NOT reload AndAlso (_Employee Is Nothing OrElse _Employee.__primarykey <> _employeeno) Then
+		if _Employee IsNot nothing AndAlso NOT reload AndAlso (_Employee Is Nothing OrElse _Employee.__primarykey = _employeeno) Then
 			Exit Sub
 		End If
 		If cached Then
