@@ -15,7 +15,7 @@ Public Class AltmanZScore
         ElseIf v > 1.23 Then
             Good = True
             State = DashboardGoodWarningBad.Warning
-        ElseIf v < 1.23 Then
+        ElseIf v <= 1.23 Then
             Good = False
             State = DashboardGoodWarningBad.Bad
         End If
