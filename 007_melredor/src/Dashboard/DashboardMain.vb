@@ -152,11 +152,12 @@ Namespace Dashboard
             Else
                 Me.State = DashboardGoodWarningBad.Bad
             End If
+            Dim unroundedTarget As Decimal = Me.DecTarget
             Select Case Me.MeasureType
                 Case DashboardMeasureType.MDecimal
                     Me.Value = String.Format("{0:0.00}", Me.DecValue)
                     ' Assigning Target here runs the setter again on the normalized text, which
-                    ' yields the same operator and number; ">=5" becomes ">=5.00".
+                    ' yields the same operator; ">=5" becomes ">=5.00". DecTarget is restored below.
                     Me.Target = String.Format("{0}{1:0.00}", Me.CompareOp, Me.DecTarget)
                 Case DashboardMeasureType.MPercentage
                     Me.Value = String.Format("{0:0.00}%", Me.DecValue)
@@ -172,6 +173,7 @@ Namespace Dashboard
                     Me.Value = String.Format("{0}", Me.DecValue)
                     Me.Target = String.Format("{0}{1}", Me.CompareOp, Me.DecTarget)
             End Select
+            Me.DecTarget = unroundedTarget
         End Sub
     End Class
 
