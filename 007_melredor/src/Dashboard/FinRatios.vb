@@ -225,11 +225,11 @@ Public Class FinRatios
                                             dshared.BalanceSheet12MonthRolling(ddx, 1),
                                             dshared.BalanceSheet12MonthRolling(ddx, 13))
 
-        ' Both balance sheets for the prior year use offset 13, so the opening and closing
-        ' balances are the same statement for this period.
+        ' The prior year pairs balance sheet offsets 13 and 25, twelve apart like the current
+        ' year.
         Dim acmBefore = New AccountingMeasures2(dshared.IncomeStatement12MonthRolling(ddx, 13),
                                             dshared.BalanceSheet12MonthRolling(ddx, 13),
-                                            dshared.BalanceSheet12MonthRolling(ddx, 13))
+                                            dshared.BalanceSheet12MonthRolling(ddx, 25))
 
         Me.AccountingMeasureCurrent = acmCurrent
         Me.AccountingMeasurePrev = acmBefore
@@ -286,15 +286,15 @@ Public Class FinRatios
                             Case 0 : m.Amount_1 = l.DecValue
                             Case 1 : m.Amount_2 = l.DecValue
                             Case 2 : m.Amount_3 = l.DecValue
-                            Case 4 : m.Amount_4 = l.DecValue
-                            Case 5 : m.Amount_5 = l.DecValue
-                            Case 6 : m.Amount_6 = l.DecValue
-                            Case 7 : m.Amount_7 = l.DecValue
-                            Case 8 : m.Amount_8 = l.DecValue
-                            Case 9 : m.Amount_9 = l.DecValue
-                            Case 10 : m.Amount_10 = l.DecValue
-                            Case 11 : m.Amount_11 = l.DecValue
-                            Case 12 : m.Amount_12 = l.DecValue
+                            Case 3 : m.Amount_4 = l.DecValue
+                            Case 4 : m.Amount_5 = l.DecValue
+                            Case 5 : m.Amount_6 = l.DecValue
+                            Case 6 : m.Amount_7 = l.DecValue
+                            Case 7 : m.Amount_8 = l.DecValue
+                            Case 8 : m.Amount_9 = l.DecValue
+                            Case 9 : m.Amount_10 = l.DecValue
+                            Case 10 : m.Amount_11 = l.DecValue
+                            Case 11 : m.Amount_12 = l.DecValue
                         End Select
                     End If
                 Next
@@ -348,13 +348,13 @@ Public Class FinRatios
     ''' Decimal division throws.
     ''' </summary>
     Private Function GoalsReached(MeasureList As List(Of DashboardMeasure)) As Decimal
-        Dim importants As New List(Of Integer)
+        Dim importants As New List(Of Decimal)
 
         Dim addMeasure = Sub(measure As DashboardMeasure, impo As Integer)
                              If measure.State = DashboardGoodWarningBad.Good Then
                                  importants.Add(impo)
                              ElseIf measure.State = DashboardGoodWarningBad.Warning Then
-                                 importants.Add(impo / 2)
+                                 importants.Add(impo / 2D)
                              Else
                                  importants.Add(0)
                              End If
@@ -663,6 +663,7 @@ Public Class FinRatios
 
 
         xls1.SetActiveSheet("Ratios")
+        xls1.WriteBlankRow()
 
         For Each h1b In MeasuresBeforeRoot.Children
             xls1.WriteBlankRow()
