@@ -254,7 +254,7 @@ AND INV_INVOICE_DETAIL.UNITPRICE_EXC<STMASTER.AVECOPR AND INV_INVOICE_DETAIL.QUA
                 ajvi02.auditno = audit
                 ajvi02.gldate = Date.Today
                 ajvi02.accountno = ddx.Config.getConfigInt("gl.acc.stock")
-                If hv.stdetail_value > 0 Then
+                If hv.diff < 0 Then
                     ajvi02.credit = Math.Abs(hv.diff)
                 Else
                     ajvi02.debit = Math.Abs(hv.diff)
