@@ -21,8 +21,13 @@ Public MustInherit Class DataTask(Of T As {DDbase, New})
     ''' </summary>
     Public Sub ProcessOne(ddx As MelreDorContext, ob As T)
         ddx.BeginSave()
-        Process(ob, ddx)
-        ddx.Save(ob)
+        Try
+            Process(ob, ddx)
+            ddx.Save(ob)
+        Catch ex As Exception
+            ddx.RollbackTransaction()
+            Throw
+        End Try
         ddx.EndSave()
     End Sub
 
