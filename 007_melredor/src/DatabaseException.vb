@@ -37,7 +37,7 @@ Public Class DatabaseException
         If starts < 0 Then Return Nothing
 
         Dim index1 As Integer = starts + templateStart.Length
-        Dim index2 As Integer = message.IndexOf(templateEnd, starts)
+        Dim index2 As Integer = message.IndexOf(templateEnd, index1)
         If index2 < 0 Then
             index2 = message.Length
         End If
