@@ -29,11 +29,11 @@ Public Class Emp_Normal_Earnings
     Public Function isValid() As Boolean
         ClearErrors()
         If glaccno Is Nothing Then
-            SetColumnError("glaccno", $"GL Account Required - Deduction {description}")
+            SetColumnError("glaccno", $"GL Account Required - Earning {description}")
             Return False
         End If
         If amount < 0 Then
-            SetColumnError("amount", $"Amount must be > 0 - Deduction {description}")
+            SetColumnError("amount", $"Amount must be > 0 - Earning {description}")
             Return False
         End If
 
