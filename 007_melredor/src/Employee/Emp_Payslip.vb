@@ -1048,9 +1048,9 @@ Public Class Emp_Payslip
 
         For Each d In Me.Deductions
             If d.taxcodeno IsNot Nothing AndAlso d.taxcodeno = Emp_Taxincomecodes.PensionCode(_ddx).taxincomecodeno Then
-                ' The fixed cap is divided by months, but the percentage side is multiplied by it.
-                ' With months = 12 and earnings of 30000 the cap is max(29166.67, 99000) = 99000.
-                Dim monthlimit As Decimal = Math.Min(d.amount, Math.Max(350000 / months, 0.275 * basicIncome * months))
+                ' The fixed cap is divided by months, and the percentage side applies to the period's earnings.
+                ' With months = 12 and earnings of 30000 the cap is max(29166.67, 8250) = 29166.67.
+                Dim monthlimit As Decimal = Math.Min(d.amount, Math.Max(350000 / months, 0.275 * basicIncome))
                 totalIncome -= monthlimit
             ElseIf d.taxcodeno IsNot Nothing AndAlso d.taxcodeno = Emp_Taxincomecodes.MedicalAidCode(_ddx).taxincomecodeno Then
                 medical = 347
@@ -1166,7 +1166,7 @@ Public Class Emp_Payslip
 
         For Each d In Me.Deductions
             If d.taxcodeno IsNot Nothing AndAlso d.taxcodeno = Emp_Taxincomecodes.PensionCode(_ddx).taxincomecodeno Then
-                Dim monthlimit As Decimal = Math.Min(d.amount, Math.Max(350000 / months, 0.275 * basicIncome * months))
+                Dim monthlimit As Decimal = Math.Min(d.amount, Math.Max(350000 / months, 0.275 * basicIncome))
                 totalIncome -= monthlimit
             ElseIf d.taxcodeno IsNot Nothing AndAlso d.taxcodeno = Emp_Taxincomecodes.MedicalAidCode(_ddx).taxincomecodeno Then
                 medical = 364
@@ -1275,7 +1275,7 @@ Public Class Emp_Payslip
 
         For Each d In Me.Deductions
             If d.taxcodeno IsNot Nothing AndAlso d.taxcodeno = Emp_Taxincomecodes.PensionCode(_ddx).taxincomecodeno Then
-                Dim monthlimit As Decimal = Math.Min(d.amount, Math.Max(350000 / months, 0.275 * basicIncome * months))
+                Dim monthlimit As Decimal = Math.Min(d.amount, Math.Max(350000 / months, 0.275 * basicIncome))
                 totalIncome -= monthlimit
             ElseIf d.taxcodeno IsNot Nothing AndAlso d.taxcodeno = Emp_Taxincomecodes.MedicalAidCode(_ddx).taxincomecodeno Then
                 medical = 364
