@@ -294,9 +294,13 @@ Namespace Employee
                 End If
                 Dim tsp As TimeSpan = dtn - ob.clock_in.Value
                 If tsp.TotalDays >= 1 Or pastclockouttime Then
-                    ' The clock-out lands on the clock-in date. Example: clock-in Monday 08:00
-                    ' with "17:30", run Tuesday 09:00, gives a clock-out of Monday 17:30.
-                    ob.clock_out = New Date(ob.clock_in.Value.Year, ob.clock_in.Value.Month, ob.clock_in.Value.Day, clockouthour, clockoutminute, 0)
+                    ' The clock-out lands on the clock-in date, or on the next day when that time
+                    ' is before the clock-in. Example: clock-in Monday 08:00 with "17:30", run
+                    ' Tuesday 09:00, gives a clock-out of Monday 17:30.
+                    Dim clockoutdt As Date = New Date(ob.clock_in.Value.Year, ob.clock_in.Value.Month, ob.clock_in.Value.Day, clockouthour, clockoutminute, 0)
+                    If clockoutdt < ob.clock_in.Value Then clockoutdt = clockoutdt.AddDays(1)
+                    If clockoutdt > dtn Then Continue For
+                    ob.clock_out = clockoutdt
                     ob.note = "Auto Clock Out"
                     ddx.Save(ob)
                 End If
