@@ -209,9 +209,7 @@ Public Class AccountingMeasures2
     Public Function WorkingCapital() As Decimal
         'WORKING CAPITAL: Current Assets Total - Current Liabilities Total
         Dim wc As Decimal = 0
-        If bs.CurrentLiabilitiesTotal <> 0 Then
-            wc = bs.CurrentAssetsTotal - bs.CurrentLiabilitiesTotal
-        End If
+        wc = bs.CurrentAssetsTotal - bs.CurrentLiabilitiesTotal
         wc = Math.Round(wc, 2)
         Return wc
     End Function
@@ -219,9 +217,7 @@ Public Class AccountingMeasures2
     Public Function WorkingCapitalPrev() As Decimal
         'Working Capital (Previous Year):  Current Assets Total - Current Liabilities Total
         Dim wcPrev As Decimal = 0
-        If bs.CurrentLiabilitiesTotal <> 0 Then
-            wcPrev = bsBefore.CurrentAssetsTotal - bsBefore.CurrentLiabilitiesTotal
-        End If
+        wcPrev = bsBefore.CurrentAssetsTotal - bsBefore.CurrentLiabilitiesTotal
         wcPrev = Math.Round(wcPrev, 2)
         Return wcPrev
     End Function
