@@ -253,7 +253,7 @@ Public Class BalanceSheet
         Me.typeOwnersCapitalTotal = typeOwnersCapital.Sum(Function(row) row.SumCreditMinDebit)
 
         Me.typePrefStock = stmt.byTypeSortByName(Glacctype.CapitalPreferredStock)
-        Me.typePrefStockTotal = typePrefStock.Sum(Function(row) row.SumDebitMinCredit)
+        Me.typePrefStockTotal = typePrefStock.Sum(Function(row) row.SumCreditMinDebit)
 
         Me.typeAssetIntangible = stmt.byTypeSortByName(Glacctype.AssetIntangible)
         Me.typeAssetIntangibleTotal = typeAssetIntangible.Sum(Function(row) row.SumDebitMinCredit)
