@@ -129,6 +129,13 @@ Public Class Budget12
 
                     End If
 
+                    If Mode = Budget12Mode.IncomeStatement AndAlso inc12.HasLinkedSales AndAlso parent.ID = inc12.LinkedSales.ID Then
+                        'so.. for children of Linked Sales, lets clear the sum totals
+                        ' Sales and COS, and Linked sales.. so these values are ACCUMULATED later
+                        FindByID(inc12.LinkedSalesTotal.ID)._budgets(i).target = 0
+                        FindByID(inc12.LinkedCostOfSalesTotal.ID)._budgets(i).target = 0
+                    End If
+
                     For Each child In Entries
                         ' ParentID is nullable. A Nothing ParentID compares as Nothing, which the
                         ' If treats as False, so top-level entries are never rolled up.
@@ -148,10 +155,6 @@ Public Class Budget12
                                 Dim sisterEntry = FindByID(inc12.LinkedCostOfSalesTotal.ID)
 
 
-                                'so.. for children of Linked Sales, lets clear the sum totals
-                                ' Sales and COS, and Linked sales.. so these values are ACCUMULATED later
-                                parentEntry._budgets(i).target = 0
-                                sisterEntry._budgets(i).target = 0
                                 ' A linked child is rebuilt as sales minus cost. For example,
                                 ' grandchildren tagged sales 100 and cos 60 give the child 40, the
                                 ' linked sales total 100 and the linked cost total 60.
@@ -372,6 +375,11 @@ Public Class Budget12
                 ' Balance is zero when the sheet balances. For example, assets of 500 against
                 ' liabilities plus equity of 500 give 0.
                 balance._budgets(i).target = totAssets._budgets(i).target - liabEquity._budgets(i).target
+            Next
+
+            'Total the YTD amounts..
+            For Each budgetEntry In Entries
+                budgetEntry.CalcYTDBalancheSheet(YearToDateStart)
             Next
 
         End If
