@@ -168,7 +168,7 @@ Public Class CashFlow
 		Dim hFin = hedr.Invoke("Cash Flows from financing activities")
 		Capital = addtorow.Invoke(hFin, "Capital", Function(bs As BalanceSheet, inc As IncomeStatement) bs.typeOwnersCapitalTotal)
 		addtorow.Invoke(hFin, "Preferred Stock", Function(bs As BalanceSheet, inc As IncomeStatement) bs.typePrefStockTotal)
-		addtorow.Invoke(hFin, "Intangible Assets", Function(bs As BalanceSheet, inc As IncomeStatement) bs.typeAssetIntangibleTotal)
+		addtorow.Invoke(hFin, "Intangible Assets", Function(bs As BalanceSheet, inc As IncomeStatement) bs.typeAssetIntangibleTotal * -1)
 
 		UnifiedList.Add(Nothing)
 
@@ -207,7 +207,7 @@ Public Class CashFlow
 		Console.WriteLine("Current:{0:dd MMM yyyy}", DateCurrent)
 		Console.WriteLine("Prev:{0:dd MMM yyyy}", DatePrevious)
 
-		Dim ctable = New ConsoleTableBuilder("description", "amount 1", "amount 2", "amount 3")
+		Dim ctable = New ConsoleTableBuilder("description", "Prev", "Current", "Change")
 		ctable.suppressHeader = True
 		ctable.setColumnSettings("description", 35, ConsoleTableBuilder.ConsoleTextColumnAlignment.Left, Nothing)
 		ctable.setColumnSettings("Prev", 8, ConsoleTableBuilder.ConsoleTextColumnAlignment.Right, "0.00")
