@@ -47,9 +47,10 @@ Public Class Corrections
 			Throw New Exception("Invoice has no customer")
 		End If
 
-		' ogcustno is read before any update, so each statement below only touches rows still
-		' under the invoice's original customer. A row already moved is left alone.
-		Dim vars = New With {.invoiceno = invoiceno, .invoicecustomerno = invoicecustomerno, .transactioncustomerno = transactioncustomerno, .ogcustno = inv.custno}
+		' ogcustno and ogtransactioncustomerno are read before any update, so each statement below
+		' only touches rows still under the invoice's original customer or, for customer detail
+		' rows, the payer the invoice was posted to. A row already moved is left alone.
+		Dim vars = New With {.invoiceno = invoiceno, .invoicecustomerno = invoicecustomerno, .transactioncustomerno = transactioncustomerno, .ogcustno = inv.custno, .ogtransactioncustomerno = If(inv.paidbyno, inv.custno)}
 		If Not cust.paidbyno Is Nothing Then
 			ddx.runSQL("UPDATE Inv_Invoice SET Custno = @invoicecustomerno,paidbyno = @transactioncustomerno WHERE invoiceno=@invoiceno AND custno = @ogcustno", vars)
 		Else
@@ -60,7 +61,7 @@ Public Class Corrections
 		' The order is found through the invoice's SALESORDERNO, which these updates do not
 		' change.
 		ddx.runSQL("UPDATE QU_SALES_ORDER SET CUSTOMERNO = @invoicecustomerno WHERE SALESORDERNO in (select SALESORDERNO from inv_invoice where invoiceno = @invoiceno) AND CUSTOMERNO = @ogcustno", vars)
-		ddx.runSQL("UPDATE dbdetail SET Custno = @transactioncustomerno WHERE docrefno=@invoiceno and (module = 'INV' or module = 'INVPAY') AND custno = @ogcustno", vars)	'<-- commissions tied to customer no
+		ddx.runSQL("UPDATE dbdetail SET Custno = @transactioncustomerno WHERE docrefno=@invoiceno and (module = 'INV' or module = 'INVPAY') AND custno = @ogtransactioncustomerno", vars)	'<-- commissions tied to customer no
 		ddx.runSQL("UPDATE stdetail SET dbcrno = @transactioncustomerno WHERE docrefno=@invoiceno and (module = 'INV' or module = 'INVPAY') AND dbcrno = @ogcustno", vars)	'<-- commissions tied to customer no
 		ddx.runSQL("UPDATE gldetail SET dbcrno = @transactioncustomerno WHERE docrefno=@invoiceno and (module = 'INV' or module = 'INVPAY') AND dbcrno = @ogcustno", vars)
 
