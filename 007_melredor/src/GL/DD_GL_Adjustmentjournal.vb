@@ -298,6 +298,9 @@ Public Class Gl_Adjustmentjournal
             If issars Then
                 Throw New InvalidBizException("Vat Report done for this auditno - can't reverse")
             End If
+            If hasreconciled Then
+                Throw New InvalidBizException("Bank reconciliation done for this auditno - can't reverse")
+            End If
             ddx.BeginSave(False, False, Nothing, Nothing)
             For Each d As Gl_Adjustmentjournal_Detail In Me.Detail
                 ddx.runSQL("DELETE FROM gldetail WHERE auditno = " & d.auditno)
