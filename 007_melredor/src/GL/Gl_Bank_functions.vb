@@ -125,7 +125,7 @@ rows 1000
             End If
             Return Nothing
         End If
-        If search_gl Then
+        If search_gl AndAlso Not String.IsNullOrEmpty(target.description) Then
             Dim pts As New PotentialMatches(target.description)
             pts.FindBestGLAccountMatch(ddx)
             Dim bestdetail As Gl_Bank_Detail = pts.FindBest(ddx, target)
@@ -212,7 +212,7 @@ rows 1000
         Dim qsql = <sql><![CDATA[
 with sums as (
 select coalesce(sum(amount),0) * -1 as total from GL_BANK_TRANSACTION where BANKNO = @bankno and datum = @to 
-union
+union all
 select coalesce(sum(debit-credit),0)     as total from GLDETAIL where accountno = @accountno and gldate = @to
 )
 
