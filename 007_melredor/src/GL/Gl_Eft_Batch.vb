@@ -474,6 +474,7 @@ Public Class Gl_Eft_Batch
             End If
 
             Dim actiondate = action_date.Value.ToString("yyMMdd")
+            Dim exportedTotal As Decimal = 0
             For Each d In Detail
                 Dim c = d.Cust
                 c.CreditApplication.Load(_ddx, False)
@@ -519,6 +520,7 @@ Public Class Gl_Eft_Batch
                     t.HomingRecipientAccountName = SanitizeString(coalesce(c.nameregistered, c.name))
                     t.NonStandardAccountNumber = 0
                     f.Transactions.Add(t)
+                    exportedTotal += d.amount
                 Catch ex As FormatException
                     result.Notices.Add(String.Format("{0}/{1} Could not export - Bank Account Number or Bank Branch Code could not be converted to number", c.dbcode, c.name))
 
@@ -527,9 +529,9 @@ Public Class Gl_Eft_Batch
                 End Try
             Next
             Dim c1 = New gl_eft_batch_format_acb.ContraRecord()
-            ' Total counts every detail line, including lines skipped above for having no credit
-            ' application or for raising a notice.
-            c1.Amount = Me.Total
+            ' The contra amount counts only the detail lines added as transactions above, leaving
+            ' out lines skipped for having no credit application or for raising a notice.
+            c1.Amount = exportedTotal
             c1.ActionDate = action_date
             c1.UserReference = String.Format("{0}CONTRA{1}", companycode, actiondate)
             f.ContraEntries.Add(c1)
