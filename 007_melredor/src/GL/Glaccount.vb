@@ -99,11 +99,16 @@ Public Class Glaccount
         ' All accounts are saved in one BeginSave/EndSave batch while c_path is rebuilt for each
         ' of them.
         ddx.BeginSave(False, False, Nothing, Nothing)
-        For Each acc As Glaccount In qx.List
-            acc.c_path = acc.DisplayText
-            ddx.Save(acc)
-        Next
-        ddx.EndSave(False)
+        Try
+            For Each acc As Glaccount In qx.List
+                acc.c_path = acc.DisplayText
+                ddx.Save(acc)
+            Next
+            ddx.EndSave(False)
+        Catch
+            ddx.RollbackTransaction()
+            Throw
+        End Try
         Return qx.List
     End Function
 
@@ -214,7 +219,7 @@ Public Class Glaccount
         End If
         ' Bank types are marked reconcilable, and every child is forced to this type so that
         ' subaccounts do not differ from their main account.
-        If e.PropertyName = "acctype" And Not Me.acctypeno Is Nothing Then
+        If e.PropertyName = "acctypeno" And Not Me.acctypeno Is Nothing Then
             Me.loadAcctype(False, False)
             If Me.Acctype.acctype = Glacctype.Bank Then
                 reconcilable = True
@@ -457,6 +462,7 @@ Public Class Glaccount
     Public Function GetTransportableDictionary() As System.Collections.Generic.Dictionary(Of String, Object) Implements ITransportableDictionary.GetTransportableDictionary
         Dim d = TransportDictionary(Of Glaccount)(Me)
         If Me.acctypeno IsNot Nothing Then
+            Me.loadAcctype(False, False)
             d("[acctype.id]") = Me.Acctype.TransportID
         End If
         If Me.vatdefaultno.HasValue Then
