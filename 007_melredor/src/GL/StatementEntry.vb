@@ -398,13 +398,13 @@ Public Class StatementEntry
     End Function
 
     ''' <summary>
-    ''' Returns a2 - a1. For example, ChangeDiff_1 with Amount_1=150 and Amount_2=120 gives -30,
+    ''' Returns a1 - a2. For example, ChangeDiff_1 with Amount_1=150 and Amount_2=120 gives 30,
     ''' while ChangePerc_1 for the same pair gives 25.
     ''' </summary>
     Private Function _differ(a1 As Decimal, a2 As Decimal) As Decimal
 
         Dim d As Decimal = 0.0
-        d = a2 - a1
+        d = a1 - a2
         Return d
 
     End Function
