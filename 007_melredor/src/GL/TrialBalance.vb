@@ -77,7 +77,7 @@ Namespace GL
 
 			If Me.forDateRange Then
 
-				Dim lastPeriodCalc_ShowPreviousPeriodProfLoss As New sGLaccount_Summary With {.branchno = branchno}
+				Dim lastPeriodCalc_ShowPreviousPeriodProfLoss As New sGLaccount_Summary With {.branchno = branchno, .projectno = projectno}
 				' The prior period ends the day before DateFrom. Income and expense totals before
 				' that date are carried into the calculated row.
 				lastPeriodCalc_ShowPreviousPeriodProfLoss.Run(New Date, DateFrom.AddDays(-1), 1000, cache, ddx)
