@@ -344,7 +344,7 @@ Partial Public Class TrialBalance12
             For Each row In dta
                 sSection = _makeStatementEntryFromsGLaccount(sectionName, row, thelistfunc)
                 sSection.ParentID = sSectionParent.ID
-                sSection.IsExpense = IsExpense
+                _setIsExpense(sSection, IsExpense)
                 sSectionParent.Children.Add(sSection)
             Next
         End If
@@ -352,6 +352,13 @@ Partial Public Class TrialBalance12
         Return sSectionParent
 
     End Function
+
+    Private Sub _setIsExpense(s As StatementEntry, value As Boolean)
+        s.IsExpense = value
+        For Each child In s.Children
+            _setIsExpense(child, value)
+        Next
+    End Sub
 
     Private Function _makeStatementEntryFromsGLaccount(sectionName As String, row As sGLaccount, thelistfunc As Func(Of IncomeStatement, BindingList(Of sGLaccount))) As StatementEntry
 
@@ -365,7 +372,8 @@ Partial Public Class TrialBalance12
         For i = 0 To Me.NPeriods
             ' Income-statement amounts are credit minus debit. IsExpense marks the rows that are
             ' costs.
-            s.Amounts(i) = _getrow(i, row.AccountNo, thelistfunc).SumCreditMinDebit
+            Dim r As sGLaccount = _getrow(i, row.AccountNo, thelistfunc)
+            s.Amounts(i) = If(r Is Nothing, 0, r.SumCreditMinDebit)
             s.EndDates(i) = Me.IncomeStatementHistory(i).DateEnd
         Next
 
@@ -474,10 +482,13 @@ Partial Public Class TrialBalance12
         s.HeadingsFromStartDate_MonthYear(Me.DateZero)
 
         For i = 0 To Me.NPeriods
-            If DebitMinCredit Then
-                s.Amounts(i) = _getrow(i, row.AccountNo, thelistfunc).DebitMinCredit
+            Dim r As sGLaccount = _getrow(i, row.AccountNo, thelistfunc)
+            If r Is Nothing Then
+                s.Amounts(i) = 0
+            ElseIf DebitMinCredit Then
+                s.Amounts(i) = r.DebitMinCredit
             Else
-                s.Amounts(i) = _getrow(i, row.AccountNo, thelistfunc).CreditMinDebit
+                s.Amounts(i) = r.CreditMinDebit
             End If
 
 
