@@ -43,10 +43,8 @@ Public Class TrialBalanceWithPreviousPeriod
         curTB.cache = cache
 
         Dim nMonths = AppCore.Utils.DateDiffInMonths(DateFrom, DateTo)
-        ' The previous period ends on the last day of the month that holds the day before
-        ' DateFrom; only when DateFrom is the first of a month does it end exactly one day
-        ' earlier.
-        PrevDateTo = AppCore.Utils.DateLastDayOfMonth(DateFrom.AddDays(-1))
+        ' The previous period ends on the day before DateFrom.
+        PrevDateTo = DateFrom.AddDays(-1)
         ' For example, PrevDateTo of 31 March with nMonths of 2 gives 31 January, then 1 January.
         PrevDateFrom = AppCore.Utils.DateFirstDayOfMonth(PrevDateTo.AddMonths(-nMonths))
         Dim prevTB = New TrialBalance(PrevDateFrom, PrevDateTo)
