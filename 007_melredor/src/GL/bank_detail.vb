@@ -66,6 +66,8 @@ Namespace GL
             credit = 0D
             contraDebit = 0D
             contraCredit = 0D
+            vatDebit = 0D
+            vatCredit = 0D
 
             If amount > 0 Then
                 debit = Math.Abs(amount)
