@@ -286,8 +286,8 @@ Public Class CustomerGLJobsMoreTests
                 .Amount = 100.5D, .ActionDate = New Date(2024, 5, i), .HomingRecipientAccountName = "Client " & i, .ToAccountReference = "REF" & i})
         Next
         f.UpdateHeadersTrailers()
-        ' 7 x 900 000 000 000 + 28 = 6 300 000 000 028, cut to its first 12 digits.
-        Assert.Equal(630000000002L, f.UserTrailer.HashTotalofHomingAccountNumbers)
+        ' 7 x 900 000 000 000 + 28 = 6 300 000 000 028, cut to its last 12 digits.
+        Assert.Equal(300000000028L, f.UserTrailer.HashTotalofHomingAccountNumbers)
         Assert.Equal(7, f.Transactions.Last.UserSequenceNumber)
         Assert.Equal(7, f.UserTrailer.DebitRecordCount)
         Assert.Equal(703.5D, f.UserTrailer.TotalDebitValue)

@@ -281,11 +281,12 @@ Public Class gl_eft_batch_format_acb
 
             UserTrailer.CreditRecordCount = creditRecordCount
             UserTrailer.TotalCreditValue = creditValue
+            UserTrailer.ContraRecordCount = ContraEntries.Count
 
             Dim hashLong As String = String.Format("{0}", hash)
-            ' Keeps only the leftmost 12 digits so the hash fits the 12-column field at 73-84. For
-            ' example, a sum of 1234567890123 is stored as 123456789012.
-            UserTrailer.HashTotalofHomingAccountNumbers = Long.Parse(hashLong.Substring(0, Math.Min(hashLong.Length, 12)))
+            ' Keeps only the rightmost 12 digits so the hash fits the 12-column field at 73-84. For
+            ' example, a sum of 1234567890123 is stored as 234567890123.
+            UserTrailer.HashTotalofHomingAccountNumbers = Long.Parse(hashLong.Substring(Math.Max(0, hashLong.Length - 12)))
 
             'install trailer
             InstallationTrailer.TapeSerialNumber = InstallationHeader.TapeSerialNumber
@@ -300,7 +301,7 @@ Public Class gl_eft_batch_format_acb
 
             '1000+ of right hand margin data forms a block count... it would appear
             '10 lines would form a block according to the standard blocklength of 1800
-            InstallationTrailer.RecordCount = 2 + Transactions.Count + 2 'installation header + userheader and transactions + usertrailer + installation trailer
+            InstallationTrailer.RecordCount = 2 + Transactions.Count + ContraEntries.Count + 2 'installation header + userheader and transactions and contras + usertrailer + installation trailer
             ' Ten records make one block because BlockLength 1800 divided by RecordLength 180 is
             ' 10. The count is rounded up: 2 headers plus 7 transactions plus 2 trailers gives 11
             ' records, which is 11 \ 10 = 1 block, plus 1 for the remainder, so 2 blocks.
