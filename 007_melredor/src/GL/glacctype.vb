@@ -16,7 +16,9 @@ Public Class Glacctype
     ''' Returns the first type whose accesskey equals the given key.
     ''' </summary>
     Public Shared Function _access(ddx As MelreDorContext, ByRef accesskey As String) As Glacctype
-        Return ddx.AllWhereProp(Of Glacctype)("accesskey", accesskey)(0)
+        Dim l = ddx.AllWhereProp(Of Glacctype)("accesskey", accesskey)
+        If l.Count = 0 Then Return Nothing
+        Return l(0)
     End Function
 
     ''' <summary>
