@@ -61,6 +61,7 @@ Namespace GL
                 If c.GlAccNo = glaccno And c.VatNo = vatno Then
                     c.Amount += amount
                     c.VatAmount += vatamount
+                    c.Qty += qty
 
                     If Not String.IsNullOrEmpty(d) Then
                         c.Descr.Add(d)
