@@ -86,7 +86,8 @@ Namespace GL
             For nCol As Int32 = 0 To Me.Data.Count - 1
                 ' The account tree comes from the list passed in, but each column's figure is
                 ' found by account number, since every statement has its own tree.
-                tmp_se.Amounts(nCol) = _getrow(nCol, row.AccountNo, thelistfunc).SumCreditMinDebit
+                Dim tmp_row As sGLaccount = _getrow(nCol, row.AccountNo, thelistfunc)
+                tmp_se.Amounts(nCol) = If(tmp_row Is Nothing, 0, tmp_row.SumCreditMinDebit)
                 tmp_se.EndDates(nCol) = _
                     Me.Data(nCol).DateEnd
                 tmp_se.StartDates(nCol) = _
@@ -361,9 +362,9 @@ Namespace GL
             ctb = New ConsoleTableBuilder({"description", "amount 1", "amount 2", "amount 3"})
             ctb.suppressHeader = True
             ctb.setColumnSettings("description", 35, , )
-            ctb.setColumnSettings("Prev", 8, ConsoleTableBuilder.ConsoleTextColumnAlignment.Right, "0.00")
-            ctb.setColumnSettings("Current", 8, ConsoleTableBuilder.ConsoleTextColumnAlignment.Right, "0.00")
-            ctb.setColumnSettings("Change", 8, ConsoleTableBuilder.ConsoleTextColumnAlignment.Right, "0.00")
+            ctb.setColumnSettings("amount 1", 8, ConsoleTableBuilder.ConsoleTextColumnAlignment.Right, "0.00")
+            ctb.setColumnSettings("amount 2", 8, ConsoleTableBuilder.ConsoleTextColumnAlignment.Right, "0.00")
+            ctb.setColumnSettings("amount 3", 8, ConsoleTableBuilder.ConsoleTextColumnAlignment.Right, "0.00")
 
             ctb.BeginSection()
             For Each s As StatementEntry In UnifiedList
