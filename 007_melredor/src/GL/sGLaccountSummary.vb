@@ -158,7 +158,7 @@ Public Class sGLaccount_Summary
                 End If
             Next
             ' Rows matched on either side of any link are left out of AccountsNotLinked. That tree
-            ' is built from the remaining rows and needs one of them to be parentless.
+            ' is built from the remaining rows.
             If Not islinked Then
                 notlinkedsales.Add(row)
             End If
@@ -231,9 +231,10 @@ Public Class sGLaccount_Summary
 
         Next
 
-        ' Needs at least one row without a parent. An empty list, or one where every row has a
-        ' parent, has no key 0, and this lookup throws KeyNotFoundException.
-        Dim top As List(Of Queries.gl_sum_range) = allByParent(0)
+        ' An empty list, or one where every row has a parent, has no key 0 and gives no
+        ' top-level accounts.
+        Dim top As New List(Of Queries.gl_sum_range)
+        If allByParent.ContainsKey(0) Then top = allByParent(0)
 
         For Each row In top
             Dim x As New sGLaccount
