@@ -183,6 +183,10 @@ Public Class Inv_Cashup_Till
 
         ' Tracks tillnos already added so a till with several summary rows is linked once.
         Dim tills As New HashSet(Of Integer)
+        Me.LinkedTills.Load(ddx, False)
+        For Each lnk In Me.LinkedTills
+            If lnk.tillno.HasValue Then tills.Add(lnk.tillno.Value)
+        Next
 
         For Each row In Me.Cashup_.Summary
             If row.tillno.HasValue Then
@@ -530,6 +534,7 @@ Public Class Inv_Cashup_Till
         If e.PropertyName.StartsWith("cash_") And e.PropertyName.EndsWith("qty") Then
             Me.SuspendPropertyChangeEvent()
             Me.amount_cash = Me.cash_total_counted + Me.float_total_counted
+            Me.Calc()
             Me.ResumePropertyChangeEvent()
         End If
 
@@ -538,6 +543,7 @@ Public Class Inv_Cashup_Till
             Me.SuspendPropertyChangeEvent()
             Me.float_end = Me.float_total_counted
             Me.amount_cash = Me.cash_total_counted + Me.float_total_counted
+            Me.Calc()
             Me.ResumePropertyChangeEvent()
         End If
     End Sub
