@@ -412,7 +412,7 @@ Public Class Inv_Creditnote
 
         Public ReadOnly Property Key As String
             Get
-                Return String.Format("{0}{1}", Me.AccountNo, VatNo)
+                Return String.Format("{0}|{1}", Me.AccountNo, VatNo)
             End Get
         End Property
 
@@ -1048,7 +1048,7 @@ Public Class Inv_Creditnote
 
             oustandingtillchq_dbdetail.auditno = auditno
             oustandingtillchq_dbdetail.docrefno = Me.creditnoteno
-            oustandingtillchq_dbdetail.reference = reference
+            oustandingtillchq_dbdetail.reference = String.Format("{0} {1}", oustandingtillchq_dbdetail.reference, reference)
             oustandingtillchq_dbdetail.description = "Cash/Cheque payout on credit note"
             oustandingtillchq_dbdetail.allocationnote = String.Format("Credit Note #{0} Payment", Me.creditnoteno)
 
@@ -1080,8 +1080,13 @@ Public Class Inv_Creditnote
                 Dim debitdet As Customer.Dbdetail = Customer.Dbdetail.Find(ddx, "CRN", Me.creditnoteno)
                 If Not (debitdet Is Nothing) Then
                     Dim newdet As New Customer.Dbdetaillinkedallocation
-                    newdet.debit_detailno = debitdet.dbdetailno
-                    newdet.credit_detailno = oustandingtillchq_dbdetail.dbdetailno
+                    If Me.due > 0 Then
+                        newdet.debit_detailno = oustandingtillchq_dbdetail.dbdetailno
+                        newdet.credit_detailno = debitdet.dbdetailno
+                    Else
+                        newdet.debit_detailno = debitdet.dbdetailno
+                        newdet.credit_detailno = oustandingtillchq_dbdetail.dbdetailno
+                    End If
                     newdet.custno = Me.custno
                     newdet.allocation_debit = Math.Abs(all_totalex)
                     newdet.allocation_credit = Math.Abs(all_totalex)
@@ -1183,7 +1188,7 @@ Public Class Inv_Creditnote
         till.amount_other = Me.amount_other * -1 * exchrate
         till.chequeno = Me.chequeno
         ' The till total covers cash, card and other only, without cheque or direct bank.
-        till.total = (Me.amount_cash + Me.amount_creditcard + Me.amount_debitcard + Me.amount_other) * -1
+        till.total = (Me.amount_cash + Me.amount_creditcard + Me.amount_debitcard + Me.amount_other) * -1 * exchrate
         till.transaction_date = Me.transactiondate
         till.branchno = Me.branchno
         till.projectno = Me.projectno
@@ -1225,15 +1230,16 @@ Public Class Inv_Creditnote
             For Each ikey As Integer In itempair.Keys
                 Dim qty As Decimal = itempair(ikey)
                 ' Each item's credited total is spread over the invoice lines for that item in
-                ' list order, and each line takes at most its own invoiced quantity. For example,
-                ' 5 credited against lines of 3 and 4 gives 3 and then 2. Any excess beyond the
-                ' invoice lines is not written anywhere.
+                ' list order, and each line takes at most its own not yet credited quantity. For
+                ' example, 5 credited against uncredited lines of 3 and 4 gives 3 and then 2. Any
+                ' excess beyond the invoice lines is not written anywhere.
                 For Each idet As Inv_Invoice_Detail In Me.Invoice.Details
                     If idet.stockno Is Nothing Then Continue For
                     If idet.stockno <> ikey Then Continue For
                     If qty <= 0 Then Continue For
-                    idet.quantity_creditnoted += Math.Min(idet.quantity, qty)
-                    qty -= Math.Min(idet.quantity, qty)
+                    Dim remaining As Decimal = Math.Max(idet.quantity - idet.quantity_creditnoted, 0)
+                    idet.quantity_creditnoted += Math.Min(remaining, qty)
+                    qty -= Math.Min(remaining, qty)
                 Next
             Next
 
@@ -1301,17 +1307,17 @@ Public Class Inv_Creditnote
                         For Each lot In idet.Lots
 
                             ' Quantities are converted to base units, so 2 of a 12-per-box unit
-                            ' gives 24. A trade-in line with positive quantity is negated, which
-                            ' makes the stock go out instead of in.
+                            ' gives 24. A trade-in line with positive quantity, or a return line,
+                            ' is negated, which makes the stock go out instead of in.
                             qty = lot.quantity * idet.Stock_Unit.unit_quantity
-                            If idet.Stock.is_trade_in And idet.quantity > 0 Then
+                            If idet.Stock.is_trade_in And idet.quantity > 0 Or idet.is_return Then
                                 qty = qty * -1
                             End If
                             stockitem.OnInvoice(ddx, idet.receiving_warehouseno, qty, lot.lotno, Nothing, 0)
                         Next
                     Else
                         qty = idet.quantity * idet.Stock_Unit.unit_quantity
-                        If idet.Stock.is_trade_in And idet.quantity > 0 Then
+                        If idet.Stock.is_trade_in And idet.quantity > 0 Or idet.is_return Then
                             qty = qty * -1
                         End If
 
