@@ -317,7 +317,7 @@ Public Class Inv_Creditnote_Detail
         ' try to conserve time by doing this last
         Dim stockno_Equal As Boolean? = dt.stockno = stockno
         Dim warehouse_Equal As Boolean? = dt.receiving_warehouseno = receiving_warehouseno
-        Dim ret As Boolean? = (stockno_Equal Or stockno_Equal Is Nothing) And (warehouse_Equal Or warehouse_Equal Is Nothing)
+        Dim ret As Boolean? = stockno_Equal.GetValueOrDefault() And (warehouse_Equal Or warehouse_Equal Is Nothing)
         If ret Then
           dt.loadStock_Unit()
           ' Converted to stock units, e.g. 2 of a 144 unit gives 288.
@@ -380,10 +380,11 @@ WHERE
 
       Dim sSQL = _
       <sql>SELECT 
-  Sum(inv_creditnote_detail.QUANTITY)
+  Sum(inv_creditnote_detail.QUANTITY * STOCK_UNIT_PRICE.UNIT_QUANTITY)
 FROM
   inv_creditnote_detail
   INNER JOIN INV_CREDITNOTE ON inv_creditnote_detail.CREDITNOTENO = INV_CREDITNOTE.CREDITNOTENO
+  INNER JOIN STOCK_UNIT_PRICE ON inv_creditnote_detail.STOCK_UNIT = STOCK_UNIT_PRICE.PRICENO
 WHERE
   INV_CREDITNOTE.INVOICENO = @invoiceno
 AND
@@ -392,11 +393,13 @@ GROUP BY
   inv_creditnote_detail.STOCKNO
       </sql>.Value
 
-      ' Sums raw quantities of every credit note against the invoice for this stock item.
-      Dim sql As FbCommand = _ddx.SQLCommand(sSQL)
-      sql.Parameters.Add("invoiceno", Creditnote.invoiceno)
-      sql.Parameters.Add("stockno", stockno)
-      Dim r = sql.ExecuteScalar
+      ' Sums stock-unit quantities of every credit note against the invoice for this stock item.
+      Dim r As Object
+      Using sql As FbCommand = _ddx.SQLCommand(sSQL)
+        sql.Parameters.Add("invoiceno", Creditnote.invoiceno)
+        sql.Parameters.Add("stockno", stockno)
+        r = sql.ExecuteScalar
+      End Using
       Dim n As Decimal
       If r Is Nothing Then
         n = 0
