@@ -45,6 +45,7 @@ Public Class Inv_Creditnote_Detail_Lot
             ' Change events stay suspended while lotno and the lot are reset, so this handler does
             ' not re-enter itself; every branch must reach the resume.
             SuspendPropertyChangeEvent()
+            Try
             If String.IsNullOrEmpty(lot_reference) Then
                 lotno = Nothing
             Else
@@ -66,7 +67,9 @@ Public Class Inv_Creditnote_Detail_Lot
                 End If
             End If
 
+            Finally
             ResumePropertyChangeEvent()
+            End Try
         End If
 
         ' Validation reruns after any property change, not only lot_reference.
