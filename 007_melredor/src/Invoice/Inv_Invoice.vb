@@ -325,8 +325,8 @@ Public Class Inv_Invoice
         invoicetype = j.jobcardtype
 
         If j.datecompleted IsNot Nothing Then invoicedate = j.datecompleted
-        branchno = j.branchno
         custno = j.custno
+        branchno = j.branchno
         paidbyno = j.paidbyno
         due_date = j.due_date
         setJobcard(j)
@@ -821,6 +821,7 @@ Public Class Inv_Invoice
         If Not Details.IsLoaded Then Return
         If auditno IsNot Nothing Then Return
         __CalcBusy = True
+        Try
         Dim total_i As Decimal = 0
         Dim total_e As Decimal = 0
         Dim due_i As Decimal = 0
@@ -843,7 +844,7 @@ Public Class Inv_Invoice
                 total_i += det.vatamount
             Else
                 total_i -= det.vatamount
-                If det.Stock.is_discount Then discount_items_vat += det.vatamount
+                If det.stockno IsNot Nothing AndAlso det.Stock.is_discount Then discount_items_vat += det.vatamount
             End If
             total_e += det.linetotal_exc_notrounded
             total_discount_line += det.line_discount_amt
@@ -1012,7 +1013,9 @@ Public Class Inv_Invoice
         ' totals just set.
         _DistributeDiscountOnTotal() 'distribute discounts
 
-        __CalcBusy = False
+        Finally
+            __CalcBusy = False
+        End Try
     End Sub
 
     ''' <summary>
@@ -1280,7 +1283,7 @@ Public Class Inv_Invoice
                     ' A voucher with no expiry always passes; otherwise it must not expire before
                     ' the invoice date.
                     If giftvoucher.expiry_date Is Nothing Then Continue For
-                    If AppCore.Utils.dateonly(CDate(giftvoucher.expiry_date)) >= invoicedate Then
+                    If AppCore.Utils.dateonly(CDate(giftvoucher.expiry_date)) >= AppCore.Utils.dateonly(CDate(invoicedate)) Then
                         Continue For 'so we can have several vouchers
                     Else
                         _error = "Voucher has expired"
@@ -1402,8 +1405,8 @@ Public Class Inv_Invoice
             End If
         Next
 
-        ' The count is compared with Details.Count, which includes heading lines.
-        If n_discount_items = Details.Count Then
+        ' The count is compared with the lines that are not headings.
+        If n_discount_items = DetailsWithoutHeadings.Count Then
 
             _error = "Can't only sell discount item"
             Return False
@@ -1730,7 +1733,7 @@ Public Class Inv_Invoice
                     success = True
                 Catch ex_deadlock As DatabaseDeadlockException
                     ' After a deadlock the line is retried after 1100 to 1499 ms. Past 10 retries
-                    ' success is forced and the loop moves to the next line without an error.
+                    ' UnableToCalcStockLevels is raised.
                     ctxdc.RollbackTransaction()
                     success = False
                     Dim tmo As Integer = 1000 + AppCore.Utils.GetSharedRandom.Next(100, 500)
@@ -1738,7 +1741,7 @@ Public Class Inv_Invoice
                     System.Threading.Thread.Sleep(tmo)
                     stockmngretrycount += 1
                     If stockmngretrycount > 10 Then
-                        success = True
+                        Throw New UnableToCalcStockLevels(ex_deadlock.Message, ex_deadlock)
                     End If
                 Catch ex As Exception
 
@@ -2756,7 +2759,7 @@ Public Class Inv_Invoice
                     dbd_finance.credit = AppCore.Utils.SmartRound(Math.Abs(det_finance_fee * currency_roe), 2)
                     dbd_finance.debit = 0
                     dbd_finance.__LoadingMode = True
-                    dbd_finance.allocations = dbd_finance.debit
+                    dbd_finance.allocations = dbd_finance.credit
                     dbd_finance.__LoadingMode = False
                 Else
                     dbd_finance.credit = 0
@@ -2862,14 +2865,19 @@ Public Class Inv_Invoice
 
         Dim voucher_used_amount As Decimal = 0
         If amount_voucher > 0 Then
-            Dim gv As Inv_Gift_Voucher = Inv_Gift_Voucher.FindOrCreate(ctxorg, voucher_no)
-            ' Promotional vouchers are a cost to the business. Other vouchers were paid for when
-            ' sold, so they count as tendered.
-            If gv.is_promotional Then
-                voucher_used_amount += (amount_voucher * currency_roe)
-            Else
-                tendertotal += amount_voucher * currency_roe
-            End If
+            Dim voucher_left As Decimal = amount_voucher
+            For Each vouchernumber As String In VoucherNumbers
+                Dim gv As Inv_Gift_Voucher = Inv_Gift_Voucher.FindOrCreate(ctxorg, vouchernumber)
+                Dim voucher_part As Decimal = Math.Min(voucher_left, gv.balance)
+                voucher_left -= voucher_part
+                ' Promotional vouchers are a cost to the business. Other vouchers were paid for when
+                ' sold, so they count as tendered.
+                If gv.is_promotional Then
+                    voucher_used_amount += (voucher_part * currency_roe)
+                Else
+                    tendertotal += voucher_part * currency_roe
+                End If
+            Next
         End If
 
         ' Payouts reverse every tender sign.
@@ -2882,7 +2890,7 @@ Public Class Inv_Invoice
 
         ' Everything the customer paid through tenders, vouchers or finance, used for the payment
         ' row on account invoices.
-        Dim dbcontrol_total As Decimal = tendertotal + tenderbanktotal + voucher_used_amount + amount_3rdparty_finance
+        Dim dbcontrol_total As Decimal = tendertotal + tenderbanktotal + voucher_used_amount + (amount_3rdparty_finance * currency_roe)
 
         'VOUCHER,GIFT
         'open voucher's only, voucher has an effect of vat in these cases, but gift vouchers(sold without vat), don't have vat effect
@@ -3099,15 +3107,16 @@ Public Class Inv_Invoice
             Dim voucher_balance As Decimal = amount_voucher
             For Each vouchernumber As String In VoucherNumbers
                 Dim giftvoucher As Inv_Gift_Voucher = Inv_Gift_Voucher.FindOrCreate(ctxorg, vouchernumber)
+                Dim voucher_take As Decimal = Math.Min(voucher_balance, giftvoucher.balance)
                 Dim t As New Inv_Gift_Voucher_Transaction
-                t.amount = (Math.Min(voucher_balance, giftvoucher.balance) * -1) * currency_roe
+                t.amount = (voucher_take * -1) * currency_roe
                 t.setInvoice(Me)
                 t.setGiftvoucher(giftvoucher)
                 ctxlocal.Save(t)
 
                 giftvoucher.CalcBalance(ctxlocal)
                 ctxlocal.Save(giftvoucher)
-                voucher_balance -= (Math.Abs(t.amount))
+                voucher_balance -= voucher_take
             Next
         End If
 
@@ -3246,7 +3255,7 @@ Public Class Inv_Invoice
         eodtrans.amount_debitcard = amount_debitcard * currency_roe
         eodtrans.amount_directbank = amount_directbank * currency_roe
         ' Only non-promotional voucher value is counted as till money.
-        eodtrans.amount_voucher = (amount_voucher - voucher_used_amount) * currency_roe
+        eodtrans.amount_voucher = (amount_voucher * currency_roe) - voucher_used_amount
         eodtrans.amount_other = amount_other * currency_roe
         eodtrans.chequeno = chequeno
         eodtrans.custno = custno
@@ -3264,7 +3273,7 @@ Public Class Inv_Invoice
         End If
         ' The till total leaves out finance, on-account, loyalty, promo and direct bank. For
         ' example, due 207 with 150 on account and 57 in cash gives 57.
-        eodtrans.total = ((due - amount_3rdparty_finance - amount_onaccount - amount_loyalty_currency - voucher_used_amount) * currency_roe) - eodtrans.amount_directbank
+        eodtrans.total = ((due - amount_3rdparty_finance - amount_onaccount - amount_loyalty_currency) * currency_roe) - voucher_used_amount - eodtrans.amount_directbank
         eodtrans.transaction_date = transactiondate
         ctxlocal.Save(eodtrans)
 
