@@ -373,6 +373,7 @@ Namespace Invoice
             Else
 
                 is_return = jd.is_return
+                Me.is_tradein = jd.is_tradein
                 Me.stockno = jd.stockno
                 Me.stock_unitno = jd.stock_unitno
 
