@@ -19,7 +19,7 @@ Public Class Inv_Rule_Action
         ' discount on the same action.
         If total_discount_perc > 0 Then
 
-            If add_stockno IsNot Nothing AndAlso Not Add_Stock.is_discount Then
+            If add_stockno Is Nothing OrElse Not Add_Stock.is_discount Then
                 SetColumnError("add_stockno", "Total Discount Requires Discount Item")
                 Return False
             End If
