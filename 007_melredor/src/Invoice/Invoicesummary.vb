@@ -94,8 +94,10 @@ group by datum,stockno,warehouseno
 
 SELECT inv_summary_day.datum
 FROM inv_summary_day
-inner join should ON inv_summary_day.stockno = should.stockno AND inv_summary_day.datum = should.datum and inv_summary_day.warehouseno = should.warehouseno
+left join should ON inv_summary_day.stockno = should.stockno AND inv_summary_day.datum = should.datum and inv_summary_day.warehouseno = should.warehouseno
 where 
+should.datum is null
+OR
 abs(should.quantity - inv_summary_day.quantity) > 0.01
 OR
 abs(should.turnover - inv_summary_day.turnover) > 0.01
@@ -232,6 +234,7 @@ left join INV_CREDITNOTE_DETAIL on INV_CREDITNOTE_DETAIL.CREDITNOTENO = INV_SUMM
                       </sql>.Value
         End If
 
+        Try
         Me.ReportProgressBeforeExecute(1, "Calculating todo...")
 
         Dim todos As List(Of ToDo) = ddx.getSQLvaluesInto(Of ToDo)(sql, Nothing)
@@ -253,6 +256,7 @@ left join INV_CREDITNOTE_DETAIL on INV_CREDITNOTE_DETAIL.CREDITNOTENO = INV_SUMM
                        New With {.lowerpk = r.Lower, .upperpk = r.Upper})
         Next
 
+        Finally
         ' Reactivating an index rebuilds it once over all the newly inserted rows.
         If _reset Then
             Me.ReportProgressBeforeExecute(99, "Updating Indexes...")
@@ -262,6 +266,7 @@ left join INV_CREDITNOTE_DETAIL on INV_CREDITNOTE_DETAIL.CREDITNOTENO = INV_SUMM
                 ddx.runSQL(String.Format("ALTER INDEX {0} ACTIVE;", i.name))
             Next
         End If
+        End Try
     End Sub
 
     ''' <summary>
@@ -454,7 +459,7 @@ group by year_,month_,day_,datum,stockno,warehouseno
         Try
             ddx.runSQL(sql, itg)
         Catch ex As DatabaseConstraintException
-            ProcessItemPerDatum(ddx, itg)
+            ddx.runSQL(sql, itg)
         End Try
 
     End Sub
