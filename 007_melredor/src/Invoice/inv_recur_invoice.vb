@@ -173,9 +173,9 @@ Public Class Inv_Recur_Invoice
         last_processed = Date.Now
         ' Update next date
         If intervaltype = IntervalTypes.Monthly Then
-            ' DateSerial rolls an overflowing month into the next year, so December plus 1 becomes
-            ' January of the following year.
-            next_date = DateSerial(next_date.Value.Year, next_date.Value.Month + interval, next_date.Value.Day)
+            ' AddMonths rolls an overflowing month into the next year, so December plus 1 becomes
+            ' January of the following year. A day past the end of the target month is clamped.
+            next_date = next_date.Value.AddMonths(interval)
         ElseIf intervaltype = IntervalTypes.Weekly Then
             ' DateSerial carries the extra days past the end of the month into the following
             ' month.
@@ -355,6 +355,7 @@ Public Class Invoice_Recurring_Runner
         ' the empty-list exception is thrown.
         If Running Then Throw New InvalidBizException("Already running!")
         Running = True
+        Try
         Errors.Clear()
         If lst.Count = 0 Then
             Running = False
@@ -399,6 +400,9 @@ Public Class Invoice_Recurring_Runner
         msg = $"Complete Processed {lst.Count}"
         RaiseEvent RunComplete(msg)
         Running = False
+        Finally
+            Running = False
+        End Try
 
 
     End Sub
