@@ -288,9 +288,8 @@ Public Class InvoiceServices
 
 		Dim amountPaid As Decimal = amount_cash + amount_cheque + amount_creditcard + amount_debitcard + amount_directbank + amount_voucher + amount_loyalty_currency + amount_other
 
-		' due still holds the result of the previous Calc here, because it is only reassigned
-		' further down. A negative due from the last run flips the sign of the payments.
-		If due < 0 Then
+		' A negative outstanding amount flips the sign of the payments.
+		If amountOutstanding < 0 Then
 			amountPaid *= -1
 		End If
 
@@ -611,8 +610,8 @@ Public Class InvoiceServices
 
 		For Each line In Me.Details
 			ret &= "<tr>"
-			ret &= String.Format("<td align='left'>{0}</td>", line.Lookupcode)
-			ret &= String.Format("<td align='left'>{0}</td>", line.Description)
+			ret &= String.Format("<td align='left'>{0}</td>", System.Net.WebUtility.HtmlEncode(line.Lookupcode))
+			ret &= String.Format("<td align='left'>{0}</td>", System.Net.WebUtility.HtmlEncode(line.Description))
 			ret &= String.Format("<td align='right'>{0:n2}</td>", line.unitprice_exc)
 			ret &= String.Format("<td align='right'>{0}</td>", line.quantity)
 			If ishask Then
