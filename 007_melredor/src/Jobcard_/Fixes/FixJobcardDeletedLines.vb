@@ -49,6 +49,7 @@ Public Class FixJobcardDeletedLines
             jcRemain2.SymmetricExceptWith(jcHashes)
 
             Dim toDelete As New List(Of Jobdetails)
+            Dim usedInv As New HashSet(Of Inv_Invoice_Detail)
             anyMatched = False
 
             For Each jObj In jc.Details
@@ -60,12 +61,10 @@ Public Class FixJobcardDeletedLines
                     ' invoice line.
                     If Same(jObj, iObj) And Not anyMatched Then
 
-                        ' Each invoice line counts once per stock item, so three identical job
+                        ' Each invoice line is used once, so three identical job
                         ' card lines against two invoice lines keep two and delete the third.
-                        Dim avail = iqtys(iObj.stockno)
-                        If avail >= 1 Then
+                        If usedInv.Add(iObj) Then
                             anyMatched = True
-                            iqtys(iObj.stockno) = avail - 1
                         End If
 
                     End If
