@@ -67,7 +67,7 @@ WHERE
   QU_SALES_ORDER.IS_CANCELLED = 0 AND
   QU_SALES_ORDER.is_complete = 0 
 group by QU_SALES_ORDER_DETAIL.STOCKNO
-union
+union all
 SELECT
   JOBDETAILS.stockno,coalesce(sum(cast(JOBDETAILS.QUANTITY_allocated as double precision) * STOCK_UNIT_PRICE.UNIT_QUANTITY),0) as rqty,
   coalesce(sum(cast(JOBDETAILS.QUANTITY as double precision) * STOCK_UNIT_PRICE.UNIT_QUANTITY),0) as qty
