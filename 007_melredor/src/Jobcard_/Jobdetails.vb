@@ -70,6 +70,9 @@ Public Class Jobdetails
                     alldone = True
                 Catch ex As DatabaseDeadlockException
                     ddx.RollbackTransaction()
+                Catch ex As Exception
+                    ddx.RollbackTransaction()
+                    Throw
                 End Try
             End While
 
