@@ -22,10 +22,13 @@ Public Class LightWeightQuery(Of T As New)
                         ' Boolean properties get the column passed through CInt and
                         ' utils.Int2Bool, because the row holds a number there.
                         If pinfo.PropertyType Is GetType(Boolean) Then v = utils.Int2Bool(CInt(v))
-                        ' If a value cannot be assigned, it is skipped and the property keeps its
-                        ' default.
+                        ' A value of another type is converted to the property type. An empty value
+                        ' that cannot be assigned is skipped and the property keeps its default.
                         Try
                             pinfo.SetValue(rec, v, Nothing)
+                        Catch ex As ArgumentException When v IsNot Nothing AndAlso Not IsDBNull(v)
+                            Dim pt As Type = If(Nullable.GetUnderlyingType(pinfo.PropertyType), pinfo.PropertyType)
+                            pinfo.SetValue(rec, Convert.ChangeType(v, pt, Globalization.CultureInfo.InvariantCulture), Nothing)
                         Catch ex As Exception
                         End Try
                         ' set value
