@@ -118,7 +118,7 @@ Public Module Main
     ''' </summary>
     Public Function GetThreadLocalSharedDDX() As MelreDorContext
         If _tl_main_ddx Is Nothing Then
-            _tl_main_ddx = New ThreadLocal(Of MelreDorContext)(AddressOf newMelreDorContext)
+            Interlocked.CompareExchange(_tl_main_ddx, New ThreadLocal(Of MelreDorContext)(AddressOf newMelreDorContext), Nothing)
         End If
         If _tl_main_ddx.Value Is Nothing Then
             _tl_main_ddx.Value = newMelreDorContext()
@@ -246,15 +246,15 @@ Public Class DTaskMaster
 
     Private MyProgressEventHandler As ProgressEventDelegate
     ''' <summary>
-    ''' Holds only one handler. AddHandler replaces the previous handler, and RemoveHandler
-    ''' clears it whatever is passed.
+    ''' Holds several handlers. AddHandler combines with the previous handlers, and
+    ''' RemoveHandler removes only the handler passed.
     ''' </summary>
     Public Custom Event ProgressEvent As ProgressEventDelegate
         AddHandler(value As ProgressEventDelegate)
-            MyProgressEventHandler = value
+            MyProgressEventHandler = DirectCast([Delegate].Combine(MyProgressEventHandler, value), ProgressEventDelegate)
         End AddHandler
         RemoveHandler(value As ProgressEventDelegate)
-            MyProgressEventHandler = Nothing
+            MyProgressEventHandler = DirectCast([Delegate].Remove(MyProgressEventHandler, value), ProgressEventDelegate)
         End RemoveHandler
         RaiseEvent(totalperc As Integer, totalmsg As String, taskperc As Integer, taskmsg As String)
             If MyProgressEventHandler IsNot Nothing Then
@@ -367,10 +367,10 @@ Public Class DTaskMaster
     Private MyCompletedEventHandler As CompletedEventDelegate
     Public Custom Event CompletedEvent As CompletedEventDelegate
         AddHandler(value As CompletedEventDelegate)
-            MyCompletedEventHandler = value
+            MyCompletedEventHandler = DirectCast([Delegate].Combine(MyCompletedEventHandler, value), CompletedEventDelegate)
         End AddHandler
         RemoveHandler(value As CompletedEventDelegate)
-            MyCompletedEventHandler = Nothing
+            MyCompletedEventHandler = DirectCast([Delegate].Remove(MyCompletedEventHandler, value), CompletedEventDelegate)
         End RemoveHandler
         RaiseEvent()
             If MyCompletedEventHandler IsNot Nothing Then
@@ -575,15 +575,15 @@ Public MustInherit Class MaintenanceBase
 
     Private MyProgressEventHandler As ProgressEventDelegate
     ''' <summary>
-    ''' Single-handler event like DTaskMaster's. Post with UIEventAsync does not wait, so
+    ''' Multi-handler event like DTaskMaster's. Post with UIEventAsync does not wait, so
     ''' progress may arrive after the task has moved on.
     ''' </summary>
     Public Custom Event ProgressI As ProgressEventDelegate
         AddHandler(value As ProgressEventDelegate)
-            MyProgressEventHandler = value
+            MyProgressEventHandler = DirectCast([Delegate].Combine(MyProgressEventHandler, value), ProgressEventDelegate)
         End AddHandler
         RemoveHandler(value As ProgressEventDelegate)
-            MyProgressEventHandler = Nothing
+            MyProgressEventHandler = DirectCast([Delegate].Remove(MyProgressEventHandler, value), ProgressEventDelegate)
         End RemoveHandler
         RaiseEvent(taskperc As Integer, taskmsg As String)
             If MyProgressEventHandler IsNot Nothing Then
@@ -659,10 +659,10 @@ Public MustInherit Class MaintenanceBase
     Private MyCompletedEventHandler As CompletedEventDelegate
     Public Custom Event CompletedI As CompletedEventDelegate
         AddHandler(value As CompletedEventDelegate)
-            MyCompletedEventHandler = value
+            MyCompletedEventHandler = DirectCast([Delegate].Combine(MyCompletedEventHandler, value), CompletedEventDelegate)
         End AddHandler
         RemoveHandler(value As CompletedEventDelegate)
-            MyCompletedEventHandler = Nothing
+            MyCompletedEventHandler = DirectCast([Delegate].Remove(MyCompletedEventHandler, value), CompletedEventDelegate)
         End RemoveHandler
         RaiseEvent()
             If MyCompletedEventHandler IsNot Nothing Then
