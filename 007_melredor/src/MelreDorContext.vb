@@ -183,11 +183,11 @@ Partial Public Class MelreDorContext
 
                 Next
 
-                If _transaction IsNot Nothing Then
-                    Throw New Exception("D")
-                End If
                 If _connection IsNot Nothing Then
                     _connection.Close()
+                End If
+                If _transaction IsNot Nothing Then
+                    Throw New Exception("D")
                 End If
             Catch ex As Exception
             Finally
@@ -646,6 +646,7 @@ Partial Public Class MelreDorContext
             cmd.Connection = Me.Connection
             cmd.Transaction = _transaction
         End If
+        Try
         Using dr As FbDataReader = cmd.ExecuteReader
             Do While dr.Read
                 Dim row As New Dictionary(Of String, Object)
@@ -677,6 +678,10 @@ Partial Public Class MelreDorContext
             Loop
 
         End Using
+        Catch ex As Exception
+            If useTransaction Then RollbackTransaction()
+            Throw
+        End Try
         If useTransaction Then
             EndRead()
         End If
@@ -708,6 +713,7 @@ Partial Public Class MelreDorContext
             cmd.Connection = Me.Connection
             cmd.Transaction = _transaction
         End If
+        Try
         Using dr As FbDataReader = cmd.ExecuteReader
             Do While dr.Read
                 lstrow = New Dictionary(Of String, Object)(dr.FieldCount)
@@ -726,6 +732,10 @@ Partial Public Class MelreDorContext
             Loop
 
         End Using
+        Catch ex As Exception
+            If useTransaction Then RollbackTransaction()
+            Throw
+        End Try
         If useTransaction Then
             EndRead()
         End If
@@ -831,6 +841,7 @@ Partial Public Class MelreDorContext
 
         Dim cmd As FbCommand = SQLCommand(sql)
         cmd.Parameters.Add(New FbParameter("pk", prikey))
+        Try
         Using dr As FbDataReader = cmd.ExecuteReader
 
             Do While dr.Read
@@ -853,6 +864,10 @@ Partial Public Class MelreDorContext
                 result.__LoadingMode = False
             Loop
         End Using
+        Catch ex As Exception
+            If useTransaction Then RollbackTransaction()
+            Throw
+        End Try
         jst.StopAndLogAsSQL(sql)
 
         RecordTiming(sql, jst.StopMS)
@@ -918,6 +933,7 @@ Partial Public Class MelreDorContext
 
         Dim cmd As FbCommand = SQLCommand(sql)
         cmd.Parameters.Add(New FbParameter("pk", prikey))
+        Try
         Using dr As FbDataReader = cmd.ExecuteReader
             Do While dr.Read
                 found = True
@@ -933,6 +949,10 @@ Partial Public Class MelreDorContext
                 result.__LoadingMode = False
             Loop
         End Using
+        Catch ex As Exception
+            If useTransaction Then RollbackTransaction()
+            Throw
+        End Try
         If useTransaction Then
             EndRead()
         End If
@@ -977,7 +997,13 @@ Partial Public Class MelreDorContext
         Dim cmd As FbCommand = SQLCommand(String.Format("select 1 from {0} where {1} = @colname rows 1", tablename, colname))
         cmd.Parameters.Add(New FbParameter("colname", colvalue))
         Dim jst As Timeo = Timeo.Start
-        Dim rowcount As Integer = CInt(cmd.ExecuteScalar)
+        Dim rowcount As Integer
+        Try
+            rowcount = CInt(cmd.ExecuteScalar)
+        Catch ex As Exception
+            If useTransaction Then RollbackTransaction()
+            Throw
+        End Try
         jst.StopAndLogAsSQL(cmd.CommandText)
         Dim result As Boolean
         If rowcount = 1 Then
@@ -2120,7 +2146,7 @@ ORDER BY I.RDB$INDEX_NAME,S.RDB$FIELD_POSITION
         ob.__fire_event_BeforeDelete()
 
         If ob._fromDB Is Nothing Then
-            If ob.__primarykey IsNot Nothing AndAlso ob.__primarykey <> 0 Then
+            If ob.__primarykey IsNot Nothing AndAlso (Not IsNumeric(ob.__primarykey) OrElse ob.__primarykey <> 0) Then
                 recordexists = True
 
             Else
