@@ -264,6 +264,7 @@ Public Class MelreDorDetailBindingList(Of Tmaster As DDbase, Tdetail As {DDbase,
             If _loading = False Then RaiseEvent ItemAddedOrRemoved()
             ' Every added row, loaded ones included, has its save, delete and modified events
             ' passed up as list events.
+            UnhookItem(d)
             AddHandler d.AfterSave, AddressOf DD_AfterSaveOrDelete
             AddHandler d.AfterDelete, AddressOf DD_AfterSaveOrDelete
 
@@ -280,6 +281,31 @@ Public Class MelreDorDetailBindingList(Of Tmaster As DDbase, Tdetail As {DDbase,
 
     Private Sub d_modifiedbeforesave() 
         RaiseEvent ModifiedBeforeSave()
+    End Sub
+
+    Private Sub UnhookItem(d As Tdetail)
+        RemoveHandler d.AfterSave, AddressOf DD_AfterSaveOrDelete
+        RemoveHandler d.AfterDelete, AddressOf DD_AfterSaveOrDelete
+        RemoveHandler d.ModifiedBeforeSave, AddressOf d_modifiedbeforesave
+    End Sub
+
+    Protected Overrides Sub RemoveItem(index As Integer)
+        Dim d As Tdetail = MyBase.Item(index)
+        MyBase.RemoveItem(index)
+        ' AfterDelete stays hooked: after DeleteItem inside a caller's transaction it fires at
+        ' the outer EndSave, once the row has left the list.
+        If Not Me.Contains(d) Then
+            RemoveHandler d.AfterSave, AddressOf DD_AfterSaveOrDelete
+            RemoveHandler d.ModifiedBeforeSave, AddressOf d_modifiedbeforesave
+        End If
+    End Sub
+
+    Protected Overrides Sub ClearItems()
+        Dim d As Tdetail
+        For Each d In Me
+            UnhookItem(d)
+        Next
+        MyBase.ClearItems()
     End Sub
 
     Public Function _ToDictionaryList() As List(Of Dictionary(Of String, Object))
