@@ -83,8 +83,11 @@ Public Class MelreDorPagingContext(Of T As {DDbase, New})
                 n = ol
             End Try
             If n > ol Then n = ol
-            _qry.Run(_page_size, n)
-            _qry._ddx.EndRead()    'get the data
+            Try
+                _qry.Run(_page_size, n)
+            Finally
+                _qry._ddx.EndRead()    'get the data
+            End Try
             _last_page = _page_current
         End If
 
@@ -99,13 +102,13 @@ Public Class MelreDorPagingContext(Of T As {DDbase, New})
         Retrieve()
     End Sub
     Sub MoveLast() Implements IMelreDorPagingContext.MoveLast
-        _page_current = _page_count
+        _page_current = Math.Max(1, _page_count)
         Retrieve()
     End Sub
     Sub MoveNext() Implements IMelreDorPagingContext.MoveNext
         _page_current += 1
         If _page_current > _page_count Then
-            _page_current = _page_count
+            _page_current = Math.Max(1, _page_count)
         End If
         Retrieve()
     End Sub
