@@ -200,7 +200,7 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
         w.column = whr
         ' Appending the clause count keeps parameter names distinct when the same column is
         ' filtered more than once.
-        w.parameter_name = whr & _where_parts.Count.ToString
+        w.parameter_name = whr.Replace(".", "_") & _where_parts.Count.ToString
         w.parameter_value = v
         w.sqloperator = op
         _where_parts.Add(w)
@@ -294,7 +294,7 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
     Public Sub AddWhereDateYear(ByVal col As String, ByVal lYear As Long)
         Dim w As New where_clause
         w.column = String.Format("extract(year from cast({0} as date) )", col)
-        w.parameter_name = col & _where_parts.Count.ToString
+        w.parameter_name = col.Replace(".", "_") & _where_parts.Count.ToString
         w.parameter_value = lYear
         w.sqloperator = "="
         _where_parts.Add(w)
@@ -302,7 +302,7 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
     Public Sub AddWhereDateMonth(ByVal col As String, ByVal iMonth As Integer)
         Dim w As New where_clause
         w.column = String.Format("extract(month from cast({0} as date) )", col)
-        w.parameter_name = col & _where_parts.Count.ToString
+        w.parameter_name = col.Replace(".", "_") & _where_parts.Count.ToString
         w.parameter_value = iMonth
         w.sqloperator = "="
         _where_parts.Add(w)
@@ -354,7 +354,7 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
         Next
         Dim w As String
         For Each w In words
-            addWhereStringLikeInsensitive(colname, w)
+            If Not String.IsNullOrWhiteSpace(w) Then addWhereStringLikeInsensitive(colname, w)
         Next
 
     End Sub
@@ -393,6 +393,15 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
         Dim sql As String = _addWhereToSQL("")
         For Each item As where_clause In _where_parts
 
+            Dim itr As Integer
+            For Each v In item.or_values
+                itr = item.or_values.IndexOf(v)
+                If v Is Nothing Then
+                Else
+                    sql = sql.Replace("@" & item.parameter_name & itr.ToString, _inlineValue(v))
+                End If
+            Next
+
             If item.parameter_value IsNot Nothing AndAlso item.parameter_value.GetType = GetType(Boolean) Then
                 sql = sql.Replace("@" & item.parameter_name, Utils.Bool2Int(item.parameter_value))
             ElseIf item.parameter_value IsNot Nothing AndAlso item.parameter_value.GetType = GetType(String) Then
@@ -402,15 +411,6 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
             Else
                 sql = sql.Replace("@" & item.parameter_name, item.parameter_value)
             End If
-
-            Dim itr As Integer
-            For Each v In item.or_values
-                itr = item.or_values.IndexOf(v)
-                If v Is Nothing Then
-                Else
-                    sql = sql.Replace("@" & item.parameter_name & itr.ToString, _inlineValue(v))
-                End If
-            Next
 
         Next
         Return sql
@@ -578,13 +578,6 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
 
         Dim sql As String = buildSQL()
         For Each item As where_clause In _where_parts
-            If item.parameter_value IsNot Nothing AndAlso item.parameter_value.GetType Is GetType(Boolean) Then
-                Dim B As Boolean = If(item.parameter_value Is Nothing, False, CBool(item.parameter_value))
-                sql = sql.Replace("@" & item.parameter_name, Utils.Bool2Int(B))
-            Else
-                sql = sql.Replace("@" & item.parameter_name, _inlineValue(item.parameter_value))
-            End If
-
             Dim itr As Integer
             For Each v In item.or_values
                 itr = item.or_values.IndexOf(v)
@@ -593,6 +586,15 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
                     sql = sql.Replace("@" & item.parameter_name & itr.ToString, _inlineValue(v))
                 End If
             Next
+
+            If item.parameter_value IsNot Nothing AndAlso item.parameter_value.GetType Is GetType(Boolean) Then
+                Dim B As Boolean = If(item.parameter_value Is Nothing, False, CBool(item.parameter_value))
+                sql = sql.Replace("@" & item.parameter_name, Utils.Bool2Int(B))
+            ElseIf item.parameter_value IsNot Nothing AndAlso item.parameter_value.GetType Is GetType(Date) Then
+                sql = sql.Replace("@" & item.parameter_name, Utils.date2dbdatestring(item.parameter_value))
+            Else
+                sql = sql.Replace("@" & item.parameter_name, _inlineValue(item.parameter_value))
+            End If
         Next
         Return sql
 
@@ -635,7 +637,7 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
 
     Public Sub RunQueryGateway()
 
-        Dim sql As String = buildSQL()
+        Dim sql As String = buildSQLcomplete()
         ListFromServer(Of T)(sql, Nothing, List, True)
 
     End Sub
