@@ -42,8 +42,8 @@ Public MustInherit Class MultiConsumerTaskBase(Of T)
         For Each item In lst
             ItemQueue.Add(item)
         Next
-        ' Marks adding finished so ManagedExecute can stop once workers drain the queue.
-        ItemQueueFinishedAdding = True
+        ' Marks adding finished, when these are all the items, so ManagedExecute can stop once workers drain the queue.
+        ItemQueueFinishedAdding = IsAllTheItems
     End Sub
 
     ''' <summary>
@@ -87,8 +87,25 @@ Public MustInherit Class MultiConsumerTaskBase(Of T)
     End Sub
     Public Sub ReportProgressBeforeExecute(percent As Integer, msg As String)
         ReportProgress(percent, msg)
-        MyBase.ReportProgress(_lastProgressPercent, _lastProgressMsg)
-        _hasLastProgress = False
+        ForwardLastProgress()
+    End Sub
+    ''' <summary>
+    ''' Takes and clears the stored report under the lock, so a report stored meanwhile is kept
+    ''' for the next call.
+    ''' </summary>
+    Private Sub ForwardLastProgress()
+        Dim hasProgress As Boolean
+        Dim progressPercent As Integer
+        Dim progressMsg As String = Nothing
+        SyncLock Me
+            hasProgress = _hasLastProgress
+            progressPercent = _lastProgressPercent
+            progressMsg = _lastProgressMsg
+            _hasLastProgress = False
+        End SyncLock
+        If hasProgress Then
+            MyBase.ReportProgress(progressPercent, progressMsg)
+        End If
     End Sub
     ''' <summary>
     ''' Forwards the latest stored report every 100 ms until the token is cancelled; the task never
@@ -97,10 +114,7 @@ Public MustInherit Class MultiConsumerTaskBase(Of T)
     Public Function ProgressThreadForWithoutManagedExecute(cts As Threading.CancellationToken) As Task
         Dim t = New Task(Sub()
                              Do Until cts.IsCancellationRequested
-                                 If _hasLastProgress Then
-                                     MyBase.ReportProgress(_lastProgressPercent, _lastProgressMsg)
-                                     _hasLastProgress = False
-                                 End If
+                                 ForwardLastProgress()
                                  System.Threading.Thread.Sleep(100)
                              Loop
                          End Sub)
@@ -145,10 +159,7 @@ Public MustInherit Class MultiConsumerTaskBase(Of T)
         Dim maxworkercount As Integer = Math.Max(CInt(Environment.ProcessorCount * 0.5), 2)
         While Not waitloop
 
-            If _hasLastProgress Then
-                MyBase.ReportProgress(_lastProgressPercent, _lastProgressMsg)
-                _hasLastProgress = False
-            End If
+            ForwardLastProgress()
             workloopendTime = sw.Elapsed.TotalSeconds - workloopstartTime
             If workloopendTime > 5 Then
                 workloopItemsProcessed = (processed_count - workloopstartCount)
@@ -253,7 +264,7 @@ Public MustInherit Class MultiConsumerTask(Of T)
                 ' Interlocked so concurrent workers do not lose increments. Example: 50 of 200
                 ' gives 25.00.
                 Threading.Interlocked.Increment(processed_count)
-                perc = Math.Round((processed_count / item_count) * 100, 2)
+                perc = If(item_count > 0, Math.Round((processed_count / item_count) * 100, 2), 0)
                 ReportProgress(perc, String.Format("{3}:{0} of {1} ({2:n2}%)", processed_count, item_count, perc, TaskName))
                 ProcessItem(io)
 
