@@ -254,8 +254,6 @@ Public MustInherit Class MultiConsumerTaskWithDB(Of T)
 
                     Threading.Thread.Sleep(sleep_time)
 
-                    System.Threading.Interlocked.Decrement(Me.processed_count)
-
                     Me.Add(itg)
 
                     retry_count += 1
@@ -303,6 +301,7 @@ Public MustInherit Class MultiConsumerTaskWithDB(Of T)
 
         Dim itg As T = Nothing
         Dim k As Integer = 0
+        Dim pending As New List(Of T)
 
 
         While (Me.ItemQueueFinishedAdding = False Or Me.ItemQueueCount > 0) And Me.CancellationRequested = False     ' scan while there are still items to import
@@ -341,6 +340,8 @@ Public MustInherit Class MultiConsumerTaskWithDB(Of T)
 
                             System.Threading.Interlocked.Increment(Me.processed_count)
 
+                            pending.Add(itg)
+
                         Catch ex As DatabaseDeadlockException
 
                             ddx.SavepointRollback(Nothing)
@@ -371,6 +372,7 @@ Public MustInherit Class MultiConsumerTaskWithDB(Of T)
                     ' included, which bounds the transaction's size.
                     If k > 100 Then
                         ddx.EndSave(False)
+                        pending.Clear()
                         ddx.BeginSave(False, False, Nothing, Nothing)
                         k = 0
                     End If
@@ -383,21 +385,23 @@ Public MustInherit Class MultiConsumerTaskWithDB(Of T)
 
                 ddx.EndSave(False)
 
+                pending.Clear()
+
             Catch ex As DatabaseDeadlockException
 
-                ' Rolls back everything since the last EndSave, requeues the last item taken, and
-                ' the outer loop opens a new transaction.
+                ' Rolls back everything since the last EndSave, requeues every item processed
+                ' since then, and the outer loop opens a new transaction.
                 ddx.RollbackTransaction()
 
-                System.Threading.Interlocked.Decrement(Me.processed_count)
-
-                Me.Add(itg)
+                RequeueUncommitted(pending)
 
                 Continue While
 
             Catch ex As Exception
 
                 ddx.RollbackTransaction()
+
+                pending.Clear()
 
                 Utils.PreserveStackTrace(ex)
 
@@ -409,6 +413,14 @@ Public MustInherit Class MultiConsumerTaskWithDB(Of T)
 
     End Sub
 
+
+    Private Sub RequeueUncommitted(pending As List(Of T))
+        For Each p As T In pending
+            System.Threading.Interlocked.Decrement(Me.processed_count)
+            Me.Add(p)
+        Next
+        pending.Clear()
+    End Sub
 
     Public Sub ImportItemsReadonlyTransactions(ddx As MelreDorContext)
 
