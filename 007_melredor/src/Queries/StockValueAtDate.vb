@@ -207,6 +207,7 @@ Public Class StockValueAtDateCalculator
 
     Public Overrides Sub ProcessItem(ddx As MelreDorContext, itg As StockValueAtDate)
         itg.SuspendPropertyChangeEvent()
+        Try
         If UseCurrentAvgCost Then
             ' sync to todays cost, at current stock avgcost
             ' force the - stock level for the data in stock on hand is feched.
@@ -222,7 +223,9 @@ Public Class StockValueAtDateCalculator
             itg.Calculate(ddx, Me.ASOF, True, True)
 
         End If
+        Finally
         itg.ResumePropertyChangeEvent()
+        End Try
 
     End Sub
 
