@@ -1206,8 +1206,8 @@ Public Class cashup_summary
         Get
             ' The CDATA section keeps the SQL literal inside the XML literal, and .Value returns
             ' it as plain text. Every join is a left join, so a cashup with no transactions still
-            ' appears. In that case Count(*) gives 1 for the single joined row and every
-            ' transaction sum is NULL. The sums and Count(*) run over joined rows, so they equal
+            ' appears. In that case every transaction sum is NULL and the transaction count, taken
+            ' by a subquery on INV_TILL_TRANSACTION, is 0. The sums run over joined rows, so they equal
             ' per-transaction figures only while each cashup has at most one INV_CASHUP_TILL row.
             ' Each EDIT_USERNO must also match at most one employee. The till and
             ' processing-employee columns use max only because they are outside GROUP BY. With one
@@ -1229,7 +1229,7 @@ Public Class cashup_summary
   Sum(INV_TILL_TRANSACTION.TOTAL) AS total2,
   Min(INV_TILL_TRANSACTION.TRANSACTION_DATE) AS from_date,
   Max(INV_TILL_TRANSACTION.TRANSACTION_DATE) AS to_date,
-  Count(*) AS transactioncount,
+  (SELECT Count(*) FROM INV_TILL_TRANSACTION AS tt_count WHERE tt_count.CASHUPNO = INV_CASHUP_MAIN.CASHUPNO) AS transactioncount,
   INV_CASHUP_MAIN.BRANCHNO,
   C_BRANCHES.BRANCH_NAME,
   INV_CASHUP_MAIN.TILLNO as cashupfor_tillno,
