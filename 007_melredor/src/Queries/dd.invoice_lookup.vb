@@ -2475,11 +2475,24 @@ FROM
         <IgnoreDataMember()> _
         Public Overrides ReadOnly Property __SQL_Count_All() As String
             Get
-                ' Counts INV_INVOICE rows left-joined to INV_CREDITNOTE, a FROM clause that shares
-                ' no join with __SQL_Select_All. An invoice with no credit note adds 1, and an
-                ' invoice matched by n credit notes adds n. This text is built apart from the
-                ' select, so editing one does not change the other.
-                Return <sql><![CDATA[SELECT count(*) FROM INV_INVOICE LEFT OUTER JOIN INV_CREDITNOTE ON INV_INVOICE.INVOICENO = INV_CREDITNOTE.INVOICENO]]></sql>.Value
+                ' Counts rows over the same FROM clause as __SQL_Select_All, so the count matches
+                ' the rows that select returns. This text is built apart from the select, so
+                ' editing one does not change the other.
+                Return <sql><![CDATA[SELECT count(*)
+FROM
+  INV_INVOICE
+  LEFT OUTER JOIN DBMASTER ON INV_INVOICE.CUSTNO = DBMASTER.CUSTNO
+  left join dbmaster as paidby on paidby.custno = DBMASTER.PAIDBYNO
+  LEFT JOIN EMPLOYEES EMPREP ON INV_INVOICE.REPNO = EMPREP.EMPNO 
+  LEFT JOIN DBPAYMENTTERMS ON DBMASTER.PAYMENTTERMSNO = DBPAYMENTTERMS.PAYMENTTERMSNO
+  LEFT JOIN DBLEADSOURCE ON DBMASTER.LEADSOURCENO = DBLEADSOURCE.LEADSOURCENO
+  LEFT JOIN DBAREA ON DBMASTER.AREANO = DBAREA.AREANO
+  LEFT JOIN CRMASTER as dealer ON DBMASTER.DEALERNO = dealer.CREDITORNO
+  left join STOCK_WAREHOUSE on INV_INVOICE.SENDING_WAREHOUSENO = STOCK_WAREHOUSE.WAREHOUSENO
+  left join C_BRANCHES on (INV_INVOICE.BRANCHNO = C_BRANCHES.BRANCHNO)      
+  LEFT JOIN C_CURRENCY ON C_CURRENCY.currencyno = INV_INVOICE.currencyno  
+  LEFT JOIN EMPLOYEES as customer_rep ON DBMASTER.REP_EMPNO = customer_rep.EMPNO
+  LEFT JOIN EMPLOYEES as emp_edit ON INV_INVOICE.USEREDIT = emp_edit.EMPNO]]></sql>.Value
             End Get
         End Property
 
