@@ -658,10 +658,10 @@ Public Class employee_payslip_detail_summary
         Get
             ' The four branches must keep the same column count, order and types, because UNION
             ' matches columns by position, so a column added to one branch has to go into all four
-            ' and into the count query too. UNION, unlike UNION ALL, drops exact duplicate rows:
+            ' and into the count query too. UNION ALL, unlike UNION, keeps exact duplicate rows:
             ' two lines on the same payslip with the same section, description, amount, tax code
-            ' and dates come back as one row, and a total over the report then counts that amount
-            ' once.
+            ' and dates come back as two rows, and a total over the report counts both
+            ' amounts.
             Return <sql><![CDATA[select * from
 (
 SELECT
@@ -687,7 +687,7 @@ FROM
   INNER JOIN EMP_PAYMENT_RUN ON EMP_PAYSLIP.PAYMENTRUNNO = EMP_PAYMENT_RUN.PAYMENTRUNNO
 WHERE
   EMP_PAYMENT_RUN.PROCESSED = 1
-UNION
+UNION ALL
 SELECT
   EMP_TAXINCOMECODES.SARSINCOMECODENO,
   EMP_TAXINCOMECODES.DESCRIPTION as codedescription,
@@ -711,7 +711,7 @@ FROM
   INNER JOIN EMP_PAYMENT_RUN ON EMP_PAYSLIP.PAYMENTRUNNO = EMP_PAYMENT_RUN.PAYMENTRUNNO
 WHERE
   EMP_PAYMENT_RUN.PROCESSED = 1   
-UNION
+UNION ALL
 SELECT
   EMP_TAXINCOMECODES.SARSINCOMECODENO,
   EMP_TAXINCOMECODES.DESCRIPTION as codedescription,
@@ -736,7 +736,7 @@ FROM
 WHERE
   EMP_PAYMENT_RUN.PROCESSED = 1      
   
-UNION
+UNION ALL
 
 SELECT
   EMP_TAXINCOMECODES.SARSINCOMECODENO,
@@ -773,8 +773,8 @@ order by PAYSLIPNO
         Get
             ' This wraps the same union as __SQL_Select_All in a derived table and counts its
             ' rows, so the two texts have to be edited together or the count will not match the
-            ' list. Because UNION removes duplicates before the count, the result equals the
-            ' number of rows the select returns, not the number of payslip lines stored.
+            ' list. Because UNION ALL keeps duplicate rows, the result equals the number of
+            ' rows the select returns, which is the number of payslip lines stored.
             Return <sql><![CDATA[SELECT count(*) FROM (select * from
 (
 SELECT
@@ -800,7 +800,7 @@ FROM
   INNER JOIN EMP_PAYMENT_RUN ON EMP_PAYSLIP.PAYMENTRUNNO = EMP_PAYMENT_RUN.PAYMENTRUNNO
 WHERE
   EMP_PAYMENT_RUN.PROCESSED = 1
-UNION
+UNION ALL
 SELECT
   EMP_TAXINCOMECODES.SARSINCOMECODENO,
   EMP_TAXINCOMECODES.DESCRIPTION as codedescription,
@@ -824,7 +824,7 @@ FROM
   INNER JOIN EMP_PAYMENT_RUN ON EMP_PAYSLIP.PAYMENTRUNNO = EMP_PAYMENT_RUN.PAYMENTRUNNO
 WHERE
   EMP_PAYMENT_RUN.PROCESSED = 1   
-UNION
+UNION ALL
 SELECT
   EMP_TAXINCOMECODES.SARSINCOMECODENO,
   EMP_TAXINCOMECODES.DESCRIPTION as codedescription,
@@ -849,7 +849,7 @@ FROM
 WHERE
   EMP_PAYMENT_RUN.PROCESSED = 1      
   
-UNION
+UNION ALL
 
 SELECT
   EMP_TAXINCOMECODES.SARSINCOMECODENO,
