@@ -660,14 +660,14 @@ Public Overrides ReadOnly Property __SQL_Select_All As String
 stmaster_value,
 stdetail_value,stmaster_value-iif(stdetail_value>0,stdetail_value,stdetail_value*-1) as diff,
 
-(AVECOPR-round( iif(stmaster_value=0,0,cast(stdetail_value/instock as double precision)), 4)
+(AVECOPR-round( iif(instock=0,0,cast(stdetail_value/instock as double precision)), 4)
 )*instock
  as avgdiffeffect,
 abs(iif(stdetail_value=0 and stmaster_value=0,0,iif(stmaster_value=0,100,100-(stdetail_value/stmaster_value)*100)))
 as diffperc,
 instock,AVECOPR,
 DATESOLD,
-round( iif(stmaster_value=0,0,cast(stdetail_value/instock as double precision)), 4) as stdetail_avg,
+round( iif(instock=0,0,cast(stdetail_value/instock as double precision)), 4) as stdetail_avg,
 DESCRIPTION1,VALUATIONMETHOD,'' as commentary 
 from
 (
@@ -713,14 +713,14 @@ Public Overrides ReadOnly Property __SQL_Count_All As String
 stmaster_value,
 stdetail_value,stmaster_value-iif(stdetail_value>0,stdetail_value,stdetail_value*-1) as diff,
 
-(AVECOPR-round( iif(stmaster_value=0,0,cast(stdetail_value/instock as double precision)), 4)
+(AVECOPR-round( iif(instock=0,0,cast(stdetail_value/instock as double precision)), 4)
 )*instock
  as avgdiffeffect,
 abs(iif(stdetail_value=0 and stmaster_value=0,0,iif(stmaster_value=0,100,100-(stdetail_value/stmaster_value)*100)))
 as diffperc,
 instock,AVECOPR,
 DATESOLD,
-round( iif(stmaster_value=0,0,cast(stdetail_value/instock as double precision)), 4) as stdetail_avg,
+round( iif(instock=0,0,cast(stdetail_value/instock as double precision)), 4) as stdetail_avg,
 DESCRIPTION1,VALUATIONMETHOD,'' as commentary 
 from
 (
