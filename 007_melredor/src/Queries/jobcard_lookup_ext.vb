@@ -27,7 +27,7 @@ Public Class jobcard_lookup_ext : Inherits jobcard_lookup
     ''' </summary>
     Public ReadOnly Property Time2CompleteDays As Integer?
         Get
-            Dim t As TimeSpan? = GetWorkDuration()
+            Dim t As TimeSpan? = getTime2Complete()
             If Not t Is Nothing Then
                 Return CType(t, TimeSpan).Days
             End If
@@ -36,7 +36,7 @@ Public Class jobcard_lookup_ext : Inherits jobcard_lookup
     End Property
     Public ReadOnly Property Time2CompleteHours As Integer?
         Get
-            Dim t As TimeSpan? = GetWorkDuration()
+            Dim t As TimeSpan? = getTime2Complete()
             If Not t Is Nothing Then
                 ' CInt rounds to even. For example, 90 minutes is 1.5 hours and gives 2, and 150
                 ' minutes is 2.5 hours and also gives 2.
