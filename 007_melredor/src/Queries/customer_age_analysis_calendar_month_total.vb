@@ -453,7 +453,7 @@ Public Class customer_age_analysis_calendar_month_total
 			If reader.IsDBNull(i) Then
 				_asof = Nothing
 			Else
-				_asof = reader.GetDateTime(i).ToLocalTime
+				_asof = Date.SpecifyKind(reader.GetDateTime(i), DateTimeKind.Local)
 			End If
 		End If
 		If colidx.TryGetValue("b_0", i) Then
