@@ -1532,7 +1532,7 @@ FROM
 
     <IgnoreDataMember> Public Overrides ReadOnly Property __SQL_Count_All As String
       Get
-        Dim xml As XElement = <sql><![CDATA[SELECT count(*) FROM INV_INVOICE LEFT OUTER JOIN INV_CREDITNOTE ON INV_INVOICE.INVOICENO = INV_CREDITNOTE.INVOICENO]]></sql>
+        Dim xml As XElement = <sql><![CDATA[SELECT count(*) FROM INV_INVOICE]]></sql>
         Return xml.Value
       End Get
     End Property
