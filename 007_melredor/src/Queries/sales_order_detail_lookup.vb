@@ -1737,7 +1737,7 @@ Public Class sales_order_detail_lookup
   Public Property Markup As Decimal
     Get
       Dim costprice_curr = CostpriceCurrency 'account for currency in costprice
-      Dim total_cost As Decimal = AppCore.Utils.SmartRound(costprice_curr * quantity, 2)
+      Dim total_cost As Decimal = AppCore.Utils.SmartRound(costprice_curr * quantity_in_unit, 2)
       Dim total_profit As Decimal = linetotal_exc - total_cost
       Dim markup_value As Decimal
       If total_cost = 0 Then Return 100
