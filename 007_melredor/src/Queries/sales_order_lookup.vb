@@ -2666,12 +2666,12 @@ CUSTOMERNO,
 maxvalue(
 coalesce(sum(total_inc),0) -
 coalesce(sum(
-iif((quantity-QUANTITY_CANCELLED) = 0,0,LINETOTAL_INC/cast((quantity-QUANTITY_CANCELLED) as double precision) ) * QUANTITY_INVOICED
+sodetail_invoiced.invoiced_total
 ),0)
 ,0)
  as left_toinvoice_total
 from QU_SALES_ORDER
-left join QU_SALES_ORDER_DETAIL on (QU_SALES_ORDER_DETAIL.SALESORDERNO = QU_SALES_ORDER.SALESORDERNO)
+left join (select SALESORDERNO, sum(iif((quantity-QUANTITY_CANCELLED) = 0,0,LINETOTAL_INC/cast((quantity-QUANTITY_CANCELLED) as double precision) ) * QUANTITY_INVOICED) as invoiced_total from QU_SALES_ORDER_DETAIL group by SALESORDERNO) sodetail_invoiced on (sodetail_invoiced.SALESORDERNO = QU_SALES_ORDER.SALESORDERNO)
 WHERE is_cancelled = 0 AND is_complete = 0 AND customerno is not null 
 group by CUSTOMERNO 
 )
@@ -2812,12 +2812,12 @@ CUSTOMERNO,
 maxvalue(
 coalesce(sum(total_inc),0) -
 coalesce(sum(
-iif((quantity-QUANTITY_CANCELLED) = 0,0,LINETOTAL_INC/cast((quantity-QUANTITY_CANCELLED) as double precision) ) * QUANTITY_INVOICED
+sodetail_invoiced.invoiced_total
 ),0)
 ,0)
  as left_toinvoice_total
 from QU_SALES_ORDER
-left join QU_SALES_ORDER_DETAIL on (QU_SALES_ORDER_DETAIL.SALESORDERNO = QU_SALES_ORDER.SALESORDERNO)
+left join (select SALESORDERNO, sum(iif((quantity-QUANTITY_CANCELLED) = 0,0,LINETOTAL_INC/cast((quantity-QUANTITY_CANCELLED) as double precision) ) * QUANTITY_INVOICED) as invoiced_total from QU_SALES_ORDER_DETAIL group by SALESORDERNO) sodetail_invoiced on (sodetail_invoiced.SALESORDERNO = QU_SALES_ORDER.SALESORDERNO)
 WHERE is_cancelled = 0 AND is_complete = 0 AND customerno is not null 
 group by CUSTOMERNO 
 )
