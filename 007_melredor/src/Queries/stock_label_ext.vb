@@ -150,13 +150,20 @@ Public Class stock_label_ext
                 Dim mlp As St_Multiple_Barcode = Nothing
                 Try
                     ' Barcode is "LB" plus the lot number, so lot 42 gives "LB42". If Create
-                    ' throws a DatabaseException, LotBarcode stays unset for that row.
+                    ' throws a DatabaseException, the existing barcode for this lot is used.
                     mlp = Stock.St_Multiple_Barcode.Create(ddx, so.stockno, so.unitno, productBarcode)
                     mlp.quantity = 1
                     mlp.lotno = l.lotno
                     ddx.Save(mlp)
                 Catch ex As DatabaseException
                     mlp = Nothing 'should already exist, presumably
+                    For Each m As St_Multiple_Barcode In St_Multiple_Barcode.FindAllByStockno(ddx, so.stockno)
+                        If Not m.lotno Is Nothing Then
+                            If m.lotno = l.lotno Then
+                                mlp = m
+                            End If
+                        End If
+                    Next
                 End Try
                 If Not mlp Is Nothing Then
                     i.LotBarcode = mlp.barcode
