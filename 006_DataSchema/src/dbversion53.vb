@@ -34,7 +34,7 @@ order by dbmaster.DBCODE
 
             ' The suffix restarts at 0 for each code. For example, two rows coded ABC become "ABC
             ' 0" and "ABC 1".
-            cus = String.Format(CStr(item("dbcode")) + " {0}", dups)
+            cus = String.Format("{0} {1}", CStr(item("dbcode")), dups)
 
             ' Quotes are doubled so that a dbcode containing ' stays a valid SQL literal.
             sql = String.Format("UPDATE dbmaster SET dbcode = '{0}' WHERE custno = {1}", cus.Replace("'", "''"), item("custno"))
