@@ -70,6 +70,28 @@ Public Class EngineTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Step187_KeepsAJobcardNoteLongerThanItsParkingColumn()
+        Dim s = _db.Sync
+        Dim note = New String("n"c, 300)
+        Dim jobno = CInt(s.getSQLvalue("INSERT INTO jobcard (jobno, note1) VALUES (0, '" & note & "') RETURNING jobno"))
+        Dim st As New dbversion187(s)
+        st.UpBeforeSync()
+        s.Sync()
+        st.Up()
+        Assert.Equal(note, s.getSQLvalue("SELECT note1 FROM jobcard WHERE jobno = " & jobno))
+    End Sub
+
+    <Fact>
+    Public Sub Step306_GivesCreditorCodesThatDifferOnlyInCaseDistinctCodes()
+        Dim s = _db.Sync
+        For Each c In {"ABC", "Abd", "abc", "abd"}
+            s.ExecuteSQL("INSERT INTO crmaster (creditorno, crcode) VALUES (0, '" & c & "')")
+        Next
+        Call New dbversion306(s).UpBeforeSync()
+        Assert.Equal(4, CInt(s.getSQLvalue("SELECT COUNT(DISTINCT crcode) FROM crmaster WHERE lower(crcode) STARTING WITH 'ab'")))
+    End Sub
+
     Private Class TestSync
         Implements IDisposable
         Public ReadOnly Sync As ddSync
