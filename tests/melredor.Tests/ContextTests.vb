@@ -86,4 +86,11 @@ Public Class ContextTests
         Assert.Equal(t.titleno, CInt(New C_Title().GetLocalIDByTransportID(ddx, t.TransportID)))
         Assert.Null(New C_Title().GetLocalIDByTransportID(ddx, "no such title"))
     End Sub
+
+    <Fact>
+    Public Sub Exists_OnFailingSql_LeavesNoTransactionOpen()
+        Dim ddx = _db.NewContext
+        Assert.ThrowsAny(Of Exception)(Function() ddx.Exists("NO_SUCH_TABLE", "x", 1))
+        Assert.False(ddx.IsTransactionActive)
+    End Sub
 End Class
