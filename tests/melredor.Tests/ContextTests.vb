@@ -93,4 +93,11 @@ Public Class ContextTests
         Assert.ThrowsAny(Of Exception)(Function() ddx.Exists("NO_SUCH_TABLE", "x", 1))
         Assert.False(ddx.IsTransactionActive)
     End Sub
+
+    <Fact>
+    Public Sub GetWhere_InlinesOrValuesOfTheFirstClause()
+        Dim q As New MelreDorQuery(Of C_Title)(_db.NewContext)
+        q.AddWhere("title", "a").OrValue("b")
+        Assert.Contains("title = 'b'", q.GetWhere())
+    End Sub
 End Class
