@@ -100,4 +100,21 @@ Public Class ContextTests
         q.AddWhere("title", "a").OrValue("b")
         Assert.Contains("title = 'b'", q.GetWhere())
     End Sub
+
+    Private Class FailingTitleTask
+        Inherits DataTask(Of C_Title)
+        Protected Overrides Sub Process(ob As C_Title, ddx As MelreDorContext)
+            ddx.Save(New C_Title With {.title = "half"})
+            Throw New InvalidOperationException("fails")
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub DataTaskProcessOne_OnFailure_RollsBackAndClosesTheTransaction()
+        Dim ddx = _db.NewContext
+        Dim task As New FailingTitleTask
+        Assert.Throws(Of InvalidOperationException)(Sub() task.ProcessOne(ddx, New C_Title With {.title = "whole"}))
+        Assert.False(ddx.IsTransactionActive)
+        Assert.Null(_db.NewContext.getSQLvalue("select titleno from C_TITLE where title = 'half'"))
+    End Sub
 End Class
