@@ -266,6 +266,27 @@ Public Class CustomerInvoiceGLTests
     End Sub
 
     <Fact>
+    Public Sub CustomerJournal_CashReceiptWithSettlementDiscount_WritesTheTillTransaction()
+        Dim ddx = W.NewContext
+        W.App.siConfig.setConfig("gl.acc.customerdiscount", W.AccSalary.ToString)
+        Dim c = W.NewCustomer(ddx, "Discount Payer")
+        Dim j As New Db_Journal
+        j.Init(ddx)
+        Dim l = j.addLine()
+        l.customerno = c.custno
+        l.glaccno = W.AccBank
+        l.vattypeno = W.VatNone
+        l.transdate = Date.Today
+        l.credit = 100
+        l.settlement_discount_amt = 5
+        l.description = "receipt"
+        ddx.Save(j)
+        j.Details.Save(ddx)
+        j.Process(ddx)
+        Assert.Equal(100D, ddx.getSQLvalueDecimal("select sum(amount_cash) from inv_till_transaction where auditno=@a", New With {.a = j.auditno}).GetValueOrDefault)
+    End Sub
+
+    <Fact>
     Public Sub AgeAnalysisAllRunner_PutsADebitInItsCalendarMonthBucket()
         Dim ddx = W.NewContext
         Dim c = W.NewCustomer(ddx, "Aged Customer")
