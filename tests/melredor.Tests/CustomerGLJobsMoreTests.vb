@@ -211,6 +211,28 @@ Public Class CustomerGLJobsMoreTests
     End Sub
 
     <Fact>
+    Public Sub Payslip_2024_PensionCapIs27_5PercentOfThePeriodsEarnings()
+        Dim ddx = W.NewContext
+        Dim ps As New Emp_Payslip
+        ps.Init(ddx)
+        ps.setEmployee(ddx.Load(Of Employees)(W.EmpNo))
+        ps.fromdate = New Date(2023, 6, 1)
+        ps.todate = New Date(2023, 6, 30)
+        Dim e = ps.Earnings.AddNew
+        e.description = "Salary"
+        e.amount = 200000
+        e.setPayslip(ps)
+        Dim d = ps.Deductions.AddNew
+        d.description = "Pension"
+        d.amount = 60000
+        d.taxcodeno = Emp_Taxincomecodes.PensionCode(ddx).taxincomecodeno
+        d.setPayslip(ps)
+        ps.CalcTax()
+        ' 27.5 % of 200 000 caps the pension at 55 000: 1 740 000 a year, 251 258 + 881 400 x 41 % - 17 235, / 12.
+        Assert.Equal(49640.33D, ps.DeductionByTag("paye").amount)
+    End Sub
+
+    <Fact>
     Public Sub PaymentRun_PostsEarningsDeductionsAndTheNetPayment()
         Dim ddx = W.NewContext
         Dim loanAcc = Glaccount.forName(ddx, "Staff Loans", Nothing, "LiabC").accountno
