@@ -257,6 +257,24 @@ Public Class CustomerAreaMoreTests
     End Sub
 
     <Fact>
+    Public Sub AutoClockOut_AnEveningClockInClosesAtTheSetTimeOnTheNextDay()
+        Dim ddx = W.NewContext
+        W.App.siConfig.setConfig("employee.timeclock.auto_clockout.enabled", "True")
+        W.App.siConfig.setConfig("employee.timeclock.auto_clockout.time", "17:30")
+        Try
+            Dim tc As New Emp_Timeclock
+            tc.Init(ddx)
+            tc.setEmployee(Employees.forCode(ddx, "auto2", "Nora"))
+            tc.clock_in = Date.Today.AddDays(-3).AddHours(20)
+            ddx.Save(tc)
+            Emp_Timeclock.AutoClockOut(ddx)
+            Assert.Equal(Date.Today.AddDays(-2).AddHours(17).AddMinutes(30), W.NewContext.Load(Of Emp_Timeclock)(tc.timeclockno).clock_out.Value)
+        Finally
+            W.App.siConfig.setConfig("employee.timeclock.auto_clockout.enabled", "False")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LoyaltyPoints_ConvertAtTheCardRate_AndCustomPointsAddToTheCustomer()
         Dim ddx = W.NewContext
         Dim card As New Db_Loyaltycard_Type With {.points_per_rand = 10}
