@@ -138,6 +138,24 @@ Public Class CustomerAreaJobsTests
     End Sub
 
     <Fact>
+    Public Sub Corrections_InvoiceChangeCustomer_TakesTheLedgerOffTheOldPayer()
+        Dim ddx = W.NewContext
+        Dim wrong = AccountCustomer(ddx, "Paid-For Wrong Customer")
+        Dim wrongPayer = AccountCustomer(ddx, "Wrong Payer")
+        wrong.paidbyno = wrongPayer.custno
+        ddx.Save(wrong)
+        Dim right = AccountCustomer(ddx, "Own Right Customer")
+        Dim inv = AccountInvoice(ddx, wrong, "CHG2", 2)
+        Assert.Equal(230D, wrongPayer.CalcBalance(ddx))
+
+        Corrections.InvoiceChangeCustomer(ddx, inv.invoiceno, right.custno)
+
+        Assert.Equal(0D, wrongPayer.CalcBalance(ddx))
+        Assert.Equal(230D, right.CalcBalance(ddx))
+        Assert.Equal(0, ddx.getSQLvalueInt("select count(*) from gldetail where auditno=@a and dbcrno=@c", New With {.a = inv.auditno, .c = wrong.custno}).Value)
+    End Sub
+
+    <Fact>
     Public Sub CustomerDetailTasks_MarksTheInvoicePaidOnceItsDebitIsAllocated()
         Dim ddx = W.NewContext
         Dim c = AccountCustomer(ddx, "Task Customer")
