@@ -242,6 +242,17 @@ Public Class CustomerInvoiceGLTests
     End Sub
 
     <Fact>
+    Public Sub AdjustmentJournal_Reverse_RefusesABankReconciledJournal()
+        Dim ddx = W.NewContext
+        Dim acc = Glaccount.forName(ddx, "Reconciled Cheque Account", Nothing, "AssetCA")
+        ddx.runSQL("update glaccount set reconcilable = 1 where accountno=@a", New With {.a = acc.accountno})
+        Dim aj = W.PostAJ(ddx, Date.Today, (acc.accountno, 80D, 0D), (W.AccExpense, 0D, 80D))
+        ddx.runSQL("update gldetail set reconciled = 1 where auditno=@a and accountno=@acc", New With {.a = aj.Detail(0).auditno.Value, .acc = acc.accountno})
+        Assert.Throws(Of InvalidBizException)(Sub() aj.Reverse(ddx))
+        Assert.Equal(2, ddx.getSQLvalueInt("select count(*) from gldetail where docrefno=@n and module='AJ'", New With {.n = aj.ajno}).Value)
+    End Sub
+
+    <Fact>
     Public Sub AdjustmentJournal_Process_RefusesUnbalancedSequence()
         Dim ddx = W.NewContext
         Dim aj = NewJournal(ddx)
