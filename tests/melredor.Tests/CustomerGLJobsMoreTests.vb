@@ -101,6 +101,15 @@ Public Class CustomerGLJobsMoreTests
         Assert.Equal(115D, W.NewContext.Load(Of Dbmaster)(c.custno).CalcBalance(ddx))
     End Sub
     <Fact>
+    Public Sub RecurringMonthly_FromTheLastDayOfAMonth_MovesToTheNextMonth()
+        Dim ddx = W.NewContext
+        Dim ri As New Invoice.Inv_Recur_Invoice
+        ri.Init(ddx)
+        ri.next_date = New Date(2025, 1, 31)
+        ri.OnInvoice(ddx, New Invoice.Inv_Invoice)
+        Assert.Equal(New Date(2025, 2, 28), ri.next_date.Value)
+    End Sub
+    <Fact>
     Public Sub CreditApplication_ScoresTheBusinessFormAndChecksTheCardNumber()
         Dim ddx = W.NewContext
         Dim c = W.NewCustomer(ddx, "Applicant")

@@ -410,6 +410,13 @@ Public Class CustomerInvoiceGLTests
         Assert.Equal(0D, cu.TotalDiff)
     End Sub
     <Fact>
+    Public Sub CashupTill_CountingCash_UpdatesTheTotal()
+        Dim till As New Invoice.Inv_Cashup_Till
+        till.cash_100_qty = 3
+        Assert.Equal(300D, till.amount_cash)
+        Assert.Equal(300D, till.total)
+    End Sub
+    <Fact>
     Public Sub SalesRules_AddTheActionItemPerTriggerAndCheckQuantities()
         Dim ddx = W.NewContext
         Dim trig = W.NewStockItem(ddx, "RULETRIG", 50)
