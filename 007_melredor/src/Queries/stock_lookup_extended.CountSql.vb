@@ -11,8 +11,8 @@ Partial Public Class stock_lookup_extended
     Public Overrides ReadOnly Property __SQL_Count_All As String
         Get
             ' The count wraps the full row select as a derived table, so it counts joined rows,
-            ' not distinct STMASTER rows. The left join to STOCK_COMBINATION yields one row per
-            ' master link, so an item linked to two masters adds 2 to the count. Any join added
+            ' not distinct STMASTER rows. STOCK_COMBINATION is joined through its lowest master
+            ' per item, so an item linked to two masters still adds 1 to the count. Any join added
             ' here that can match more than one row will raise the count the same way.
             Return _
             <sql><![CDATA[SELECT count(*) FROM (with last_take as (
@@ -228,8 +228,8 @@ FROM
   LEFT JOIN STMASTER_CUSTOM_LIST3 ON STMASTER.CUSTOM_LIST3NO = STMASTER_CUSTOM_LIST3.CUSTOMLIST3NO
   LEFT JOIN STMASTER_CUSTOM_LIST4 ON STMASTER.CUSTOM_LIST4NO = STMASTER_CUSTOM_LIST4.CUSTOMLIST4NO
   LEFT JOIN STOCK_STATUS ON STMASTER.STATUSNO = STOCK_STATUS.STOCKSTATUSNO
-  LEFT JOIN STOCK_COMBINATION ON STOCK_COMBINATION.LINKEDSTOCKNO = STMASTER.STOCKNO
-  LEFT JOIN STMASTER COMBOMASTER ON STOCK_COMBINATION.MASTERSTOCKNO = COMBOMASTER.STOCKNO
+  LEFT JOIN (select LINKEDSTOCKNO, min(MASTERSTOCKNO) as MASTERSTOCKNO from STOCK_COMBINATION group by LINKEDSTOCKNO) firstcombo ON firstcombo.LINKEDSTOCKNO = STMASTER.STOCKNO
+  LEFT JOIN STMASTER COMBOMASTER ON firstcombo.MASTERSTOCKNO = COMBOMASTER.STOCKNO
   left join STOCK_CONDITION on (STMASTER.CONDITIONNO = STOCK_CONDITION.STOCKCONDITIONNO)
   left join STOCK_WAREHOUSE on STOCK_WAREHOUSE.WAREHOUSENO = STMASTER.DEFAULT_WAREHOUSENO
   left join STOCK_VOLUME_DISCOUNT on (STMASTER.VOLDISCOUNT = STOCK_VOLUME_DISCOUNT.STOCK_VOLUME_DISCOUNTNO)   
