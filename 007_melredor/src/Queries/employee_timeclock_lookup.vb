@@ -598,8 +598,8 @@ Public Class employee_timeclock_lookup
                 Me._timeclockno = Nothing
             Else
                 ' _FromDictionary writes the backing fields directly, so loading a row raises no
-                ' PropertyHasChanged. Dates are taken as given here, without the ToLocalTime step
-                ' _FromSQLReader applies.
+                ' PropertyHasChanged. Dates are taken as given here, without the DateTimeKind.Local
+                ' marking _FromSQLReader applies.
                 Me._timeclockno = v
             End If
         End If
@@ -838,19 +838,17 @@ Public Class employee_timeclock_lookup
             If reader.IsDBNull(idx) Then
                 Me._clock_in = Nothing
             Else
-                ' ToLocalTime treats a DateTime of Kind Unspecified as UTC and leaves one of Kind
-                ' Local as it is. If the provider returns Unspecified, a stored 08:00 reads as
-                ' 10:00 on a machine at UTC+2. clock_out, c_modified and c_created go through the
-                ' same step. So clock_out minus clock_in is unchanged by it, except when the span
-                ' crosses a daylight-saving change.
-                Me._clock_in = reader.GetDateTime(idx).ToLocalTime
+                ' The stored local time is kept and only marked as Local, so a stored 08:00 reads
+                ' as 08:00 on any machine. clock_out, c_modified and c_created go through the same
+                ' step.
+                Me._clock_in = Date.SpecifyKind(reader.GetDateTime(idx), DateTimeKind.Local)
             End If
         End If
         If colidx.TryGetValue("clock_out", idx) Then
             If reader.IsDBNull(idx) Then
                 Me._clock_out = Nothing
             Else
-                Me._clock_out = reader.GetDateTime(idx).ToLocalTime
+                Me._clock_out = Date.SpecifyKind(reader.GetDateTime(idx), DateTimeKind.Local)
             End If
         End If
         ' A null decimal column reads as 0, matching the coalesce in total_hours. After loading, a
@@ -924,14 +922,14 @@ Public Class employee_timeclock_lookup
             If reader.IsDBNull(idx) Then
                 Me._c_modified = Nothing
             Else
-                Me._c_modified = reader.GetDateTime(idx).ToLocalTime
+                Me._c_modified = Date.SpecifyKind(reader.GetDateTime(idx), DateTimeKind.Local)
             End If
         End If
         If colidx.TryGetValue("c_created", idx) Then
             If reader.IsDBNull(idx) Then
                 Me._c_created = Nothing
             Else
-                Me._c_created = reader.GetDateTime(idx).ToLocalTime
+                Me._c_created = Date.SpecifyKind(reader.GetDateTime(idx), DateTimeKind.Local)
             End If
         End If
         If colidx.TryGetValue("c_version", idx) Then
