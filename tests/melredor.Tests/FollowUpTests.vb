@@ -200,4 +200,23 @@ Public Class FollowUpSalesOrderTests
     Public Sub PackingIssues_All_RunsTheGivenSqlThatEndsInCommentLines()
         Assert.Empty(melredor.Queries.salesorder_packing_issues_qry.All(_f.NewContext))
     End Sub
+
+    <Fact>
+    Public Sub PackingIssues_Count_RunsAndMatchesTheList()
+        Assert.Equal(0L, New melredor.Queries.salesorder_packing_issues_qry(_f.NewContext).Count())
+    End Sub
+
+    <Fact>
+    Public Sub SalesOrderLookup_OrderWithTwoLinesWithinTheLimitIsNotOverCreditLimit()
+        Dim ddx = _f.NewContext
+        ddx.runSQL("insert into dbmaster (custno, dbcode, name, creditlimit) values (9101, 'CL9101', 'Limit Customer', 1000)")
+        ddx.runSQL("insert into qu_sales_order (salesorderno, customerno, total_inc, deposit_amount_paid, is_cancelled, is_complete) values (9101, 9101, 600, 0, 0, 0)")
+        For Each n In {9101, 9102}
+            ddx.runSQL("insert into qu_sales_order_detail (salesorderdetailno, salesorderno, quantity, quantity_cancelled, quantity_invoiced, linetotal_inc) values (@n, 9101, 1, 0, 0, 300)", New With {n})
+        Next
+        Dim q As New melredor.Queries.sales_order_lookup_qry(ddx)
+        q.AddWhere("salesorderno", 9101)
+        q.Run()
+        Assert.False(q.List(0).over_creditlimit)
+    End Sub
 End Class
