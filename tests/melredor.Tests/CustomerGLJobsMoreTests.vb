@@ -197,6 +197,20 @@ Public Class CustomerGLJobsMoreTests
     End Function
 
     <Fact>
+    Public Sub PayslipDetailSummary_TwoLikeEarningsLinesBothCount()
+        Dim ddx = W.NewContext
+        ddx.runSQL("insert into emp_payment_run (paymentrunno, processed) values (9201, 1)")
+        ddx.runSQL("insert into emp_payslip (payslipno, employeeno, paymentrunno) values (9201, @e, 9201)", New With {.e = W.EmpNo})
+        For Each n In {9201, 9202}
+            ddx.runSQL("insert into emp_payslip_earnings (pkno, payslipno, description, amount) values (@n, 9201, 'Overtime', 150)", New With {n})
+        Next
+        Dim q As New melredor.Queries.employee_payslip_detail_summary_qry(ddx)
+        q.AddWhere("payslipno", 9201)
+        q.Run()
+        Assert.Equal(300D, q.List.Sum(Function(r) r.amount))
+    End Sub
+
+    <Fact>
     Public Sub Payslip_2015_PayeFromTheTableLessRebate_UifCapped()
         Dim ps = Payslip(W.NewContext, New Date(2014, 6, 30), 20000)
         ' 240 000 a year: 31 419 + (240 000 - 174 550) x 25 % = 47 781.50, less 12 726, / 12, cut to cents.
