@@ -158,4 +158,37 @@ Public Class AdminTests
             _f.Server._backend.Settings.ServerInfo.databases.Remove(db)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub DatabaseList_GivesTheDatabaseNameNotTheDescription()
+        Dim db As New ServerDatabase("listed", "Listed Co", Path.Combine(_f.Folder, "listed.fdb"))
+        _f.Server._backend.Settings.ServerInfo.databases.Add(db)
+        Try
+            Dim list = New JsvServiceClient(ServerFixture.Url).Get(Of List(Of ServerDatabase))("/database")
+            Assert.Equal("listed", list.Single(Function(d) d.ID = db.ID).DatabaseName)
+        Finally
+            _f.Server._backend.Settings.ServerInfo.databases.Remove(db)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BackupCopy_RollingMaintenanceLeavesOtherDatabasesBackups()
+        Dim dir = Path.Combine(_f.Folder, "rolling")
+        Directory.CreateDirectory(dir)
+        Dim others = {"shopfront_01Jan26_10-00.bkp", "shopfront_02Jan26_10-00.bkp", "shopfront_03Jan26_10-00.bkp"}
+        For Each o In others
+            File.WriteAllText(Path.Combine(dir, o), "x")
+        Next
+        Dim src = Path.Combine(_f.Folder, "shop_04Jan26_10-00.bkp")
+        File.WriteAllText(src, "x")
+        Dim keep = _f.Server._backend.Settings.Backup.backups2keep
+        _f.Server._backend.Settings.Backup.backups2keep = 1
+        Try
+            Dim req As New BackupOneRequest With {.Database = New ServerDatabase("shop", "shop", src), .BackupLocation = New ServerBackupLocation With {.Path = dir}}
+            Call New Global.BackendService.BackupRestore(_f.Server._backend.Settings).CopyBackup(src, req)
+            Assert.All(others, Sub(o) Assert.True(File.Exists(Path.Combine(dir, o)), o))
+        Finally
+            _f.Server._backend.Settings.Backup.backups2keep = keep
+        End Try
+    End Sub
 End Class
