@@ -81,12 +81,8 @@ Module Utils
         request.Proxy = Nothing
         Try
             Using webResponse As HttpWebResponse = request.GetResponse()
-                Using responseStream As Stream = webResponse.GetResponseStream()
-                    Dim responseReader As New StreamReader(responseStream)
+                Using responseReader As New StreamReader(webResponse.GetResponseStream())
                     GetWebPageAsString = responseReader.ReadToEnd()
-                    responseReader.Close()
-                    responseStream.Close()
-                    webResponse.Close()
                 End Using
             End Using
         Catch ex As Exception
