@@ -239,6 +239,8 @@ Public Class BackupRestore
 	Private Sub RollingBackupMaintenance(brq As BackupOneRequest)
 		Dim database = brq.Database
 		Dim databasename = database.DatabaseName.ToLowerInvariant.Trim
+		' Backups of this database are named after it, those without images after <name>_NI.
+		Dim backupnames = {SharedTaskFunctions._database_name_sanitize(databasename), SharedTaskFunctions._database_name_sanitize(databasename & "_NI")}
 		Dim oldbackups = New List(Of FileInfo)
 		Dim sortedbkplist = New List(Of FileInfo)
 		For Each file In Directory.GetFiles(brq.BackupLocation.Path)
@@ -248,8 +250,7 @@ Public Class BackupRestore
 				If file.Contains("_beforeRestore_") Then Continue For
 				If file.Contains("_Latest") Then Continue For
 				Dim fn = Path.GetFileName(file).ToLowerInvariant.Trim
-				Dim bkpdbname = _databasename_from_backup_filename(fn)
-				If bkpdbname = SharedTaskFunctions._database_name_sanitize(databasename) OrElse bkpdbname = SharedTaskFunctions._database_name_sanitize(databasename & "_NI") Then
+				If backupnames.Contains(_databasename_from_backup_filename(fn)) Then
 					oldbackups.Add(New FileInfo(file))
 				End If
 			End If
