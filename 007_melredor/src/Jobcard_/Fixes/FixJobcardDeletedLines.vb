@@ -37,12 +37,8 @@ Public Class FixJobcardDeletedLines
             Next
 
             Dim iHashes As New HashSet(Of String)
-            Dim iqtys As New Dictionary(Of Integer, Integer)
             For Each row2 In inv.Details
                 iHashes.Add(hash(row2))
-
-                If Not iqtys.ContainsKey(row2.stockno) Then iqtys(row2.stockno) = 0
-                iqtys(row2.stockno) += 1
             Next
 
             Dim jcRemain2 As New HashSet(Of String)(iHashes)
