@@ -351,14 +351,13 @@ Public Class Invoice_Recurring_Runner
 
     Public Sub RunList(ByVal ddx As MelreDorContext, ByVal lst As MelreDorBindingList(Of Inv_Recur_Invoice))
 
-        ' Running stops a second run from starting while one is active. It is cleared again before
-        ' the empty-list exception is thrown.
+        ' Running stops a second run from starting while one is active. The Finally clears it
+        ' again, also when the empty-list exception is thrown.
         If Running Then Throw New InvalidBizException("Already running!")
         Running = True
         Try
         Errors.Clear()
         If lst.Count = 0 Then
-            Running = False
             Throw New InvalidBizException("No recurring invoices due for processing!")
         End If
 
@@ -399,7 +398,6 @@ Public Class Invoice_Recurring_Runner
         Next
         msg = $"Complete Processed {lst.Count}"
         RaiseEvent RunComplete(msg)
-        Running = False
         Finally
             Running = False
         End Try
