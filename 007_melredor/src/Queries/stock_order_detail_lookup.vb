@@ -1286,8 +1286,8 @@ Public Class stock_order_detail_lookup
             If reader.IsDBNull(idx) Then
                 _quantity_outstanding = Nothing
             Else
-                ' When QUANTITY_ARRIVED is null the query yields null here, which loads as 0, the
-                ' same as nothing outstanding.
+                ' When QUANTITY_ARRIVED is null the query counts it as 0 arrived, so the whole
+                ' ordered quantity is outstanding.
                 _quantity_outstanding = reader.GetDecimal(idx)
             End If
         End If
@@ -1444,7 +1444,7 @@ SELECT
   ST_ORDER.ORDERED_DATE,             
   CRMASTER.CRCODE as supplier_code,
   CRMASTER.NAMETRADING as supplier_nametrading, 
-  ST_ORDER_DETAIL.QUANTITY-ST_ORDER_DETAIL.QUANTITY_ARRIVED-coalesce(ST_ORDER_DETAIL.QUANTITY_CANCELLED,0) as quantity_outstanding,
+  ST_ORDER_DETAIL.QUANTITY-coalesce(ST_ORDER_DETAIL.QUANTITY_ARRIVED,0)-coalesce(ST_ORDER_DETAIL.QUANTITY_CANCELLED,0) as quantity_outstanding,
   coalesce(STOCK_SUPPLIER.SUPPLIER_STCODE,stmaster.supplierstno) as supplier_itemcode,
   STOCK_SUPPLIER.LIST_PRICE,
   STOCK_SUPPLIER.LIST_DATE,
@@ -1509,7 +1509,7 @@ SELECT
   ST_ORDER.ORDERED_DATE,             
   CRMASTER.CRCODE as supplier_code,
   CRMASTER.NAMETRADING as supplier_nametrading, 
-  ST_ORDER_DETAIL.QUANTITY-ST_ORDER_DETAIL.QUANTITY_ARRIVED-coalesce(ST_ORDER_DETAIL.QUANTITY_CANCELLED,0) as quantity_outstanding,
+  ST_ORDER_DETAIL.QUANTITY-coalesce(ST_ORDER_DETAIL.QUANTITY_ARRIVED,0)-coalesce(ST_ORDER_DETAIL.QUANTITY_CANCELLED,0) as quantity_outstanding,
   coalesce(STOCK_SUPPLIER.SUPPLIER_STCODE,stmaster.supplierstno) as supplier_itemcode,
   STOCK_SUPPLIER.LIST_PRICE,
   STOCK_SUPPLIER.LIST_DATE,
