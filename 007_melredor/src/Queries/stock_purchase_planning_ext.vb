@@ -367,6 +367,9 @@ Public Class stock_purchase_planning_ext
 
     Sub Calculate()
 
+        a_sales_avg = og_a_sales_avg
+        a_prediction_next_month_sales = og_a_prediction_next_month_sales
+
         ' e.g. list_price 4.00 x a_quantity_order 25 = 100.00.
         total = Decimal.Multiply(list_price, a_quantity_order)
 
