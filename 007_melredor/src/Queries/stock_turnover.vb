@@ -14,7 +14,7 @@ Partial Public Class stock_turnover
       Try
         ' Percent above the price list, signed by the line: 110 over 100 gives 10.00, and -10.00
         ' for a negative total. A zero pr10 divides by 1 instead, and any exception gives 0.
-        _result = Math.Round(((Math.Abs(linetotal_exc) / IIf(pr10 = 0, 1, pr10)) - 1) * 100 * IIf(linetotal_exc > 0, 1, -1), 2)
+        _result = Math.Round(((Math.Abs(linetotal_exc) / IIf(pr10 = 0, 1, pr10)) - 1) * 100 * IIf(linetotal_exc >= 0, 1, -1), 2)
         Return _result
       Catch ex As Exception
         Return 0
