@@ -871,6 +871,7 @@ Public Class Qu_Sales_Order
             ddx.BeginSave()
 
             ddx.runSQL("UPDATE qu_sales_order SET packing_warehouseno = @warehouseno WHERE packing_warehouseno is null", New With {.warehouseno = warehouseno})
+            warehouseno = warehouse_requested.Value
             packing_warehouseno = warehouseno
             ddx.Save(Me)
             ' The order and its lines are saved inside the transaction before the packed sums are
