@@ -126,7 +126,10 @@ Public Class propSalesOrderSerials
             ddx.BeginSave()
             If Me.Count > 0 Then
                 Dim del = Me(Me.Count - 1)
-                If del.invoiceno.HasValue Then Exit Do
+                If del.invoiceno.HasValue Then
+                    ddx.EndSave()
+                    Exit Do
+                End If
                 Me.RemoveAt(Me.Count - 1)
                 ddx.Delete(del)
                 change = True
