@@ -101,6 +101,7 @@ Public Class Qu_Sales_Order_Lot
                 ' Events stay suspended while lotno and the lot are set, so those changes do not
                 ' re-enter this handler.
                 SuspendPropertyChangeEvent()
+                Try
 
                 If String.IsNullOrEmpty(lot_reference) Then
                     lotno = Nothing
@@ -128,7 +129,9 @@ Public Class Qu_Sales_Order_Lot
 
                 End If
 
-                ResumePropertyChangeEvent()
+                Finally
+                    ResumePropertyChangeEvent()
+                End Try
 
             Case "quantity_packed"
                 ' A packed quantity always overwrites the allocated quantity.
