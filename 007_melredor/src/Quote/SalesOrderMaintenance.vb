@@ -52,7 +52,7 @@ Partial Public Class SalesOrderMaintenance
         Dim sql_load = <sql><![CDATA[
 SELECT
   QU_SALES_ORDER_DETAIL.STOCKNO,sum(QU_SALES_ORDER_DETAIL.QUANTITY_PACKED) as packed,STOCK_WAREHOUSE_LEVEL.QUANTITY_ON_HAND as wh_onhand,
-  packing_warehouseno,QU_SALES_ORDER_DETAIL.SENDING_WAREHOUSENO
+  packing_warehouseno,min(QU_SALES_ORDER_DETAIL.SENDING_WAREHOUSENO) as SENDING_WAREHOUSENO
 FROM
   QU_SALES_ORDER_DETAIL
   INNER JOIN QU_SALES_ORDER ON QU_SALES_ORDER_DETAIL.SALESORDERNO = QU_SALES_ORDER.SALESORDERNO
@@ -61,7 +61,7 @@ FROM
 WHERE IS_COMPLETE=0 AND IS_CANCELLED=0 and stmaster.nsiitem=0 and (stmaster.is_lot_tracking = 0 or stmaster.is_lot_tracking is null) AND stmaster.serviceitem=0 and stmaster.IS_DISCOUNT=0
 and packing_warehouseno is not null and QU_SALES_ORDER_DETAIL.SENDING_WAREHOUSENO is not null
 group by QU_SALES_ORDER_DETAIL.STOCKNO,STOCK_WAREHOUSE_LEVEL.QUANTITY_ON_HAND,
-packing_warehouseno,QU_SALES_ORDER_DETAIL.SENDING_WAREHOUSENO
+packing_warehouseno
 having sum(QU_SALES_ORDER_DETAIL.QUANTITY_PACKED) > 0 and not sum(QU_SALES_ORDER_DETAIL.QUANTITY_PACKED) = STOCK_WAREHOUSE_LEVEL.QUANTITY_ON_HAND
                       ]]></sql>.Value
 
