@@ -316,8 +316,8 @@ having
 						' allocations.
 						stmaster.UpdateStockLevels(ddxc, False, Nothing)
 						ddxc.Save(stmaster)
-						deadlocks = True
 						ddxc.EndSave(False)
+						deadlocks = True
 					Catch ex As DatabaseDeadlockException
 						ddxc.RollbackTransaction()
 					End Try
