@@ -41,6 +41,12 @@ Public Class St_Bill_Of_Material_Component
             Return False
         End If
 
+        If Me.stockno Is Nothing Then
+            Return True
+        End If
+
+        Me.loadStock()
+
         If Me.Stock.is_discount Then
             Me.SetColumnError("stockno", "Discount Item Not Allowed")
             Return False
@@ -61,7 +67,7 @@ Public Class St_Bill_Of_Material_Component
 
             ' Looks only one level deep: this recipe's own components are compared with this stock
             ' and with the parent BoM stock.
-            If Me.Stock.recipeitem Then
+            If Me.Stock.recipeitem AndAlso Me.RecipeProdRun IsNot Nothing Then
                 For Each com In Me.RecipeProdRun.Components
                     If com.stockno = Me.stockno Then
                         Me.SetColumnError("stockno", "Circular reference:Component of Recipe is Component of Recipe(A)")
@@ -171,8 +177,9 @@ Public Class St_Bill_Of_Material_Component
         Me.Stock.loadSupplier()
         Me.PrimarySupplierName = Me.Stock.Supplier.nametrading
 
-        Me.PropertyHasChanged("stSOH")
+        Me.PropertyHasChanged("stDescription")
         Me.PropertyHasChanged("stCode")
+        Me.PropertyHasChanged("stCostPrice")
         Me.PropertyHasChanged("StockOnHand")
         Me.PropertyHasChanged("StockAvailable")
         Me.PropertyHasChanged("PrimarySupplierName")
@@ -289,9 +296,9 @@ Public Class St_Bill_Of_Material_Component
             __LoadingMode = False
         End If
 
-        If e.PropertyName = "quantity_final" Then
+        If e.PropertyName = "quantity_final" AndAlso shp <> 1 Then
             __LoadingMode = True
-            Me.quantity_raw = Me.quantity_final * (1 + shp)
+            Me.quantity_raw = Me.quantity_final / (1 - shp)
             __LoadingMode = False
         End If
 
