@@ -571,7 +571,7 @@ ORDER BY
 
         End If
 
-        If q.Count > 0 Then FirstSaleDate = DateSerial(CType(q(0)("y"), Int32), CType(q(0)("m"), Int32), 1)
+        If q.Count > 0 Then FirstSaleDate = q.Min(Function(row) DateSerial(CType(row("y"), Int32), CType(row("m"), Int32), 1))
 
 
         Dim firstdate = Utils.DateMin(FirstSaleDate, FirstPurchaseDate)
