@@ -16,7 +16,7 @@ Namespace Stock.Forecasting
         ''' list.
         ''' </summary>
         Public Sub Extend(points As List(Of Datapoint), n As Integer)
-            Dim p As Datapoint = New Datapoint(points.Count - 1 + n, 0)
+            Dim p As Datapoint = New Datapoint(points.Count, 0)
             p.Y = Solve(points, p.X)
             p.Forecast = p.Y
             p.X_Label = $"P{n}"
