@@ -143,7 +143,9 @@ Partial Public Class St_Bom_Production_Run
         comp.setBom(Bom)
         comp.setProdrun(Me)
         comp.stockno = stockno
+        comp.loadStock()
         comp.unitno = unitno
+        comp.loadUnit()
         comp.unit_desription = comp.Unit.unit_name
         comp.warehouseno = receiving_warehouseno
         If comp.warehouseno.HasValue Then
