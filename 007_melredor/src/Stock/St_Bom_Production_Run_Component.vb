@@ -123,6 +123,7 @@ Namespace Stock
 
                 ' Breakup share: run breakup cost / total final component qty * Bom.quantity. For
                 ' example, 100 / 20 * 2 = 10.
+                If Prodrun.TotalOfComponentQtyFinal = 0 Then Return 0
                 Return (Prodrun.CostPriceBreakup / Prodrun.TotalOfComponentQtyFinal) * Bom.quantity
             End Get
         End Property
@@ -189,7 +190,7 @@ Namespace Stock
                 ' yields 0. Otherwise the larger of stock-based and sub-run-based quantity is
                 ' taken.
                 If Me.Stock.recipeitem Then
-                    If RecipeProdRun Is Nothing Then
+                    If RecipeProdRun Is Nothing OrElse quantity_raw = 0 Then
                         qty = 0
                     Else
                         qty = Math.Max(qty, (RecipeProdRun.QuantityCanBeMade / quantity_raw) * Bom.quantity)
@@ -202,6 +203,7 @@ Namespace Stock
 
         Public ReadOnly Property QuantityCanBeMadeGlobal As Decimal
             Get
+                If Not stockno.HasValue Then Return 0
                 Dim qty As Decimal = 0
                 If quantity_raw = 0 Then
                     qty = 0
@@ -242,7 +244,7 @@ Namespace Stock
                 Try
                     ' For example, 2 raw per unit * run qty 5 = 10 required; with 7 available the
                     ' shortfall is 3. Any exception gives 0.
-                    Dim reqpr As Decimal = quantity_raw * Prodrun.quantity
+                    Dim reqpr As Decimal = (quantity_raw / Bom.quantity) * Prodrun.quantity
                     Return Math.Max(reqpr - QuantityAvailableToAllocate, 0)
                 Catch ex As Exception
                     Return 0
@@ -311,7 +313,7 @@ Namespace Stock
 
                 ' Cached per run, component and warehouse. AfterSave clears the context cache, so
                 ' saved allocations are recomputed.
-                Dim ck As String = AppCore.Utils.cachekeybuild("St_Bom_Production_Run_Component", "QuantityAvailableToAllocate", prodrunno, prodruncomponentno, warehouseno)
+                Dim ck As String = AppCore.Utils.cachekeybuild("St_Bom_Production_Run_Component", "QuantityAvailableToAllocate", prodrunno, prodruncomponentno, warehouseno, stockno)
                 Dim ret As Decimal
                 If _ddx.CacheTryGet(ret, ck) Then Return ret
 
