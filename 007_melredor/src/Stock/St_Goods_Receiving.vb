@@ -96,6 +96,8 @@ Namespace Stock
         Public Shadows Function isValid() As Boolean
             ClearErrors()
             If completed Then Return True
+            Me.Details.Load(Nothing, False)
+            Me.Costs.Load(Nothing, False)
             Me.Calc()
             If Me.supplierno Is Nothing Then
                 SetColumnError("supplierno", "Supplier Required")
@@ -483,7 +485,7 @@ Namespace Stock
         Public ReadOnly Property TotalLandedCostFactorExclExRate As Decimal
             Get
                 Dim landedcostfactor As Decimal = 0D
-                If Me.SupplierTotalInc = 0 Then
+                If Me.SupplierTotalExcl = 0 Then
                     landedcostfactor = 0
                 Else
                     landedcostfactor = Me.TotalLandedCostIncl / Me.SupplierTotalExcl
