@@ -34,9 +34,9 @@ Namespace Stock
     Protected Overrides Function PropertyModify(propName As String, ByRef value As Object) As Object
       If propName = "currency_amount_exc" Then value = SmartRound(value, 2)
 
-      ' Rates below 1 are stored as 1, so the divisions by the rate further down never divide by
-      ' zero.
-      If propName = "currency_rate_of_exchange" Then value = Math.Max(value, 1)
+      ' Rates of zero or below are stored as 1, so the divisions by the rate further down never
+      ' divide by zero.
+      If propName = "currency_rate_of_exchange" AndAlso value <= 0 Then value = 1
       Return MyBase.PropertyModify(propName, value)
     End Function
 
@@ -65,14 +65,16 @@ Namespace Stock
         End If
 
         ' Example: amount_exc 150.00 at rate 15 gives currency_amount_exc 10.00.
+        SuspendPropertyChangeEvent()
         currency_amount_exc = Math.Round(amount_exc / currency_rate_of_exchange, 2)
+        ResumePropertyChangeEvent()
       End If
 
-      If e.PropertyName = "currency_amount_exc" Or e.PropertyName = "currency_rate_of_exchange" Or e.PropertyName = "vatno" Then
+      If e.PropertyName = "amount_exc" Or e.PropertyName = "currency_amount_exc" Or e.PropertyName = "currency_rate_of_exchange" Or e.PropertyName = "vatno" Then
         ' The derived values set below must not re-enter this handler, or the fields would keep
         ' recalculating each other.
         SuspendPropertyChangeEvent()
-        amount_exc = Math.Round(currency_amount_exc * currency_rate_of_exchange, 2)
+        If e.PropertyName <> "amount_exc" Then amount_exc = Math.Round(currency_amount_exc * currency_rate_of_exchange, 2)
 
         If vatno IsNot Nothing Then
           loadVat(False, False)
