@@ -145,6 +145,7 @@ Public Class St_Goods_Receiving_Detail
         End Get
     End Property
     Private __itemforSellPriceDiffPerc As Stmaster = Nothing
+    Private __itemforSellPriceDiffPercStockno As Integer
     Public ReadOnly Property Mu As Decimal
         Get
             If Not Me.stockno.HasValue Then
@@ -183,12 +184,13 @@ Public Class St_Goods_Receiving_Detail
                 End If
                 Me.loadStock(False)
                 Me.Stock.loadMain_Unit(False)
-                ' A separate Stmaster instance is loaded once and then reused. The simulated cost
+                ' A separate Stmaster instance is loaded once per stock item and then reused. The simulated cost
                 ' and price type are written to that copy, never to Me.Stock. The result compares
                 ' the sell price re-priced at this line's cost with the current one. Example:
                 ' current 100, re-priced 110 gives 10.
-                If __itemforSellPriceDiffPerc Is Nothing Then
+                If __itemforSellPriceDiffPerc Is Nothing OrElse __itemforSellPriceDiffPercStockno <> Me.stockno.Value Then
                     __itemforSellPriceDiffPerc = Me._ddx.Load(Of Stmaster)(Me.stockno)
+                    __itemforSellPriceDiffPercStockno = Me.stockno.Value
                 End If
                 With __itemforSellPriceDiffPerc
                     .loadMain_Unit(False)
