@@ -35,7 +35,8 @@ Public Class St_Multiple_Barcode
         mb = New St_Multiple_Barcode
         mb.stockno = stockno
         mb.unitno = unitno
-        ' Only the lookup is normalised. The barcode is stored as passed.
+        ' The barcode is stored trimmed and cut to 25 characters, matching the lookup.
+        If barcode IsNot Nothing Then barcode = Left(barcode.Trim(), 25)
         mb.barcode = barcode
         ddx.Save(mb)
         Return mb
