@@ -73,9 +73,9 @@ Partial Public Class St_Order
                 Dim d2 = addLine(d.stockno, Nothing)
                 d.loadStock_Unit(False, False)
 
-                ' The quantity is copied as-is, without unit conversion, unlike the job card and
-                ' GRV versions.
-                d2.quantity = qty
+                ' Converts from the sales order line's unit to the order line's unit and rounds to 2
+                ' decimals, like the job card and GRV versions.
+                d2.quantity = Stock_Unit_Price.convertFromQtyTo(d.Stock_Unit, qty, d2.Unit, 2)
                 d2.description = d.description
                 d2.description_long = d.description_long
 
@@ -682,9 +682,9 @@ Partial Public Class St_Order
     End Sub
 
     Private Sub Details_ListChanged(sender As Object, e As ListChangedEventArgs) Handles Details.ListChanged
-        ' Edits and additions to lines are forwarded as a "detail" change so the totals are
+        ' Edits, additions and removals of lines are forwarded as a "detail" change so the totals are
         ' recalculated.
-        If e.ListChangedType = ListChangedType.ItemChanged Or e.ListChangedType = ListChangedType.ItemAdded Then
+        If e.ListChangedType = ListChangedType.ItemChanged Or e.ListChangedType = ListChangedType.ItemAdded Or e.ListChangedType = ListChangedType.ItemDeleted Then
             PropertyHasChanged("detail")
         End If
     End Sub
