@@ -81,7 +81,7 @@ Public Class St_Order_Detail
 
             ' The unit decides the stock item. Changing stockno re-enters this handler and resets
             ' vatno to the item's purchase VAT.
-            If Me.stockno <> Me.Unit.stockno Then
+            If Me.stockno Is Nothing OrElse Me.stockno <> Me.Unit.stockno Then
                 Me.stockno = Me.Unit.stockno
             End If
             loadStock(False, False)
@@ -249,6 +249,7 @@ Public Class St_Order_Detail
 
     Public ReadOnly Property SupplierCode As String
         Get
+            If Not stockno.HasValue Then Return ""
             Dim ss As Stock_Supplier = StockSupplier
             ' Falls back to the item's own supplier code when the order supplier has no record for
             ' it.
