@@ -158,6 +158,9 @@ Partial Public Class St_Return_To_Supplier
                     ' The counter is never reset between lines, so waits keep growing across the
                     ' whole return. For example, the third deadlock anywhere waits 150 ms.
                     Threading.Thread.Sleep(deadlockCounter * 50)
+                Catch ex As Exception
+                    ddx.RollbackTransaction()
+                    Throw
                 End Try
             End While
         Next
@@ -205,6 +208,7 @@ Partial Public Class St_Return_To_Supplier
             Or e.PropertyName = "supplier_invoice_total_inc" _
             Or e.PropertyName = "discount_amount" _
             Or e.PropertyName = "courier_amount_inc" _
+            Or e.PropertyName = "courier_amount_exc" _
         Then
             Calc()
         End If
