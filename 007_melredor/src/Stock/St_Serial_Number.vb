@@ -24,17 +24,19 @@ Public Class St_Serial_Number
         ' case-insensitive, so differently cased serials get separate entries.
         Dim cachename As String = String.Format("{0}-{1}", stockno, serial)
         Dim sc As serialcache
-        If _cache_serialexists.ContainsKey(cachename) Then
-            sc = _cache_serialexists(cachename)
-            ' A result is reused for 5 seconds. The cache is shared by all contexts.
-            If (DateTime.Now - sc.updated).TotalSeconds < 5 Then
-                Return sc.exists
+        SyncLock _cache_serialexists
+            If _cache_serialexists.ContainsKey(cachename) Then
+                sc = _cache_serialexists(cachename)
+                ' A result is reused for 5 seconds. The cache is shared by all contexts.
+                If (DateTime.Now - sc.updated).TotalSeconds < 5 Then
+                    Return sc.exists
+                End If
+            Else
+                ' A new entry starts with updated a day old, so it is always stale and the query runs.
+                sc = New serialcache
+                _cache_serialexists(cachename) = sc
             End If
-        Else
-            ' A new entry starts with updated a day old, so it is always stale and the query runs.
-            sc = New serialcache
-            _cache_serialexists(cachename) = sc
-        End If
+        End SyncLock
 
 
         serial = Left(serial, 50)
