@@ -323,7 +323,7 @@ Public Class Stmaster
         Dim sp1 = UtilPricing.GetSpecial(_ddx, unit, branch)
         If sp1.special_active Then
             Dim specialsasdisc As Boolean = _ddx.Config.getConfigBool("stock.pricing.special.asdiscountperc", True)
-            If specialsasdisc Then
+            If specialsasdisc AndAlso unit.pr10_exc <> 0 Then
                 Dim discperc As Decimal = (1 - (sp1.special_exc / unit.pr10_exc)) * 100
                 disc = discperc
             Else
@@ -2076,7 +2076,7 @@ ST_ORDER_DETAIL.STOCKNO
     ''' </summary>
     Public Shared Function findBySupplierStCode(ddx As MelreDorContext, sStCode As String) As Stmaster
         If String.IsNullOrEmpty(sStCode) Then Return Nothing
-        sStCode = Left(sStCode, 49)
+        sStCode = Left(sStCode, 50)
 
         Dim sq = ddx.NewQuery(Of Stmaster)()
         sq.AddWhere("supplierstno", sStCode)
