@@ -195,6 +195,7 @@ group by datum,stockno
         End If
 
         ReportProgressBeforeExecute(1, "Planning...")
+        Try
         Dim lst As List(Of WorkItem) = ddx.getSQLvaluesInto(Of WorkItem)(SQL, Nothing)
         ' With nothing to do, the base Run is never started.
         If lst.Count = 0 Then Return
@@ -205,6 +206,7 @@ group by datum,stockno
         ItemQueueFinishedAdding = True
         MyBase.Run(ddx)
 
+        Finally
         If _reset Then
             ReportProgressBeforeExecute(99, "Updating Indexes...")
             Dim sync = New DataSchema.ddSync()
@@ -214,6 +216,7 @@ group by datum,stockno
                 ddx.runSQL(String.Format("ALTER INDEX {0} ACTIVE;", i.name))
             Next
         End If
+        End Try
     End Sub
 
 
@@ -272,9 +275,9 @@ group by
     Public Shared Sub SummarizeStocknoDay(ddx As MelreDorContext, itg As WorkItem)
 
 
-        ' A day with no movement rows left gives the merge below an empty source, so existing
+        ' A warehouse and module with no movement rows left that day gives the merge below no source row, so existing
         ' summary rows would keep their old quantity; this zeroes them instead of deleting them.
-        ddx.runSQL("UPDATE STDETAIL_SUMMARY_DAY SET QUANTITY = 0 WHERE stockno = @stockno AND datum = @datum AND QUANTITY <> 0 AND NOT EXISTS (select 1 FROM STDETAIL WHERE STDETAIL.STOCKNO = @stockno AND STDATE = @datum rows 1)", New With {itg.datum, itg.stockno})
+        ddx.runSQL("UPDATE STDETAIL_SUMMARY_DAY SET QUANTITY = 0 WHERE stockno = @stockno AND datum = @datum AND QUANTITY <> 0 AND NOT EXISTS (select 1 FROM STDETAIL WHERE STDETAIL.STOCKNO = @stockno AND STDATE = @datum AND STDETAIL.WAREHOUSENO = STDETAIL_SUMMARY_DAY.WAREHOUSENO AND STDETAIL.MODULE = STDETAIL_SUMMARY_DAY.MODULE rows 1)", New With {itg.datum, itg.stockno})
 
         ' Pending ids are read before the merge, and only these ids are deleted afterwards, so
         ' pending rows added while the merge runs stay queued for a later pass.
