@@ -44,8 +44,8 @@ Public Class StockMovement
 
     Public Overrides Sub Run(ByVal ddx As MelreDorContext)
         Try
-            ' Closed by EndSave after the loop. Any exception rolls back and is not rethrown, so
-            ' Details keeps the items added before the failure.
+            ' Closed by EndSave after the loop. Any exception rolls back and is rethrown to the
+            ' caller.
             ddx.BeginSave(False, False, Nothing, Nothing)
 
             Dim stocklist As New List(Of Integer)
@@ -114,6 +114,7 @@ select stockno from stdetail where STDATE between @FromDateTime and @ToDateTime 
 
         Catch ex As Exception
             ddx.RollbackTransaction()
+            Throw
 
         End Try
     End Sub
