@@ -40,7 +40,7 @@ auditno_temp = 0;
 soh = #soh;
 
 
-    for select cast(stdetail.QTY as double precision) * cast(STOCK_UNIT_PRICE.UNIT_QUANTITY as double precision),stdetail.auditno FROM stdetail INNER JOIN STOCK_UNIT_PRICE ON stdetail.UNITNO = STOCK_UNIT_PRICE.PRICENO WHERE stdetail.STOCKNO = #stockno AND stdetail.QTY > 1 order by auditno desc
+    for select cast(stdetail.QTY as double precision) * cast(STOCK_UNIT_PRICE.UNIT_QUANTITY as double precision),stdetail.auditno FROM stdetail INNER JOIN STOCK_UNIT_PRICE ON stdetail.UNITNO = STOCK_UNIT_PRICE.PRICENO WHERE stdetail.STOCKNO = #stockno AND stdetail.QTY > 0 order by auditno desc
     into:           qty, auditno_temp
     do begin
         qtyrs = qtyrs + qty;   
