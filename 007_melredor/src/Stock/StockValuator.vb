@@ -92,7 +92,7 @@ Public Class StockValuator
         ' The quantity is converted to base units through UNIT_QUANTITY. For example, 2 of a
         ' 12-pack count as 24.
         Dim qty = ddx.getSQLvalueDecimal("select sum(qty*cast(STOCK_UNIT_PRICE.UNIT_QUANTITY as double precision) ) from stdetail" & _
-        " inner join STOCK_UNIT_PRICE on (stdetail.UNITNO = STOCK_UNIT_PRICE.PRICENO) where auditno = @auditno AND stdetail.stockno = @stockno", New With {.auditno = auditno, .stockno = stockno})
+        " inner join STOCK_UNIT_PRICE on (stdetail.UNITNO = STOCK_UNIT_PRICE.PRICENO) where auditno = @auditno AND stdetail.stockno = @stockno", New With {.auditno = auditno, .stockno = stockno}).GetValueOrDefault(0)
         Return qty * avgcost
 
     End Function
