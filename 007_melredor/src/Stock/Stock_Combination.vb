@@ -205,7 +205,7 @@ Public Class propStock_Combination
         Dim rslt As New List(Of Stock_Combination)
         For Each ch As Stock_Combination In Me
             Dim xa As Stock_Combination_Attribute = ch.Attributes.GetByName(atrname)
-            If xa IsNot Nothing AndAlso xa.Stock_Attribute_Value_.atr_value = atrvalue Then
+            If xa IsNot Nothing AndAlso xa.Stock_Attribute_Value_ IsNot Nothing AndAlso xa.Stock_Attribute_Value_.atr_value = atrvalue Then
                 rslt.Add(ch)
             End If
         Next
@@ -290,9 +290,9 @@ Public Class propStock_Combination_Attribute
         If c Is Nothing Then
             c = New Stock_Combination_Attribute()
             Call c.setStock_Attribute_(attribute)
+            Call Add(c)
         End If
         Call c.setStock_Attribute_Value_(atrvalue)
-        Call Add(c)
     End Sub
     ''' <summary>
     ''' Same rule as above, working with numbers instead of loaded objects.
@@ -307,9 +307,9 @@ Public Class propStock_Combination_Attribute
         If c Is Nothing Then
             c = New Stock_Combination_Attribute()
             c.stock_attribute_no = attributeno
+            Call Add(c)
         End If
         c.stock_attribute_value_no = atrvalueno
-        Call Add(c)
     End Sub
     ''' <summary>
     ''' First attribute whose name matches; Nothing when none does.
