@@ -160,6 +160,7 @@ Public Class Stock_Take_Detail
         costextend = Math.Round((Me.onhand * Me.costprice), 2)
 
         pr10excext = Me.pr10exc * Me.onhand
+        pr10incext = Me.pr10inc * Me.onhand
     End Sub
 
     Public Overridable Sub UpdateFromStmaster()
