@@ -389,7 +389,9 @@ Public Class Stock_Unit_Price
         End If
 
         If (e.PropertyName = "pr1_inc") Then
+            SuspendPropertyChangeEvent()
             Me.pr1_exc = CalcPriceExcFromInc(Me.pr1_inc)
+            ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr1_exc") Then
             SuspendPropertyChangeEvent()
@@ -397,7 +399,9 @@ Public Class Stock_Unit_Price
             ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr2_inc") Then
+            SuspendPropertyChangeEvent()
             Me.pr2_exc = CalcPriceExcFromInc(Me.pr2_inc)
+            ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr2_exc") Then
             SuspendPropertyChangeEvent()
@@ -405,7 +409,9 @@ Public Class Stock_Unit_Price
             ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr3_inc") Then
+            SuspendPropertyChangeEvent()
             Me.pr3_exc = CalcPriceExcFromInc(Me.pr3_inc)
+            ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr3_exc") Then
             SuspendPropertyChangeEvent()
@@ -413,7 +419,9 @@ Public Class Stock_Unit_Price
             ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr4_inc") Then
+            SuspendPropertyChangeEvent()
             Me.pr4_exc = CalcPriceExcFromInc(Me.pr4_inc)
+            ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr4_exc") Then
             SuspendPropertyChangeEvent()
@@ -421,7 +429,9 @@ Public Class Stock_Unit_Price
             ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr5_inc") Then
+            SuspendPropertyChangeEvent()
             Me.pr5_exc = CalcPriceExcFromInc(Me.pr5_inc)
+            ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr5_exc") Then
             SuspendPropertyChangeEvent()
@@ -429,7 +439,9 @@ Public Class Stock_Unit_Price
             ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr6_inc") Then
+            SuspendPropertyChangeEvent()
             Me.pr6_exc = CalcPriceExcFromInc(Me.pr6_inc)
+            ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr6_exc") Then
             SuspendPropertyChangeEvent()
@@ -437,7 +449,9 @@ Public Class Stock_Unit_Price
             ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr7_inc") Then
+            SuspendPropertyChangeEvent()
             Me.pr7_exc = CalcPriceExcFromInc(Me.pr7_inc)
+            ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr7_exc") Then
             SuspendPropertyChangeEvent()
@@ -445,7 +459,9 @@ Public Class Stock_Unit_Price
             ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr8_inc") Then
+            SuspendPropertyChangeEvent()
             Me.pr8_exc = CalcPriceExcFromInc(Me.pr8_inc)
+            ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr8_exc") Then
             SuspendPropertyChangeEvent()
@@ -453,7 +469,9 @@ Public Class Stock_Unit_Price
             ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr9_inc") Then
+            SuspendPropertyChangeEvent()
             Me.pr9_exc = CalcPriceExcFromInc(Me.pr9_inc)
+            ResumePropertyChangeEvent()
         End If
         If (e.PropertyName = "pr9_exc") Then
             SuspendPropertyChangeEvent()
@@ -674,7 +692,6 @@ Public Class Stock_Unit_Price
         ' The exclusive price is derived from the inclusive one rather than straight from cost.
         ' This keeps the two sides tied through the same VAT conversion.
         calcinc = CalcPriceIncMarkupOnCost(cost, markup, DoRules)
-        calcinc = calcinc + fixed_surcharge_incl
         calcexc = ExFromInc(calcinc)
         If DoRules Then
             Return RoundingRulesExc(calcexc)
