@@ -291,7 +291,7 @@ group by ST_BILL_OF_MATERIAL.stockno
         ' VB "/" divides as floating point, so safety 20 adds 0.2 rather than 0.
         lt_days *= (1 + (safety / 100))
 
-        ret = AppCore.Utils.SmartRound(lt_days, 0)
+        ret = AppCore.Utils.SmartRound(lt_days, 2)
         ret = Math.Max(ret, 0)
         ret = Math.Min(10000, ret)
         ret = Math.Ceiling(ret)
