@@ -3,7 +3,7 @@ Imports melredor.DD
 Namespace Stock
 ''' <summary>
 ''' Collects the quantities each receiving warehouse needs per stock item, then turns them into
-''' transfer orders with one order per sending warehouse.
+''' transfer orders with one order per sending and receiving warehouse.
 ''' </summary>
 Public Class Stock_Wh_Transfer_OrderMaker
 
@@ -39,9 +39,9 @@ Public Class Stock_Wh_Transfer_OrderMaker
 
     Public Function Generate(ddx As MelreDorContext, description As String, Optional prodrunno As Integer? = Nothing) As List(Of Stock_Wh_Transfer_Order)
 
-        Dim orders As New Dictionary(Of Integer, Stock_Wh_Transfer_Order)
+        Dim orders As New Dictionary(Of Tuple(Of Integer, Integer?), Stock_Wh_Transfer_Order)
         ' For a production run, unsent orders already made for that run are reused, keyed by
-        ' sending warehouse. This extends those orders instead of creating new ones. Orders with
+        ' sending and receiving warehouse. This extends those orders instead of creating new ones. Orders with
         ' no sending warehouse are not reused.
         If prodrunno.HasValue Then
             Dim q As New MelreDorQuery(Of Stock_Wh_Transfer_Order)(ddx)
@@ -50,7 +50,7 @@ Public Class Stock_Wh_Transfer_OrderMaker
             q.Run()
             For Each c As Stock_Wh_Transfer_Order In q.List
                 If c.sending_warehouseno.HasValue Then
-                    orders(c.sending_warehouseno.Value) = c
+                    orders(New Tuple(Of Integer, Integer?)(c.sending_warehouseno.Value, c.receiving_warehouseno)) = c
                     c.Details.Load(ddx, False)
                 End If
             Next
@@ -65,16 +65,17 @@ Public Class Stock_Wh_Transfer_OrderMaker
             For Each l As Stock_Warehouse_Level In levels
                 If l.warehouseno = c.receiving_warehouseno Then Continue For
                 If l.quantity_available <= 0 Then Continue For
-                If Not orders.ContainsKey(l.warehouseno) Then
+                Dim key As New Tuple(Of Integer, Integer?)(l.warehouseno, c.receiving_warehouseno)
+                If Not orders.ContainsKey(key) Then
                     order = New Stock_Wh_Transfer_Order
                     order.Init(ddx)
                     order.description = description
                     order.sending_warehouseno = l.warehouseno
                     order.receiving_warehouseno = c.receiving_warehouseno
                     order.prodrunno = prodrunno
-                    orders(l.warehouseno) = order
+                    orders(key) = order
                 Else
-                    order = orders(l.warehouseno)
+                    order = orders(key)
                 End If
                 Dim line As Stock_Wh_Transfer_Order_Detail = order.findOrAddLine(c.stockno)
                 ' This overwrites the line quantity rather than adding to it. The quantity sent
