@@ -150,7 +150,7 @@ where stdetail2.stockno=@stockno and stdetail2.detailno<@detailno and stdetail2.
         Public Function Calculate_AverageCostPrice3B(ddx As MelreDorContext, stockno As Integer, asof As Date) As Decimal
             'get stdetailno of last purchase
             Dim detailno As Integer? = ddx.getSQLvalueInt("select max(detailno) from STDETAIL where stdetail.stockno=@stockno and stdetail.stdate<=@datum and qty>0", New With {.stockno = stockno, .datum = asof})
-            Dim qvBeforeResult As QV = QVbefore(ddx, stockno, detailno - 1)
+            Dim qvBeforeResult As QV = QVbefore(ddx, stockno, detailno)
             Dim qvAtResult As QV = QVat(ddx, stockno, detailno)
             Dim v As Decimal = qvBeforeResult.V + qvAtResult.V
             Dim q As Decimal = qvBeforeResult.Q + qvAtResult.Q
