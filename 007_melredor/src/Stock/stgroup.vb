@@ -145,6 +145,8 @@ Namespace Stock
                     ' 1 2".
                     description = description & " " & level.ToString
                     ChangeDescriptionUntilValid(ctx, level + 1)
+                Else
+                    Throw
                 End If
             End Try
         End Sub
@@ -177,6 +179,9 @@ Namespace Stock
                         ddx.BeginSave(False, False, Nothing, Nothing)
                         ddx.Save(sg)
                         ddx.EndSave(False)
+                    Else
+                        ddx.RollbackTransaction()
+                        Throw
                     End If
                 End Try
             Next
