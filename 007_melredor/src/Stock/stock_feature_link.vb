@@ -67,7 +67,7 @@ Public Class propStock_Feature_Link
             For Each Stock_Feature In feats
                 ' Names match after trimming and ignoring case, and the matched feature takes this
                 ' link's spelling. If several features match, the last one wins.
-                If Stock_Feature.name.Trim.ToLowerInvariant = skf.Name.Trim.ToLowerInvariant Then
+                If If(Stock_Feature.name, "").Trim.ToLowerInvariant = If(skf.Name, "").Trim.ToLowerInvariant Then
                     Stock_Feature.name = skf.Name
                     skf.setStockfeature(Stock_Feature)
                     foundfeat = True
