@@ -9,11 +9,11 @@ Public Class Stock_Feature_Value
     End Sub
 
     ''' <summary>
-    ''' Deletes values that no link uses, across all features. If any link row has a null valueno,
-    ''' NOT IN matches nothing and nothing is deleted.
+    ''' Deletes values that no link uses, across all features. Link rows with a null valueno
+    ''' are ignored.
     ''' </summary>
     Public Shared Sub RemovedUnusedValues(ddx As MelreDorContext)
-        ddx.runSQL("delete from Stock_Feature_Value where valueno not in (select valueno from STOCK_FEATURE_LINK)")
+        ddx.runSQL("delete from Stock_Feature_Value where valueno not in (select valueno from STOCK_FEATURE_LINK where valueno is not null)")
     End Sub
 End Class
 
