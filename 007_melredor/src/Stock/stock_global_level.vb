@@ -329,11 +329,17 @@ where sub_id = @sub_id
 
         Private Sub AddFromStandardSQL(ddx As MelreDorContext, sub_id As Integer, sql As String)
             Dim rows = ddx.getSQLvalues(sql, New With {.sub_id = sub_id})
+            Dim capped As Boolean = False
             For Each l In rows
+                If capped Then
+                    ' Past the cap, only the remaining lines of events already read are taken.
+                    If logids.Contains(CInt(l("log_id"))) Then stocknos.Add(l("stockno"))
+                    Continue For
+                End If
                 logids.Add(l("log_id"))
                 stocknos.Add(l("stockno"))
                 rowcount += 1
-                If (rowcount > MaxRowCount) Then Exit Sub
+                If (rowcount > MaxRowCount) Then capped = True
             Next
         End Sub
 
