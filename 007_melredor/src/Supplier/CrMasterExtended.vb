@@ -74,12 +74,12 @@ Public Class CrMasterExtended
         End If
         pr.Run(ddx)
         Dim errors As List(Of Exception) = pr.Exceptions
+        If _trans_active Then ddx.EndRead()
+
         ' Only the first collected error is rethrown. Any later errors are not reported.
         For Each ex In errors
             Throw ex
         Next
-
-        If _trans_active Then ddx.EndRead()
 
         Return New MelreDorBindingList(Of supplier_age_analysis)(ageanalysislist.ToArray)
     End Function
