@@ -95,6 +95,7 @@ Public Class Cr_Journal
         ddx.Save(Me)
         Details.Save(ddx)
 
+        Try
         ddx.BeginSave(False, False, Nothing, Nothing)
         Dim an As Integer = ddx.getAuditNo(Nothing)
 
@@ -195,9 +196,9 @@ Public Class Cr_Journal
                     If vatl.Vat.identification = "I" Then
                         ' The VAT amount is positive when the account side is a credit and
                         ' negative when it is a debit.
-                        If glamount > costamount Then vatl.vatamount = Math.Abs(l.vatamount) Else vatl.vatamount = Math.Abs(l.vatamount) * -1
+                        If l.debit > l.credit Then vatl.vatamount = Math.Abs(l.vatamount) Else vatl.vatamount = Math.Abs(l.vatamount) * -1
                     Else
-                        If glamount > costamount Then vatl.vatamount = Math.Abs(l.vatamount) Else vatl.vatamount = Math.Abs(l.vatamount) * -1
+                        If l.debit > l.credit Then vatl.vatamount = Math.Abs(l.vatamount) Else vatl.vatamount = Math.Abs(l.vatamount) * -1
                     End If
                 End If
                 ddx.Save(vatl)
@@ -269,6 +270,12 @@ Public Class Cr_Journal
         Details.Save(ddx)
         BValidation.AssertCheckAudit(ddx, auditno)
         ddx.EndSave(False)
+        Catch ex As Exception
+            ddx.RollbackTransaction()
+            completed = False
+            auditno = Nothing
+            Throw
+        End Try
 
 
     End Sub
