@@ -95,7 +95,7 @@ Public Class Cr_Journal_Detail
 
         ' Changing the account replaces the VAT type with the account's default, discarding any
         ' type chosen before.
-        If e.PropertyName = "glaccno" Then
+        If e.PropertyName = "glaccno" AndAlso glaccno IsNot Nothing Then
             loadGlacc(False, False)
             vattypeno = Glacc.vatdefaultno
         End If
@@ -110,7 +110,7 @@ Public Class Cr_Journal_Detail
             reference = "s" & transdate.Value.ToString("dd-MM-yyyy")
         End If
 
-        If e.PropertyName = "supplierno" Then
+        If e.PropertyName = "supplierno" AndAlso supplierno IsNot Nothing Then
             description = SupplierName & "- Payment"
         End If
     End Sub
