@@ -434,7 +434,7 @@ Public Class SupplierAdviceNote
             ' Changes the loaded supplier in memory so later filters and reads see the stored
             ' recon's statement values. This constructor does not save it.
             supplier.statement_date = recon.statement_date
-            supplier.statement_date_print = recon.statement_date
+            supplier.statement_date_print = recon.statement_date_print
             supplier.statementbalance = recon.statement_balance
 
             ' The previous recon is the highest recon number below this one for the supplier, or 0
