@@ -96,6 +96,7 @@ Public Class SupplierInvoicePayment
 
     End Sub
     Sub LoadDetailsForCaptured(ddx As MelreDorContext, cr_reconno As Integer)
+        _ddx = ddx
         Supplier = ddx.Load(Of Crmaster)(supplierno)
         Details = New MelreDorBindingList(Of SupplierInvoicePaymentDetail)
         Dim qr As New MelreDorQuery(Of SupplierInvoicePaymentDetail)(ddx)
