@@ -47,11 +47,10 @@ Public Class complex_where_clause
             Dim sqlpart As String
             Dim f As String
             If wc.parameter_value Is Nothing Then
-                ' This rewrites the stored part, so later SQL calls also see "is". Other operators
-                ' are kept with a literal Null.
-                If wc.sqloperator = "=" Then wc.sqloperator = "is"
+                ' Only this Null part uses "is" for "="; the stored operator and the OR values keep
+                ' "=". Other operators are kept with a literal Null.
                 f = "{0} " & wc.sqloperator & " " & wc.parameter_value_format
-                sqlpart = String.Format(f, wc.column, "Null")
+                sqlpart = String.Format("{0} " & If(wc.sqloperator = "=", "is", wc.sqloperator) & " " & wc.parameter_value_format, wc.column, "Null")
             Else
                 f = "{0} " & wc.sqloperator & " " & wc.parameter_value_format
                 sqlpart = String.Format(f, wc.column, "@" & wc.parameter_name)
