@@ -35,7 +35,7 @@ Public Class CustomerArchiver
 
         ddx.BeginSave()
         For Each r In customerAgeBeforeArchive
-            If DoCancel() Then Return
+            If DoCancel() Then Exit For
 
             ' Each ageing bucket becomes one row dated at the end of the month it covers. For
             ' example, asof 15 Mar 2020 dates b_180 at 30 Sep 2019, b_30 at 29 Feb 2020 and b_0 at
@@ -94,8 +94,8 @@ Public Class CustomerArchiver
 
 
     Sub Archive(ddx As MelreDorContext) Implements IArchiver.Archive
-        ' Removes every customer detail row dated on or before ArchiveDate.
-        ddx.runSQL("delete from dbdetail where dbdate <= @gdate", New With {.gdate = ArchiveDate})
+        ' Removes every customer detail row dated on or before the month end of ArchiveDate.
+        ddx.runSQL("delete from dbdetail where dbdate <= @gdate", New With {.gdate = DateLastDayOfMonth(ArchiveDate)})
     End Sub
 
     Sub After(ddx As MelreDorContext) Implements IArchiver.After
