@@ -139,7 +139,7 @@ Partial Public Class StockArchiver
     Public Sub Archive(ddx As MelreDorContext) Implements IArchiver.Archive
         ' The balance entries are saved by After, once this delete has run, so they are not
         ' removed by it.
-        ddx.runSQL("delete from stdetail where stdate <= @gdate", New With {.gdate = ArchiveDate})
+        ddx.runSQL("delete from stdetail where stdate <= @gdate", New With {.gdate = Utils.DateLastDayOfMonth(ArchiveDate)})
         ' Only stock take rows with no audit number are removed.
         ddx.runSQL("delete from STOCK_TAKE where AUDITNO is null")
     End Sub
