@@ -142,9 +142,10 @@ Public Class ConsoleTableBuilder
         hasWrittenHeader = True
     End Sub
     Public Sub Total(ByVal ParamArray vals As Object())
-        ' The rule has no line break after it, so it shares a line with the header or the values
-        ' that follow.
+        ' The rule is followed by a line break, so the header or the values that follow start on
+        ' their own line.
         Writer.Write(New String("_", 80))
+        Writer.Write(Environment.NewLine)
         Write(vals)
     End Sub
     Public Sub Heading(ByVal ParamArray vals As Object())
@@ -186,13 +187,15 @@ Public Class ConsoleTableBuilder
             Else
                 s = String.Format(col.FormatString, obj)
             End If
-            If s.Length > col.Length Then s = s.Substring(0, col.Length)
+            ' The first column loses the indent's width, so the indented value still fits.
+            Dim maxlen As Integer = If(c = 0, Math.Max(0, col.Length - (SectionCounter * 2)), col.Length)
+            If s.Length > maxlen Then s = s.Substring(0, maxlen)
             Dim padstr As String
 
             If col.Length - s.Length = 0 Then
                 padstr = ""
-            ElseIf c = 0 And (col.Length - s.Length) > (SectionCounter * 2) Then
-                padstr = New String(" ", col.Length - s.Length - (SectionCounter * 2))
+            ElseIf c = 0 Then
+                padstr = New String(" ", Math.Max(0, col.Length - s.Length - (SectionCounter * 2)))
             Else
                 padstr = New String(" ", col.Length - s.Length)
             End If
