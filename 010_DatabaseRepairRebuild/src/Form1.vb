@@ -685,7 +685,7 @@ Public Class Form1
             AppendStatus("Stopped")
 
         Catch exx As Exception
-            MsgBoxError(New NoticeException(exx.Message))
+            Throw New NoticeException(exx.Message)
         End Try
     End Sub
 
