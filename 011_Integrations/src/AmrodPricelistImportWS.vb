@@ -174,7 +174,7 @@ Public Class AmrodPricelistImportWS
             For Each kx As AmrodProductImage In removeThese
                 images(i.ProductBaseCode).Remove(kx)
             Next
-            If Not nameDupe Then images(i.ProductBaseCode).Add(i)
+            If Not nameDupe OrElse removeThese.Count > 0 Then images(i.ProductBaseCode).Add(i)
         Next
 
         'get all products
@@ -198,7 +198,7 @@ Public Class AmrodPricelistImportWS
             px.Memo = Utils.nl2br(px.Memo)
             px.ListPrice = prod.Element(XmlNamespace + "Price")
             px.HasStock = prod.Element(XmlNamespace + "InStock").Value
-            px.BrandName = prod.Element("Brand")
+            px.BrandName = prod.Element(XmlNamespace + "Brand")
 
             ' A product with no category link gets no category path.
             If ProductCats.ContainsKey(productId) Then
@@ -251,6 +251,7 @@ Public Class AmrodPricelistImportWS
                 End If
                 ItemsToImport.Enqueue(mx)
                 ComboMasterSeen.Add(simple)
+                ItemCodeSeen.Add(simple)
             End If
         Next
     End Sub
