@@ -1,5 +1,6 @@
 Imports AppCore
 Imports System.IO
+Imports System.Globalization
 
 Public Class AsbisDownloadPricesLevels
     Inherits melreDor.MaintenanceBase
@@ -48,8 +49,8 @@ Public Class AsbisDownloadPricesLevels
             Dim tx1 As XElement = element.Element("MY_PRICE")
             If tx1 IsNot Nothing Then
                 If tx1.Value IsNot Nothing Then
-                    ' Parsing follows the current culture, and text that does not parse gives 0.
-                    If Decimal.TryParse(tx1.Value, myprice) = False Then myprice = 0
+                    ' Parsing uses the invariant culture, and text that does not parse gives 0.
+                    If Decimal.TryParse(tx1.Value, NumberStyles.Number, CultureInfo.InvariantCulture, myprice) = False Then myprice = 0
                 End If
 
             End If
@@ -57,7 +58,7 @@ Public Class AsbisDownloadPricesLevels
             tx1 = element.Element("RETAIL_PRICE")
             If tx1 IsNot Nothing Then
                 If tx1.Value IsNot Nothing Then
-                    If Decimal.TryParse(tx1.Value, retailprice) = False Then retailprice = 0
+                    If Decimal.TryParse(tx1.Value, NumberStyles.Number, CultureInfo.InvariantCulture, retailprice) = False Then retailprice = 0
                 End If
 
             End If
