@@ -56,6 +56,8 @@ Public Class AsbisPricelistImportWS
         SevenZip.SevenZipBase.SetLibraryPath(Path.Combine(My.Application.Info.DirectoryPath, "7za.dll"))
         Dim X As SevenZip.SevenZipExtractor
         X = New SevenZip.SevenZipExtractor(fn)
+        Dim xmlfn As String
+        Try
         ' Every entry is checked before anything is extracted, so one bad entry stops the whole
         ' extraction.
         For Each entryName As String In X.ArchiveFileNames
@@ -66,7 +68,10 @@ Public Class AsbisPricelistImportWS
         X.ExtractArchive(Path.GetDirectoryName(fn))
 
         ' Only the first entry in the archive is parsed as the catalogue.
-        Dim xmlfn As String = Path.Combine(Path.GetDirectoryName(fn), X.ArchiveFileNames(0))
+        xmlfn = Path.Combine(Path.GetDirectoryName(fn), X.ArchiveFileNames(0))
+        Finally
+            X.Dispose()
+        End Try
         Dim doc As XElement
         doc = XElement.Load(xmlfn)
 
