@@ -43,7 +43,7 @@ Public Class AstrumPricelistImportWS
                 product.ProductPageURL = prod.Element("link")
                 ItemsToImport.Enqueue(product)
             Catch ex As Exception
-                Notices.Add(String.Format("id:{0} ERROR:{1}", prod.Element("id").Value, ex.Message))
+                Notices.Add(String.Format("id:{0} ERROR:{1}", CStr(prod.Element("sku_id")), ex.Message))
             End Try
         Next
     End Sub
