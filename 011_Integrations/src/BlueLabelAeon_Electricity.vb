@@ -257,6 +257,7 @@ Public Class BlueLabelAeon_Electricity
 
         invoice.SetProcessStatus("BLU: Connect")
         Connect()
+        Try
 
         invoice.SetProcessStatus("BLU: Getting Electricity Tokens")
         For Each L In invoice.Details
@@ -284,8 +285,10 @@ Public Class BlueLabelAeon_Electricity
             End If
         Next
 
+        Finally
         invoice.SetProcessStatus("BLU: Disconnect")
         Disconnect()
+        End Try
     End Sub
 
     ''' <summary>
