@@ -19,6 +19,7 @@ Public Class BlueLabelAeon_Response(Of T)
     '<Info2>79.12</Info2>
 
     Public Property RawPayload As String
+    <XmlAttribute("Version")>
     Public Property Version As String
     Public Property SessionId As String
     Public Property EventType As String
