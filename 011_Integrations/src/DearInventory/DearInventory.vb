@@ -53,9 +53,14 @@ Namespace DearInventory
                 Catch ex As Net.WebException
                     Dim rwex As New RestWebException(ex, "")
                     If rwex.Status = Net.WebExceptionStatus.ConnectionClosed Then
-                        ' When the server closes the connection, the same URL is requested again.
-                        ' Any other web failure is rethrown wrapped in RestWebException.
-                        Return WebGet(url)
+                        ' When the server closes the connection, the same URL is requested once more.
+                        ' Any other web failure, or a second failure, is rethrown wrapped in RestWebException.
+                        Try
+                            Dim retry_response As String = wcl.DownloadString(New Uri(url))
+                            Return New WebResponse With {.Content = retry_response, .Headers = wcl.ResponseHeaders}
+                        Catch ex2 As Net.WebException
+                            Throw New RestWebException(ex2, "")
+                        End Try
                     Else
                         Throw rwex
                     End If
@@ -251,7 +256,7 @@ Namespace DearInventory
         Property Barcode As String
         Property MinimumBeforeReorder As Int64?
         Property ReorderQuantity As Int64?
-        Property PriceTier1 As Int64?
+        Property PriceTier1 As Decimal?
         Property PriceTier2 As Int64?
         Property PriceTier3 As Int64?
         Property PriceTier4 As Int64?
