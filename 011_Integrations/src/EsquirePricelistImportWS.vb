@@ -25,7 +25,7 @@ Public Class EsquirePricelistImportWS
           , password_ As String
         username_ = ddx.Config.getConfigStr("integrate.esquire.username", True)
         password_ = ddx.Config.getConfigStr("integrate.esquire.password", True)
-        PricelistURL = String.Format("http://www.esquireshop.com/DataFeed.aspx?u={0}&p={1}", username_, password_)
+        PricelistURL = String.Format("http://www.esquireshop.com/DataFeed.aspx?u={0}&p={1}", Uri.EscapeDataString(username_), Uri.EscapeDataString(password_))
 
         supplierno = ddx.Config.getConfigInt("integrate.esquire.supplierno")
         stgroupno = ddx.Config.getConfigInt("integrate.esquire.stgroupno")
