@@ -143,7 +143,7 @@ Public MustInherit Class FileImportBase : Inherits ColumnBasedImportStore
 
         RaiseEvent Pre(ddx)
 
-        AddHandler provider.Row, Sub(row As Dictionary(Of Integer, String))
+        Dim rowHandler As Action(Of Dictionary(Of Integer, String)) = Sub(row As Dictionary(Of Integer, String))
 
                                      ' Counts every row, skipped ones included, and serves as the
                                      ' row number in notices.
@@ -179,7 +179,13 @@ Public MustInherit Class FileImportBase : Inherits ColumnBasedImportStore
                                      End Try
                                  End Sub
 
-        provider.Parse(FileName, True)
+        AddHandler provider.Row, AddressOf rowHandler.Invoke
+
+        Try
+            provider.Parse(FileName, True)
+        Finally
+            RemoveHandler provider.Row, AddressOf rowHandler.Invoke
+        End Try
 
         RaiseEvent After(ddx)
 
