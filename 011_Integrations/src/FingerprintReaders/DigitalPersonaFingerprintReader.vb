@@ -165,7 +165,14 @@ Public Class DigitalPersonaFingerprintReader
                     Else
                         ' With several readers attached, only the first is used.
                         Me.ActiveReader = readers.First()
-                        Me.StartupReader()
+                        If Not Me.StartupReader() Then
+                            Try
+                                Me.ActiveReader.Dispose()
+                            Catch dex As Exception
+                            End Try
+                            Me.ActiveReader = Nothing
+                            Threading.Thread.Sleep(1000)
+                        End If
                     End If
                 Else
                     Threading.Thread.Sleep(1000)
@@ -253,6 +260,11 @@ Public Class DigitalPersonaFingerprintReader
             ' device again on its next pass.
             If CaptureResult.ResultCode = CType(&H5BA001F, Constants.ResultCode) Then
                 SetError("Device Failure")
+                Try
+                    Me.ActiveReader.CancelCapture()
+                    Me.ActiveReader.Dispose()
+                Catch dex As Exception
+                End Try
                 Me.ActiveReader = Nothing
                 Return
             End If
