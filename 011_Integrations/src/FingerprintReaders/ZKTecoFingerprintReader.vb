@@ -133,6 +133,10 @@ Public Class ZKTecoFingerprintReader
             FindReaders.Wait()
         End If
 
+        captureRunning = False
+        If captureThread IsNot Nothing AndAlso captureThread.IsAlive Then
+            captureThread.Join()
+        End If
         If (IntPtr.Zero <> mDevHandle) Then
             zkfp2.CloseDevice(mDevHandle)
             mDevHandle = IntPtr.Zero
@@ -140,10 +144,6 @@ Public Class ZKTecoFingerprintReader
         If (IntPtr.Zero <> mDBHandle) Then
             zkfp2.DBFree(mDBHandle)
             mDBHandle = IntPtr.Zero
-        End If
-        captureRunning = False
-        If captureThread IsNot Nothing AndAlso captureThread.IsAlive Then
-            captureThread.Join()
         End If
         zkfp2.Terminate()
 
