@@ -299,9 +299,9 @@ Public Class FreshdeskAPI
         If Not String.IsNullOrEmpty(tagname) Then
             fdticketcrx.tags.Add(tagname)
         End If
-        ' A follow-up date before today is ignored, and the default from Init (midnight two
-        ' days ahead) stays.
-        If so.followupdate IsNot Nothing AndAlso so.followupdate.Value >= Date.Today Then
+        ' A follow-up date earlier than the first-response due time is ignored, and the
+        ' default from Init (midnight two days ahead) stays.
+        If so.followupdate IsNot Nothing AndAlso so.followupdate.Value >= fdticketcrx.fr_due_by Then
             'Follow up date, If there is
             fdticketcrx.due_by = so.followupdate.Value
         End If
