@@ -40,6 +40,7 @@ Public Class KevroPricelistImportWS_Get
         client.ClientCredentials.UserName.UserName = "YOUR_SERVICE_USERNAME"
         client.ClientCredentials.UserName.Password = "YOUR_SERVICE_PASSWORD"
         client.ClientCredentials.Windows.AllowedImpersonationLevel = System.Security.Principal.TokenImpersonationLevel.Impersonation
+        Try
         client.Open()
 
         Dim token As String = SharedData.Token
@@ -144,6 +145,13 @@ Public Class KevroPricelistImportWS_Get
 
             SharedData.ItemsToImport.Enqueue(pricelst_item)
         Next
+        Finally
+            Try
+                client.Close()
+            Catch
+                client.Abort()
+            End Try
+        End Try
 
     End Sub
 
