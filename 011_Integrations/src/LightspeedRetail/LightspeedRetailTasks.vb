@@ -250,7 +250,7 @@ Namespace LightspeedRetail
             For Each sku In locals.Keys
                 Dim stmaster As Stmaster = locals(sku)
                 Dim itm As Item = mremotes(sku)
-                Dim qoh As Integer
+                Dim qoh As Integer = 0
                 For Each it As ItemShop In itm.ItemShops.ItemShop
                     If it.shopID = shopID Then
                         qoh = CInt(it.qoh)
