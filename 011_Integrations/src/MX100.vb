@@ -235,10 +235,9 @@ Public Class MX100
                 ' are fixed at 1.
                 invoice.editdate = New DateTime(r("year"), r("month"), r("day"), r("hour"), r("minute"), 1)
 
-                ' Every header kept at 167 needs at least one "61" row with the same lsn. This
-                ' lookup sits outside the Try, so a missing key throws and stops the rest of the
-                ' run.
-                Dim items As List(Of Dictionary(Of String, Object)) = key2Records(r("lsn"))
+                ' A header kept at 167 with no "61" row under its lsn gets an empty item list.
+                Dim items As New List(Of Dictionary(Of String, Object))
+                If key2Records.ContainsKey(r("lsn")) Then items = key2Records(r("lsn"))
                 For Each item2 As Dictionary(Of String, Object) In items
                     ' Only transaction type 0 rows become invoice lines, and only type 2 rows
                     ' become refund lines below. All other types are skipped.
@@ -252,10 +251,15 @@ Public Class MX100
                         Dim invLine As melredor.Invoice.Inv_Invoice_Detail
 
                         invLine = invoice.addLine(item.stockno, Nothing, Nothing)
-                        invLine.quantity = item2("qty")
-                        ' The unit price comes from the line total over quantity, so qty must be
-                        ' non-zero. Unlike the refund path, there is no zero guard here.
-                        invLine.unitprice_inc = item2("line_total_inc") / item2("qty")
+                        ' As on the refund path, a zero quantity is booked as one unit at the full
+                        ' line total.
+                        If item2("qty") = 0 Then
+                            invLine.quantity = 1
+                            invLine.unitprice_inc = item2("line_total_inc")
+                        Else
+                            invLine.quantity = item2("qty")
+                            invLine.unitprice_inc = item2("line_total_inc") / item2("qty")
+                        End If
                     End If
                 Next
 
@@ -295,7 +299,8 @@ Public Class MX100
                 creditnote.creditnotedate = DateSerial(r("year"), r("month"), r("day"))
                 creditnote.edit_date = New DateTime(r("year"), r("month"), r("day"), r("hour"), r("minute"), 1)
 
-                Dim items As List(Of Dictionary(Of String, Object)) = key2Records(r("lsn"))
+                Dim items As New List(Of Dictionary(Of String, Object))
+                If key2Records.ContainsKey(r("lsn")) Then items = key2Records(r("lsn"))
                 For Each item2 As Dictionary(Of String, Object) In items
                     If item2("trans_type") = 2 Then
                         ' Refund
@@ -374,6 +379,9 @@ Public Class MX100
                                   // PLU Updates, Changes and Deletions
                                   products.csv
                                   CSV NO 1
+                                  // Tax Rates
+                                  product_taxes.csv
+                                  CSV NO 1
                               </tpl>.Value
         xml = xml.Trim()
 
@@ -450,15 +458,16 @@ Public Class MX100
                 ' parts means changing that template too.
                 parts.Add("A")
                 parts.Add(unit.priceno)
-                parts.Add(item.description1)
+                parts.Add(If(item.description1, "").Replace(",", " "))
                 ' Price is sent in hundredths, the reverse of the import scaling. For example,
                 ' 40.00 becomes 4000.
                 parts.Add(unit.pr10_exc * 100)
                 ' W and N match the weighed and non-weighed codes in input.tpl.
                 parts.Add(If(item.is_scaleitem_weighted = False, "N", "W"))
                 parts.Add(1)
+                parts.Add(item.vatnosales)
                 parts.Add(1)
-                parts.Add(1)
+                parts.Add(0)
                 parts.Add(item.barcode)
 
                 parts.Add(0)
