@@ -167,9 +167,9 @@ Public Class NordeNorFTP
             request.ContentLength = fs.Length
             Dim buffLength As Integer = 8192
             Dim buff(buffLength - 1) As [Byte]
-            Dim fileStream As IO.FileStream = fs.OpenRead()
+            Using fileStream As IO.FileStream = fs.OpenRead()
 
-            Dim stream As IO.Stream = request.GetRequestStream()
+            Using stream As IO.Stream = request.GetRequestStream()
             Dim contentLen As Integer = fileStream.Read(buff, 0, buffLength)
             Dim total As Integer = 0
             Do While contentLen <> 0
@@ -185,6 +185,8 @@ Public Class NordeNorFTP
             stream.Dispose()
             fileStream.Close()
             fileStream.Dispose()
+            End Using
+            End Using
             ' Clean up response stream MUST READ
             Using response As System.Net.FtpWebResponse = DirectCast(request.GetResponse(), System.Net.FtpWebResponse)
                 ReportTaskProgressNonPerc(main.files.Count, i, String.Format("FTP Response:{0}", response.StatusDescription))
