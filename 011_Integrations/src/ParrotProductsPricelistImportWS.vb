@@ -74,9 +74,9 @@ Public Class ParrotProductsPricelistImportWS
             x.height_ = otherprice.Element("Height")
             x.width_ = otherprice.Element("Width")
             x.mass_kg = otherprice.Element("Mass")
-            ' This takes the first "string" child of each ProductImageLinks element.
+            ' This takes the first "string" child of each ProductImageLinks element, when it is not empty.
             For Each pimglink In pp.Descendants("ProductImageLinks")
-                x.imageURLs.Add(pimglink.Element("string"))
+                If Not String.IsNullOrEmpty(pimglink.Element("string")) Then x.imageURLs.Add(pimglink.Element("string"))
 
             Next
 
