@@ -20,7 +20,7 @@ Public Class PartnerOLEDBSource
 
     Dim tablename = dbobject.TableName()
 
-    Dim db = New OleDbConnection(String.Format("Provider=PervasiveOLEDB;Data Source=""{0}""", dsn))
+    Using db = New OleDbConnection(String.Format("Provider=PervasiveOLEDB;Data Source=""{0}""", dsn))
     db.Open()
 
     Dim icount = 0
@@ -32,9 +32,9 @@ Public Class PartnerOLEDBSource
     End Using
 
 
-    Dim cmd = db.CreateCommand
+    Using cmd = db.CreateCommand
     cmd.CommandText = dbobject.SQLSelect()
-    Dim rdr = cmd.ExecuteReader()
+    Using rdr = cmd.ExecuteReader()
     Dim total As UInteger = icount
 
     Dim i = 0
@@ -51,9 +51,12 @@ Public Class PartnerOLEDBSource
     End While
 
     rdr.Close()
+    End Using
     cmd.Dispose()
+    End Using
 
     db.Close()
+    End Using
 
     Return res
 
