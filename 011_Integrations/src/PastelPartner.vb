@@ -258,6 +258,9 @@ Public Class PastelPartner
 
         ' Must be set before the status thread starts, or its loop condition fails at once and the
         ' thread exits.
+        If _cancelsource.IsCancellationRequested Then
+            _cancelsource = New CancellationTokenSource
+        End If
         State = States.Running
         StartStatusEventThread()
 
@@ -451,6 +454,7 @@ Public Class PastelPartner
             destFields = structType.GetFields(BindingFlags.Public Or BindingFlags.Instance)
         End If
 
+        Dim boxed As Object = row
         For ix = 0 To destFields.Length - 1
             Dim df = destFields(ix)
             Dim value As Object = Nothing
@@ -501,8 +505,9 @@ Public Class PastelPartner
                     ' An unsupported field type stops the whole fill.
                     Throw New Exception("Type Not Implemented:" & df.FieldType.ToString())
             End Select
-            df.SetValue(row, value)
+            df.SetValue(boxed, value)
         Next
+        row = CType(boxed, T)
 
     End Sub
 
