@@ -94,7 +94,7 @@ Public MustInherit Class PastelPartnerBase
                             Throw New Exception("File Error: Invalid Positioning")
                         End If
                         If rr(0) <> "0" Then 'This is a failure of some kind
-                            Throw New Exception(String.Format("SDK Row Error:{0} = {1}", rr(0), rr(1)))
+                            Throw New Exception(String.Format("SDK Row Error:{0} = {1}", rr(0), If(rr.Length > 1, rr(1), String.Empty)))
                         End If
                     Else
                         ' A "0" is prepended so handlers always find the data from index 1, with
@@ -125,8 +125,8 @@ Public MustInherit Class PastelPartnerBase
         End Using
     End Sub
     ''' <summary>
-    ''' FileMode.Create truncates any earlier cache, so a cancelled extract leaves a partial file
-    ''' behind.
+    ''' FileMode.Create truncates any earlier cache, and a cancelled or failed extract deletes its
+    ''' partial file.
     ''' </summary>
     Protected Sub ExtractToSIPD(ByVal moduname As String)
         Dim sdk As PastelPartnerSDK = Importer.GetNewSDKInstance()
@@ -140,6 +140,7 @@ Public MustInherit Class PastelPartnerBase
 
         Dim fc As Short = 0
         fc = 0
+        Try
         Using fs As New FileStream(filename, FileMode.Create, FileAccess.Write)
             Using bw As New BinaryWriter(fs)
                 Dim sp As Decimal
@@ -177,6 +178,10 @@ Public MustInherit Class PastelPartnerBase
                 Next
             End Using
         End Using
+        Catch
+            File.Delete(filename)
+            Throw
+        End Try
         sw.Stop()
 
     End Sub
