@@ -86,7 +86,7 @@ Public Class PastelPartnerBranch : Inherits PastelPartnerBase
         FillStruct(bits, ACCPRMGL)
 
         'set the name of the branch.
-        Dim companyname As String = bits(660)
+        Dim companyname As String = ACCPRMGL.CompanyName
         ' Because Run delivers ACCSTORE first, this replaces the registered and trading names
         ' the first store gave the default branch. The branch_name set from the store code is
         ' left as it was.
