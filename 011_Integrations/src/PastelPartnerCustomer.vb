@@ -210,7 +210,9 @@ Partial Public Class PastelPartnerCustomer
 
         total += custrec.Balance13
 
-        CTotals.Add(New CustomerTotal(custrec.CustomerCode, Utils.SmartRound(total, 2)))
+        SyncLock Me
+            CTotals.Add(New CustomerTotal(custrec.CustomerCode, Utils.SmartRound(total, 2)))
+        End SyncLock
 
     End Sub
 
