@@ -455,13 +455,13 @@ Public Class PastelPartnerDocument : Inherits PastelPartnerBase
     End Sub
 
     Public Overrides Sub Run(ddx As MelreDorContext)
-        ' Row positions start at 1. The current value is passed before it is incremented, and
+        ' Row positions start at 1. The current value is taken atomically as it is incremented, and
         ' it becomes the mapping key checked in ImportHeaders.
         Dim n As Integer = 1
         DeliverP(ddx, "ACCHISTH",
             Sub(tddx, ByRef bits)
-                ImportHeaders(tddx, bits, n)
-                Threading.Interlocked.Increment(n)
+                Dim idx As Integer = Threading.Interlocked.Increment(n) - 1
+                ImportHeaders(tddx, bits, idx)
             End Sub, True, False)
     End Sub
 
