@@ -515,12 +515,12 @@ Public Class PastelPartnerDocumentDetail
         End If
 
 
-        ' Numbering starts at 1 and is incremented after each row's import, so the first row is 1;
-        ' Interlocked makes the increment atomic.
-        Dim idx As Integer = 1
+        ' Each row takes its number from an atomic increment before its import, so the first row is 1
+        ' and no two rows share a number.
+        Dim idx As Integer = 0
         DeliverP(ddx, "ACCHISTL", Sub(tddx As MelreDorContext, ByRef bits() As String)
-                                      ImportHeaders(tddx, bits, idx)
-                                      Threading.Interlocked.Increment(idx)
+                                      Dim rowIdx As Integer = Threading.Interlocked.Increment(idx)
+                                      ImportHeaders(tddx, bits, rowIdx)
                                   End Sub, True, False)
     End Sub
 
