@@ -529,6 +529,7 @@ Public Class PastelPartnerStock
 
             For Each store In stocklevels.Keys
                 qty_done += 1
+                If Not adjustments.ContainsKey(store) Then Continue For
 
                 count = 0
                 For Each stockno In stocklevels(store).Keys
