@@ -82,7 +82,7 @@ Public Class PastelPartnerSupplier
         setMapping(Of Supplier.Crmaster)(item.Number, obj.creditorno)
 
         ' Add Balance
-        If Importer.option_SupplierDetail And item.LastBalance1 <> 0 Then
+        If Importer.option_SupplierDetail And Not Importer.option_SupplierBalances And Math.Round(item.LastBalance1, 2) <> 0 Then
             ' Transaction
             Dim datum As Date = _accperiodsLastYear.GetPeriod(1).End
             ' Only last year's period 1 balance is posted here, dated at that period's end. It is
