@@ -56,6 +56,7 @@ Public Class PastelPartnerTransaction
         Dim importGLdetail As Boolean = Importer.option_GLDetail
         Dim importCUSTOMERdetail As Boolean = Importer.option_CustomerDetail
         Dim importSUPPLIERdetail As Boolean = Importer.option_SupplierDetail
+        Dim historySaved As Boolean = False
 
         Dim d As New Gldetail
         d.createdate = m.Date
@@ -156,6 +157,7 @@ Public Class PastelPartnerTransaction
                 dbd.docrefno = d.docrefno
                 dbd.nota = d.nota
                 ddx.Save(dbd)
+                historySaved = True
             End If
         ElseIf m.GDC = "C" Then
             d.accountno = ddx.Config.GL_Creditor_Control
@@ -174,15 +176,17 @@ Public Class PastelPartnerTransaction
                 dbd.docrefno = d.docrefno
                 dbd.nota = d.nota
                 ddx.Save(dbd)
+                historySaved = True
             End If
         End If
 
 
-        ' The mapping is recorded only when the GL line is saved. If GL detail is off, the row is
-        ' not marked as imported, and its customer or supplier line is written again on the next
-        ' run.
+        ' The mapping is recorded when the GL line is saved, or when only a customer or supplier
+        ' line is saved, so the row is not written again on the next run.
         If importGLdetail Then
             ddx.Save(d)
+            setMapping(Of Gldetail)(localid, d.detailno)
+        ElseIf historySaved Then
             setMapping(Of Gldetail)(localid, d.detailno)
         End If
 
