@@ -122,8 +122,9 @@ Public Class PastelPartnerUser
 
 
         ' Runs after the import, so that employee 1 exists and sits in group 1 whatever the import
-        ' did. Matching on empno updates an existing row instead of adding another.
-        ddx.runSQL("UPDATE OR INSERT into employees (empno,passw,securitygroupno) values (1,'123',1) matching (empno)")
+        ' did. An existing employee 1 keeps its password; a missing one is added with the default
+        ' password that Employees.Init gives.
+        ddx.runSQL("MERGE INTO employees e USING rdb$database ON e.empno = 1 WHEN MATCHED THEN UPDATE SET e.securitygroupno = 1 WHEN NOT MATCHED THEN INSERT (empno,passw,securitygroupno) VALUES (1,'123',1)")
     End Sub
 
     ''' <summary>
