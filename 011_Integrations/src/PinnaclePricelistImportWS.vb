@@ -45,10 +45,10 @@ Public Class PinnaclePricelistImportWS
             Dim x As New PricelistItem
             x.ProductCode = pp.Element("StockCode")
             ' ProdPriceExclVAT must exist on every product. An empty value leaves ListPrice at 0,
-            ' and Decimal.Parse follows the current culture.
+            ' and Decimal.Parse uses the invariant culture (dot decimal).
             Dim price = pp.Element("ProdPriceExclVAT").Value
             If Not String.IsNullOrEmpty(price) Then
-                x.ListPrice = Decimal.Parse(price)
+                x.ListPrice = Decimal.Parse(price, System.Globalization.CultureInfo.InvariantCulture)
             End If
 
             x.ProductName = pp.Element("ProdName")
