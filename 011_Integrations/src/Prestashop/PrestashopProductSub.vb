@@ -121,13 +121,16 @@ Namespace Prestashop
                     End Try
                     usefilename = imageobj.writeToFileJpg(usefilename & ".jpg", 800, 600)
                 End If
-                Response = ImporterMain.WebPostFile(apifile, usefilename)
                 Try
-                    ' The temp file is removed after upload. A failed delete is ignored and does
-                    ' not turn a successful upload into a failure.
-                    File.Delete(usefilename)
-                Catch ex As Exception
+                    Response = ImporterMain.WebPostFile(apifile, usefilename)
+                Finally
+                    Try
+                        ' The temp file is removed after the upload attempt. A failed delete is
+                        ' ignored and does not turn a successful upload into a failure.
+                        File.Delete(usefilename)
+                    Catch ex As Exception
 
+                    End Try
                 End Try
 
 
@@ -324,7 +327,7 @@ Namespace Prestashop
             End If
             For Each atag In tagset.Split(","c)
                 atag = atag.Trim.ToLowerInvariant
-                r.Add(atag)
+                If atag.Length > 0 Then r.Add(atag)
             Next
             Return r
         End Function
