@@ -280,7 +280,7 @@ Public Class Prestashop
 
         Try
             ' SSL is set before the URL is built so that buildAPIUrl and URLFilter both produce
-            ' https. Any exception at all, not only a connection failure, falls back to http.
+            ' https. An error reply from the https server keeps https; other failures fall back to http.
             SSL = True
             Dim url = buildAPIUrl("configurations")
             ' e.g. "http://www.prestashop.com/api/customers"
@@ -288,6 +288,8 @@ Public Class Prestashop
             x = WebGet(url)
 
 
+        Catch ws As RestWebException When ws.Status = WebExceptionStatus.ProtocolError
+            SSL = True
         Catch ex As Exception
             SSL = False
 
@@ -409,6 +411,9 @@ Public Class Prestashop
             ddx.BeginSave()
             Try
                 b.Setup(ddx)
+            Catch
+                ddx.Config.setConfig("integrate.prestashop.sync.busy", False)
+                Throw
             Finally
                 ddx.EndSave()
             End Try
@@ -463,6 +468,9 @@ Public Class Prestashop
                 ddx.BeginSave()
                 Try
                     b.Cleanup(ddx)
+                Catch
+                    ddx.Config.setConfig("integrate.prestashop.sync.busy", False)
+                    Throw
                 Finally
                     ddx.EndSave()
                 End Try
