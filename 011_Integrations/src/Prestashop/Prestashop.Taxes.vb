@@ -90,11 +90,11 @@ Namespace Prestashop
                               If temp.ContainsKey("date_upd") Then temp.Remove("date_upd")
 
                               Dim f As Decimal = 0
-                              ' Rates are rounded to two places in the current culture, so
+                              ' Rates are rounded to two places in the invariant culture, so
                               ' "20.000000" and "20" both become "20.00". Rates differing only
                               ' after the second decimal count as equal. A rate that does not
                               ' parse is compared as it stands.
-                              If temp.ContainsKey("rate") AndAlso Decimal.TryParse(temp("rate"), f) Then temp("rate") = f.ToString("n2")
+                              If temp.ContainsKey("rate") AndAlso Decimal.TryParse(temp("rate"), System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, f) Then temp("rate") = f.ToString("n2", System.Globalization.CultureInfo.InvariantCulture)
                           End Sub
 
             cleanup(dA)
