@@ -108,7 +108,7 @@ Namespace Prestashop
                 AddHandler p.Progress, Sub(total, taskperc, taskmsg)
                                            Dim c As Decimal = 0
                                            c = onesiteperc + ((taskperc / totalprogress))
-                                           RaiseEvent Progress(taskperc, String.Format("{0} {1}", site.url, taskmsg))
+                                           RaiseEvent Progress(CInt(c), String.Format("{0} {1}", site.url, taskmsg))
                                        End Sub
 
                 p.RemoveUnused = True
@@ -133,11 +133,12 @@ Namespace Prestashop
 
 
 
-                ' A site that fails verification is skipped without a report and is not counted in
-                ' siteno.
+                ' A site that fails verification is reported through Progress and skipped, and is not
+                ' counted in siteno.
                 Try
                     p.Verify(ddx)
                 Catch ex As Exception
+                    RaiseEvent Progress(CInt(onesiteperc), String.Format("{0} {1}", site.url, ex.Message))
                     Continue For
                 End Try
 
@@ -252,6 +253,7 @@ Namespace Prestashop
 
                 Catch ex As Exception
                     ReportException(ex)
+                    siteno = siteno + 1
                     ' A failed site adds no orders, notices or stats, and cancellation is not
                     ' checked until after the next site.
                     Continue For
