@@ -100,6 +100,8 @@ Public Class PrestashopAttributeCombination
           debuild.loadLinkedunit(False, False)
           default_pu = debuild.Linkedunit
         Else
+          debuild.loadLinkedstock(False, False)
+          debuild.Linkedstock.loadMain_Unit(False, False)
           default_pu = debuild.Linkedstock.Main_Unit
         End If
       End If
