@@ -238,7 +238,7 @@ WHERE @stmasterwhere
                 ' Without a shop group id, id_attribute_group cannot be filled, so the value is
                 ' skipped.
                 If Not attrMap.ContainsKey(it.stock_attribute_no) Then
-                    Mapping.Delete(ddx, it.stock_attribute_no)
+                    Mapping.Delete(ddx, coAttrValu_no)
                     Continue For
                 End If
 
