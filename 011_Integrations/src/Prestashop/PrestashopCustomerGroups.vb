@@ -36,7 +36,10 @@ Namespace Prestashop
             RaiseItemProgress(100, 1, "Lookup Existing")
             groupsdoc = ImporterMain.WebGet(ImporterMain.buildAPIUrl("/groups?display=full"), 0, 5)
             For Each groupel In groupsdoc.Element("groups").Elements("group")
-                itemid = groupel.Element("name").Value
+                Dim nameel As XElement = groupel.Element("name")
+                Dim langel As XElement = nameel.Elements("language").FirstOrDefault(Function(l) CStr(l.Attribute("id")) = "1")
+                If langel Is Nothing Then langel = nameel.Elements("language").FirstOrDefault()
+                itemid = If(langel IsNot Nothing, langel.Value, nameel.Value)
                 ' Lowercased so matching ignores case. If two shop groups share a name, the later
                 ' one overwrites the earlier in the list.
                 itemid = itemid.ToLowerInvariant
