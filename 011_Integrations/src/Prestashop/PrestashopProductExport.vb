@@ -415,7 +415,7 @@ where masterstockno=@stockno</sql>.Value, New With {.stockno = stm.stockno}) = 1
 
         Private Sub GetExistingProductRefrencesIfNeeded()
             ' The reference list is fetched once per instance. The dictionary is created before
-            ' the request, so a failed request leaves it empty and it is not retried in this run.
+            ' the request; a failed request clears it again and raises, so a later item retries.
             If psWebExistingReferences IsNot Nothing Then Exit Sub
             psWebExistingReferences = New Dictionary(Of String, Integer)
 
@@ -432,6 +432,8 @@ where masterstockno=@stockno</sql>.Value, New With {.stockno = stm.stockno}) = 1
                     End If
                 Next
             Catch ex As RestWebException
+                psWebExistingReferences = Nothing
+                Throw
             End Try
         End Sub
 
