@@ -113,9 +113,6 @@ Namespace Prestashop
                         delIDs.Add(xid)
                     End If
                 Next
-                ' Clearing the list stops the same deletions from being repeated on the next
-                ' cleanup.
-                Mapping.LinksDeleted.Clear()
             End If
 
             For Each cid In delIDs
@@ -125,9 +122,15 @@ Namespace Prestashop
                 Catch rx As RestWebException
                     If rx.statuscode = Net.HttpStatusCode.NotFound Then
                     Else
+                        ImporterMain.Notices.Enqueue(String.Format("Could not delete categories psID:{0} - {1}", cid, rx.FullMessage))
                     End If
                 End Try
             Next
+            If Not ImporterMain.VerifyServerSide Then
+                ' Clearing the list stops the same deletions from being repeated on the next
+                ' cleanup.
+                Mapping.LinksDeleted.Clear()
+            End If
         End Sub
 
     End Class
