@@ -400,7 +400,7 @@ Namespace Prestashop
                     ' id included.
                     mapper.setMap(ddx, localID, psID, AppCore.Utils.SHA1string(itemxml.ToString))
                     Dim currentcontent As String
-                    currentcontent = ImporterMain.WebGet(url_add, 0, 5).ToString
+                    currentcontent = ImporterMain.WebGet(ImporterMain.buildAPIUrl("/" & urlname & "/{0}", psID), 0, 5).ToString
                     mapper.setServerContent(ddx, localID, AppCore.Utils.SHA1string(currentcontent))
                 Catch ex As RestWebException
                     ' 500 and 400 responses are only logged as notices, and the function then
@@ -488,7 +488,8 @@ Namespace Prestashop
                         thepshId = CInt(xret.Element(xmlname).Element("id").Value)
                         If thepshId <> psID Then
                             mapper.Delete(ddx, localID)
-                            mapper.setMap(ddx, localID, psID, strxml)
+                            mapper.setMap(ddx, localID, thepshId, newsha)
+                            url_add = ImporterMain.buildAPIUrl("/" & urlname & "/{0}", thepshId)
                         Else
                             mapper.setPayload(ddx, localID, newsha)
                         End If
