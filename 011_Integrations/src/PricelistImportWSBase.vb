@@ -258,9 +258,9 @@ Public Class PricelistImportWSBase
 
 
         Try
-            ' The folder name is fixed, so every import subclass shares the same folder and the
-            ' same stock.xml, and each run wipes what the previous one left.
-            tmpdir = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.Temp, "si-pricelistws")
+            ' The folder name includes the import class and supplier, so each supplier's import has
+            ' its own folder and stock.xml, and each run wipes what its previous run left.
+            tmpdir = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.Temp, $"si-pricelistws-{Me.GetType().Name}-{supplierno}")
             Try
                 If IO.Directory.Exists(tmpdir) Then
 
