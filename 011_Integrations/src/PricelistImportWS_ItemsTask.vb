@@ -292,7 +292,7 @@ Public Class PricelistImportWS_ItemsTask
             sb.AppendLine("<table>")
             For Each kv In item.Features
                 sb.AppendLine("<tr>")
-                sb.AppendFormat("<td>{0}<td><td>{1}</td>", kv.Key, kv.Value)
+                sb.AppendFormat("<td>{0}</td><td>{1}</td>", kv.Key, kv.Value)
                 sb.AppendLine()
                 sb.AppendLine("</tr>")
             Next
@@ -397,7 +397,7 @@ Public Class PricelistImportWS_ItemsTask
                     End If
 
                     Dim v As Stock_Attribute_Value
-                    cachekey = Utils.cachekeybuild("attribute-value", item.Attributes(AttribName))
+                    cachekey = Utils.cachekeybuild("attribute-value", a.stock_attribute_no & ":" & item.Attributes(AttribName))
                     If cache.ContainsKey(cachekey) Then
                         v = ddx.Load(Of Stock_Attribute_Value)(cache(cachekey))
                     Else
@@ -449,7 +449,7 @@ Public Class PricelistImportWS_ItemsTask
                     End If
 
                 Else
-                    Notices.Add($"Master Item {item.ComboMasterCode} not found")
+                    con_notices.Enqueue($"Master Item {item.ComboMasterCode} not found")
                 End If
             End If
 
@@ -517,6 +517,8 @@ Public Class PricelistImportWS_ItemsTask
 
         ' Read before setSupplierList, so the comparison below sees the old values.
         Dim ss As Stock_Supplier = Stock_Supplier.ForStockSupplier(ddx, st.stockno, SharedData.supplierno)
+
+        ddx.Save(st)
 
         ' Supplier codes longer than 50 characters are cut to 50.
         Stock_Supplier.setSupplierList(ddx, st.stockno, SharedData.supplierno, Left(item.ProductCode, 50), item.ListPrice, Date.Today, item.HasStock, item.StockQty, item.RecommendedRetailPrice, item.WarrantyInMonths)
