@@ -99,6 +99,7 @@ Public Class PricelistImportWS_ImagesTask
     ''' </summary>
     Dim con_exceptions As New ConcurrentQueue(Of Exception)
     Dim con_notices As New ConcurrentQueue(Of String)
+    Dim cache_locks As New ConcurrentDictionary(Of String, Object)
 
 
     Dim processed_count As Integer = 0
@@ -191,6 +192,7 @@ Public Class PricelistImportWS_ImagesTask
         Dim imagecachename As String = AppCore.Utils.SHA1string(imageurl) & "_" & imagename
         Dim imagecachepath As String = System.IO.Path.Combine(SharedData.tmpdir, imagecachename)
 
+        SyncLock cache_locks.GetOrAdd(imagecachepath, Function(k) New Object)
         Try
 
             'run only if the temp cached image doesn't already exist
@@ -291,6 +293,7 @@ Public Class PricelistImportWS_ImagesTask
 
             End Try
         End Try
+        End SyncLock
 
     End Sub
 
