@@ -48,7 +48,7 @@ Public Class ScoopPricelistImportWS
                 psi.ProductName = CStr(xproduct.Element("Description"))
                 psi.Memo = CStr(xproduct.Element("Description"))
                 psi.BrandName = CStr(xproduct.Element("Manufacturer"))
-                psi.ListPrice = coalesceDecimal(xproduct.Element("DealerPrice").Value, 0)
+                psi.ListPrice = coalesceDecimal(CStr(xproduct.Element("DealerPrice")), 0)
 
                 Dim imgurl = CStr(xproduct.Element("ImageURL"))
                 If Not String.IsNullOrEmpty(imgurl) Then psi.imageURLs.Add(imgurl)
