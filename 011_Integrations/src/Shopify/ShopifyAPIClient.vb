@@ -106,6 +106,8 @@ Public Class ShopifyAPIClient
         Return String.Format(APIURL & "{1}", ShopName, String.Join("/", urlparts))
     End Function
 
+    <ThreadStatic> Private Shared _webGetRetrying As Boolean
+
     Private Function WebGet(ByVal url As String) As WebResponse
         Using client = New siWebRestClientWebClient
             client.Proxy = Nothing
@@ -120,10 +122,15 @@ Public Class ShopifyAPIClient
                 Return res
             Catch wex As WebException
                 Dim rwex As New RestWebException(wex, "")
-                ' A closed connection is retried with the same URL. Any other failure throws, and
+                ' A closed connection is retried once with the same URL. Any other failure throws, and
                 ' no call-limit throttling happens on reads here.
-                If rwex.Status = WebExceptionStatus.ConnectionClosed Then
-                    Return WebGet(url)
+                If rwex.Status = WebExceptionStatus.ConnectionClosed AndAlso Not _webGetRetrying Then
+                    _webGetRetrying = True
+                    Try
+                        Return WebGet(url)
+                    Finally
+                        _webGetRetrying = False
+                    End Try
                 Else
                     Throw rwex
                 End If
