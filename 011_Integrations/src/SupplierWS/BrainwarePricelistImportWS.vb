@@ -55,7 +55,9 @@ Public Class BrainwarePricelistImportWS
             xmlprsc = CType(prx.Element("price"), String)
             xmlprsc = xmlprsc.Replace("R ", "")
             CType(pli.ListPrice, Decimal).TryParse(xmlprsc, pli.ListPrice)
-            pli.imageURLs.Add(CType(prx.Element("img"), String))
+            If Not String.IsNullOrEmpty(CType(prx.Element("img"), String)) Then
+                pli.imageURLs.Add(CType(prx.Element("img"), String))
+            End If
             ItemsToImport.Enqueue(pli)
         Next
     End Sub
