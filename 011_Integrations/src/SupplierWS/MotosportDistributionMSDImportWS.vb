@@ -43,9 +43,9 @@ Public Class MotosportDistributionMSDImportWS
             pricelst_item.Description = pricelst_item.ProductCode
             Dim price As String = itm.Element("price")
             ' The TryParse results are ignored, so a missing or unparsable price or quantity
-            ' becomes 0. Parsing uses the current culture, so "12.50" fails where the comma is the
-            ' decimal separator.
-            Decimal.TryParse(price, pricelst_item.ListPrice)
+            ' becomes 0. The price is parsed with the invariant culture, so a dot is its decimal
+            ' separator; the quantity uses the current culture.
+            Decimal.TryParse(price, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, pricelst_item.ListPrice)
             Dim sqty As String = itm.Element("quantity")
             Decimal.TryParse(sqty, pricelst_item.StockQty)
             pricelst_item.HasStock = pricelst_item.StockQty > 0
