@@ -114,6 +114,7 @@ Namespace Woocommerce
 							newsl.taxonomy = "location"
 							Dim result = client.WebPOST(Of StockLocation)(client.BuildURL("location"), newsl)
 							foundentitybyname = DataTransfer.DeSerializeJson(Of StockLocation)(result.Content)
+							knownEntitiesByName(newname) = foundentitybyname
 						End If
 
 						lk.remote_id = foundentitybyname.id
