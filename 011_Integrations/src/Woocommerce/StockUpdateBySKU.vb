@@ -233,6 +233,7 @@ Public Class StockUpdateBySKU
         Catch ex As Exception
             'rollack just in case
             ddx.RollbackTransaction()
+            Exceptions.Add(ex)
         End Try
 
 
