@@ -306,7 +306,7 @@ Public Class WoocommerceAPIClient
     ''' </summary>
     Public Function GetProductBySKU(sku As String) As Product
         Dim params As New Dictionary(Of String, String)
-        params("sku") = sku
+        params("sku") = Uri.EscapeDataString(sku)
         Dim result As List(Of Product) = Me.RetrieveList(Of Product)("products", params)
         If result.Count > 0 Then
             Return result(0)
