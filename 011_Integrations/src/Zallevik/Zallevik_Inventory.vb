@@ -29,11 +29,13 @@ Public Class Zallevik_Inventory
         ' extension. Year - 2000 gives two digits only for 2000 to 2099.
         filename &= String.Format("\IN{0:00}{1:00}{2:00}.{3}",main.datum.Year - 2000,main.datum.Month,main.datum.Day,main.companycode)
         Dim inventoryFile As StreamWriter = New StreamWriter(filename, False, System.Text.Encoding.ASCII)
+        Try
 
         Dim c as Integer = 0
         Dim max As Integer = ds.list.count
 
         ddx.BeginSave()
+        Try
         Dim whs As Integer = ddx.DefaultWarehouseno
 
         For Each stmaster In ds.List
@@ -61,8 +63,12 @@ Public Class Zallevik_Inventory
 
         Next
 
-        ddx.EndSave()
-        inventoryFile.Close()
+        Finally
+            ddx.EndSave()
+        End Try
+        Finally
+            inventoryFile.Close()
+        End Try
 
         main.files.Add(filename)
     End Sub
