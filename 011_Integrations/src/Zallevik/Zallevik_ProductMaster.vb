@@ -32,6 +32,7 @@ Public Class Zallevik_ProductMaster
         ' extension.
         filename &= String.Format("\PR{0:00}{1:00}{2:00}.{3}",main.datum.Year - 2000,main.datum.Month,main.datum.Day,main.companycode)
         Dim inventoryFile As StreamWriter = New StreamWriter(filename, False, System.Text.Encoding.ASCII)
+        Try
 
         Dim c as Integer = 0
         Dim max As Integer = ds.list.count
@@ -68,7 +69,9 @@ Public Class Zallevik_ProductMaster
         Next
 
         ddx.EndSave()
+        Finally
         inventoryFile.Close()
+        End Try
 
         main.files.Add(filename)
 
