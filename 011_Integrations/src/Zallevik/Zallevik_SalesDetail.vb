@@ -41,7 +41,7 @@ Public Class Zallevik_SalesDetail
 
         Dim filename as String = main.folder
         filename &= String.Format("\SL{0:00}{1:00}{2:00}.{3}",main.datum.Year - 2000,main.datum.Month,main.datum.Day,main.companycode)
-        Dim salesFile As StreamWriter = New StreamWriter(filename, False, System.Text.Encoding.ASCII)
+        Using salesFile As StreamWriter = New StreamWriter(filename, False, System.Text.Encoding.ASCII)
 
 
         Dim counter as Integer = 0
@@ -107,7 +107,7 @@ Public Class Zallevik_SalesDetail
         Next
 
         ddx.EndSave()
-        salesFile.Close()
+        End Using
 
         main.files.Add(filename)
 
