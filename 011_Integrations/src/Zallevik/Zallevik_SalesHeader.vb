@@ -45,7 +45,9 @@ Public Class Zallevik_SalesHeader
         ' Subtracts the tax of the whole document from a single tender amount and floors the
         ' result at zero. With taxtotal 15, cash of 100 gives 85 and cash of 10 gives 0.
         Dim getExcTax as Func(Of Invoice.Inv_Invoice, Decimal, Decimal) = Function(row, amt) Math.Max(amt - row.taxtotal, 0)
-        Dim getExcTax_cn as Func(Of Invoice.Inv_Creditnote, Decimal, Decimal) = Function(row, amt) Math.Max(amt - row.taxtotal, 0)
+        ' Credit-note amounts arrive negated, so the tax is taken off their size and the result
+        ' is capped at zero from above. With taxtotal 15, cash of -100 gives -85 and -10 gives 0.
+        Dim getExcTax_cn as Func(Of Invoice.Inv_Creditnote, Decimal, Decimal) = Function(row, amt) Math.Min(amt + row.taxtotal, 0)
 
         ddx.BeginSave()
 
