@@ -116,8 +116,19 @@ Public Class PriceContract_Publish
         For Each pricecontractno In items
             Dim p = generatePayload(ddx, ps, pricecontractno)
 
-            If CancellationRequested Then Return
-            If Not UploadPayload(rest.BuildURL("pricecontract", pricecontractno), ps, rest, p) Then Return
+            If CancellationRequested Then
+                If p IsNot Nothing Then ddx.RollbackTransaction()
+                Return
+            End If
+            Try
+                If Not UploadPayload(rest.BuildURL("pricecontract", pricecontractno), ps, rest, p) Then
+                    ddx.RollbackTransaction()
+                    Return
+                End If
+            Catch
+                ddx.RollbackTransaction()
+                Throw
+            End Try
         Next
 
         ddx.EndSave()
