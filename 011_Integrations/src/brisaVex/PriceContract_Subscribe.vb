@@ -80,10 +80,12 @@ Public Class PriceContract_Subscribe
 
                     pc.name = payload.name
                     Dim itemids As New List(Of Integer)
+                    Dim itemno As Integer = 0
 
                     For Each Item As PriceContract_Payload.Item In payload.items
 
-                        pw.StepZero($"Processing Price Contract {payload.name} - Item:{Item.code} {pc.Details.Count}/{payload.items.Count}")
+                        itemno += 1
+                        pw.StepZero($"Processing Price Contract {payload.name} - Item:{Item.code} {itemno}/{payload.items.Count}")
 
                         Dim master As melredor.Stock.Stmaster = Nothing
                         ' A stock number mapping takes priority. An item code match is used only
@@ -148,13 +150,14 @@ Public Class PriceContract_Subscribe
                     Throw
                 End Try
 
-                ' This leaves only this supplier's contract loop. The remaining suppliers are
-                ' still processed.
+                ' This leaves this supplier's contract loop. The supplier loop then stops as
+                ' well.
                 If CancellationRequested Then Exit For
 
 
             Next
             pw.EndLevel()
+            If CancellationRequested Then Exit For
 
         Next
     End Sub
