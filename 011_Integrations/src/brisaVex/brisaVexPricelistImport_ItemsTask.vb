@@ -152,6 +152,7 @@ Public Class brisaVexPricelistImport_ItemsTask
 					Catch ex As DatabaseForeignKeyException
 						.RollbackTransaction()
 					Catch ex As Exception
+						.RollbackTransaction()
 						Notices.Add(ex.Message)
 						Exceptions.Add(ex)
 					End Try
@@ -281,7 +282,7 @@ Public Class brisaVexPricelistImport_ItemsTask
 				' The item is skipped with a notice. A new transaction is opened so that the
 				' EndSave in ImportItems still has one to close.
 				ddx.RollbackTransaction()
-				Notices.Add(String.Format("New Item Create: item code '{0}' barcode '{1}' conflicts with existing item. {2}", row.code, row.barcode, ex.Message))
+				con_notices.Enqueue(String.Format("New Item Create: item code '{0}' barcode '{1}' conflicts with existing item. {2}", row.code, row.barcode, ex.Message))
 				ddx.BeginSave()
 				Exit Sub
 			End Try
@@ -370,7 +371,7 @@ Public Class brisaVexPricelistImport_ItemsTask
 						Catch ex3 As DatabaseDeadlockException
 							Throw
 						Catch ex3 As Exception
-							Notices.Add(String.Format("Item Update: {0} conflicts with existing item on itemcode. {1}", row.code, ex3.Message))
+							con_notices.Enqueue(String.Format("Item Update: {0} conflicts with existing item on itemcode. {1}", row.code, ex3.Message))
 							Exit Sub
 						End Try
 					ElseIf ex.ConstraintName = "U_BARCODE_STMASTER" Then
@@ -380,11 +381,11 @@ Public Class brisaVexPricelistImport_ItemsTask
 						Catch ex3 As DatabaseDeadlockException
 							Throw
 						Catch ex3 As Exception
-							Notices.Add(String.Format("Item Update: {0} conflicts with existing item on barcode. {1}", row.barcode, ex3.Message))
+							con_notices.Enqueue(String.Format("Item Update: {0} conflicts with existing item on barcode. {1}", row.barcode, ex3.Message))
 							Exit Sub
 						End Try
 					Else
-						Notices.Add(String.Format("Item Update: {0} conflicts with existing item. {1}", row.code, ex.Message))
+						con_notices.Enqueue(String.Format("Item Update: {0} conflicts with existing item. {1}", row.code, ex.Message))
 						Exit Sub
 					End If
 				End Try
