@@ -410,7 +410,7 @@ Namespace brisaVex
                     'we delete them
                     imglist = rest.WebDelete(CStr(rest.BuildURL("pricelist/image", deleteme)))
                     progresso.StepOne($"Deleting:{deleteme}")
-                    If CancellationRequested Then Return
+                    If CancellationRequested Then ddx.RollbackTransaction() : Return
                 Next
                 progresso.EndLevel()
             Else
