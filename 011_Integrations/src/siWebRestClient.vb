@@ -355,6 +355,7 @@ Public Class siWebRestClient
             'Download Result
             Report(0, "Requesting...")
             resp = req.GetResponse
+            Try
             totalbytes = 0
             totalbytes = bytesToKilobytes(resp.ContentLength)
             Dim httpstream As System.IO.Stream = resp.GetResponseStream
@@ -389,8 +390,9 @@ Public Class siWebRestClient
             Loop
 
             httpstream.Close()
-
-            resp.Close()
+            Finally
+                resp.Close()
+            End Try
             Report(percent, "Done")
 
         Catch ex As IO.IOException
@@ -443,10 +445,15 @@ Public Class siWebRestClient
                 Return result
             Catch ex As WebException
                 Dim he = New RestWebException(ex, "")
-                ' Retries by calling WebPost, which itself retries for as long as the status stays
-                ' ConnectionClosed.
+                ' Retries the same JSON request once when the status is ConnectionClosed.
                 If he.Status = WebExceptionStatus.ConnectionClosed Then
-                    Return WebPost(url, content)
+                    ' The client drops Content-Type once a request is sent, so it is set again.
+                    client.Headers("Content-Type") = "application/json"
+                    Try
+                        Return client.UploadString(New Uri(url), "POST", content)
+                    Catch ex2 As WebException
+                        Throw New RestWebException(ex2, "")
+                    End Try
                 End If
                 Throw he
             End Try
@@ -477,7 +484,12 @@ Public Class siWebRestClient
             Catch ex As WebException
                 Dim he = New RestWebException(ex, "")
                 If he.Status = WebExceptionStatus.ConnectionClosed Then
-                    Return WebPost(url, content)
+                    client.Headers("Content-Type") = "application/json"
+                    Try
+                        Return client.UploadString(New Uri(url), "PUT", content)
+                    Catch ex2 As WebException
+                        Throw New RestWebException(ex2, "")
+                    End Try
                 End If
                 Throw he
             End Try
@@ -647,7 +659,7 @@ Public Class siWebRestClient
 
             Dim result As Byte() = client.UploadData(New Uri(url), "PUT", bits)
 
-            Return result.ToString
+            Return System.Text.Encoding.UTF8.GetString(result)
 
         End Using
 
@@ -700,7 +712,12 @@ Public Class siWebRestClient
             Catch ex As WebException
                 Dim he = New RestWebException(ex, "")
                 If he.Status = WebExceptionStatus.ConnectionClosed Then
-                    Return WebPost(url, content)
+                    client.Headers("Content-Type") = "application/xml"
+                    Try
+                        Return client.UploadString(New Uri(url), "POST", content)
+                    Catch ex2 As WebException
+                        Throw New RestWebException(ex2, "")
+                    End Try
                 End If
                 Throw he
             End Try
