@@ -1252,7 +1252,7 @@ SELECT
   coalesce(
   round(
   sum(
-  (ST_ORDER_DETAIL.QUANTITY - ST_ORDER_DETAIL.QUANTITY_ARRIVED - ST_ORDER_DETAIL.quantity_cancelled) 
+  (ST_ORDER_DETAIL.QUANTITY - coalesce(ST_ORDER_DETAIL.QUANTITY_ARRIVED,0) - ST_ORDER_DETAIL.quantity_cancelled) 
   * cast(STOCK_UNIT_PRICE.UNIT_QUANTITY as double precision)
   )
   ,2)
