@@ -75,6 +75,7 @@ Namespace Invoice
                 ' Events are suspended so that setting lotno or the lot does not re-enter this
                 ' handler.
                 Me.SuspendPropertyChangeEvent()
+                Try
                 If String.IsNullOrEmpty(Me.lot_reference) Then
                     Me.lotno = Nothing
                 Else
@@ -95,7 +96,9 @@ Namespace Invoice
                         Me.setLot(lot)
                     End If
                 End If
-                Me.ResumePropertyChangeEvent()
+                Finally
+                    Me.ResumePropertyChangeEvent()
+                End Try
             End If
             IsValid()
         End Sub
