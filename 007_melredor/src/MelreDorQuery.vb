@@ -443,11 +443,10 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
         For Each item As where_clause In _where_parts
 
             ' A null value is written as the literal Null, not as a parameter, and "=" becomes
-            ' "is". The change is stored on the clause itself, so later builds also use "is".
+            ' "is" for that value only; the stored operator and the or_values keep "=".
             If item.parameter_value Is Nothing Then
-                If item.sqloperator = "=" Then item.sqloperator = "is"
                 oclause = "{0} " & item.sqloperator & " " & item.parameter_value_format
-                cclause = String.Format(oclause, item.column, "Null")
+                cclause = String.Format("{0} " & If(item.sqloperator = "=", "is", item.sqloperator) & " " & item.parameter_value_format, item.column, "Null")
             Else
                 oclause = "{0} " & item.sqloperator & " " & item.parameter_value_format
                 cclause = String.Format(oclause, item.column, "@" & item.parameter_name)
