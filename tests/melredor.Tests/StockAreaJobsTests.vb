@@ -137,6 +137,30 @@ Public Class StockAreaJobsTests
     End Sub
 
     <Fact>
+    Public Sub PurchaseOrderLine_ArrivedQuantityNull_IsAllOutstandingAndOnOrder()
+        ' 4 ordered, arrived stored as null (nothing received yet): 4 outstanding, 4 on order.
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        Dim po As New St_Order
+        po.Init(ddx)
+        po.supplierno = _f.SupplierNo
+        po.warehouseno = _f.Warehouse1
+        Dim l = po.addLine(item.stockno, Nothing)
+        l.quantity = 4
+        l.unit_price_exc = 10
+        l.Calc()
+        po.Calc()
+        po.Process(ddx)
+        ddx.runSQL("update st_order_detail set quantity_arrived = null where orderno = @orderno", New With {po.orderno})
+
+        Dim q As New melredor.Queries.stock_order_detail_lookup_qry(ddx)
+        q.AddWhere("orderno", po.orderno)
+        q.Run()
+        Assert.Equal(4D, Assert.Single(q.List).quantity_outstanding)
+        Assert.Equal(4D, item.Calculated_OnPurchaseOrder(ddx))
+    End Sub
+
+    <Fact>
     Public Sub OrderMaker_OneOrderPerSupplier_WithTheQuantitiesSummed()
         Dim ddx = _f.NewContext
         Dim a = _f.NewItem(ddx)
