@@ -197,6 +197,33 @@ Public Class FollowUpSalesOrderTests
     End Sub
 
     <Fact>
+    Public Sub SalesOrder_PackedIntoItsOwnPackingWarehouse_NotTheSettingsOne()
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        _f.Receive(ddx, item, 10, 5D)
+        Dim q As New melredor.Quote.Quote
+        q.Init(ddx)
+        q.quotepaytype = "C"
+        q.addLine(item.stockno, Nothing).quantity = 3
+        q.Calc()
+        ddx.Save(q)
+        q.Details.Save(ddx)
+        Dim so As New melredor.Quote.Qu_Sales_Order
+        so.InitFromQuote(ddx, q)
+        so.packing_warehouseno = _f.Warehouse2
+        ddx.Save(so)
+        so.Details.Save(ddx)
+        Assert.True(so.AutoAllocate)
+
+        _f.App.siConfig.setConfig("salesorder.packing.warehouse", CStr(_f.Warehouse1))
+        so.Details(0).quantity_packed = 3
+        so.ProcessPacking(ddx)
+        Assert.Equal(_f.Warehouse2, ddx.Load(Of melredor.Quote.Qu_Sales_Order)(so.salesorderno).packing_warehouseno)
+        Assert.Equal(7D, melredor.Stock.StMasterStatic.Calculate_StockOnHand(ddx, item.stockno, _f.Warehouse1))
+        Assert.Equal(3D, melredor.Stock.StMasterStatic.Calculate_StockOnHand(ddx, item.stockno, _f.Warehouse2))
+    End Sub
+
+    <Fact>
     Public Sub PackingIssues_All_RunsTheGivenSqlThatEndsInCommentLines()
         Assert.Empty(melredor.Queries.salesorder_packing_issues_qry.All(_f.NewContext))
     End Sub
