@@ -224,6 +224,26 @@ Public Class FollowUpSalesOrderTests
     End Sub
 
     <Fact>
+    Public Sub PackingCheck_ItemPackedFromTwoWarehousesMatchingOnHand_MovesNothing()
+        ' Packed 2 from warehouse 1 and 3 from warehouse 2 into a packing warehouse holding the
+        ' item's 5 on hand.
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        Dim packing As New melredor.Stock.Stock_Warehouse With {.name = "Packing", .branchno = ddx.getSQLvalueInt("select min(branchno) from c_branches")}
+        ddx.Save(packing)
+        ddx.runSQL("update stmaster set instock = 5 where stockno = @stockno", New With {item.stockno})
+        ddx.runSQL("insert into stock_warehouse_level (stockno, warehouseno, quantity_on_hand) values (@stockno, @warehouseno, 5)", New With {item.stockno, packing.warehouseno})
+        ddx.runSQL("insert into qu_sales_order (salesorderno, is_cancelled, is_complete, packing_warehouseno) values (9201, 0, 0, @warehouseno)", New With {packing.warehouseno})
+        For Each l In {New With {.n = 9201, .wh = _f.Warehouse1, .qty = 2}, New With {.n = 9202, .wh = _f.Warehouse2, .qty = 3}}
+            ddx.runSQL("insert into qu_sales_order_detail (salesorderdetailno, salesorderno, stockno, quantity, quantity_packed, sending_warehouseno) values (@n, 9201, @stockno, @qty, @qty, @wh)", New With {l.n, item.stockno, l.qty, l.wh})
+        Next
+
+        Dim som As New melredor.Quote.SalesOrderMaintenance
+        som.Run(ddx)
+        Assert.Equal(0, ddx.getSQLvalueInt("select count(*) from stock_wh_transfer_order_detail where stockno = @stockno", New With {item.stockno}))
+    End Sub
+
+    <Fact>
     Public Sub PackingIssues_All_RunsTheGivenSqlThatEndsInCommentLines()
         Assert.Empty(melredor.Queries.salesorder_packing_issues_qry.All(_f.NewContext))
     End Sub
