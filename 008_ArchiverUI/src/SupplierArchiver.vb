@@ -60,7 +60,7 @@ Public Class SupplierArchiver
     End Sub
 
     Sub Archive(ddx As melredor.MelreDorContext) Implements IArchiver.Archive
-        ddx.runSQL("delete from crdetail where purdate <= @gdate", New With {.gdate = ArchiveDate})
+        ddx.runSQL("delete from crdetail where purdate <= @gdate", New With {.gdate = AppCore.Utils.DateLastDayOfMonth(ArchiveDate)})
     End Sub
 
     Sub After(ddx As melredor.MelreDorContext) Implements IArchiver.After
