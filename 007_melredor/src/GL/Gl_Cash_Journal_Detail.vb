@@ -39,7 +39,7 @@ Public Class Gl_Cash_Journal_Detail
         Catch ex As Exception
             Exit Sub
         End Try
-        If e.PropertyName = "glaccno" Then
+        If e.PropertyName = "glaccno" AndAlso glaccno IsNot Nothing Then
             loadGlacc(False, False)
             vattypeno = Glacc.vatdefaultno
         End If
