@@ -137,6 +137,7 @@ Public Class Db_Journal
         Dim lgld As GL.Gldetail
         ' All entries of the batch share one save scope and one audit number, and EndSave closes
         ' the scope only after every line is posted.
+        Try
         ddx.BeginSave(False, False, Nothing, Nothing)
         audno = ddx.getAuditNo(Nothing)
         ' The rate is read once, so every line in the batch posts at the same rate.
@@ -467,6 +468,12 @@ Public Class Db_Journal
         Me.Details.Save(ddx)
 
         ddx.EndSave(False)
+        Catch ex As Exception
+            ddx.RollbackTransaction()
+            Me.completed = False
+            Me.auditno = Nothing
+            Throw
+        End Try
 
     End Sub
 
