@@ -51,7 +51,10 @@ Public Class GLArchiver
             ' an ArchiveDate of 15 Mar 2020 covers Jan to Mar, but 1 Mar 2020 covers only Jan and
             ' Feb.
             Do While archdate < Me.ArchiveDate
-                If DoCancel() Then Exit Sub
+                If DoCancel() Then
+                    ddx.EndSave()
+                    Exit Sub
+                End If
                 Prg("{0} {1:yyyy-MM-dd}", br.branch_name, archdate)
                 Dim gls = New GL.sGLaccount_Summary With {.branchno = br.branchno}
                 gls.Run(DateFirstDayOfMonth(archdate), DateLastDayOfMonth(archdate), 1000, Nothing, ddx)
