@@ -177,6 +177,29 @@ Public Class StockJobsMoreTests
     End Sub
 
     <Fact>
+    Public Sub SupplierJournal_VatOnlyDebit_PostsAPositiveVatAmount()
+        ' A debit of 15 that is all VAT leaves no account line; the VAT line carries +15, as the
+        ' account line of a debit would.
+        Dim ddx = _f.NewContext
+        Dim sup = NewSupplier(ddx)
+        Dim acc As New melredor.GL.Glaccount With {.description = "VAT Adj " & sup.crcode, .allowpost = True}
+        ddx.Save(acc)
+
+        Dim j As New Cr_Journal
+        j.Init(ddx)
+        Dim l = j.addLine()
+        l.supplierno = sup.creditorno
+        l.glaccno = acc.accountno
+        l.vattypeno = ddx.getSQLvalueInt("select vatno from c_vattable where identification = 'I'")
+        l.debit = 15D
+        l.vatamount = 15D
+        j.Process(ddx)
+
+        Assert.Equal(0, ddx.getSQLvalueInt("select count(*) from gldetail where auditno = @a and accountno = @g", New With {.a = j.auditno, .g = acc.accountno}))
+        Assert.Equal(15D, ddx.getSQLvalueDecimal("select vatamount from gldetail where auditno = @a and vatno is not null", New With {.a = j.auditno}))
+    End Sub
+
+    <Fact>
     Public Sub UnitPrice_MarkupOnAverageCost_SetsThePrice()
         ' Cost 80 with markup 25 gives 100 excl.
         Dim ddx = _f.NewContext
