@@ -297,6 +297,30 @@ Public Class StockJobsMoreTests
     End Sub
 
     <Fact>
+    Public Sub SupplierPaymentCapture_TheCapturedInvoiceLoadsIntoANewRun()
+        Dim ddx = _f.NewContext
+        Dim sup = NewSupplier(ddx)
+        Dim item = _f.NewItem(ddx)
+        Receive(ddx, sup.creditorno, item, 10, 5D)
+        For Each k In {"gl.acc.bank", "gl.acc.supplierdiscount"}
+            Dim acc As New melredor.GL.Glaccount With {.description = k, .allowpost = True}
+            ddx.Save(acc)
+            _f.App.siConfig.setConfig(k, CStr(acc.accountno))
+        Next
+        Dim run As New SupplierInvoicePayment With {.supplierno = sup.creditorno}
+        run.Init(ddx)
+        run.LoadDetails(ddx)
+        Dim inv = Assert.Single(run.Details)
+        inv.Selected = True
+        inv.payment_amount = 57.5D
+        Dim recon = run.Capture(ddx).CapturedRecon
+
+        Dim captured As New SupplierInvoicePayment With {.supplierno = sup.creditorno}
+        captured.LoadDetailsForCaptured(ddx, recon.cr_reconno)
+        Assert.Equal(inv.detailno, Assert.Single(captured.Details).detailno)
+    End Sub
+
+    <Fact>
     Public Sub ScaleBarcode_ItemCodeAndPrice_GiveTheQuantity()
         ' "2012340012508": code 1234, price 12.50; at 25.00 a unit that is 0.5.
         Dim ddx = _f.NewContext
