@@ -38,7 +38,7 @@ Public Class AstrumPricelistImportWS
                 ' "ZAR 199.99" becomes "199.99".
                 Dim amount As String = prod.Element("price").Value.Replace("ZAR", "").Trim
                 ' If the amount does not parse, ListPrice is set to 0.
-                Decimal.TryParse(amount, product.ListPrice)
+                Decimal.TryParse(amount, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, product.ListPrice)
                 If Not String.IsNullOrEmpty(prod.Element("image_link")) Then product.imageURLs.Add(prod.Element("image_link"))
                 product.ProductPageURL = prod.Element("link")
                 ItemsToImport.Enqueue(product)
