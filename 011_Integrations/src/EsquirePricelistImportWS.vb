@@ -57,7 +57,7 @@ Public Class EsquirePricelistImportWS
                 ps = Net.WebUtility.HtmlEncode(ps)
                 ps = ps.Replace("&#160;", "")
                 ps = AppCore.Utils.Normalize(ps)
-                If Not Decimal.TryParse(ps, iprice) Then
+                If Not Decimal.TryParse(ps, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, iprice) Then
                     iprice = Nothing
                 End If
             End If
