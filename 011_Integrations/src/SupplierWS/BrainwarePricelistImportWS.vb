@@ -54,7 +54,7 @@ Public Class BrainwarePricelistImportWS
             End If
             xmlprsc = CType(prx.Element("price"), String)
             xmlprsc = xmlprsc.Replace("R ", "")
-            CType(pli.ListPrice, Decimal).TryParse(xmlprsc, pli.ListPrice)
+            Decimal.TryParse(xmlprsc, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, pli.ListPrice)
             If Not String.IsNullOrEmpty(CType(prx.Element("img"), String)) Then
                 pli.imageURLs.Add(CType(prx.Element("img"), String))
             End If
