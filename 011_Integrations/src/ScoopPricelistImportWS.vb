@@ -48,7 +48,7 @@ Public Class ScoopPricelistImportWS
                 psi.ProductName = CStr(xproduct.Element("Description"))
                 psi.Memo = CStr(xproduct.Element("Description"))
                 psi.BrandName = CStr(xproduct.Element("Manufacturer"))
-                psi.ListPrice = coalesceDecimal(CStr(xproduct.Element("DealerPrice")), 0)
+                Decimal.TryParse(CStr(xproduct.Element("DealerPrice")), System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, psi.ListPrice)
 
                 Dim imgurl = CStr(xproduct.Element("ImageURL"))
                 If Not String.IsNullOrEmpty(imgurl) Then psi.imageURLs.Add(imgurl)
@@ -59,7 +59,7 @@ Public Class ScoopPricelistImportWS
                 Dim rrp As Decimal
                 ' A missing or unparsable RetailPrice leaves rrp at 0 instead of failing the
                 ' entry.
-                Decimal.TryParse(CStr(xproduct.Element("RetailPrice")), rrp)
+                Decimal.TryParse(CStr(xproduct.Element("RetailPrice")), System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, rrp)
                 psi.RecommendedRetailPrice = rrp
                 Me.ItemsToImport.Enqueue(psi)
             Catch ex As Exception
