@@ -82,7 +82,7 @@ Public Class SyntechPricelistImportWS
             If xproduct.Element("price") Is Nothing Then
                 psi.ListPrice = 0
             Else
-                psi.ListPrice = coalesceDecimal(xproduct.Element("price").Value, 0)
+                Decimal.TryParse(xproduct.Element("price").Value, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, psi.ListPrice)
             End If
 
             Dim imgurl = CStr(xproduct.Element("featured_image"))
