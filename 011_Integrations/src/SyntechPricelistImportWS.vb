@@ -18,8 +18,8 @@ Public Class SyntechPricelistImportWS
     End Sub
 
     ''' <summary>
-    ''' There is no per-product catch. A product with no weight, width, height, length, cptstock,
-    ''' jhbstock or rrp_incl element throws and ends the whole parse.
+    ''' There is no per-product catch. A product with no rrp_incl element throws and ends the whole
+    ''' parse; a missing weight, width, height, length, cptstock or jhbstock element counts as 0.
     ''' </summary>
     Private Sub SyntechPricelistImportWS2_ParseFile(fn As String) Handles Me.ParseFile
         'parse the pricelist
@@ -54,10 +54,10 @@ Public Class SyntechPricelistImportWS
             psi.Memo = CStr(xproduct.Element("description"))
             psi.Description = csUtil.TextFromHTML(CStr(xproduct.Element("shortdesc")))
             ' weight is divided by 1000, so 2500 gives a mass_kg of 2.5.
-            psi.mass_kg = coalesceDecimal(xproduct.Element("weight").Value, 0) / 1000
-            psi.width_ = coalesceDecimal(xproduct.Element("width").Value, 0)
-            psi.height_ = coalesceDecimal(xproduct.Element("height").Value, 0)
-            psi.length_ = coalesceDecimal(xproduct.Element("length").Value, 0)
+            psi.mass_kg = coalesceDecimal(CStr(xproduct.Element("weight")), 0) / 1000
+            psi.width_ = coalesceDecimal(CStr(xproduct.Element("width")), 0)
+            psi.height_ = coalesceDecimal(CStr(xproduct.Element("height")), 0)
+            psi.length_ = coalesceDecimal(CStr(xproduct.Element("length")), 0)
 
             ' ean and brand are removed from the attributes so they are not added again as
             ' features.
@@ -89,8 +89,8 @@ Public Class SyntechPricelistImportWS
             If Not String.IsNullOrEmpty(imgurl) Then psi.imageURLs.Add(imgurl)
             ' The two stock figures are summed. Convert.ToInt32 rounds halves to even, so 2.5
             ' becomes 2.
-            psi.StockQty = Convert.ToInt32(coalesceDecimal(xproduct.Element("cptstock").Value, 0))
-            psi.StockQty = Convert.ToInt32(psi.StockQty + coalesceDecimal(xproduct.Element("jhbstock").Value, 0))
+            psi.StockQty = Convert.ToInt32(coalesceDecimal(CStr(xproduct.Element("cptstock")), 0))
+            psi.StockQty = Convert.ToInt32(psi.StockQty + coalesceDecimal(CStr(xproduct.Element("jhbstock")), 0))
             psi.HasStock = psi.StockQty > 0
             psi.RecommendedRetailPrice = CDec(xproduct.Element("rrp_incl"))
 
