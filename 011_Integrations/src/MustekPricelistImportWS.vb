@@ -73,10 +73,11 @@ Public Class MustekPricelistImportWS
                                             pp.Category.Add(category)
                                             pp.StockQty = stkq
                                             pp.HasStock = pp.StockQty > 0
-                                            ' The string-to-Decimal conversion follows the current
-                                            ' culture. An empty or unreadable price throws into
-                                            ' the handler below, and the row is skipped.
-                                            pp.ListPrice = price
+                                            ' The price is parsed with the invariant culture, so a
+                                            ' dot is its decimal separator. An empty or unreadable
+                                            ' price throws into the handler below, and the row is
+                                            ' skipped.
+                                            pp.ListPrice = Decimal.Parse(price, System.Globalization.CultureInfo.InvariantCulture)
                                             ' Only links containing "http" are kept as images.
                                             If photolink.Contains("http") Then pp.imageURLs.Add(photolink)
                                             Me.ItemsToImport.Enqueue(pp)
