@@ -99,6 +99,26 @@ Public Class ServiceJobTests
     End Sub
 
     <Fact>
+    Public Sub DearInventory_KeepsTheCentsOfTheSupplierPrice()
+        Dim ddx = _db.NewContext
+        Dim srv = _db.Server
+        Dim sup = NewSupplier(ddx, "DEARCENTS")
+        Dim stockno = NewItem(ddx, "DI-CENTS", 0, 10, NewSupplier(ddx, "LOCALCENTS"))
+        ddx.runSQL("INSERT INTO STOCK_SUPPLIER (STOCKNO, SUPPLIERNO, SUPPLIER_STCODE) VALUES (@s, @c, 'DI-2')", New With {.s = stockno, .c = sup.creditorno})
+        ddx.Config.setConfig("integrate.dearinventory.account_id", srv.DearAccountId)
+        ddx.Config.setConfig("integrate.dearinventory.application_key", srv.DearApplicationKey)
+        ddx.Config.setConfig("integrate.dearinventory.supplierno", CStr(sup.creditorno))
+        srv.DearProducts.Add(JObject.Parse("{""ID"":""c"",""SKU"":""DI-2"",""Name"":""Dear cents item"",""PriceTier1"":249.99}"))
+        DearInventory.DearInventorySupplierWS.APIURL = srv.Url & "dear/ExternalApi/v2/"
+
+        Dim task As IScheduledTask = New DearInventory.DearInventorySupplierWS
+        task.Run(ddx)
+
+        Dim row = _db.NewContext.getSQLvalues("select list_price from stock_supplier where supplierno = @s", New With {.s = sup.creditorno}).Single()
+        Assert.Equal(249.99D, CDec(row("list_price")))
+    End Sub
+
+    <Fact>
     Public Sub LightspeedRetailSync_CreatesManufacturerAndItem_CountsLocalStock()
         Dim ddx = _db.NewContext
         Dim srv = _db.Server
