@@ -109,6 +109,14 @@ Public Class FeedTests
     End Sub
 
     <Fact>
+    Public Sub ScoopFeed_EntryWithoutDealerPrice_IsImportedAtListPriceZero()
+        Dim rows = RunFeed("scoop", AddressOf ScoopPricelistImportWS.GetScheduleData, "scoop.xml",
+            "<pricelist><entry><SKU>SC-3</SKU><Description>Cable</Description><RetailPrice>49</RetailPrice><TotalStock>2</TotalStock></entry></pricelist>", {"userrp=False"})
+        Assert.Equal(0D, CDec(rows("SC-3")("list_price")))
+        Assert.Equal(2D, CDec(rows("SC-3")("stock_onhand")))
+    End Sub
+
+    <Fact>
     Public Sub AxizFeed_AsksTheProxyWithTheConfiguredPassword_ReadsTheSpreadsheet()
         Using p As New OfficeOpenXml.ExcelPackage(New IO.FileInfo(IO.Path.Combine(_db.Folder, "axiz.xlsx")))
             p.Workbook.Worksheets.Add("Items").Cells(1, 1).LoadFromArrays({
