@@ -82,6 +82,27 @@ Public Class FeedTests
     End Sub
 
     <Fact>
+    Public Sub ParrotFeed_NewItemKeepsTheFeedsMassAndSize()
+        Dim ddx = _db.NewContext
+        Dim sup As New Supplier.Crmaster
+        sup.Init(ddx)
+        sup.crcode = "PARROT" : sup.nameregistered = "parrot" : sup.nametrading = "parrot"
+        ddx.Save(sup)
+        ddx.Config.setConfig("integrate.parrot.supplierno", CStr(sup.creditorno))
+        ddx.Config.setConfig("integrate.parrot.stgroupno", CStr(Stock.Stgroups.forName(ddx, "parrot").groupno))
+        ddx.Config.setConfig("integrate.parrot.datafeedurl.xml", _db.ServerUrl & "/files/parrot.xml")
+        IO.File.WriteAllText(IO.Path.Combine(_db.Folder, "parrot.xml"),
+            "<Products><ProductInformationForWeb><StockCode>PA-1</StockCode><FriendlyTitle>Whiteboard</FriendlyTitle><TotalWarehouseStock>3</TotalWarehouseStock>" &
+            "<CustomerPrice>120.50</CustomerPrice><RetailPriceIncTax>199</RetailPriceIncTax><ProductDimensions><Length>90</Length><Height>60</Height><Width>2</Width><Mass>4.5</Mass></ProductDimensions>" &
+            "</ProductInformationForWeb></Products>")
+        Dim import As New ParrotProductsPricelistImportWS(ddx) With {.ImportImages = False}
+        import.Run(ddx)
+
+        Dim st = _db.NewContext.getSQLvalues("select s.mass_kg, s.length_, s.width_ from stmaster s join stock_supplier u on u.stockno = s.stockno where u.supplierno = @s", New With {.s = sup.creditorno}).Single()
+        Assert.Equal({4.5D, 90D, 2D}, {CDec(st("mass_kg")), CDec(st("length_")), CDec(st("width_"))})
+    End Sub
+
+    <Fact>
     Public Sub RectronFeed_ImportsOnlyActiveProducts()
         Dim product = "<ProductDto><Title>Keyboard</Title><VendorCode>V{0}</VendorCode><ProductLine>HP</ProductLine><Code>RC-{0}</Code><UpcBarcode>60010{0}</UpcBarcode>" &
                       "<Status>{1}</Status><Description>Keys</Description><OnHand>4</OnHand><SellingPrice>7.200</SellingPrice></ProductDto>"
