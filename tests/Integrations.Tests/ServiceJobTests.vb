@@ -144,6 +144,34 @@ Public Class ServiceJobTests
     End Sub
 
     <Fact>
+    Public Sub LightspeedRetailSync_ItemWithNoStockRowForTheShop_CountsItsLocalStock()
+        Dim ddx = _db.NewContext
+        Dim sup = NewSupplier(ddx, "Bolt")
+        NewItem(ddx, "LB-1", 4, 20, sup)
+        NewItem(ddx, "LB-2", 4, 20, sup)
+        Using srv = IntegrationServers.Server.StartOnFreePort(_db.Folder)
+            ddx.Config.setConfig("integrate.lightspeed.refreshtoken", srv.LightspeedRefreshToken)
+            ddx.Config.setConfig("integrate.lightspeed.supplierno", CStr(sup.creditorno))
+            srv.LightspeedRecords("Shop").Add(JObject.Parse("{""shopID"":""1"",""name"":""Main""}"))
+            srv.LightspeedRecords("Shop").Add(JObject.Parse("{""shopID"":""2"",""name"":""Depot""}"))
+            srv.LightspeedRecords("Employee").Add(JObject.Parse("{""employeeID"":""7"",""firstName"":""Pat""}"))
+            srv.LightspeedRecords("Manufacturer").Add(JObject.Parse("{""manufacturerID"":""3"",""name"":""Bolt""}"))
+            ' LB-1 already holds its 4 at the main shop; LB-2 is stocked only at the other shop.
+            srv.LightspeedRecords("Item").Add(JObject.Parse("{""itemID"":""1"",""manufacturerID"":""3"",""manufacturerSku"":""LB-1"",""ItemShops"":{""ItemShop"":[{""shopID"":""1"",""qoh"":""4""},{""shopID"":""2"",""qoh"":""0""}]}}"))
+            srv.LightspeedRecords("Item").Add(JObject.Parse("{""itemID"":""2"",""manufacturerID"":""3"",""manufacturerSku"":""LB-2"",""ItemShops"":{""ItemShop"":[{""shopID"":""2"",""qoh"":""0""}]}}"))
+            LightspeedRetail.LightspeedRetailAPIClient.AuthURL = srv.Url & "lightspeed/oauth/access_token.php"
+            LightspeedRetail.LightspeedRetailAPIClient.APIURL = srv.Url & "lightspeed/API/"
+
+            Dim task As IScheduledTask = New LightspeedRetail.LightspeedRetailSync
+            task.Run(ddx)
+
+            Dim counted = srv.LightspeedRecords("InventoryCountItem").Single()
+            Assert.Equal("2", CStr(counted("itemID")))
+            Assert.Equal("4", CStr(counted("qty")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub NordeNor_UploadsEachDayOnceOverFTP()
         Dim ddx = _db.NewContext
         For Each kv In {"autosync=True", "sqcompanyname=Test Co", "sqbranchname=Main", "sqbranchcode=B7", "sqbranchemail=b7@example.com"}
