@@ -117,6 +117,17 @@ Public Class IntegrationTests
     End Sub
 
     <Fact>
+    Public Sub FileImport_SecondRun_HandlesEachRowOnce()
+        Dim fn = IO.Path.Combine(_db.Folder, "tills.csv")
+        IO.File.WriteAllLines(fn, {"Account Name,Account Type", """Assets>Till"",Nope"})
+        Dim imp As New GLAccountFileImport With {.FileName = fn}
+        imp.InspectFileHeader()
+        imp.Run(_db.NewContext)
+        imp.Run(_db.NewContext)
+        Assert.Equal({"Account Type Nope does not exist (Assets>Till)"}, imp.Notices)
+    End Sub
+
+    <Fact>
     Public Sub PastelPartner_ImportsACustomer_WithTheAddressOfTheOfflinePostcodeLookup()
         Dim dir = IO.Directory.CreateDirectory(IO.Path.Combine(_db.Folder, "pastel")).FullName
         Dim rec = Enumerable.Repeat("", 127).ToArray ' one ACCMASD record: code, name and address lines 1 to 4
