@@ -128,6 +128,22 @@ Public Class IntegrationTests
     End Sub
 
     <Fact>
+    Public Sub PastelPartnerBranch_NamesTheDefaultBranchAfterTheCompany()
+        Dim dir = IO.Directory.CreateDirectory(IO.Path.Combine(_db.Folder, "pastelbranch")).FullName
+        Dim gl = Enumerable.Repeat("", 682).ToArray ' the GL parameters: period 1 is March 2026, and the company name
+        gl(10) = ChrW(1) & ChrW(3) & ChrW(234) & ChrW(7) : gl(36) = ChrW(31) & ChrW(3) & ChrW(234) & ChrW(7) : gl(661) = "Oak Traders"
+        IO.File.WriteAllText(IO.Path.Combine(dir, "ACCPRMGL.txt"), String.Join("|", gl))
+        Dim pp As New PastelPartner With {.DataPath = dir}
+        Dim branch As New PastelPartnerBranch With {.Importer = pp}
+        branch.Run(_db.NewContext)
+
+        Assert.Empty(pp.Exceptions)
+        Dim b = _db.NewContext.DefaultBranch
+        Assert.Equal("Oak Traders", b.registeredname)
+        Assert.Equal("Oak Traders", b.tradingname)
+    End Sub
+
+    <Fact>
     Public Sub PastelPartner_ImportsACustomer_WithTheAddressOfTheOfflinePostcodeLookup()
         Dim dir = IO.Directory.CreateDirectory(IO.Path.Combine(_db.Folder, "pastel")).FullName
         Dim rec = Enumerable.Repeat("", 127).ToArray ' one ACCMASD record: code, name and address lines 1 to 4
