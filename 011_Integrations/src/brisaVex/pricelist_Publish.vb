@@ -279,13 +279,15 @@ Namespace brisaVex
 
                         Dim imgfname As String = dimg.writeToTempFileJpg()
 
-                        jsonRes = rest.WebPostFile2(CStr(rest.BuildURL("pricelist/image", imgname)), imgfname)
-
-                        ' A temp file that cannot be deleted does not stop the upload.
                         Try
-                            IO.File.Delete(imgfname)
-                        Catch ex As Exception
+                            jsonRes = rest.WebPostFile2(CStr(rest.BuildURL("pricelist/image", imgname)), imgfname)
+                        Finally
+                            ' A temp file that cannot be deleted does not stop the upload.
+                            Try
+                                IO.File.Delete(imgfname)
+                            Catch ex As Exception
 
+                            End Try
                         End Try
                     End If
                     ' Every image still referenced by a payload is taken off the delete list, even
