@@ -11,7 +11,7 @@ Public Class WoocommerceAPIClient
     Public Property application_password As String = Nothing
     Public Property shopURL As String = ""
     Public Property TimeOut As TimeSpan?
-    Private Function WebGet(url As String) As WebResponse
+    Private Function WebGet(url As String, Optional retried As Boolean = False) As WebResponse
         Using http As New siWebRestClientWebClient
             ' TimeOut applies only to GET requests and only when it has a value. HEAD and DELETE
             ' always use 5000 ms.
@@ -37,10 +37,10 @@ Public Class WoocommerceAPIClient
                 Return result
             Catch wex As Net.WebException
                 Dim response As New RestWebException(wex, "")
-                ' A dropped connection makes the method call itself with the same URL, which
+                ' A dropped connection makes the method call itself once with the same URL, which
                 ' builds a new client. Any other transport failure is rethrown.
-                If response.Status = Net.WebExceptionStatus.ConnectionClosed Then
-                    Return WebGet(url)
+                If response.Status = Net.WebExceptionStatus.ConnectionClosed AndAlso Not retried Then
+                    Return WebGet(url, True)
                 Else
                     Throw response
                 End If
