@@ -132,7 +132,7 @@ Public Class LightspeedRetailAPIClient
     ''' <summary>
     ''' Same retry and rate-limit rules as WebPost.
     ''' </summary>
-    Private Function WebGet(url As String) As WebResponse
+    Private Function WebGet(url As String, Optional retried As Boolean = False) As WebResponse
         If Me.APIAccessToken Is Nothing Then
             Auth()
         End If
@@ -147,8 +147,8 @@ Public Class LightspeedRetailAPIClient
                 Return New WebResponse With {.Content = resp, .Headers = wc.ResponseHeaders}
             Catch ex As Net.WebException
                 Dim ex1 As New RestWebException(ex, "")
-                If ex1.Status = Net.WebExceptionStatus.ConnectionClosed Then
-                    Return WebGet(url)
+                If ex1.Status = Net.WebExceptionStatus.ConnectionClosed AndAlso Not retried Then
+                    Return WebGet(url, True)
                 End If
                 If ex1.Status = System.Net.WebExceptionStatus.ProtocolError AndAlso ex1.statuscode = Net.HttpStatusCode.Unauthorized Then
                     Auth()
