@@ -261,6 +261,37 @@ Public Class ServiceJobTests
     End Sub
 
     <Fact>
+    Public Sub PrestashopScheduledTask_FullSync_MatchesAShopGroupByItsFirstLanguageName()
+        Dim ddx = _db.NewContext
+        Dim discno = NewItem(ddx, "PG-DISC", 0, 0, NewSupplier(ddx, "PGSUP"))
+        ddx.runSQL("UPDATE STMASTER SET IS_DISCOUNT = 1 WHERE STOCKNO = @s", New With {.s = discno})
+        Dim grp As New Customer.Db_Webgroup
+        grp.Init(ddx) : grp.name = "Retail"
+        ddx.Save(grp)
+        ddx.Config.setConfig("integrate.prestashop.autosync", True)
+        ddx.Config.setConfig("integrate.prestashop.autosync.type", "F")
+        ddx.Config.setConfig("integrate.prestashop.shipping_stockno", discno)
+        ddx.Config.setConfig("integrate.prestashop.discount.stockno", discno)
+        Using shop As New IntegrationServers.PrestashopShop
+            Dim site As New App.Core_Prestashop_Site
+            site.Init(ddx)
+            site.url = shop.SiteUrl : site.webservice_apikey = shop.ApiKey : site.do_export = True : site.do_import = False
+            ddx.Save(site)
+            For Each kv In {"PS_VERSION_DB=1.7.8.0", "PS_HOME_CATEGORY=2", "PS_SHOP_DEFAULT=1", "PS_CUSTOMER_GROUP=3"}
+                shop("configurations").Add(<configuration><id><%= shop("configurations").Count + 1 %></id><name><%= kv.Split("="c)(0) %></name><value><%= kv.Split("="c)(1) %></value></configuration>)
+            Next
+            ' A shop with two languages names each group once per language.
+            shop("groups").Add(<group><id>3</id><name><language id="1">Retail</language><language id="2">Kleinhandel</language></name></group>)
+
+            Dim task As IScheduledTask = New Prestashop.PrestashopScheduledTask
+            task.Run(ddx)
+            site.do_export = False : site.do_import = False : ddx.Save(site) ' the next test's sync leaves this shop out
+
+            Assert.Equal("3", shop("groups").Single().Element("id").Value)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PrestashopScheduledTask_FullSync_ExportsTaxesCategoryAndProduct()
         Dim ddx = _db.NewContext
         Dim stockno = NewItem(ddx, "PF-1", 3, 115, NewSupplier(ddx, "PFSUP"))
