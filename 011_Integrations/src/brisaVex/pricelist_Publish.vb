@@ -373,7 +373,7 @@ Namespace brisaVex
             For Each dx In combos
                 progresso.StepOne("")
                 payload = generatePayload(ddx, progresso, rest, dx.pricelistno, dx.pricelevel, Nothing)
-                If CancellationRequested Then Return
+                If CancellationRequested Then ddx.RollbackTransaction() : Return
 
                 If Not UploadPayload(dx.URL, ddx, progresso, rest, srvimglist, ridofimages, payload) Then Return
             Next
@@ -395,7 +395,7 @@ Namespace brisaVex
                 ' With "percustomer" the special price override above is not applied.
                 Dim dpp = generatePayload(ddx, progresso, rest, tpricelist, "percustomer", customer)
 
-                If CancellationRequested Then Return
+                If CancellationRequested Then ddx.RollbackTransaction() : Return
 
                 If Not UploadPayload(CStr(rest.BuildURL("pricelist", "customer", CStr(cn))), ddx, progresso, rest, srvimglist, ridofimages, dpp) Then Return
             Next
