@@ -99,10 +99,10 @@ Public Class LightspeedRetailAPIClient
     End Sub
 
     ''' <summary>
-    ''' A closed connection resends the same request. A 401 fetches a new token and resends. Any
+    ''' A closed connection resends the same request once. A 401 fetches a new token and resends. Any
     ''' other WebException is thrown as RestWebException.
     ''' </summary>
-    Private Function WebPost(url As String, js As String) As WebResponse
+    Private Function WebPost(url As String, js As String, Optional retried As Boolean = False) As WebResponse
         If Me.APIAccessToken Is Nothing Then
             Auth()
         End If
@@ -117,8 +117,8 @@ Public Class LightspeedRetailAPIClient
                 Return New WebResponse With {.Content = resp, .Headers = wc.ResponseHeaders}
             Catch ex As Net.WebException
                 Dim ex1 As New RestWebException(ex, "")
-                If ex1.Status = Net.WebExceptionStatus.ConnectionClosed Then
-                    Return WebPost(url, js)
+                If ex1.Status = Net.WebExceptionStatus.ConnectionClosed AndAlso Not retried Then
+                    Return WebPost(url, js, True)
                 End If
                 If ex1.Status = System.Net.WebExceptionStatus.ProtocolError AndAlso ex1.statuscode = Net.HttpStatusCode.Unauthorized Then
                     Auth()
