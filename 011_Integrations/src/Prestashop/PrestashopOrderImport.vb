@@ -72,7 +72,8 @@ Public Class PrestashopOrderImport
             Dim discount = Decimal.Parse(If(CStr(xml.Element("total_discounts_tax_excl")), "0"), Globalization.CultureInfo.InvariantCulture)
             If discount <> 0 Then
                 Dim line = so.addLine(ddx, ImporterMain.DiscountStockNo, Nothing)
-                line.unitprice_exc = -discount
+                ' The discount item (is_discount, which Verify requires) turns the line negative.
+                line.unitprice_exc = discount
             End If
 
             so.Calc()
