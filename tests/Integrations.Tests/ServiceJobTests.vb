@@ -218,6 +218,21 @@ Public Class ServiceJobTests
         End Using
     End Sub
     <Fact>
+    Public Sub Zenriren_SalesHeader_CreditNoteCashIsTheNegatedAmountLessTax()
+        Dim ddx = _db.NewContext
+        Dim day = Date.Today.AddDays(-20)
+        ddx.runSQL("INSERT INTO INV_CREDITNOTE (CREDITNOTEDATE, TOTALEX, TAXTOTAL, AMOUNT_CASH) VALUES (@d, 100, 15, 115)", New With {.d = day})
+        Dim zday As New Zallevik.ZallevikDay(day)
+        zday.folder = _db.Folder : zday.companycode = "ST2"
+
+        Call New Zallevik.Zallevik_SalesHeader(zday).Run(ddx)
+
+        ' The cash column follows number, date, customer, total, discount, rounding and type (83 characters).
+        Dim line = IO.File.ReadAllLines(zday.folder & String.Format("\SH{0:yyMMdd}.ST2", day)).Single()
+        Assert.Equal(-100D, Decimal.Parse(line.Substring(83, 10), Globalization.CultureInfo.InvariantCulture))
+    End Sub
+
+    <Fact>
     Public Sub PrestashopScheduledTask_PushesStockLevel_ImportsTheNewOrder()
         Dim ddx = _db.NewContext
         Dim stockno = NewItem(ddx, "PS-1", 6, 115, NewSupplier(ddx, "PSSUP"))
