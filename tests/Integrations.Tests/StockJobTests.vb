@@ -270,6 +270,31 @@ Public Class StockJobTests
     End Sub
 
     <Fact>
+    Public Sub WooCommerceStockLocation_TwoNewWarehousesOfTheSameName_ShareOneNewLocation()
+        Dim ddx = _db.NewContext
+        ddx.runSQL("INSERT INTO STOCK_WAREHOUSE (NAME, IS_ACTIVE) VALUES ('Depot East', 1)")
+        ddx.runSQL("INSERT INTO STOCK_WAREHOUSE (NAME, IS_ACTIVE) VALUES ('DEPOT EAST ', 1)")
+        Using shop As New IntegrationServers.WooCommerceShop(_db.Folder)
+            Dim woo As New Woocommerce.Settings
+            woo.Init()
+            woo.ShopURL = shop.ShopURL : woo.consumer_key = shop.ConsumerKey : woo.consumer_secret = shop.ConsumerSecret
+            woo.UseStockLocationPlugin = True : woo.Username = shop.Username : woo.ApplicationPassword = shop.ApplicationPassword
+            Net.ServicePointManager.ServerCertificateValidationCallback = Function(snd, cert, chain, errs) cert.GetCertHashString() = shop.Certificate.GetCertHashString()
+            ' A link of its own, out of the way of the shop syncs in the other tests.
+            Dim task As New Woocommerce.WooCommerceStockLocation(woo, App.Core_Link_Main.ByNameAndTag(ddx, "woolocations", "TEST"))
+            Try
+                task.Run(ddx)
+            Finally
+                ' The other stock-location test expects a location per active warehouse.
+                ddx.runSQL("UPDATE STOCK_WAREHOUSE SET IS_ACTIVE = 0 WHERE NAME IN ('Depot East', 'DEPOT EAST ')")
+            End Try
+
+            Assert.Empty(task.Exceptions)
+            Assert.Single(shop.Locations, Function(l) CStr(l("name")).Trim().ToLowerInvariant() = "depot east")
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WooCommerceSync_StockLocationPlugin_ReusesTheLocationOfTheSameName_CreatesTheOther()
         Dim ddx = _db.NewContext
         ddx.runSQL("INSERT INTO STOCK_WAREHOUSE (NAME, IS_ACTIVE) VALUES ('Branch Store', 1)")
