@@ -35,7 +35,7 @@ Public Class Zallevik_SalesHeader
         Dim filename as String = main.folder
         filename &= String.Format("\SH{0:00}{1:00}{2:00}.{3}",main.datum.Year - 2000,main.datum.Month,main.datum.Day,main.companycode)
 
-        Dim salesFile As StreamWriter = New StreamWriter(filename, False, System.Text.Encoding.ASCII)
+        Using salesFile As StreamWriter = New StreamWriter(filename, False, System.Text.Encoding.ASCII)
 
         Dim counter as Integer = 0
 
@@ -135,7 +135,7 @@ Public Class Zallevik_SalesHeader
 
         ddx.EndSave()
 
-        salesFile.Close()
+        End Using
 
         main.files.Add(filename)
 
