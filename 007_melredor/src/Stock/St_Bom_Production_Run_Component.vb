@@ -214,7 +214,7 @@ Namespace Stock
                     qty = Decimal.MaxValue - 1
                 End If
                 If Me.Stock.recipeitem Then
-                    If RecipeProdRun Is Nothing Then
+                    If RecipeProdRun Is Nothing OrElse quantity_raw = 0 Then
                         qty = 0
                     Else
                         qty = Math.Max(qty, (RecipeProdRun.QuantityCanBeMadeGlobal / quantity_raw) * Bom.quantity)
