@@ -578,7 +578,7 @@ Public Class Jobdetails
 
             ' A unit belonging to a different stock item switches the line to that item, resets
             ' quantity to 1 and reapplies all defaults. A unit of the same item only reprices.
-            If Me.stockno <> Me.Stock_Unit.stockno Then
+            If Me.stockno Is Nothing OrElse Me.stockno <> Me.Stock_Unit.stockno Then
                 Me.stockno = Me.Stock_Unit.stockno
                 Me.quantity = 1
 
