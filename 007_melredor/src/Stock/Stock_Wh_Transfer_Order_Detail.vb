@@ -370,6 +370,9 @@ Public Class Stock_Wh_Transfer_Order_Detail
                 Catch ex As DatabaseDeadlockException
                     'try again
                     tddx.RollbackTransaction()
+                Catch ex As Exception
+                    tddx.RollbackTransaction()
+                    Throw
                 End Try
 
             End While
