@@ -474,6 +474,9 @@ Namespace Stock
                         bOK = True
                     Catch ex As DatabaseDeadlockException
                         lddx.RollbackTransaction()
+                    Catch ex As Exception
+                        lddx.RollbackTransaction()
+                        Throw
                     End Try
                 Loop
 
