@@ -689,6 +689,9 @@ Public Class Qu_Sales_Order_Detail
                 done = True
             Catch ex As DatabaseDeadlockException
                 ddx.RollbackTransaction()
+            Catch ex As Exception
+                ddx.RollbackTransaction()
+                Throw
             End Try
         End While
     End Sub
