@@ -116,6 +116,17 @@ Public Class StockJobsMoreTests
     End Sub
 
     <Fact>
+    Public Sub BillOfMaterials_Shrinkage_FinalQuantityGivesTheRawQuantity()
+        ' At 5% shrinkage 10 raw give 9.5 final, so 9.5 final need 10 raw.
+        Dim line As New St_Bill_Of_Material_Component
+        line.shrinkage_perc = 5
+        line.quantity_final = 9.5D
+        Assert.Equal(10D, line.quantity_raw)
+        line.quantity_raw = 20
+        Assert.Equal(19D, line.quantity_final)
+    End Sub
+
+    <Fact>
     Public Sub SerialNumber_IsCreatedOnceAndFoundIgnoringCase()
         Dim ddx = _f.NewContext
         Dim item = _f.NewItem(ddx)
