@@ -382,6 +382,21 @@ Public Class StockJobsMoreTests
     End Sub
 
     <Fact>
+    Public Sub GoodsReceivingCost_ConvertsAtTheRate_AndKeepsTheEnteredAmount()
+        ' 10 at rate 0.5 is 5; 100 entered at rate 15 stays 100, which is 6.67 in the currency.
+        Dim ddx = _f.NewContext
+        Dim cost As New St_Goods_Receiving_Cost
+        cost.Init(ddx)
+        cost.currency_rate_of_exchange = 0.5D
+        cost.currency_amount_exc = 10
+        Assert.Equal(5D, cost.amount_exc)
+        cost.currency_rate_of_exchange = 15
+        cost.amount_exc = 100
+        Assert.Equal(100D, cost.amount_exc)
+        Assert.Equal(6.67D, cost.currency_amount_exc)
+    End Sub
+
+    <Fact>
     Public Sub CostForPrice_ListPricePlusOverhead()
         ' List cost 60 with 10% overhead: 66.
         Dim ddx = _f.NewContext
