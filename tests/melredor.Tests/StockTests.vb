@@ -310,6 +310,26 @@ Public Class StockTests
     End Sub
 
     <Fact>
+    Public Sub PurchaseOrderFromSalesOrder_OrdersTheShortfallInTheBuyingUnit()
+        ' 2 boxes of 6 sold with none in stock: 12 of the buying unit "Each" are ordered.
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        Dim box As New Stock_Unit_Price
+        box.Init(ddx)
+        box.unit_name = "Box"
+        box.unit_quantity = 6
+        box.setStock(item)
+        ddx.Save(box)
+        Dim so As New melredor.Quote.Qu_Sales_Order
+        so.Init(ddx)
+        so.addLine(item.stockno, box.priceno).quantity = 2
+
+        Dim order As New St_Order
+        order.InitFrom(ddx, so, item.supplierno)
+        Assert.Equal(12D, Assert.Single(order.Details).quantity)
+    End Sub
+
+    <Fact>
     Public Sub ReturnToSupplier_TakesStockOutAndDebitsTheSupplier()
         Dim ddx = _f.NewContext
         Dim item = _f.NewItem(ddx)
