@@ -2547,7 +2547,7 @@ ST_ORDER_DETAIL.STOCKNO
         dtq = DayNeedCalculated * ltd
         ' safety / 100 is floating division in VB, so 20 becomes 0.2, not 0.
         omin = CDec(CDbl(dtq) * (1 + safety / 100))
-        omin = AppCore.Utils.SmartRound(omin, 0)
+        omin = AppCore.Utils.SmartRound(omin, 2)
 
         omin = Math.Max(omin, 0)
 
