@@ -83,7 +83,8 @@ group by gldate
 
         ReportProgressBeforeExecute(1, "Calculating days...")
         Dim datums = ddx.getSQLScalarValues(Of Date)(qu1, Nothing)
-        ' With nothing pending, the month summary is left unchanged and indexes are never touched.
+        Try
+        ' With nothing pending, the month summary is left unchanged.
         If datums.Count = 0 Then
             ReportProgressBeforeExecute(100, "Nothing to do")
             Return
@@ -96,6 +97,7 @@ group by gldate
         ' GL_SUMMARY_DAY and must see every processed date.
         MyBase.Run(ddx)
 
+        Finally
         If _reset Then
             ReportProgressBeforeExecute(99, "Updating Indexes...")
 
@@ -106,6 +108,7 @@ group by gldate
                 ddx.runSQL(String.Format("ALTER INDEX {0} ACTIVE;", iindex.name))
             Next
         End If
+        End Try
 
         ReportProgressBeforeExecute(99, "Updating month summary...")
         ' The dates limit the stale-month cleanup to the months they fall in. The merge itself
