@@ -105,6 +105,21 @@ Public Class StockAreaJobsTests
     End Sub
 
     <Fact>
+    Public Sub StockDaySummary_WarehouseWithNoMovementsLeftThatDay_IsZeroed()
+        ' 4 stay in warehouse 1; the 5 moved to warehouse 2 are then removed again.
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        _f.Receive(ddx, item, 4, 1D)
+        _f.Receive(ddx, item, 5, 1D)
+        ddx.runSQL("update stdetail set warehouseno = @w where stockno = @s and qty = 5", New With {.w = _f.Warehouse2, .s = item.stockno})
+        Call New StDetailSummary(False).Run(ddx)
+        ddx.runSQL("delete from stdetail where stockno = @s and warehouseno = @w", New With {.w = _f.Warehouse2, .s = item.stockno})
+
+        Call New StDetailSummary(False).Run(ddx)
+        Assert.Equal(4D, ddx.getSQLvalueDecimal("select sum(quantity) from stdetail_summary_day where stockno = @s", New With {.s = item.stockno}))
+    End Sub
+
+    <Fact>
     Public Sub PurchaseOrder_ReceivedInFull_IsArrivedAndCannotBeCancelled()
         Dim ddx = _f.NewContext
         Dim item = _f.NewItem(ddx)
