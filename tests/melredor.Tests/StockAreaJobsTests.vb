@@ -196,6 +196,24 @@ Public Class StockAreaJobsTests
     End Sub
 
     <Fact>
+    Public Sub TransferOrderMaker_OneOrderPerReceivingWarehouse_FromTheSameSender()
+        ' Warehouse 1 holds the stock; warehouses 2 and 3 each ask for their own quantity.
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        _f.Receive(ddx, item, 10, 1D)
+        Dim wh3 As New Stock_Warehouse With {.name = "Third " & item.stockno}
+        ddx.Save(wh3)
+        Dim maker As New Stock_Wh_Transfer_OrderMaker
+        maker.AddItem(ddx, _f.Warehouse2, item.stockno, 2)
+        maker.AddItem(ddx, wh3.warehouseno, item.stockno, 3)
+        Dim orders = maker.Generate(ddx, "Planned")
+
+        Assert.Equal(2, orders.Count)
+        Assert.Equal(2D, Assert.Single(orders.Single(Function(o) o.receiving_warehouseno = _f.Warehouse2).Details).quantity_requested)
+        Assert.Equal(3D, Assert.Single(orders.Single(Function(o) o.receiving_warehouseno = wh3.warehouseno).Details).quantity_requested)
+    End Sub
+
+    <Fact>
     Public Sub ImportLookups_FindOrCreateByName()
         ' As the price list and shop imports: group path, warehouse, status and supplier by name.
         Dim ddx = _f.NewContext
