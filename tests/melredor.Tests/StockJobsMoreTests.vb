@@ -229,6 +229,25 @@ Public Class StockJobsMoreTests
     End Sub
 
     <Fact>
+    Public Sub UnitPrice_MarkupWithFixedSurcharge_AddsTheSurchargeOnce()
+        ' Cost 80 with markup 25 is 115 incl, plus a surcharge of 11.50 incl: 126.50 incl, 110 excl.
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        _f.Receive(ddx, item, 2, 80D)
+        item = ddx.Load(Of Stmaster)(item.stockno)
+        item.pricing_method = "A "
+        item.use_group_pricing = False
+        ddx.Save(item)
+        Dim unit = item.Main_Unit
+        unit.pricetype = "M"
+        unit.markup10 = 25
+        unit.fixed_surcharge_incl = 11.5D
+        unit.UpdatePrices()
+        Assert.Equal(126.5D, unit.pr10_inc)
+        Assert.Equal(110D, unit.pr10_exc)
+    End Sub
+
+    <Fact>
     Public Sub SellingPrice_ActiveSpecial_IsADiscountOrThePrice()
         ' pr10_exc 100 with an active special of 80: a price of 80, or (as discount) 100 less 20%.
         Dim ddx = _f.NewContext
