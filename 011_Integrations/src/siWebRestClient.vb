@@ -424,7 +424,7 @@ Public Class siWebRestClient
         Dim policy = New HttpRequestCachePolicy(HttpRequestCacheLevel.Revalidate)
         Return WebRequestWithProgress(uri, "GET", Nothing, "application/json", policy)
     End Function
-    Public Function WebPostJson(url As String, content As String) As String
+    Public Function WebPostJson(url As String, content As String, Optional retried As Boolean = False) As String
 
         Using client As New siWebRestClientWebClient()
             client.Proxy = Me.Proxy
@@ -445,15 +445,10 @@ Public Class siWebRestClient
                 Return result
             Catch ex As WebException
                 Dim he = New RestWebException(ex, "")
-                ' Retries the same JSON request once when the status is ConnectionClosed.
-                If he.Status = WebExceptionStatus.ConnectionClosed Then
-                    ' The client drops Content-Type once a request is sent, so it is set again.
-                    client.Headers("Content-Type") = "application/json"
-                    Try
-                        Return client.UploadString(New Uri(url), "POST", content)
-                    Catch ex2 As WebException
-                        Throw New RestWebException(ex2, "")
-                    End Try
+                ' Retries the same JSON request once, on a new client, when the status is
+                ' ConnectionClosed.
+                If he.Status = WebExceptionStatus.ConnectionClosed AndAlso Not retried Then
+                    Return WebPostJson(url, content, True)
                 End If
                 Throw he
             End Try
@@ -462,7 +457,7 @@ Public Class siWebRestClient
     End Function
 
 
-    Public Function WebPUTJson(url As String, content As String) As String
+    Public Function WebPUTJson(url As String, content As String, Optional retried As Boolean = False) As String
 
         Using client As New siWebRestClientWebClient()
             client.Proxy = Me.Proxy
@@ -483,13 +478,8 @@ Public Class siWebRestClient
                 Return result
             Catch ex As WebException
                 Dim he = New RestWebException(ex, "")
-                If he.Status = WebExceptionStatus.ConnectionClosed Then
-                    client.Headers("Content-Type") = "application/json"
-                    Try
-                        Return client.UploadString(New Uri(url), "PUT", content)
-                    Catch ex2 As WebException
-                        Throw New RestWebException(ex2, "")
-                    End Try
+                If he.Status = WebExceptionStatus.ConnectionClosed AndAlso Not retried Then
+                    Return WebPUTJson(url, content, True)
                 End If
                 Throw he
             End Try
@@ -691,7 +681,7 @@ Public Class siWebRestClient
         End Using
 
     End Function
-    Public Function WebPost(url As String, content As String) As String
+    Public Function WebPost(url As String, content As String, Optional retried As Boolean = False) As String
 
         Using client As New siWebRestClientWebClient()
             client.Proxy = Me.Proxy
@@ -711,13 +701,8 @@ Public Class siWebRestClient
                 Return result
             Catch ex As WebException
                 Dim he = New RestWebException(ex, "")
-                If he.Status = WebExceptionStatus.ConnectionClosed Then
-                    client.Headers("Content-Type") = "application/xml"
-                    Try
-                        Return client.UploadString(New Uri(url), "POST", content)
-                    Catch ex2 As WebException
-                        Throw New RestWebException(ex2, "")
-                    End Try
+                If he.Status = WebExceptionStatus.ConnectionClosed AndAlso Not retried Then
+                    Return WebPost(url, content, True)
                 End If
                 Throw he
             End Try

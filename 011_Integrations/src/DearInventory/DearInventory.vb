@@ -39,7 +39,7 @@ Namespace DearInventory
             If supplierno = 0 Then Throw New InvalidBizException("supplier required")
         End Sub
 
-        Private Function WebGet(url As String) As WebResponse
+        Private Function WebGet(url As String, Optional retried As Boolean = False) As WebResponse
             Using wcl As New siWebRestClientWebClient
                 wcl.Proxy = Nothing
                 wcl.Headers("Content-Type") = "application/json"
@@ -52,15 +52,10 @@ Namespace DearInventory
                     Return New WebResponse With {.Content = response, .Headers = wcl.ResponseHeaders}
                 Catch ex As Net.WebException
                     Dim rwex As New RestWebException(ex, "")
-                    If rwex.Status = Net.WebExceptionStatus.ConnectionClosed Then
+                    If rwex.Status = Net.WebExceptionStatus.ConnectionClosed AndAlso Not retried Then
                         ' When the server closes the connection, the same URL is requested once more.
                         ' Any other web failure, or a second failure, is rethrown wrapped in RestWebException.
-                        Try
-                            Dim retry_response As String = wcl.DownloadString(New Uri(url))
-                            Return New WebResponse With {.Content = retry_response, .Headers = wcl.ResponseHeaders}
-                        Catch ex2 As Net.WebException
-                            Throw New RestWebException(ex2, "")
-                        End Try
+                        Return WebGet(url, True)
                     Else
                         Throw rwex
                     End If

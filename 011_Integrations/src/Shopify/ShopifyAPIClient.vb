@@ -106,9 +106,7 @@ Public Class ShopifyAPIClient
         Return String.Format(APIURL & "{1}", ShopName, String.Join("/", urlparts))
     End Function
 
-    <ThreadStatic> Private Shared _webGetRetrying As Boolean
-
-    Private Function WebGet(ByVal url As String) As WebResponse
+    Private Function WebGet(ByVal url As String, Optional retried As Boolean = False) As WebResponse
         Using client = New siWebRestClientWebClient
             client.Proxy = Nothing
             client.Headers("Content-Type") = "application/json"
@@ -124,13 +122,8 @@ Public Class ShopifyAPIClient
                 Dim rwex As New RestWebException(wex, "")
                 ' A closed connection is retried once with the same URL. Any other failure throws, and
                 ' no call-limit throttling happens on reads here.
-                If rwex.Status = WebExceptionStatus.ConnectionClosed AndAlso Not _webGetRetrying Then
-                    _webGetRetrying = True
-                    Try
-                        Return WebGet(url)
-                    Finally
-                        _webGetRetrying = False
-                    End Try
+                If rwex.Status = WebExceptionStatus.ConnectionClosed AndAlso Not retried Then
+                    Return WebGet(url, True)
                 Else
                     Throw rwex
                 End If
