@@ -50,12 +50,9 @@ Public Class PartnerOLEDBSource
       res.Add(item)
     End While
 
-    rdr.Close()
     End Using
-    cmd.Dispose()
     End Using
 
-    db.Close()
     End Using
 
     Return res

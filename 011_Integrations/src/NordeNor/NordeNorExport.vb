@@ -181,10 +181,6 @@ Public Class NordeNorFTP
                 System.Threading.Thread.Sleep(10)
                 If CancellationRequested Then Exit Do
             Loop
-            stream.Close()
-            stream.Dispose()
-            fileStream.Close()
-            fileStream.Dispose()
             End Using
             End Using
             ' Clean up response stream MUST READ

@@ -28,8 +28,7 @@ Public Class Zallevik_Inventory
         ' The name is IN plus a two-digit year, month and day, with the company code as the
         ' extension. Year - 2000 gives two digits only for 2000 to 2099.
         filename &= String.Format("\IN{0:00}{1:00}{2:00}.{3}",main.datum.Year - 2000,main.datum.Month,main.datum.Day,main.companycode)
-        Dim inventoryFile As StreamWriter = New StreamWriter(filename, False, System.Text.Encoding.ASCII)
-        Try
+        Using inventoryFile As StreamWriter = New StreamWriter(filename, False, System.Text.Encoding.ASCII)
 
         Dim c as Integer = 0
         Dim max As Integer = ds.list.count
@@ -66,9 +65,7 @@ Public Class Zallevik_Inventory
         Finally
             ddx.EndSave()
         End Try
-        Finally
-            inventoryFile.Close()
-        End Try
+        End Using
 
         main.files.Add(filename)
     End Sub

@@ -31,8 +31,7 @@ Public Class Zallevik_ProductMaster
         ' The name is PR plus a two-digit year, month and day, with the company code as the
         ' extension.
         filename &= String.Format("\PR{0:00}{1:00}{2:00}.{3}",main.datum.Year - 2000,main.datum.Month,main.datum.Day,main.companycode)
-        Dim inventoryFile As StreamWriter = New StreamWriter(filename, False, System.Text.Encoding.ASCII)
-        Try
+        Using inventoryFile As StreamWriter = New StreamWriter(filename, False, System.Text.Encoding.ASCII)
 
         Dim c as Integer = 0
         Dim max As Integer = ds.list.count
@@ -69,9 +68,7 @@ Public Class Zallevik_ProductMaster
         Next
 
         ddx.EndSave()
-        Finally
-        inventoryFile.Close()
-        End Try
+        End Using
 
         main.files.Add(filename)
 
