@@ -444,11 +444,10 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
 
             ' A null value is written as the literal Null, not as a parameter, and "=" becomes
             ' "is" for that value only; the stored operator and the or_values keep "=".
+            oclause = "{0} " & item.sqloperator & " " & item.parameter_value_format
             If item.parameter_value Is Nothing Then
-                oclause = "{0} " & item.sqloperator & " " & item.parameter_value_format
                 cclause = String.Format("{0} " & If(item.sqloperator = "=", "is", item.sqloperator) & " " & item.parameter_value_format, item.column, "Null")
             Else
-                oclause = "{0} " & item.sqloperator & " " & item.parameter_value_format
                 cclause = String.Format(oclause, item.column, "@" & item.parameter_name)
             End If
 

@@ -46,13 +46,12 @@ Public Class complex_where_clause
         For Each wc As where_clause In _parts
             Dim sqlpart As String
             Dim f As String
+            f = "{0} " & wc.sqloperator & " " & wc.parameter_value_format
             If wc.parameter_value Is Nothing Then
                 ' Only this Null part uses "is" for "="; the stored operator and the OR values keep
                 ' "=". Other operators are kept with a literal Null.
-                f = "{0} " & wc.sqloperator & " " & wc.parameter_value_format
                 sqlpart = String.Format("{0} " & If(wc.sqloperator = "=", "is", wc.sqloperator) & " " & wc.parameter_value_format, wc.column, "Null")
             Else
-                f = "{0} " & wc.sqloperator & " " & wc.parameter_value_format
                 sqlpart = String.Format(f, wc.column, "@" & wc.parameter_name)
             End If
             Dim or_values2 As New List(Of String)
