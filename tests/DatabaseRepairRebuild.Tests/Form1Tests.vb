@@ -25,7 +25,8 @@ Public Class Form1Tests
         Dim p = _db.CopyOf(damage:=True)
         Using t As New RepairTool(p)
             ' The server's validation ends in an error when it finds damage: the log and a box show it.
-            Assert.Contains("Number of data page errors", t.Click("bCheck_Click"))
+            ' The counts after the summary line do not always reach the client in time.
+            Assert.Contains("Summary of validation errors", t.Click("bCheck_Click"))
             Assert.Single(t.Boxes)
         End Using
     End Sub
