@@ -1,6 +1,5 @@
 Imports AppCore
 Imports System.IO
-Imports System.Globalization
 
 Public Class AsbisDownloadPricesLevels
     Inherits melreDor.MaintenanceBase
@@ -50,7 +49,7 @@ Public Class AsbisDownloadPricesLevels
             If tx1 IsNot Nothing Then
                 If tx1.Value IsNot Nothing Then
                     ' Parsing uses the invariant culture, and text that does not parse gives 0.
-                    If Decimal.TryParse(tx1.Value, NumberStyles.Number, CultureInfo.InvariantCulture, myprice) = False Then myprice = 0
+                    If Decimal.TryParse(tx1.Value, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, myprice) = False Then myprice = 0
                 End If
 
             End If
@@ -58,7 +57,7 @@ Public Class AsbisDownloadPricesLevels
             tx1 = element.Element("RETAIL_PRICE")
             If tx1 IsNot Nothing Then
                 If tx1.Value IsNot Nothing Then
-                    If Decimal.TryParse(tx1.Value, NumberStyles.Number, CultureInfo.InvariantCulture, retailprice) = False Then retailprice = 0
+                    If Decimal.TryParse(tx1.Value, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, retailprice) = False Then retailprice = 0
                 End If
 
             End If

@@ -455,12 +455,12 @@ Public Class PastelPartnerDocument : Inherits PastelPartnerBase
     End Sub
 
     Public Overrides Sub Run(ddx As MelreDorContext)
-        ' Row positions start at 1. The current value is taken atomically as it is incremented, and
-        ' it becomes the mapping key checked in ImportHeaders.
-        Dim n As Integer = 1
+        ' Each row takes its position from an atomic increment before its import, so positions start
+        ' at 1 and no two rows share one; it becomes the mapping key checked in ImportHeaders.
+        Dim n As Integer = 0
         DeliverP(ddx, "ACCHISTH",
             Sub(tddx, ByRef bits)
-                Dim idx As Integer = Threading.Interlocked.Increment(n) - 1
+                Dim idx As Integer = Threading.Interlocked.Increment(n)
                 ImportHeaders(tddx, bits, idx)
             End Sub, True, False)
     End Sub

@@ -145,7 +145,6 @@ Public Class St_Goods_Receiving_Detail
         End Get
     End Property
     Private __itemforSellPriceDiffPerc As Stmaster = Nothing
-    Private __itemforSellPriceDiffPercStockno As Integer
     Public ReadOnly Property Mu As Decimal
         Get
             If Not Me.stockno.HasValue Then
@@ -188,9 +187,8 @@ Public Class St_Goods_Receiving_Detail
                 ' and price type are written to that copy, never to Me.Stock. The result compares
                 ' the sell price re-priced at this line's cost with the current one. Example:
                 ' current 100, re-priced 110 gives 10.
-                If __itemforSellPriceDiffPerc Is Nothing OrElse __itemforSellPriceDiffPercStockno <> Me.stockno.Value Then
+                If __itemforSellPriceDiffPerc Is Nothing OrElse __itemforSellPriceDiffPerc.stockno <> Me.stockno.Value Then
                     __itemforSellPriceDiffPerc = Me._ddx.Load(Of Stmaster)(Me.stockno)
-                    __itemforSellPriceDiffPercStockno = Me.stockno.Value
                 End If
                 With __itemforSellPriceDiffPerc
                     .loadMain_Unit(False)
