@@ -154,8 +154,7 @@ Public Class BasicDBData
 
 
     Public Sub runSQL(sql As String, Optional parameters As Object = Nothing)
-        Dim cmd = SQLCommand(sql, parameters)
-        runSQL(cmd)
+        runSQL(SQLCommand(sql, parameters))
     End Sub
 
     ''' <summary>
@@ -189,13 +188,11 @@ Public Class BasicDBData
     End Sub
 
     Public Function getSQLvalues(sql As String) As List(Of Dictionary(Of String, Object))
-        Dim cmd = SQLCommand(sql, Nothing)
-        Return getSQLvalues(cmd)
+        Return getSQLvalues(SQLCommand(sql, Nothing))
     End Function
 
     Public Function getSQLvalues(sql As String, parameters As Object) As List(Of Dictionary(Of String, Object))
-        Dim cmd = SQLCommand(sql, parameters)
-        Return getSQLvalues(cmd)
+        Return getSQLvalues(SQLCommand(sql, parameters))
     End Function
 
     ''' <summary>

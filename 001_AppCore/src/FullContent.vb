@@ -101,15 +101,13 @@ Public Class UtilClasses2
         Dim cultureUS = CultureInfo.InvariantCulture
         ' Seconds are not written, and the invariant culture keeps the separators fixed whatever
         ' the thread culture.
-        Dim x As String = td.ToString("dd-MM-yyyy HH:mm", cultureUS)
-        Return x
+        Return td.ToString("dd-MM-yyyy HH:mm", cultureUS)
     End Function
 
     Private Shared Function string2datetime(ByVal s As String) As DateTime
         Dim culture = CultureInfo.InvariantCulture
         ' Throws FormatException unless the text matches this exact pattern.
-        Dim d = DateTime.ParseExact(s, "dd-MM-yyyy HH:mm", culture)
-        Return d
+        Return DateTime.ParseExact(s, "dd-MM-yyyy HH:mm", culture)
     End Function
 
 #End Region

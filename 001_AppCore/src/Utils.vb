@@ -1197,8 +1197,7 @@ Public Module Utils
         Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         ' The invariant culture matters: "/" in a custom format stands for the culture's date
         ' separator, which other cultures would print differently.
-        Dim s1 = td.ToString("yyyy/MM/dd", cultureInfo)
-        Return s1
+        Return td.ToString("yyyy/MM/dd", cultureInfo)
     End Function
 
     Public Function string2date_excel(s As String) As Date
@@ -1227,8 +1226,7 @@ Public Module Utils
 
     Public Function date2string(td As Date) As String
         Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
-        Dim s1 = td.ToString("dd-MM-yyyy", cultureInfo)
-        Return s1
+        Return td.ToString("dd-MM-yyyy", cultureInfo)
     End Function
 
     Public Function string2date(s As String) As Date
@@ -1248,22 +1246,19 @@ Public Module Utils
         Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         ' Uses the invariant culture, so '.' is the decimal separator whatever the user's
         ' settings.
-        Dim d As Decimal = Decimal.Parse(s, cultureInfo)
-        Return d
+        Return Decimal.Parse(s, cultureInfo)
     End Function
 
 
     Public Function datetime2string(td As Date) As String
         Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
-        Dim s1 = td.ToString("dd-MM-yyyy HH:mm", cultureInfo)
-        Return s1
+        Return td.ToString("dd-MM-yyyy HH:mm", cultureInfo)
     End Function
 
 
     Public Function datetime2humanestring(td As Date) As String
         Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
-        Dim s1 = td.ToString("dd MMM yyyy hh:mm ttt", cultureInfo)
-        Return s1
+        Return td.ToString("dd MMM yyyy hh:mm ttt", cultureInfo)
     End Function
 
 
@@ -1277,18 +1272,15 @@ Public Module Utils
 
     Public Function datetimeEndOfDay(td As Date) As DateTime
         ' The day ends at 23:59:59.000, so values later in that last second compare greater.
-        Dim dtt As New DateTime(td.Year, td.Month, td.Day, 23, 59, 59)
-        Return dtt
+        Return New DateTime(td.Year, td.Month, td.Day, 23, 59, 59)
     End Function
 
     Public Function datetimeBeginOfDay(td As Date) As DateTime
-        Dim dtt As New DateTime(td.Year, td.Month, td.Day, 0, 0, 0)
-        Return dtt
+        Return New DateTime(td.Year, td.Month, td.Day, 0, 0, 0)
     End Function
 
     Public Function datetimeDiscardSeconds(td As Date) As DateTime
-        Dim dtt As New DateTime(td.Year, td.Month, td.Day, td.Hour, td.Minute, 0)
-        Return dtt
+        Return New DateTime(td.Year, td.Month, td.Day, td.Hour, td.Minute, 0)
     End Function
 
     Public Function string2datetime(s As String) As Date
@@ -1319,8 +1311,7 @@ Public Module Utils
     Public Function date2mediumstring(td As Date?) As String
         If Not td.HasValue Then Return String.Empty
         Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
-        Dim s1 = td.Value.ToString("dd MMM yyyy", cultureInfo)
-        Return s1
+        Return td.Value.ToString("dd MMM yyyy", cultureInfo)
     End Function
 
     Public Function DateFirstDayOfMonth(dt As Date) As Date
@@ -1367,8 +1358,7 @@ Public Module Utils
         ' The start day comes from the current culture. Worked: with Monday (1) as the start and
         ' dt on a Sunday (0), diff -1 becomes 6, so six days back lands on the previous Monday.
         If diff < 0 Then diff += 7
-        Dim WkStart As DateTime = dt.AddDays(-diff).Date
-        Return WkStart
+        Return dt.AddDays(-diff).Date
     End Function
 
     Public Function DateLastDayOfWeek(dt As Date, Optional WeekStartDay As DayOfWeek = DayOfWeek.Monday) As Date
@@ -1912,8 +1902,7 @@ Public Module Utils
         Dim cultureInfo = Globalization.CultureInfo.InvariantCulture
         ' yyyyMMdd as a number keeps date order, so later dates give larger integers.
         Dim s1 = d.ToString("yyyyMMdd", cultureInfo)
-        Dim int = Integer.Parse(s1)
-        Return int
+        Return Integer.Parse(s1)
     End Function
 
     Public Function Int2Date(intdate As Integer) As Date
@@ -1971,8 +1960,7 @@ Public Module Utils
         ' The reader is not disposed, because that would close s. The caller keeps ownership of
         ' the stream.
         Dim sr As New StreamReader(s)
-        Dim rc = sr.ReadToEnd
-        Return rc
+        Return sr.ReadToEnd
     End Function
 
 
