@@ -6,7 +6,7 @@ Public Class Branding
     Property AppIcon As Icon
     Property Website As String
 
-    Private Shared _cb As Branding = Nothing
+    Private Shared _instance As Branding = Nothing
 
     Private Sub New()
 
@@ -17,8 +17,8 @@ Public Class Branding
     ''' </summary>
     Public Shared ReadOnly Property Instance As Branding
         Get
-            If _cb Is Nothing Then
-                _cb = New Branding
+            If _instance Is Nothing Then
+                _instance = New Branding
                 Dim codes As Dictionary(Of String, String) = New Dictionary(Of String, String)
                 codes.Add("6842b852-07bc-4013-a7cf-397c2663ca78", "pc24")
                 Dim cind As String = Nothing
@@ -35,18 +35,18 @@ Public Class Branding
 
                 Select Case cind
                     Case "pc24"
-                        _cb.Name = "QuaviZo"
-                        _cb.Logo = My.Resources.logo_sized_quavizo
-                        _cb.AppIcon = My.Resources.app_icon_generic
-                        _cb.Website = "www.quavizo.example"
+                        _instance.Name = "QuaviZo"
+                        _instance.Logo = My.Resources.logo_sized_quavizo
+                        _instance.AppIcon = My.Resources.app_icon_generic
+                        _instance.Website = "www.quavizo.example"
                     Case Else
-                        _cb.Name = "BelbeTra+"
-                        _cb.Logo = My.Resources.loginlogo2015
-                        _cb.AppIcon = My.Resources.si_ico_2015
-                        _cb.Website = "www.belbetra.example"
+                        _instance.Name = "BelbeTra+"
+                        _instance.Logo = My.Resources.loginlogo2015
+                        _instance.AppIcon = My.Resources.si_ico_2015
+                        _instance.Website = "www.belbetra.example"
                 End Select
             End If
-            Return _cb
+            Return _instance
         End Get
     End Property
 
