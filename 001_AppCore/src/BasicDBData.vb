@@ -281,7 +281,7 @@ Public Class BasicDBData
         Try
             cmd.Transaction = _transaction
             ' Only a successful execution is timed and logged with its command text.
-            Dim t As Timeo = Timeo.Start
+            Dim t As QueryTimer = QueryTimer.Start
             res = cmd.ExecuteScalar
             t.StopAndLogAsSQL(cmd.CommandText)
         Catch fbex As FbException
@@ -315,7 +315,7 @@ Public Class BasicDBData
         Dim cmd As FbCommand
         cmd = SQLCommand(String.Format("select count({1}) from {0} where {1} = @colname rows 1", tablename, colname))
         cmd.Parameters.Add(New FbParameter("colname", colvalue))
-        Dim t As Timeo = Timeo.Start
+        Dim t As QueryTimer = QueryTimer.Start
         Dim res_num As Integer
         Try
             res_num = CInt(cmd.ExecuteScalar)

@@ -356,10 +356,10 @@ Public Class XLSSheetWriter
         CurrentRow += 1
     End Sub
 End Class
-Public Class Timeo
+Public Class QueryTimer
     Public _sw As New System.Diagnostics.Stopwatch
-    Public Shared Function Start() As Timeo
-        Dim t As New Timeo
+    Public Shared Function Start() As QueryTimer
+        Dim t As New QueryTimer
         t._sw.Start()
         Return t
     End Function

@@ -408,7 +408,7 @@ Partial Public Class MelreDorContext
             BeginRead()
         End If
 
-        Dim jst As Timeo = Timeo.Start
+        Dim jst As QueryTimer = QueryTimer.Start
         cmd.Transaction = _transaction
         Dim colmap As Dictionary(Of Int32, String) = Nothing
         Try
@@ -542,7 +542,7 @@ Partial Public Class MelreDorContext
             End Try
         End If
 
-        Dim jst As Timeo = Timeo.Start
+        Dim jst As QueryTimer = QueryTimer.Start
         Dim cmd As FbCommand = SQLCommand(cmdIn)
         cmd.Connection = Me.Connection
         cmd.Transaction = _transaction
@@ -640,7 +640,7 @@ Partial Public Class MelreDorContext
         End If
         _loading = True
         Dim curIDX As Int64 = 0
-        Dim jst As Timeo = Timeo.Start
+        Dim jst As QueryTimer = QueryTimer.Start
         If useTransaction Then
             BeginRead()
             cmd.Connection = Me.Connection
@@ -834,7 +834,7 @@ Partial Public Class MelreDorContext
             ' Waits up to 3 s on locks (nowait is False).
             BeginRead(False)
         End If
-        Dim jst As Timeo = Timeo.Start
+        Dim jst As QueryTimer = QueryTimer.Start
         ' Table and key column names are written into the SQL text; only the key value is a
         ' parameter.
         Dim sql As String = String.Format("select * from {0} where {1} = @pk", tabl, result.__pkcolname)
@@ -918,7 +918,7 @@ Partial Public Class MelreDorContext
 
         Dim found As Boolean = False
 
-        Dim jst As Timeo = Timeo.Start
+        Dim jst As QueryTimer = QueryTimer.Start
         Dim useTransaction As Boolean = False
         If _transaction Is Nothing Then
             useTransaction = True
@@ -996,7 +996,7 @@ Partial Public Class MelreDorContext
         End If
         Dim cmd As FbCommand = SQLCommand(String.Format("select 1 from {0} where {1} = @colname rows 1", tablename, colname))
         cmd.Parameters.Add(New FbParameter("colname", colvalue))
-        Dim jst As Timeo = Timeo.Start
+        Dim jst As QueryTimer = QueryTimer.Start
         Dim rowcount As Integer
         Try
             rowcount = CInt(cmd.ExecuteScalar)
@@ -1360,7 +1360,7 @@ ORDER BY I.RDB$INDEX_NAME,S.RDB$FIELD_POSITION
             BeginSave()
 
         End If
-        Dim jst As Timeo = Timeo.Start
+        Dim jst As QueryTimer = QueryTimer.Start
         Dim cmd As FbCommand = SQLCommand(sql)
         cmd.Parameters.Add(New FbParameter("pk", ob.__primarykey))
         For Each k In updrow.Keys
@@ -1475,7 +1475,7 @@ ORDER BY I.RDB$INDEX_NAME,S.RDB$FIELD_POSITION
             BeginSave()
 
         End If
-        Dim jst As Timeo = Timeo.Start
+        Dim jst As QueryTimer = QueryTimer.Start
 
         Dim cmd As FbCommand = SQLCommand(sql)
 
@@ -1823,7 +1823,7 @@ ORDER BY I.RDB$INDEX_NAME,S.RDB$FIELD_POSITION
 
         Try
             Dim cmd As FbCommand = SQLCommand(sql, parameters)
-            Dim jst As Timeo = Timeo.Start
+            Dim jst As QueryTimer = QueryTimer.Start
             Result = cmd.ExecuteNonQuery()
             jst.StopAndLogAsSQL(sql)
             RecordTiming(cmd.CommandText, jst.StopMS)
@@ -1926,7 +1926,7 @@ ORDER BY I.RDB$INDEX_NAME,S.RDB$FIELD_POSITION
         Dim result As Object
         Try
             cmd.Transaction = _transaction
-            Dim jst As Timeo = Timeo.Start
+            Dim jst As QueryTimer = QueryTimer.Start
             result = cmd.ExecuteScalar
             jst.StopAndLogAsSQL(cmd.CommandText)
             RecordTiming(cmd.CommandText, jst.StopMS)
@@ -2166,7 +2166,7 @@ ORDER BY I.RDB$INDEX_NAME,S.RDB$FIELD_POSITION
 
             End If
 
-            Dim jst As Timeo = Timeo.Start
+            Dim jst As QueryTimer = QueryTimer.Start
             Dim sql As String = String.Format("delete from {0} where {1} = @pk", ob.__table, ob.__pkcolname)
             Dim cmd As FbCommand = SQLCommand(sql)
             cmd.Parameters.Add(New FbParameter("pk", ob.__primarykey))

@@ -652,7 +652,7 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
         Dim reslist As New List(Of T2)
         Dim restream As New List(Of Dictionary(Of String, Object))
 
-        Dim tm As Timeo = Timeo.Start
+        Dim tm As QueryTimer = QueryTimer.Start
         Dim qr As BackendServiceClient.query_response(Of T2) =
             BackendServiceClient.BackendClient.Query(Of T2)(
                 _ddx.Application.ServerInfo, _ddx.Application.ServerDb.ID,
