@@ -438,9 +438,9 @@ Public Module Utils
     Public Function SHA512string(s As String) As String
         'assert string does not contain invisible chars 
 
-        Using md5 As New System.Security.Cryptography.SHA512Managed
+        Using sha512 As New System.Security.Cryptography.SHA512Managed
             Dim hash() As Byte
-            hash = md5.ComputeHash(System.Text.UTF8Encoding.UTF8.GetBytes(s))
+            hash = sha512.ComputeHash(System.Text.UTF8Encoding.UTF8.GetBytes(s))
             Return ByteArrayToString(hash)
         End Using
 
