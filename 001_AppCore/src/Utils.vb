@@ -1484,12 +1484,11 @@ Public Module Utils
         Try
             Try
                 ' Setting SecurityProtocol throws when a requested flag is not supported, so each
-                ' Catch retries with a smaller set, ending with Tls alone. The numeric casts allow
-                ' flags the .NET 4.0 enum has no names for. The setting is process-wide.
-                Net.ServicePointManager.SecurityProtocol = 16320
+                ' Catch retries with a smaller set, ending with Tls alone. The setting is
+                ' process-wide.
+                Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls Or Net.SecurityProtocolType.Tls11 Or Net.SecurityProtocolType.Tls12 Or Net.SecurityProtocolType.Tls13
             Catch ex As Exception
-                ' Tls Or Tls11 Or Tls12
-                Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls Or CType(768, SecurityProtocolType) Or CType(3072, SecurityProtocolType)
+                Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls Or Net.SecurityProtocolType.Tls11 Or Net.SecurityProtocolType.Tls12
                 'facepalm
             End Try
         Catch ex As Exception
