@@ -1822,8 +1822,8 @@ Public Class SmartConfig
     ''' int given explicitly. A missing default becomes "0" for numeric types and stays Nothing for
     ''' str.
     ''' </summary>
-    Private Sub addServer(key As String, description As String, typeo As ConfigSettingTypes, Optional defaultvalue As Object = Nothing)
-        addItem(key, typeo, description, defaultvalue, False)
+    Private Sub addServer(key As String, description As String, type As ConfigSettingTypes, Optional defaultvalue As Object = Nothing)
+        addItem(key, type, description, defaultvalue, False)
     End Sub
 
     ''' <summary>
