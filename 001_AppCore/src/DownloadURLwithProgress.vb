@@ -43,23 +43,23 @@ Public Class DownloadURLwithProgress
         Dim mstream As New MemoryStream()
         Dim writeStream As New StreamWriter(mstream)
         Dim numBytesRead As Long = stream.Read(bytes, 0, bytes.Length)
-        Dim oldperc As Integer = 0
+        Dim perc As Integer = 0
         Dim totalrbytes As Long = 0
-        Dim bytestoread As Long = 0
-        bytestoread = bytesToKilobytes(response.ContentLength)
+        Dim kilobytestoread As Long = 0
+        kilobytestoread = bytesToKilobytes(response.ContentLength)
 
         Do While numBytesRead > 0
             totalrbytes += numBytesRead
-            If bytestoread = 0 Then
-                oldperc = -1
+            If kilobytestoread = 0 Then
+                perc = -1
             Else
                 Try
-                    oldperc = (bytesToKilobytes(totalrbytes) / bytestoread) * 100
+                    perc = (bytesToKilobytes(totalrbytes) / kilobytestoread) * 100
                 Catch ex As Exception
-                    oldperc = 0
+                    perc = 0
                 End Try
             End If
-            Report(oldperc, String.Format("Downloading... {0}Kb of {1}Kb", bytesToKilobytes(totalrbytes), bytestoread))
+            Report(perc, String.Format("Downloading... {0}Kb of {1}Kb", bytesToKilobytes(totalrbytes), kilobytestoread))
             mstream.Write(bytes, 0, numBytesRead)
             numBytesRead = stream.Read(bytes, 0, bytes.Length)
         Loop
@@ -71,7 +71,7 @@ Public Class DownloadURLwithProgress
         Dim rStream As New StreamReader(mstream)
         Dim body As String = rStream.ReadToEnd()
         rStream.Close()
-        Report(oldperc, "Done")
+        Report(perc, "Done")
 
         Return body
     End Function
@@ -97,29 +97,29 @@ Public Class DownloadURLwithProgress
         'size response
         Dim bytes As Byte() = New Byte(4095) {}
         Dim numBytesRead As Long = stream.Read(bytes, 0, bytes.Length)
-        Dim oldperc As Integer = 0
+        Dim perc As Integer = 0
         Dim totalrbytes As Long = 0
-        Dim bytestoread As Long = 0
-        bytestoread = bytesToKilobytes(response.ContentLength)
+        Dim kilobytestoread As Long = 0
+        kilobytestoread = bytesToKilobytes(response.ContentLength)
 
         Dim fstream As New FileStream(fn, FileMode.Create, FileAccess.ReadWrite)
 
         Do While numBytesRead > 0
             totalrbytes += numBytesRead
-            If bytestoread = 0 Then
-                oldperc = -1
+            If kilobytestoread = 0 Then
+                perc = -1
             Else
                 Try
-                    oldperc = (bytesToKilobytes(totalrbytes) / bytestoread) * 100
+                    perc = (bytesToKilobytes(totalrbytes) / kilobytestoread) * 100
                 Catch ex As Exception
-                    oldperc = 0
+                    perc = 0
                 End Try
             End If
 
-            If bytestoread = 0 Then
-                Report(oldperc, String.Format("{0}Kb", bytesToKilobytes(totalrbytes)))
+            If kilobytestoread = 0 Then
+                Report(perc, String.Format("{0}Kb", bytesToKilobytes(totalrbytes)))
             Else
-                Report(oldperc, String.Format("{0}Kb of {1}Kb", bytesToKilobytes(totalrbytes), bytestoread))
+                Report(perc, String.Format("{0}Kb of {1}Kb", bytesToKilobytes(totalrbytes), kilobytestoread))
             End If
 
             fstream.Write(bytes, 0, numBytesRead)
