@@ -45,8 +45,7 @@ Public Class CSVWriter
         Next
 
         'write the row
-        Dim y As String = String.Join(",", ans.ToArray)
-        _fs.WriteLine(y)
+        _fs.WriteLine(String.Join(",", ans.ToArray))
 
     End Sub
 

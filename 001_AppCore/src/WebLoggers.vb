@@ -94,9 +94,7 @@ Public Class WebExceptionLogger
         data("silent") = silent
         data("build_date") = build_date
 
-        Dim di As New Newtonsoft.Json.Converters.IsoDateTimeConverter()
-
-        Return Newtonsoft.Json.JsonConvert.SerializeObject(data, di)
+        Return Newtonsoft.Json.JsonConvert.SerializeObject(data, New Newtonsoft.Json.Converters.IsoDateTimeConverter())
     End Function
 
 
