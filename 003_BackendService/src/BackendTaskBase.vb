@@ -75,7 +75,7 @@ Public MustInherit Class BackendTaskBase
     End Function
 
     ''' <summary>
-    ''' A new 007 context on the database, reached through this server's local Firebird address.
+    ''' A new melredor context on the database, reached through this server's local Firebird address.
     ''' The caller shuts it down.
     ''' </summary>
     Public Function getDDX(db As ServerDatabase) As MelreDorContext
@@ -98,7 +98,7 @@ Public MustInherit Class DatabaseTaskBase
 End Class
 
 ''' <summary>
-''' A database task that works through a 007 context, opened for the run and shut down after it.
+''' A database task that works through a melredor context, opened for the run and shut down after it.
 ''' </summary>
 Public MustInherit Class DatabaseTask
     Inherits DatabaseTaskBase

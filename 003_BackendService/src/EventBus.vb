@@ -3,7 +3,7 @@ Imports System.Threading
 
 ''' <summary>
 ''' A queue of tasks run one at a time, in order, by one worker thread. Priority tasks go to the
-''' front. While the queue is empty the bus raises Idle about once a second (005 reads these as its
+''' front. While the queue is empty the bus raises Idle about once a second (BackendUI reads these as its
 ''' heartbeat). A task that throws after a cancel request is reported as cancelled.
 ''' </summary>
 Public Class EventBus

@@ -3,7 +3,7 @@ Imports System.Threading
 ''' <summary>
 ''' Runs the server as a console program: starts Backend and stops it on Ctrl+C, SIGTERM or the end
 ''' of standard input. Logging goes to the console. A class, not a module, so that Main does not
-''' hide 007's Main module from the other files.
+''' hide melredor's Main module from the other files.
 ''' </summary>
 Public Class Program
     Public Shared Sub Main()

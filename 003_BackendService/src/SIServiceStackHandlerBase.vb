@@ -23,7 +23,7 @@ Public MustInherit Class SIServiceStackHandlerBase(Of T)
     End Function
 
     ''' <summary>
-    ''' A 007 context on the database of the request's API token, with the token's user logged in.
+    ''' A melredor context on the database of the request's API token, with the token's user logged in.
     ''' ApiKeyRequired has checked the token before this runs.
     ''' </summary>
     Protected Function GetDDXFromTokenData() As MelreDorContext

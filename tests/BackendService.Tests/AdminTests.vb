@@ -5,7 +5,7 @@ Imports ServiceStack.ServiceClient.Web
 Imports Xunit
 
 ''' <summary>
-''' The admin routes and tasks of 005, through BackendClient (plain JSV where it has no call).
+''' The admin routes and tasks of BackendUI, through BackendClient (plain JSV where it has no call).
 ''' </summary>
 <Collection("server")>
 Public Class AdminTests
