@@ -1,7 +1,6 @@
 using System;
 using Backend.API.v1.dto;
 using Backend.API.v1;
-using Backend.ORM;
 namespace Backend.API.v1.dto.Employee
 {
     /// <summary>
