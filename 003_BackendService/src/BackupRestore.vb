@@ -77,7 +77,7 @@ Public Class BackupRestore
 		Dim bkpfn = brq.getBackupFilePath()
 		' Each run gets a unique temporary file name, so runs cannot reuse each other's copy.
 		Dim backupdbpath As String = Path.Combine(Path.GetTempPath, String.Format("dbnoimg-{0}.fdb", AppCore.Utils.UUID))
-		Dim excludeGfix As Boolean
+		Dim databaseIsReadOnly As Boolean
 		Dim cs As String
 
 		' Without images, the images are removed from a temporary copy of the database, not from
@@ -91,15 +91,15 @@ Public Class BackupRestore
 				End Try
 			End If
 			Dim dc = New MelreDorContext(Nothing, _settings.connectionStringBuilderForDatabase(dbc).ToString)
-			Dim tmpread = dc.getSQLvalue(Of Integer)("select MON$READ_ONLY from MON$DATABASE", Nothing)
-			excludeGfix = tmpread.GetValueOrDefault(0) = 1
+			Dim readOnlyFlag = dc.getSQLvalue(Of Integer)("select MON$READ_ONLY from MON$DATABASE", Nothing)
+			databaseIsReadOnly = readOnlyFlag.GetValueOrDefault(0) = 1
 			dc.Shutdown()
-			CopyDatabase(dbc, backupdbpath, excludeGfix)
+			CopyDatabase(dbc, backupdbpath, databaseIsReadOnly)
 			' From here on, dbc points at the temporary copy, so the DELETE below affects only
 			' that copy.
 			dbc.DatabasePath = backupdbpath
 			' A read-only copy cannot be updated, so it is backed up with its images still in it.
-			If Not excludeGfix Then
+			If Not databaseIsReadOnly Then
 				Dim tmpdc = New MelreDorContext(Nothing, _settings.connectionStringBuilderForDatabase(dbc).ToString)
 				tmpdc.runSQL("DELETE FROM C_DOCUMENT_IMAGE")
 				tmpdc.Shutdown()

@@ -103,10 +103,10 @@ Public Class SalesSummaryTask
 
     Protected Overrides Sub RunDb(ddx As melredor.MelreDorContext)
         Dim progresshandler = Sub(taskperc As Integer, taskmsg As String) ReportStatus(taskmsg, taskperc)
-        Dim isu As New Invoice.InvoiceSummary(False, False)
-        AddHandler isu.Progress, progresshandler
-        isu.Run(ddx)
-        RemoveHandler isu.Progress, progresshandler
+        Dim summary As New Invoice.InvoiceSummary(False, False)
+        AddHandler summary.Progress, progresshandler
+        summary.Run(ddx)
+        RemoveHandler summary.Progress, progresshandler
     End Sub
 
 
@@ -150,10 +150,10 @@ Public Class StockSummaryTask
 
     Protected Overrides Sub RunDb(ddx As melredor.MelreDorContext)
         Dim progresshandler = Sub(taskperc As Integer, taskmsg As String) ReportStatus(taskmsg, taskperc)
-        Dim isu As New Stock.StDetailSummary(False)
-        AddHandler isu.Progress, progresshandler
-        isu.Run(ddx)
-        RemoveHandler isu.Progress, progresshandler
+        Dim summary As New Stock.StDetailSummary(False)
+        AddHandler summary.Progress, progresshandler
+        summary.Run(ddx)
+        RemoveHandler summary.Progress, progresshandler
     End Sub
 
 

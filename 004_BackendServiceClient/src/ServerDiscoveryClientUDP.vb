@@ -135,10 +135,10 @@ Public Class ServerDiscoveryClientUDP
                     Try
                         ' Announcements are UTF-16 text: the discovery prefix followed by a JSV
                         ' ServerInfo. Anything else is ignored, and parse errors are swallowed.
-                        Dim jsonstr = Encoding.Unicode.GetString(bytes)
-                        If jsonstr.StartsWith("::sibackend-discovery::") Then
-                            jsonstr = jsonstr.Replace("::sibackend-discovery::", "")
-                            Dim si = bscBase.fromJSV(Of ServerInfo)(jsonstr)
+                        Dim announcement = Encoding.Unicode.GetString(bytes)
+                        If announcement.StartsWith("::sibackend-discovery::") Then
+                            announcement = announcement.Replace("::sibackend-discovery::", "")
+                            Dim si = bscBase.fromJSV(Of ServerInfo)(announcement)
                             _Verify(si)
                         End If
                     Catch ex As Exception

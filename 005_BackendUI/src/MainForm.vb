@@ -49,30 +49,30 @@ Public Class MainForm
         If _databases Is Nothing Then ' initialize if not already
             _databases = New SortableBindingList(Of DatabaseExt)()
         End If
-        Dim dbsfound As New List(Of ServerDatabase)() ' keep track which ones need to be added to UI since they could have come in from server
+        Dim dbsToAdd As New List(Of ServerDatabase)() ' keep track which ones need to be added to UI since they could have come in from server
         Dim copiedDBs As New Dictionary(Of ServerDatabase, DatabaseExt)()
-        Dim newDB As DatabaseExt = Nothing
+        Dim matchedDB As DatabaseExt = Nothing
         Dim _sdb As DatabaseExt
-        Dim _sdb2 As DatabaseExt
+        Dim addedDB As DatabaseExt
         Dim found As Boolean
         For Each sdb As ServerDatabase In _serverinfo.databases
             found = False
             For Each _sdb In _databases
                 If (sdb.ID = _sdb.ID) Then
                     found = True
-                    newDB = _sdb
+                    matchedDB = _sdb
                 End If
             Next
             If found = True Then
-                copiedDBs(sdb) = newDB
+                copiedDBs(sdb) = matchedDB
             Else
-                dbsfound.Add(sdb)
+                dbsToAdd.Add(sdb)
             End If
         Next
-        For Each sdb As ServerDatabase In dbsfound
-            _sdb2 = New DatabaseExt()
-            PropertyTransfer(sdb, _sdb2)
-            _databases.Add(_sdb2)
+        For Each sdb As ServerDatabase In dbsToAdd
+            addedDB = New DatabaseExt()
+            PropertyTransfer(sdb, addedDB)
+            _databases.Add(addedDB)
         Next
         For Each sdb As ServerDatabase In copiedDBs.Keys
             Dim oldstatus As String = copiedDBs(sdb).Status
