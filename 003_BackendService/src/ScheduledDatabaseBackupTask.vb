@@ -45,7 +45,6 @@ Public Class BackupScheduledTask
         End If
 
         Dim db = brq.Database
-        Dim dbn = db.Description
 
         Dim p As New BackupRestore(_bc.Settings)
         AddHandler p.BackupProgressEvent, Sub(msg As String, perc As Integer)

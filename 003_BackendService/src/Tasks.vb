@@ -240,9 +240,7 @@ Public Class DatabaseUpgradeTask
 
     Public Overrides Sub Run()
         Dim db = Me._db
-        Dim msg = db.Description
-        Dim status = db.Description
-        Me.ReportStatus(status, 0)
+        Me.ReportStatus(db.Description, 0)
 
         Dim dsync = New DataSchema.ddSync(db.DatabaseName, Me._bc.Settings.connectionStringBuilderForDatabase(db))
         AddHandler dsync.Progress, Sub(perc, msg1)
@@ -353,8 +351,7 @@ Public Class DemoFailureAllDatabaseTask
     End Sub
     Public Overrides Sub Run()
         For Each db In _bc.getRegisteredDBs()
-            Dim t1 = New DemoDBFailureTask(db)
-            _bc.AddTask(t1, False)
+            _bc.AddTask(New DemoDBFailureTask(db), False)
         Next
     End Sub
 End Class
@@ -581,8 +578,7 @@ Public Class MasterScheduleTask
             End If
         Next
 
-        Dim dblist = _bc.getRegisteredDBs()
-        For Each db In dblist
+        For Each db In _bc.getRegisteredDBs()
             ' Each database's own schedule is checked as a separate queued task, not inline here.
             _bc.AddDatabaseTask(New CheckDatabaseSchedule(db), False)
             If CancelRequested Then

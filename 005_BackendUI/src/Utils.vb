@@ -183,17 +183,14 @@ Module Utils
     ''' Returns Nothing when the key or value is missing or reading the registry fails.
     ''' </summary>
     Public Function GetInstallDirectory() As String
-        Dim InstallPath As String
         Try
             Using registryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Smart-It+ 2.0")
                 If registryKey IsNot Nothing Then
-                    InstallPath = CStr(registryKey.GetValue("InstallLocation"))
-                    Return InstallPath
+                    Return CStr(registryKey.GetValue("InstallLocation"))
                 End If
             End Using
         Catch e As Exception
-            InstallPath = Nothing
-            Return InstallPath
+            Return Nothing
         End Try
         Return Nothing
 
