@@ -13,12 +13,10 @@ Public Class BackupAllTask
     End Function
 
     Public Overrides Sub Run()
-        Dim dbs = _bc.getRegisteredDBs
-        For Each db In dbs
+        For Each db In _bc.getRegisteredDBs
             If Not db.BackupEnabled Then Continue For
 
-            Dim t As New BackupScheduledTask(db)
-            _bc.AddTask(t, False)
+            _bc.AddTask(New BackupScheduledTask(db), False)
         Next
     End Sub
 End Class
@@ -33,8 +31,7 @@ Public Class DatabaseAllExclusiveUseTask
     End Sub
 
     Public Overrides Sub Run()
-        Dim dbs = _bc.getRegisteredDBs
-        For Each db In dbs
+        For Each db In _bc.getRegisteredDBs
             _bc.AddDatabaseTask(New DatabaseExclusiveUseTask(db), True)
         Next
     End Sub
@@ -50,8 +47,7 @@ Public Class AllDatabaseRebuildIndexesTask
     End Sub
 
     Public Overrides Sub Run()
-        Dim dbs = _bc.getRegisteredDBs
-        For Each db In dbs
+        For Each db In _bc.getRegisteredDBs
             _bc.AddDatabaseTask(New DatabaseRebuildIndexesTask(db), True)
         Next
     End Sub

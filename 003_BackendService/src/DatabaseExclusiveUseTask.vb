@@ -8,7 +8,6 @@ Public Class DatabaseExclusiveUseTask
 
     Public Overrides Sub Run()
         Dim db = _db
-        Dim dbn = db.Description
 
         ReportStatus("Disconnecting Users", 0)
         Dim x As New DataSchema.ddSync(db.DatabaseName, _bc.Settings.connectionStringBuilderForDatabase(db))

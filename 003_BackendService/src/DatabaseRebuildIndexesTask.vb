@@ -8,10 +8,8 @@ Public Class DatabaseRebuildIndexesTask
 
     Public Overrides Sub Run()
         Dim db = _db
-        Dim dbn = db.Description
 
-        Dim message = db.Description
-        ReportStatus(message, 0)
+        ReportStatus(db.Description, 0)
 
         Dim x As New DataSchema.ddSync(db.DatabaseName, _bc.Settings.connectionStringBuilderForDatabase(db))
         AddHandler x.Progress, Sub(perc As Integer, msg As String)

@@ -60,8 +60,7 @@ Public Class UpdateDownloadTask
             ' Name-resolution failures are rethrown with a hint about the internet connection,
             ' keeping the original message. All other exceptions are rethrown unchanged.
             If ex.Message.ToLowerInvariant.Contains("not be resolved") Then
-                Dim msg = "Internet not working" & vbCrLf & ex.Message
-                Throw New Exception(msg)
+                Throw New Exception("Internet not working" & vbCrLf & ex.Message)
             Else
                 Throw
             End If
