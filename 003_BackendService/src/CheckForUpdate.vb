@@ -5,9 +5,9 @@ Public Class CheckForUpdateTask
     Inherits BackendTaskBase
     Public Overrides Sub Run()
         Try
-            Dim x = SharedTaskFunctions.CheckProgramUpdate
-            _bc.Server.update_available = Not x.latest
-            _bc.Server.update_available_date = x.build_date
+            Dim info = SharedTaskFunctions.CheckProgramUpdate
+            _bc.Server.update_available = Not info.latest
+            _bc.Server.update_available_date = info.build_date
         Catch ex As Exception
 
         End Try

@@ -16,8 +16,8 @@ Public Class DatabaseBacklogDemoTask
             ' Cancellation is checked once per step and ends the task by throwing.
             If Me.CancelRequested Then Throw New Exception("Cancelled")
             ddx.runSQL("SELECT stcode FROM stmaster WHERE stockno=@stockno", New With {.stockno = x})
-            Dim a As New Queries.stock_lookup_main_qry(ddx)
-            a.Run(1, 1)
+            Dim lookup As New Queries.stock_lookup_main_qry(ddx)
+            lookup.Run(1, 1)
             Threading.Thread.Sleep(300)
         Next
         ddx.EndSave()

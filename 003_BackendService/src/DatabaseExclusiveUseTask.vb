@@ -10,15 +10,15 @@ Public Class DatabaseExclusiveUseTask
         Dim db = _db
 
         ReportStatus("Disconnecting Users", 0)
-        Dim x As New DataSchema.ddSync(db.DatabaseName, _bc.Settings.connectionStringBuilderForDatabase(db))
-        AddHandler x.Progress, Sub(perc As Integer, msg As String)
+        Dim dsync As New DataSchema.ddSync(db.DatabaseName, _bc.Settings.connectionStringBuilderForDatabase(db))
+        AddHandler dsync.Progress, Sub(perc As Integer, msg As String)
                                    ReportStatus(msg, perc)
                                End Sub
         ' Exclusive use is obtained first, then the database is brought back online and the sync
         ' object cleaned up.
-        x.WaitForExclusiveUse()
-        x.BringOnline()
-        x.Cleanup()
-        x = Nothing
+        dsync.WaitForExclusiveUse()
+        dsync.BringOnline()
+        dsync.Cleanup()
+        dsync = Nothing
     End Sub
 End Class

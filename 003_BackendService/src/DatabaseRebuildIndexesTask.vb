@@ -11,16 +11,16 @@ Public Class DatabaseRebuildIndexesTask
 
         ReportStatus(db.Description, 0)
 
-        Dim x As New DataSchema.ddSync(db.DatabaseName, _bc.Settings.connectionStringBuilderForDatabase(db))
-        AddHandler x.Progress, Sub(perc As Integer, msg As String)
+        Dim dsync As New DataSchema.ddSync(db.DatabaseName, _bc.Settings.connectionStringBuilderForDatabase(db))
+        AddHandler dsync.Progress, Sub(perc As Integer, msg As String)
                                    ReportStatus(msg, perc)
                                End Sub
-        x.RebuildIndexes()
+        dsync.RebuildIndexes()
         ' Progress stays at 99 during cleanup and reaches 100 only after cleanup and collection
         ' finish.
         ReportStatus("Cleanup", 99)
-        x.Cleanup()
-        x = Nothing
+        dsync.Cleanup()
+        dsync = Nothing
         GC.Collect()
         ReportStatus("Complete", 100)
     End Sub
