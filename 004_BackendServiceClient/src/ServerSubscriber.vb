@@ -81,8 +81,8 @@ Public Class ServerSubscriberZMQ
         While _running
         Try
 
-            Dim serveraddress As String
-            Dim jsonstr As String
+            Dim topic As String
+            Dim body As String
             Using context As ZmqContext = ZmqContext.Create()
                 Using subscriber As ZmqSocket = context.CreateSocket(SocketType.SUB)
                     subscriber.Connect(_serverurl)
@@ -92,14 +92,14 @@ Public Class ServerSubscriberZMQ
                     While _running
                         ' TimeSpan(1) is one tick (100 ns), so this is effectively a non-blocking
                         ' poll, with a 10 ms sleep when nothing came.
-                        serveraddress = subscriber.Receive(Encoding.Unicode, New TimeSpan(1))
-                        If serveraddress IsNot Nothing Then
+                        topic = subscriber.Receive(Encoding.Unicode, New TimeSpan(1))
+                        If topic IsNot Nothing Then
                             ' The second frame carries the JSV body and is read without a timeout.
-                            jsonstr = subscriber.Receive(Encoding.Unicode)
-                            Select Case serveraddress
+                            body = subscriber.Receive(Encoding.Unicode)
+                            Select Case topic
                                 Case "servertaskprogress"
                                     ' Process task
-                                    Dim stp = bscBase.fromJSV(Of ServerTaskProgress)(jsonstr)
+                                    Dim stp = bscBase.fromJSV(Of ServerTaskProgress)(body)
                                     ' Updates without a taskid are dropped.
                                     If stp IsNot Nothing AndAlso stp.taskid IsNot Nothing Then
                                         AddToQueueEventServerTaskProgress(stp)
