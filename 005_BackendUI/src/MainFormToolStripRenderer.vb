@@ -23,9 +23,8 @@ Public Class MainFormToolStripRenderer
         ' 24.
         Dim height As Integer = e.ToolStrip.Height - 1
 
-        Dim g1 As Graphics = e.Graphics
         Dim bottomPen As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.ColorTranslator.FromHtml("#CDCABC"), 1)
-        g1.DrawLine(bottomPen, New Point(0, height), New Point(e.ToolStrip.Width, height))
+        g.DrawLine(bottomPen, New Point(0, height), New Point(e.ToolStrip.Width, height))
         bottomPen.Dispose()
 
     End Sub
