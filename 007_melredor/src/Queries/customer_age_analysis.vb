@@ -49,20 +49,20 @@ Namespace Queries
                 ' A change notice is raised only when the value really changes. Assigning the same
                 ' value, or Nothing over Nothing, leaves the field and any change tracking
                 ' untouched.
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If Not value.HasValue Then
                     If _custno.HasValue Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     ' value has a value in this branch. Nullable.Equals returns True only when
                     ' _custno holds the same number, so replacing a null with a number counts as a
                     ' change.
                     If Not value.Equals(_custno) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _custno = value
                     Me.PropertyHasChanged("custno")
                 End If
@@ -77,19 +77,19 @@ Namespace Queries
                 Return _dbcode
             End Get
             Set(ByVal value As String)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If value Is Nothing Then
                     If _dbcode IsNot Nothing Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     ' String.Equals is ordinal and case sensitive, so replacing "AB" with "ab"
                     ' counts as a change and raises a notice.
                     If Not value.Equals(_dbcode) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _dbcode = value
                     Me.PropertyHasChanged("dbcode")
                 End If
@@ -104,17 +104,17 @@ Namespace Queries
                 Return _customer_name
             End Get
             Set(ByVal value As String)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If value Is Nothing Then
                     If _customer_name IsNot Nothing Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_customer_name) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _customer_name = value
                     Me.PropertyHasChanged("customer_name")
                 End If
@@ -129,11 +129,11 @@ Namespace Queries
                 Return _is_cash_client
             End Get
             Set(ByVal value As Boolean)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _is_cash_client <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _is_cash_client = value
                     Me.PropertyHasChanged("is_cash_client")
                 End If
@@ -148,11 +148,11 @@ Namespace Queries
                 Return _is_workshop_client
             End Get
             Set(ByVal value As Boolean)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _is_workshop_client <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _is_workshop_client = value
                     Me.PropertyHasChanged("is_workshop_client")
                 End If
@@ -167,17 +167,17 @@ Namespace Queries
                 Return _rep_empcode
             End Get
             Set(ByVal value As String)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If value Is Nothing Then
                     If _rep_empcode IsNot Nothing Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_rep_empcode) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _rep_empcode = value
                     Me.PropertyHasChanged("rep_empcode")
                 End If
@@ -192,17 +192,17 @@ Namespace Queries
                 Return _clerk_empcode
             End Get
             Set(ByVal value As String)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If value Is Nothing Then
                     If _clerk_empcode IsNot Nothing Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_clerk_empcode) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _clerk_empcode = value
                     Me.PropertyHasChanged("clerk_empcode")
                 End If
@@ -217,11 +217,11 @@ Namespace Queries
                 Return _is_active
             End Get
             Set(ByVal value As Boolean)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _is_active <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _is_active = value
                     Me.PropertyHasChanged("is_active")
                 End If
@@ -236,13 +236,13 @@ Namespace Queries
                 Return _asof
             End Get
             Set(ByVal value As System.DateTime)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 ' DateTime equality compares ticks only and ignores Kind. A local and a UTC value
                 ' with the same ticks count as equal, and the old value is kept.
                 If _asof <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _asof = value
                     Me.PropertyHasChanged("asof")
                 End If
@@ -261,13 +261,13 @@ Namespace Queries
                 Return _b_0
             End Get
             Set(ByVal value As System.Decimal)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 ' Decimal comparison ignores scale. Setting 1.00 over 1.0 raises no notice and
                 ' keeps the stored 1.0, scale included.
                 If _b_0 <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _b_0 = value
                     Me.PropertyHasChanged("b_0")
                 End If
@@ -286,11 +286,11 @@ Namespace Queries
                 Return _b_7
             End Get
             Set(ByVal value As System.Decimal)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _b_7 <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _b_7 = value
                     Me.PropertyHasChanged("b_7")
                 End If
@@ -309,11 +309,11 @@ Namespace Queries
                 Return _b_14
             End Get
             Set(ByVal value As System.Decimal)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _b_14 <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _b_14 = value
                     Me.PropertyHasChanged("b_14")
                 End If
@@ -328,11 +328,11 @@ Namespace Queries
                 Return _b_30
             End Get
             Set(ByVal value As System.Decimal)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _b_30 <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _b_30 = value
                     Me.PropertyHasChanged("b_30")
                 End If
@@ -347,11 +347,11 @@ Namespace Queries
                 Return _b_60
             End Get
             Set(ByVal value As System.Decimal)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _b_60 <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _b_60 = value
                     Me.PropertyHasChanged("b_60")
                 End If
@@ -366,11 +366,11 @@ Namespace Queries
                 Return _b_90
             End Get
             Set(ByVal value As System.Decimal)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _b_90 <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _b_90 = value
                     Me.PropertyHasChanged("b_90")
                 End If
@@ -385,11 +385,11 @@ Namespace Queries
                 Return _b_120
             End Get
             Set(ByVal value As System.Decimal)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _b_120 <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _b_120 = value
                     Me.PropertyHasChanged("b_120")
                 End If
@@ -404,11 +404,11 @@ Namespace Queries
                 Return _b_150
             End Get
             Set(ByVal value As System.Decimal)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _b_150 <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _b_150 = value
                     Me.PropertyHasChanged("b_150")
                 End If
@@ -423,11 +423,11 @@ Namespace Queries
                 Return _b_180
             End Get
             Set(ByVal value As System.Decimal)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _b_180 <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _b_180 = value
                     Me.PropertyHasChanged("b_180")
                 End If
@@ -447,11 +447,11 @@ Namespace Queries
                 Return _b_total
             End Get
             Set(ByVal value As System.Decimal)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _b_total <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _b_total = value
                     Me.PropertyHasChanged("b_total")
                 End If
@@ -466,11 +466,11 @@ Namespace Queries
                 Return _to_allocate
             End Get
             Set(ByVal value As System.Decimal)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _to_allocate <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _to_allocate = value
                     Me.PropertyHasChanged("to_allocate")
                 End If
@@ -489,17 +489,17 @@ Namespace Queries
                 Return _paidby_custno
             End Get
             Set(ByVal value As System.Nullable(Of System.Int32))
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If Not value.HasValue Then
                     If _paidby_custno.HasValue Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_paidby_custno) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _paidby_custno = value
                     Me.PropertyHasChanged("paidby_custno")
                 End If
@@ -514,17 +514,17 @@ Namespace Queries
                 Return _paidby_dbcode
             End Get
             Set(ByVal value As String)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If value Is Nothing Then
                     If _paidby_dbcode IsNot Nothing Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_paidby_dbcode) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _paidby_dbcode = value
                     Me.PropertyHasChanged("paidby_dbcode")
                 End If
@@ -539,17 +539,17 @@ Namespace Queries
                 Return _status1no
             End Get
             Set(ByVal value As System.Nullable(Of System.Int32))
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If Not value.HasValue Then
                     If _status1no.HasValue Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_status1no) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _status1no = value
                     Me.PropertyHasChanged("status1no")
                 End If
@@ -564,17 +564,17 @@ Namespace Queries
                 Return _status1description
             End Get
             Set(ByVal value As String)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If value Is Nothing Then
                     If _status1description IsNot Nothing Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_status1description) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _status1description = value
                     Me.PropertyHasChanged("status1description")
                 End If
@@ -589,17 +589,17 @@ Namespace Queries
                 Return _status2no
             End Get
             Set(ByVal value As System.Nullable(Of System.Int32))
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If Not value.HasValue Then
                     If _status2no.HasValue Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_status2no) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _status2no = value
                     Me.PropertyHasChanged("status2no")
                 End If
@@ -614,17 +614,17 @@ Namespace Queries
                 Return _status2description
             End Get
             Set(ByVal value As String)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If value Is Nothing Then
                     If _status2description IsNot Nothing Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_status2description) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _status2description = value
                     Me.PropertyHasChanged("status2description")
                 End If
@@ -639,17 +639,17 @@ Namespace Queries
                 Return _terms_description
             End Get
             Set(ByVal value As String)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If value Is Nothing Then
                     If _terms_description IsNot Nothing Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_terms_description) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _terms_description = value
                     Me.PropertyHasChanged("terms_description")
                 End If
@@ -668,11 +668,11 @@ Namespace Queries
                 Return _terms_days
             End Get
             Set(ByVal value As System.Decimal)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _terms_days <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _terms_days = value
                     Me.PropertyHasChanged("terms_days")
                 End If
@@ -690,11 +690,11 @@ Namespace Queries
                 Return _selected
             End Get
             Set(ByVal value As Boolean)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _selected <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _selected = value
                     Me.PropertyHasChanged("selected")
                 End If
@@ -709,11 +709,11 @@ Namespace Queries
                 Return _is_suspended
             End Get
             Set(ByVal value As Boolean)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _is_suspended <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _is_suspended = value
                     Me.PropertyHasChanged("is_suspended")
                 End If
@@ -728,17 +728,17 @@ Namespace Queries
                 Return _branchno
             End Get
             Set(ByVal value As System.Nullable(Of System.Int32))
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If Not value.HasValue Then
                     If _branchno.HasValue Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_branchno) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _branchno = value
                     Me.PropertyHasChanged("branchno")
                 End If
@@ -753,17 +753,17 @@ Namespace Queries
                 Return _branch_name
             End Get
             Set(ByVal value As String)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If value Is Nothing Then
                     If _branch_name IsNot Nothing Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_branch_name) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _branch_name = value
                     Me.PropertyHasChanged("branch_name")
                 End If
@@ -778,11 +778,11 @@ Namespace Queries
                 Return _has_dtorder
             End Get
             Set(ByVal value As Boolean)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _has_dtorder <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _has_dtorder = value
                     Me.PropertyHasChanged("has_dtorder")
                 End If
@@ -797,11 +797,11 @@ Namespace Queries
                 Return _leader
             End Get
             Set(ByVal value As Boolean)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _leader <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _leader = value
                     Me.PropertyHasChanged("leader")
                 End If
@@ -816,17 +816,17 @@ Namespace Queries
                 Return _nameregistered
             End Get
             Set(ByVal value As String)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If value Is Nothing Then
                     If _nameregistered IsNot Nothing Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_nameregistered) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _nameregistered = value
                     Me.PropertyHasChanged("nameregistered")
                 End If
@@ -844,11 +844,11 @@ Namespace Queries
                 Return _due
             End Get
             Set(ByVal value As System.Decimal)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _due <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _due = value
                     Me.PropertyHasChanged("due")
                 End If
@@ -867,17 +867,17 @@ Namespace Queries
                 Return _conversationdate
             End Get
             Set(ByVal value As System.Nullable(Of System.DateTime))
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If Not value.HasValue Then
                     If _conversationdate.HasValue Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_conversationdate) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _conversationdate = value
                     Me.PropertyHasChanged("conversationdate")
                 End If
@@ -892,17 +892,17 @@ Namespace Queries
                 Return _conversation_note
             End Get
             Set(ByVal value As String)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If value Is Nothing Then
                     If _conversation_note IsNot Nothing Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_conversation_note) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _conversation_note = value
                     Me.PropertyHasChanged("conversation_note")
                 End If
@@ -917,11 +917,11 @@ Namespace Queries
                 Return _creditlimit
             End Get
             Set(ByVal value As System.Decimal)
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If _creditlimit <> value Then
-                    trch = True
+                    changed = True
                 End If
-                If trch = True Then
+                If changed = True Then
                     _creditlimit = value
                     Me.PropertyHasChanged("creditlimit")
                 End If
@@ -936,17 +936,17 @@ Namespace Queries
                 Return _last_invoice_date
             End Get
             Set(ByVal value As System.Nullable(Of System.DateTime))
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If Not value.HasValue Then
                     If _last_invoice_date.HasValue Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_last_invoice_date) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _last_invoice_date = value
                     Me.PropertyHasChanged("last_invoice_date")
                 End If
@@ -961,17 +961,17 @@ Namespace Queries
                 Return _last_payment_date
             End Get
             Set(ByVal value As System.Nullable(Of System.DateTime))
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If Not value.HasValue Then
                     If _last_payment_date.HasValue Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_last_payment_date) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _last_payment_date = value
                     Me.PropertyHasChanged("last_payment_date")
                 End If
@@ -986,17 +986,17 @@ Namespace Queries
                 Return _last_activity_date
             End Get
             Set(ByVal value As System.Nullable(Of System.DateTime))
-                Dim trch As Boolean = False
+                Dim changed As Boolean = False
                 If Not value.HasValue Then
                     If _last_activity_date.HasValue Then
-                        trch = True
+                        changed = True
                     End If
                 Else
                     If Not value.Equals(_last_activity_date) Then
-                        trch = True
+                        changed = True
                     End If
                 End If
-                If trch = True Then
+                If changed = True Then
                     _last_activity_date = value
                     Me.PropertyHasChanged("last_activity_date")
                 End If

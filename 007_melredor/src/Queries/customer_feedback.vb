@@ -67,15 +67,15 @@ Namespace Queries
                 ' A change is raised only when the value really differs. Setting Nothing over
                 ' Nothing, or the same number again, raises nothing. Nothing over a value, or a
                 ' value over Nothing, does count as a change.
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If Not value.HasValue Then
                     If _servicefeedbackno.HasValue Then
-                        rval = true
+                        changed = true
                     End If
                 ElseIf Not value.Equals(_servicefeedbackno) Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _servicefeedbackno = value
                     PropertyHasChanged("servicefeedbackno")
                 End If
@@ -88,15 +88,15 @@ Namespace Queries
                 Return _customerno
             End Get
             Set(value As Integer?)
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If Not value.HasValue Then
                     If _customerno.HasValue Then
-                        rval = true
+                        changed = true
                     End If
                 ElseIf Not value.Equals(_customerno) Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _customerno = value
                     PropertyHasChanged("customerno")
                 End If
@@ -109,15 +109,15 @@ Namespace Queries
                 Return _jobcardno
             End Get
             Set(value As Integer?)
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If Not value.HasValue Then
                     If _jobcardno.HasValue Then
-                        rval = true
+                        changed = true
                     End If
                 ElseIf Not value.Equals(_jobcardno) Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _jobcardno = value
                     PropertyHasChanged("jobcardno")
                 End If
@@ -130,15 +130,15 @@ Namespace Queries
                 Return _employeeno
             End Get
             Set(value As Integer?)
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If Not value.HasValue Then
                     If _employeeno.HasValue Then
-                        rval = true
+                        changed = true
                     End If
                 ElseIf Not value.Equals(_employeeno) Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _employeeno = value
                     PropertyHasChanged("employeeno")
                 End If
@@ -153,15 +153,15 @@ Namespace Queries
             Set(value As String)
                 ' String.Equals compares ordinally and is case-sensitive, so "abc" over "ABC"
                 ' counts as a change. An empty string over Nothing also counts as a change.
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If value Is Nothing Then
                     If _memo IsNot Nothing Then
-                        rval = true
+                        changed = true
                     End If
                 ElseIf Not value.Equals(_memo) Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _memo = value
                     PropertyHasChanged("memo")
                 End If
@@ -176,11 +176,11 @@ Namespace Queries
             Set(value As Date)
                 ' Date equality compares ticks only and ignores Kind. Setting the same instant
                 ' with a different Kind raises no change and keeps the old value.
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If _datum <> value Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _datum = value
                     PropertyHasChanged("datum")
                 End If
@@ -195,15 +195,15 @@ Namespace Queries
             Set(value As Date?)
                 ' Nullable Equals compares ticks too, so the Kind rule from datum applies here as
                 ' well.
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If Not value.HasValue Then
                     If _followupdate.HasValue Then
-                        rval = true
+                        changed = true
                     End If
                 ElseIf Not value.Equals(_followupdate) Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _followupdate = value
                     PropertyHasChanged("followupdate")
                 End If
@@ -216,11 +216,11 @@ Namespace Queries
                 Return _resolved
             End Get
             Set(value As Boolean)
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If _resolved <> value Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _resolved = value
                     PropertyHasChanged("resolved")
                 End If
@@ -233,11 +233,11 @@ Namespace Queries
                 Return _feedback_complete
             End Get
             Set(value As Boolean)
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If _feedback_complete <> value Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _feedback_complete = value
                     PropertyHasChanged("feedback_complete")
                 End If
@@ -251,11 +251,11 @@ Namespace Queries
             End Get
             Set(value As Int16)
                 ' The ratings are Int16, so each one holds -32768 to 32767.
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If _criteria2 <> value Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _criteria2 = value
                     PropertyHasChanged("criteria2")
                 End If
@@ -268,11 +268,11 @@ Namespace Queries
                 Return _criteria1
             End Get
             Set(value As Int16)
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If _criteria1 <> value Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _criteria1 = value
                     PropertyHasChanged("criteria1")
                 End If
@@ -285,11 +285,11 @@ Namespace Queries
                 Return _criteria3
             End Get
             Set(value As Int16)
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If _criteria3 <> value Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _criteria3 = value
                     PropertyHasChanged("criteria3")
                 End If
@@ -302,11 +302,11 @@ Namespace Queries
                 Return _criteria4
             End Get
             Set(value As Int16)
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If _criteria4 <> value Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _criteria4 = value
                     PropertyHasChanged("criteria4")
                 End If
@@ -319,11 +319,11 @@ Namespace Queries
                 Return _criteria5
             End Get
             Set(value As Int16)
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If _criteria5 <> value Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _criteria5 = value
                     PropertyHasChanged("criteria5")
                 End If
@@ -336,15 +336,15 @@ Namespace Queries
                 Return _dbcode
             End Get
             Set(value As String)
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If value Is Nothing Then
                     If _dbcode IsNot Nothing Then
-                        rval = true
+                        changed = true
                     End If
                 ElseIf Not value.Equals(_dbcode) Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _dbcode = value
                     PropertyHasChanged("dbcode")
                 End If
@@ -357,11 +357,11 @@ Namespace Queries
                 Return _completed
             End Get
             Set(value As Boolean)
-                Dim rval as Boolean = false
+                Dim changed as Boolean = false
                 If _completed <> value Then
-                    rval = True
+                    changed = True
                 End If
-                If rval Then
+                If changed Then
                     _completed = value
                     PropertyHasChanged("completed")
                 End If

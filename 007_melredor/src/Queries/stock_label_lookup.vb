@@ -88,22 +88,22 @@ Public Class stock_label_lookup
             Return _Group
         End Get
         Set(ByVal Value As System.String)
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             ' Nothing is checked first because Value.Equals cannot be called on a null string.
             ' Setting Nothing counts as a change only when the field still holds a value.
             If Value Is Nothing Then
-                If _Group IsNot Nothing Then rval = True
+                If _Group IsNot Nothing Then changed = True
             Else
                 ' The colon after Then only ends the If line; the block still closes with End If.
                 ' String Equals is ordinal and case-sensitive, so a change in letter case alone
                 ' raises the event.
-                If Not Value.Equals(_Group) Then : rval = True
+                If Not Value.Equals(_Group) Then : changed = True
                 End If
             End If
             ' In a single-line If, every statement after Then joined by colons belongs to the
             ' Then. So the field is written and PropertyHasChanged raised only when the value
             ' differs. Splitting this onto separate lines would raise the event on every set.
-            If rval Then _group = Value : PropertyHasChanged("group")
+            If changed Then _group = Value : PropertyHasChanged("group")
         End Set
     End Property
     Dim _stcode As System.String
@@ -113,14 +113,14 @@ Public Class stock_label_lookup
             Return _Stcode
         End Get
         Set(ByVal Value As System.String)
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             If Value Is Nothing Then
-                If _Stcode IsNot Nothing Then rval = True
+                If _Stcode IsNot Nothing Then changed = True
             Else
-                If Not Value.Equals(_Stcode) Then : rval = True
+                If Not Value.Equals(_Stcode) Then : changed = True
                 End If
             End If
-            If rval Then _stcode = Value : PropertyHasChanged("stcode")
+            If changed Then _stcode = Value : PropertyHasChanged("stcode")
         End Set
     End Property
     Dim _instock As System.Decimal
@@ -130,12 +130,12 @@ Public Class stock_label_lookup
             Return _Instock
         End Get
         Set(ByVal Value As System.Decimal)
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             ' Value types have no null case, so a plain <> comparison decides whether the change
             ' event fires.
-            If _Instock <> Value Then : rval = True
+            If _Instock <> Value Then : changed = True
             End If
-            If rval Then _instock = Value : PropertyHasChanged("instock")
+            If changed Then _instock = Value : PropertyHasChanged("instock")
         End Set
     End Property
     Dim _stockno As System.Nullable(Of System.Int32)
@@ -145,16 +145,16 @@ Public Class stock_label_lookup
             Return _Stockno
         End Get
         Set(ByVal Value As System.Nullable(Of System.Int32))
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             If Value Is Nothing Then
-                If _Stockno IsNot Nothing Then rval = True
+                If _Stockno IsNot Nothing Then changed = True
             Else
                 ' Nullable Equals compares the held numbers and is False when the field has no
                 ' value, so going from Nothing to a number raises the event.
-                If Not Value.Equals(_Stockno) Then : rval = True
+                If Not Value.Equals(_Stockno) Then : changed = True
                 End If
             End If
-            If rval Then _stockno = Value : PropertyHasChanged("stockno")
+            If changed Then _stockno = Value : PropertyHasChanged("stockno")
         End Set
     End Property
     Dim _description1 As System.String
@@ -164,14 +164,14 @@ Public Class stock_label_lookup
             Return _Description1
         End Get
         Set(ByVal Value As System.String)
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             If Value Is Nothing Then
-                If _Description1 IsNot Nothing Then rval = True
+                If _Description1 IsNot Nothing Then changed = True
             Else
-                If Not Value.Equals(_Description1) Then : rval = True
+                If Not Value.Equals(_Description1) Then : changed = True
                 End If
             End If
-            If rval Then _description1 = Value : PropertyHasChanged("description1")
+            If changed Then _description1 = Value : PropertyHasChanged("description1")
         End Set
     End Property
     Dim _bin As System.Nullable(Of System.Int32)
@@ -181,14 +181,14 @@ Public Class stock_label_lookup
             Return _Bin
         End Get
         Set(ByVal Value As System.Nullable(Of System.Int32))
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             If Value Is Nothing Then
-                If _Bin IsNot Nothing Then rval = True
+                If _Bin IsNot Nothing Then changed = True
             Else
-                If Not Value.Equals(_Bin) Then : rval = True
+                If Not Value.Equals(_Bin) Then : changed = True
                 End If
             End If
-            If rval Then _bin = Value : PropertyHasChanged("bin")
+            If changed Then _bin = Value : PropertyHasChanged("bin")
         End Set
     End Property
     Dim _bindescr As System.String
@@ -198,14 +198,14 @@ Public Class stock_label_lookup
             Return _BinDescr
         End Get
         Set(ByVal Value As System.String)
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             If Value Is Nothing Then
-                If _BinDescr IsNot Nothing Then rval = True
+                If _BinDescr IsNot Nothing Then changed = True
             Else
-                If Not Value.Equals(_BinDescr) Then : rval = True
+                If Not Value.Equals(_BinDescr) Then : changed = True
                 End If
             End If
-            If rval Then _bindescr = Value : PropertyHasChanged("bindescr")
+            If changed Then _bindescr = Value : PropertyHasChanged("bindescr")
         End Set
     End Property
     Dim _crcode As System.String
@@ -215,14 +215,14 @@ Public Class stock_label_lookup
             Return _Crcode
         End Get
         Set(ByVal Value As System.String)
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             If Value Is Nothing Then
-                If _Crcode IsNot Nothing Then rval = True
+                If _Crcode IsNot Nothing Then changed = True
             Else
-                If Not Value.Equals(_Crcode) Then : rval = True
+                If Not Value.Equals(_Crcode) Then : changed = True
                 End If
             End If
-            If rval Then _crcode = Value : PropertyHasChanged("crcode")
+            If changed Then _crcode = Value : PropertyHasChanged("crcode")
         End Set
     End Property
     Dim _labels_to_print As System.Int32
@@ -232,10 +232,10 @@ Public Class stock_label_lookup
             Return _Labels_to_print
         End Get
         Set(ByVal Value As System.Int32)
-            Dim rval As Boolean = False
-            If _Labels_to_print <> Value Then : rval = True
+            Dim changed As Boolean = False
+            If _Labels_to_print <> Value Then : changed = True
             End If
-            If rval Then _labels_to_print = Value : PropertyHasChanged("labels_to_print")
+            If changed Then _labels_to_print = Value : PropertyHasChanged("labels_to_print")
         End Set
     End Property
     Dim _pr10_inc As System.Decimal
@@ -245,10 +245,10 @@ Public Class stock_label_lookup
             Return _Pr10_inc
         End Get
         Set(ByVal Value As System.Decimal)
-            Dim rval As Boolean = False
-            If _Pr10_inc <> Value Then : rval = True
+            Dim changed As Boolean = False
+            If _Pr10_inc <> Value Then : changed = True
             End If
-            If rval Then _pr10_inc = Value : PropertyHasChanged("pr10_inc")
+            If changed Then _pr10_inc = Value : PropertyHasChanged("pr10_inc")
         End Set
     End Property
     Dim _datebought As System.Nullable(Of System.DateTime)
@@ -258,16 +258,16 @@ Public Class stock_label_lookup
             Return _Datebought
         End Get
         Set(ByVal Value As System.Nullable(Of System.DateTime))
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             If Value Is Nothing Then
-                If _Datebought IsNot Nothing Then rval = True
+                If _Datebought IsNot Nothing Then changed = True
             Else
                 ' DateTime Equals compares the moment only, not the DateTime kind, so a value that
                 ' differs only in kind raises no event.
-                If Not Value.Equals(_Datebought) Then : rval = True
+                If Not Value.Equals(_Datebought) Then : changed = True
                 End If
             End If
-            If rval Then _datebought = Value : PropertyHasChanged("datebought")
+            If changed Then _datebought = Value : PropertyHasChanged("datebought")
         End Set
     End Property
     Dim _barcode As System.String
@@ -277,14 +277,14 @@ Public Class stock_label_lookup
             Return _Barcode
         End Get
         Set(ByVal Value As System.String)
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             If Value Is Nothing Then
-                If _Barcode IsNot Nothing Then rval = True
+                If _Barcode IsNot Nothing Then changed = True
             Else
-                If Not Value.Equals(_Barcode) Then : rval = True
+                If Not Value.Equals(_Barcode) Then : changed = True
                 End If
             End If
-            If rval Then _barcode = Value : PropertyHasChanged("barcode")
+            If changed Then _barcode = Value : PropertyHasChanged("barcode")
         End Set
     End Property
     Dim _label_print_price As System.Boolean
@@ -294,10 +294,10 @@ Public Class stock_label_lookup
             Return _Label_print_price
         End Get
         Set(ByVal Value As System.Boolean)
-            Dim rval As Boolean = False
-            If _Label_print_price <> Value Then : rval = True
+            Dim changed As Boolean = False
+            If _Label_print_price <> Value Then : changed = True
             End If
-            If rval Then _label_print_price = Value : PropertyHasChanged("label_print_price")
+            If changed Then _label_print_price = Value : PropertyHasChanged("label_print_price")
         End Set
     End Property
     Dim _mainunit_name As System.String
@@ -307,14 +307,14 @@ Public Class stock_label_lookup
             Return _Mainunit_name
         End Get
         Set(ByVal Value As System.String)
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             If Value Is Nothing Then
-                If _Mainunit_name IsNot Nothing Then rval = True
+                If _Mainunit_name IsNot Nothing Then changed = True
             Else
-                If Not Value.Equals(_Mainunit_name) Then : rval = True
+                If Not Value.Equals(_Mainunit_name) Then : changed = True
                 End If
             End If
-            If rval Then _mainunit_name = Value : PropertyHasChanged("mainunit_name")
+            If changed Then _mainunit_name = Value : PropertyHasChanged("mainunit_name")
         End Set
     End Property
     Dim _buyunit_name As System.String
@@ -324,14 +324,14 @@ Public Class stock_label_lookup
             Return _Buyunit_name
         End Get
         Set(ByVal Value As System.String)
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             If Value Is Nothing Then
-                If _Buyunit_name IsNot Nothing Then rval = True
+                If _Buyunit_name IsNot Nothing Then changed = True
             Else
-                If Not Value.Equals(_Buyunit_name) Then : rval = True
+                If Not Value.Equals(_Buyunit_name) Then : changed = True
                 End If
             End If
-            If rval Then _buyunit_name = Value : PropertyHasChanged("buyunit_name")
+            If changed Then _buyunit_name = Value : PropertyHasChanged("buyunit_name")
         End Set
     End Property
     Dim _selected As System.Boolean
@@ -341,10 +341,10 @@ Public Class stock_label_lookup
             Return _Selected
         End Get
         Set(ByVal Value As System.Boolean)
-            Dim rval As Boolean = False
-            If _Selected <> Value Then : rval = True
+            Dim changed As Boolean = False
+            If _Selected <> Value Then : changed = True
             End If
-            If rval Then _selected = Value : PropertyHasChanged("selected")
+            If changed Then _selected = Value : PropertyHasChanged("selected")
         End Set
     End Property
     Dim _is_web As System.Boolean
@@ -354,10 +354,10 @@ Public Class stock_label_lookup
             Return _Is_web
         End Get
         Set(ByVal Value As System.Boolean)
-            Dim rval As Boolean = False
-            If _Is_web <> Value Then : rval = True
+            Dim changed As Boolean = False
+            If _Is_web <> Value Then : changed = True
             End If
-            If rval Then _is_web = Value : PropertyHasChanged("is_web")
+            If changed Then _is_web = Value : PropertyHasChanged("is_web")
         End Set
     End Property
     Dim _last_grvno As System.Nullable(Of System.Int32)
@@ -367,14 +367,14 @@ Public Class stock_label_lookup
             Return _Last_grvno
         End Get
         Set(ByVal Value As System.Nullable(Of System.Int32))
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             If Value Is Nothing Then
-                If _Last_grvno IsNot Nothing Then rval = True
+                If _Last_grvno IsNot Nothing Then changed = True
             Else
-                If Not Value.Equals(_Last_grvno) Then : rval = True
+                If Not Value.Equals(_Last_grvno) Then : changed = True
                 End If
             End If
-            If rval Then _last_grvno = Value : PropertyHasChanged("last_grvno")
+            If changed Then _last_grvno = Value : PropertyHasChanged("last_grvno")
         End Set
     End Property
     Dim _special_active As System.Boolean
@@ -384,10 +384,10 @@ Public Class stock_label_lookup
             Return _Special_active
         End Get
         Set(ByVal Value As System.Boolean)
-            Dim rval As Boolean = False
-            If _Special_active <> Value Then : rval = True
+            Dim changed As Boolean = False
+            If _Special_active <> Value Then : changed = True
             End If
-            If rval Then _special_active = Value : PropertyHasChanged("special_active")
+            If changed Then _special_active = Value : PropertyHasChanged("special_active")
         End Set
     End Property
     Dim _special_begin As System.Nullable(Of System.DateTime)
@@ -397,14 +397,14 @@ Public Class stock_label_lookup
             Return _Special_begin
         End Get
         Set(ByVal Value As System.Nullable(Of System.DateTime))
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             If Value Is Nothing Then
-                If _Special_begin IsNot Nothing Then rval = True
+                If _Special_begin IsNot Nothing Then changed = True
             Else
-                If Not Value.Equals(_Special_begin) Then : rval = True
+                If Not Value.Equals(_Special_begin) Then : changed = True
                 End If
             End If
-            If rval Then _special_begin = Value : PropertyHasChanged("special_begin")
+            If changed Then _special_begin = Value : PropertyHasChanged("special_begin")
         End Set
     End Property
     Dim _special_end As System.Nullable(Of System.DateTime)
@@ -414,14 +414,14 @@ Public Class stock_label_lookup
             Return _Special_end
         End Get
         Set(ByVal Value As System.Nullable(Of System.DateTime))
-            Dim rval As Boolean = False
+            Dim changed As Boolean = False
             If Value Is Nothing Then
-                If _Special_end IsNot Nothing Then rval = True
+                If _Special_end IsNot Nothing Then changed = True
             Else
-                If Not Value.Equals(_Special_end) Then : rval = True
+                If Not Value.Equals(_Special_end) Then : changed = True
                 End If
             End If
-            If rval Then _special_end = Value : PropertyHasChanged("special_end")
+            If changed Then _special_end = Value : PropertyHasChanged("special_end")
         End Set
     End Property
 
