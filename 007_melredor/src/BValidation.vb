@@ -18,14 +18,14 @@ Public Class BValidation
         End If
 
         If ob._ToDictionary.ContainsKey("auditno") Then
-            Dim npa As Integer? = _
+            Dim docAuditno As Integer? = _
                             ddx.getSQLvalueInt(String.Format("select auditno from {0} WHERE {1}=@pk", _
                                                              tt, _
                                                              pkname), New With {.pk = pk})
-            If npa.HasValue Then
-                If npa > 0 Then
+            If docAuditno.HasValue Then
+                If docAuditno > 0 Then
                     Throw New InvalidBizException( _
-                     String.Format("Document has been processed. auditno:{0}", npa.Value))
+                     String.Format("Document has been processed. auditno:{0}", docAuditno.Value))
                 End If
             End If
         End If
@@ -57,32 +57,32 @@ Public Class BValidation
         Dim pk As Object = ob.__primarykey
 
         If ob._ToDictionary.ContainsKey("auditno") Then
-            Dim npa As Integer? = _
+            Dim docAuditno As Integer? = _
                             ddx.getSQLvalueInt(String.Format("select auditno from {0} WHERE {1}=@pk", _
                                                              tt, _
                                                              pkname), New With {.pk = pk})
-            If npa.HasValue Then
-                If npa > 0 Then
+            If docAuditno.HasValue Then
+                If docAuditno > 0 Then
                     Throw New InvalidBizException( _
-                     String.Format("Document has been processed. auditno:{0}", npa.Value))
+                     String.Format("Document has been processed. auditno:{0}", docAuditno.Value))
                 End If
             End If
         End If
     End Sub
 
     Public Shared Sub AssertGLinBalance(ddx As MelreDorContext, auditno As Long)
-        Dim dfgl = _
+        Dim glDifference = _
             ddx.getSQLvalueDecimal(String.Format("select sum(debit)-sum(credit) from gldetail where auditno = {0}", auditno))
 
         ' No GL rows gives NULL, so an empty audit passes.
-        If Not dfgl.HasValue Then Exit Sub
+        If Not glDifference.HasValue Then Exit Sub
 
         ' Exact match is required. Debit 100.00 against credit 99.99 fails with Diff=0.01.
-        If dfgl.Value <> 0 Then
+        If glDifference.Value <> 0 Then
 
             Throw New SmartIntegrityFailException( _
                             String.Format("Debits/Credits do not match in GL! Diff={0:n2}", _
-                                              dfgl))
+                                              glDifference))
         End If
     End Sub
     ''' <summary>
@@ -115,11 +115,11 @@ Public Class BValidation
 
     Public Shared Sub AssertNoDuplicateInvoiceNoInInvTillTrans(ddx As MelreDorContext,
                                                                invoiceno As Integer)
-        Dim dfgl = _
+        Dim tillRowCount = _
             ddx.getSQLvalueDecimal(String.Format("select count(*) from INV_TILL_TRANSACTION where invoiceno = {0}", invoiceno))
         ' Exactly one row is required, so zero rows also fail. Call this after the till row is
         ' written.
-        If dfgl <> 1 Then
+        If tillRowCount <> 1 Then
             Throw New SmartIntegrityFailException( _
                             "Process would create duplicate entry in cash up!")
         End If
@@ -129,11 +129,11 @@ Public Class BValidation
 
     Public Shared Sub AssertNoInvalidEntriesGL(ddx As MelreDorContext, auditno As Long)
 
-        Dim dfgl = _
+        Dim negativeRowCount = _
             ddx.getSQLvalueDecimal(String.Format("select count(*) from gldetail where auditno = {0} and (debit < 0 or credit < 0)", auditno))
 
         ' Reversals must be posted on the opposite side, never as negative amounts.
-        If dfgl <> 0 Then
+        If negativeRowCount <> 0 Then
 
             Throw New SmartIntegrityFailException( _
                             "Negative Debits/Credits detected!")
