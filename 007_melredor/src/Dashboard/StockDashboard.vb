@@ -183,8 +183,8 @@ AND INV_INVOICE_DETAIL.UNITPRICE_EXC<STMASTER.AVECOPR AND INV_INVOICE_DETAIL.QUA
                 hv.diff = hv.stmaster_value - hv.stdetail_value
 
 
-                Dim ajvi02 As GL.Gldetail   'stock
-                Dim ajvi01 As GL.Gldetail   'cos
+                Dim stockGlEntry As GL.Gldetail   'stock
+                Dim cosGlEntry As GL.Gldetail   'cos
 
                 Dim sti As New Stock.Stdetail
                 sti.Init(ddx)
@@ -249,34 +249,34 @@ AND INV_INVOICE_DETAIL.UNITPRICE_EXC<STMASTER.AVECOPR AND INV_INVOICE_DETAIL.QUA
                 ddx.Save(sti)
 
 
-                ajvi02 = New GL.Gldetail
-                ajvi02._ddx = ddx
-                ajvi02.auditno = audit
-                ajvi02.gldate = Date.Today
-                ajvi02.accountno = ddx.Config.getConfigInt("gl.acc.stock")
+                stockGlEntry = New GL.Gldetail
+                stockGlEntry._ddx = ddx
+                stockGlEntry.auditno = audit
+                stockGlEntry.gldate = Date.Today
+                stockGlEntry.accountno = ddx.Config.getConfigInt("gl.acc.stock")
                 If hv.diff < 0 Then
-                    ajvi02.credit = Math.Abs(hv.diff)
+                    stockGlEntry.credit = Math.Abs(hv.diff)
                 Else
-                    ajvi02.debit = Math.Abs(hv.diff)
+                    stockGlEntry.debit = Math.Abs(hv.diff)
                 End If
 
-                ajvi02.description = sti.description
-                ajvi02.branchno = ddx.DefaultBranch.branchno
-                ddx.Save(ajvi02)
+                stockGlEntry.description = sti.description
+                stockGlEntry.branchno = ddx.DefaultBranch.branchno
+                ddx.Save(stockGlEntry)
 
-                ajvi01 = New GL.Gldetail
-                ajvi01._ddx = ddx
-                ajvi01.auditno = audit
-                ajvi01.gldate = Date.Today
-                ajvi01.accountno = ddx.Config.getConfigInt("gl.acc.cos")
+                cosGlEntry = New GL.Gldetail
+                cosGlEntry._ddx = ddx
+                cosGlEntry.auditno = audit
+                cosGlEntry.gldate = Date.Today
+                cosGlEntry.accountno = ddx.Config.getConfigInt("gl.acc.cos")
                 ' The cost of sales line mirrors the stock line with debit and credit swapped, so
                 ' the pair balances.
-                ajvi01.debit = ajvi02.credit
-                ajvi01.credit = ajvi02.debit
-                ajvi01.description = sti.description
-                ajvi01.branchno = ddx.DefaultBranch.branchno
+                cosGlEntry.debit = stockGlEntry.credit
+                cosGlEntry.credit = stockGlEntry.debit
+                cosGlEntry.description = sti.description
+                cosGlEntry.branchno = ddx.DefaultBranch.branchno
 
-                ddx.Save(ajvi01)
+                ddx.Save(cosGlEntry)
 
             Else
                 '' skip it if the diff is 0
@@ -289,8 +289,8 @@ AND INV_INVOICE_DETAIL.UNITPRICE_EXC<STMASTER.AVECOPR AND INV_INVOICE_DETAIL.QUA
                     hv.diff = hv.stmaster_value - hv.stdetail_value
 
 
-                    Dim ajvi02 As GL.Gldetail   'stock
-                    Dim ajvi01 As GL.Gldetail   'cos
+                    Dim stockGlEntry As GL.Gldetail   'stock
+                    Dim cosGlEntry As GL.Gldetail   'cos
 
                     Dim sti As New Stock.Stdetail
                     sti.Init(ddx)
@@ -341,28 +341,28 @@ AND INV_INVOICE_DETAIL.UNITPRICE_EXC<STMASTER.AVECOPR AND INV_INVOICE_DETAIL.QUA
                 ddx.Save(sti)
 
 
-                ajvi02 = New GL.Gldetail
-                ajvi02._ddx = ddx
-                    ajvi02.auditno = audit
-                    ajvi02.gldate = Date.Today
-                ajvi02.accountno = ddx.Config.getConfigInt("gl.acc.stock")
-                    ajvi02.debit = Math.Abs(hv.diff)
+                stockGlEntry = New GL.Gldetail
+                stockGlEntry._ddx = ddx
+                    stockGlEntry.auditno = audit
+                    stockGlEntry.gldate = Date.Today
+                stockGlEntry.accountno = ddx.Config.getConfigInt("gl.acc.stock")
+                    stockGlEntry.debit = Math.Abs(hv.diff)
 
-                    ajvi02.description = sti.description
-                ajvi02.branchno = ddx.DefaultBranch.branchno
-                ddx.Save(ajvi02)
+                    stockGlEntry.description = sti.description
+                stockGlEntry.branchno = ddx.DefaultBranch.branchno
+                ddx.Save(stockGlEntry)
 
-                ajvi01 = New GL.Gldetail
-                ajvi01._ddx = ddx
-                    ajvi01.auditno = audit
-                    ajvi01.gldate = Date.Today
-                ajvi01.accountno = ddx.Config.getConfigInt("gl.acc.cos")
-                    ajvi01.credit = ajvi02.debit
+                cosGlEntry = New GL.Gldetail
+                cosGlEntry._ddx = ddx
+                    cosGlEntry.auditno = audit
+                    cosGlEntry.gldate = Date.Today
+                cosGlEntry.accountno = ddx.Config.getConfigInt("gl.acc.cos")
+                    cosGlEntry.credit = stockGlEntry.debit
 
-                    ajvi01.description = sti.description
-                ajvi01.branchno = ddx.DefaultBranch.branchno
+                    cosGlEntry.description = sti.description
+                cosGlEntry.branchno = ddx.DefaultBranch.branchno
 
-                ddx.Save(ajvi01)
+                ddx.Save(cosGlEntry)
                 End If
                 ' Checked after each item's postings, before the next item starts.
                 BValidation.AssertCheckAudit(ddx, audit)

@@ -669,7 +669,7 @@ Namespace Queries
                 ' through without escaping. Quoting "TYPE" makes Firebird read it as an exact
                 ' uppercase column name. Rows come sorted by stockno, then by ORDERER within each
                 ' stock item.
-                Dim xx = <sql><![CDATA[select stmaster.stockno,stcode,description1,stmaster.IS_WEB,STOCK_IMAGE.ext_url,C_DOCUMENT_IMAGE.name as image_name,C_DOCUMENT_IMAGE.DESCRIPTION as image_description,C_DOCUMENT_IMAGE.IS_IMAGE,C_DOCUMENT_IMAGE."TYPE" as image_type,C_DOCUMENT_IMAGE.orderer,C_DOCUMENT_IMAGE.DOCIMGNO,STGROUPS.DISPLAY_TEXT as stock_group, 
+                Dim sql = <sql><![CDATA[select stmaster.stockno,stcode,description1,stmaster.IS_WEB,STOCK_IMAGE.ext_url,C_DOCUMENT_IMAGE.name as image_name,C_DOCUMENT_IMAGE.DESCRIPTION as image_description,C_DOCUMENT_IMAGE.IS_IMAGE,C_DOCUMENT_IMAGE."TYPE" as image_type,C_DOCUMENT_IMAGE.orderer,C_DOCUMENT_IMAGE.DOCIMGNO,STGROUPS.DISPLAY_TEXT as stock_group, 
 (Octet_Length(C_DOCUMENT_IMAGE.BITS) / 1024.0) AS doc_size
 from
 stmaster
@@ -679,7 +679,7 @@ left join STGROUPS on (stmaster.GROUPNO = STGROUPS.GROUPNO)
 order by stockno asc,C_DOCUMENT_IMAGE.ORDERER asc
 ]]></sql>
                 ' Value returns only the text inside the sql element, with no XML markup.
-                Return xx.Value
+                Return sql.Value
             End Get
         End Property
 
@@ -689,7 +689,7 @@ order by stockno asc,C_DOCUMENT_IMAGE.ORDERER asc
         ''' </summary>
         <IgnoreDataMember()> Public Overrides ReadOnly Property __SQL_Count_All As String
             Get
-                Dim xx = <sql><![CDATA[SELECT count(*) FROM (select stmaster.stockno,stcode,description1,stmaster.IS_WEB,STOCK_IMAGE.ext_url,C_DOCUMENT_IMAGE.name as image_name,C_DOCUMENT_IMAGE.DESCRIPTION as image_description,C_DOCUMENT_IMAGE.IS_IMAGE,C_DOCUMENT_IMAGE."TYPE" as image_type,C_DOCUMENT_IMAGE.orderer,C_DOCUMENT_IMAGE.DOCIMGNO,STGROUPS.DISPLAY_TEXT as stock_group, 
+                Dim sql = <sql><![CDATA[SELECT count(*) FROM (select stmaster.stockno,stcode,description1,stmaster.IS_WEB,STOCK_IMAGE.ext_url,C_DOCUMENT_IMAGE.name as image_name,C_DOCUMENT_IMAGE.DESCRIPTION as image_description,C_DOCUMENT_IMAGE.IS_IMAGE,C_DOCUMENT_IMAGE."TYPE" as image_type,C_DOCUMENT_IMAGE.orderer,C_DOCUMENT_IMAGE.DOCIMGNO,STGROUPS.DISPLAY_TEXT as stock_group, 
 (Octet_Length(C_DOCUMENT_IMAGE.BITS) / 1024.0) AS doc_size
 from
 stmaster
@@ -698,7 +698,7 @@ left join C_DOCUMENT_IMAGE on (STOCK_IMAGE.DOCIMGNO = C_DOCUMENT_IMAGE.DOCIMGNO)
 left join STGROUPS on (stmaster.GROUPNO = STGROUPS.GROUPNO)
 order by stockno asc,C_DOCUMENT_IMAGE.ORDERER asc
 )]]></sql>
-                Return xx.Value
+                Return sql.Value
             End Get
         End Property
 

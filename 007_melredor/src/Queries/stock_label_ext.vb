@@ -180,8 +180,8 @@ Public Class stock_label_ext
         For Each wtoi As Stock.Stock_Wh_Transfer_Order_Detail In wto.Details
             If Not wtoi.stockno Is Nothing Then
 
-                Dim ifet As List(Of stock_label_ext) = melredor.Queries.stock_label_ext.getlabelrows(ddx, wtoi.stockno, 1)
-                For Each i As stock_label_ext In ifet
+                Dim labelRows As List(Of stock_label_ext) = melredor.Queries.stock_label_ext.getlabelrows(ddx, wtoi.stockno, 1)
+                For Each i As stock_label_ext In labelRows
                     If Not wtoi.lotno Is Nothing Then
                         wtoi.loadLot()
                         i.LotReference = wtoi.Lot.lot_reference
@@ -218,8 +218,8 @@ Public Class stock_label_ext
         For Each grvi As Stock.St_Goods_Receiving_Detail In grv.Details
             If Not grvi.stockno Is Nothing Then
 
-                Dim ifet As List(Of stock_label_ext) = melredor.Queries.stock_label_ext.getlabelrows(ddx, grvi.stockno, 1)
-                For Each i As stock_label_ext In ifet
+                Dim labelRows As List(Of stock_label_ext) = melredor.Queries.stock_label_ext.getlabelrows(ddx, grvi.stockno, 1)
+                For Each i As stock_label_ext In labelRows
                     If Not grvi.lotno Is Nothing Then
                         grvi.loadLot()
                         i.LotReference = grvi.Lot.lot_reference
