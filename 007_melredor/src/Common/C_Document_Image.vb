@@ -483,7 +483,7 @@ Namespace Common
         End Sub
 
         Public Function ScannedDocumentOptimizedHQ() As Image
-            Dim targetWight As Integer = 1000
+            Dim targetWidth As Integer = 1000
             Dim targetHeight As Integer = 1500
 
             Dim bm As Drawing.Bitmap = CType(Me.DocImage, Drawing.Bitmap)
@@ -492,7 +492,7 @@ Namespace Common
             bm = AutoDoc(grayBm)
             grayBm.Dispose()
             Dim autoBm As Drawing.Bitmap = bm
-            bm = GetResizedProportional(bm, targetWight, targetHeight)
+            bm = GetResizedProportional(bm, targetWidth, targetHeight)
             If bm IsNot autoBm Then autoBm.Dispose()
             Dim resizedBm As Drawing.Bitmap = bm
             ' The 4bpp clone limits the page to a 16-colour palette before encoding.
@@ -612,13 +612,13 @@ Namespace Common
         End Function
 
         Public Function ScannedDocumentOptimizedLQ() As Image
-            Dim targetWight As Integer = 1000
+            Dim targetWidth As Integer = 1000
             Dim targetHeight As Integer = 1500
 
             Dim bm As Drawing.Bitmap = CType(Me.DocImage, Drawing.Bitmap)
 
             bm = MakeBlackWhite(bm)
-            bm = GetResizedProportional(bm, targetWight, targetHeight)
+            bm = GetResizedProportional(bm, targetWidth, targetHeight)
             ' CCITT4 compression accepts only 1bpp images, so the page is reduced to two colours
             ' first; MakeBlackWhite has already left only black and white pixels.
             bm = bm.Clone(New Rectangle(0, 0, bm.Width, bm.Height), PixelFormat.Format1bppIndexed)
