@@ -11,7 +11,7 @@ Public Class jobcard_lookup_ext : Inherits jobcard_lookup
             Try
                 Dim td As TimeSpan? = Me.datecompleted - Me.datein
                 ret = CType(td, TimeSpan)
-                Return CType(ret, TimeSpan?)
+                Return ret
             Catch ex As Exception
 
             End Try
@@ -56,7 +56,7 @@ Public Class jobcard_lookup_ext : Inherits jobcard_lookup
             Try
                 Dim td As TimeSpan? = Me.datecompleted - Me.datestart
                 ret = CType(td, TimeSpan)
-                Return CType(ret, TimeSpan?)
+                Return ret
             Catch ex As Exception
 
             End Try
