@@ -212,17 +212,17 @@ Namespace DD.Common
 				_branchno = Nothing
 			Else
 				If _branchno.HasValue Then
-					If _branchno = CType(ob, Global.melredor.Common.C_Branches).__primarykey Then
+					If _branchno = ob.__primarykey Then
 						'no change required
 						setChanged = False
 					Else
 						' The key arrives as Object and is converted to Integer. Convert.ToInt32
 						' throws if it cannot be converted.
-						_branchno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Branches).__primarykey)
+						_branchno = Convert.ToInt32(ob.__primarykey)
 						setChanged = True
 					End If
 				Else
-					_branchno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Branches).__primarykey)
+					_branchno = Convert.ToInt32(ob.__primarykey)
 					setChanged = True
 				End If
 			End If

@@ -204,14 +204,14 @@ Namespace DD.Common
         If Not _bankno Is Nothing Then
           ' An equal key counts as no change, even when ob is a different instance from the one
           ' held before.
-          If _bankno = CType(ob, Global.melredor.Common.C_Banks).__primarykey Then
+          If _bankno = ob.__primarykey Then
             haschanged = False
           Else
-            _bankno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Banks).__primarykey)
+            _bankno = Convert.ToInt32(ob.__primarykey)
             haschanged = True
           End If
         Else
-          _bankno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Banks).__primarykey)
+          _bankno = Convert.ToInt32(ob.__primarykey)
           haschanged = True
         End If
       End If

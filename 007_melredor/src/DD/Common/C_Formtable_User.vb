@@ -167,7 +167,7 @@ Public Class C_Formtable_User
                         ' A loaded object is kept unless reload is asked for or its key no longer
                         ' matches formno, e.g. record 7 loaded while formno is now 9 forces a
                         ' fresh load.
-                        If CType(Me._Form, Global.melredor.Common.C_Formtable).__primarykey <> Me._formno Then GoTo load_form
+                        If Me._Form.__primarykey <> Me._formno Then GoTo load_form
                     End If
                     Exit Sub
                 End If
@@ -196,10 +196,10 @@ load_form:
         Else
             ' The same key as already stored raises no change, even when a different instance was
             ' passed.
-            If Not Me._formno Is Nothing AndAlso Me._formno = CType(ob, Global.melredor.Common.C_Formtable).__primarykey Then
+            If Not Me._formno Is Nothing AndAlso Me._formno = ob.__primarykey Then
                 modified = False
             Else
-                Me._formno = CType(CType(ob, Global.melredor.Common.C_Formtable).__primarykey, Int32)
+                Me._formno = CType(ob.__primarykey, Int32)
                 modified = True
             End If
         End If
@@ -294,7 +294,7 @@ load_form:
                     If Not Me._User Is Nothing Then
                         ' A loaded User is kept unless reload is asked for or its key differs from
                         ' userno.
-                        If CType(Me._User, Global.melredor.Employee.Employees).__primarykey <> Me._userno Then GoTo load_user
+                        If Me._User.__primarykey <> Me._userno Then GoTo load_user
                     End If
                     Exit Sub
                 End If
@@ -317,10 +317,10 @@ load_user:
         If ob Is Nothing Then
             Me._userno = Nothing
         Else
-            If Not Me._userno Is Nothing AndAlso Me._userno = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
+            If Not Me._userno Is Nothing AndAlso Me._userno = ob.__primarykey Then
                 modified = False
             Else
-                Me._userno = CType(CType(ob, Global.melredor.Employee.Employees).__primarykey, Int32)
+                Me._userno = CType(ob.__primarykey, Int32)
                 modified = True
             End If
         End If

@@ -190,7 +190,7 @@ Namespace DD.Common
 		If (Not _Appointment Is Nothing) Then
             If reload 'do nothing
 			ElseIf _Appointment Is Nothing 'do nothing
-            ElseIf DirectCast(_Appointment, melredor.Common.C_Sched_Appointment).__primarykey <> _appointmentno Then 'do nothing
+            ElseIf _Appointment.__primarykey <> _appointmentno Then 'do nothing
             Else
 				Return 
 			End If

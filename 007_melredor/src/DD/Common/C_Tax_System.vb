@@ -259,7 +259,7 @@ Namespace DD.Common
             If Not Me._Country Is Nothing Then
                 If reload Then
 
-                ElseIf DirectCast(Me._Country, Global.melredor.Common.C_Country).__primarykey <> Me._countryno Then
+                ElseIf Me._Country.__primarykey <> Me._countryno Then
                     'fall through - reload
                 Else
                     Exit Sub 'don't reload - already loaded
@@ -292,10 +292,10 @@ Namespace DD.Common
             Me._Country = ob
             If ob Is Nothing Then
                 Me._countryno = Nothing
-            ElseIf Me._countryno.HasValue AndAlso Me._countryno = DirectCast(ob, Global.melredor.Common.C_Country).__primarykey Then
+            ElseIf Me._countryno.HasValue AndAlso Me._countryno = ob.__primarykey Then
                 _ch = False
             Else
-                Me._countryno = Convert.ToInt32(DirectCast(ob, Global.melredor.Common.C_Country).__primarykey)
+                Me._countryno = Convert.ToInt32(ob.__primarykey)
                 _ch = True
             End If
             If _ch Then PropertyHasChanged("countryno")

@@ -203,12 +203,12 @@ Public Class C_Config
       _Glacc = ob
       If ob Is Nothing Then
          _glaccno = Nothing
-      ElseIf _glaccno.HasValue AndAlso _glaccno = DirectCast(ob, Global.melredor.GL.Glaccount).__primarykey Then
+      ElseIf _glaccno.HasValue AndAlso _glaccno = ob.__primarykey Then
          updateregardless = False
       Else
          ' The object's primary key must convert to Int32, or Convert.ToInt32 throws after _Glacc
          ' has already been replaced.
-         _glaccno = Convert.ToInt32(DirectCast(ob, Global.melredor.GL.Glaccount).__primarykey)
+         _glaccno = Convert.ToInt32(ob.__primarykey)
          updateregardless = True
       End If
       If updateregardless Then PropertyHasChanged("glaccno")
@@ -784,11 +784,11 @@ Public Class C_Country
       _Currency = ob
       If ob Is Nothing Then
          _currencyno = Nothing
-      ElseIf _currencyno.HasValue AndAlso _currencyno = DirectCast(ob, Global.melredor.Common.C_Currency).__primarykey Then
+      ElseIf _currencyno.HasValue AndAlso _currencyno = ob.__primarykey Then
          updateregardless = False
       Else
          ' The key must convert to Int32, and _Currency is already replaced if it does not.
-         _currencyno = Convert.ToInt32(DirectCast(ob, Global.melredor.Common.C_Currency).__primarykey)
+         _currencyno = Convert.ToInt32(ob.__primarykey)
          updateregardless = True
       End If
       If updateregardless Then PropertyHasChanged("currencyno")

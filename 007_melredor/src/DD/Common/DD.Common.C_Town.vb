@@ -230,7 +230,7 @@ Public Class C_Town
         ' a key mismatch fall through to a reload.
         If (Not _Province Is Nothing) Then
             If (Not reload) Then
-                If (Not _Province Is Nothing) AndAlso ((DirectCast(_Province, Global.melredor.Common.C_Province)).__primarykey <> _provinceno) Then
+                If (Not _Province Is Nothing) AndAlso (_Province.__primarykey <> _provinceno) Then
                 Else
                     Return
                 End If
@@ -268,12 +268,12 @@ Public Class C_Town
         If (ob Is Nothing) Then
             _provinceno = Nothing
         Else
-            If (_provinceno.HasValue AndAlso _provinceno = (DirectCast(ob, Global.melredor.Common.C_Province)).__primarykey) Then
+            If (_provinceno.HasValue AndAlso _provinceno = ob.__primarykey) Then
                 changing = False
             Else
                 ' The key is converted with Convert.ToInt32, so a key that is not numeric throws
                 ' here after _Province has already been replaced.
-                _provinceno = System.Convert.ToInt32(DirectCast(ob, Global.melredor.Common.C_Province).__primarykey)
+                _provinceno = System.Convert.ToInt32(ob.__primarykey)
                 changing = True
             End If
         End If

@@ -303,7 +303,7 @@ If Not _customerno.HasValue Then
 End If
 
 
-    If Not (Not _Customer Is Nothing AndAlso Not reload AndAlso (Not _Customer Is Nothing AndAlso CType(_Customer,Global.melredor.Customer.Dbmaster).__primarykey = _customerno))
+    If Not (Not _Customer Is Nothing AndAlso Not reload AndAlso (Not _Customer Is Nothing AndAlso _Customer.__primarykey = _customerno))
 		If cached Then
 			_Customer = ddx.LoadCached(Of melredor.Customer.Dbmaster)(_customerno)
 		Else
@@ -328,7 +328,7 @@ If ob Is Nothing Then
     If outdated Then PropertyHasChanged("customerno")
     Exit Sub
 End If
-If _customerno.HasValue AndAlso _customerno = CType(ob, Global.melredor.Customer.Dbmaster).__primarykey Then outdated = false Else  _customerno = CInt(CType(ob, Global.melredor.Customer.Dbmaster).__primarykey): outdated = True
+If _customerno.HasValue AndAlso _customerno = ob.__primarykey Then outdated = false Else  _customerno = CInt(ob.__primarykey): outdated = True
 If outdated Then PropertyHasChanged("customerno")
 
 End Sub

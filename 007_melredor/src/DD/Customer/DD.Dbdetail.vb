@@ -374,11 +374,11 @@ Public Class Dbdetail
         ' PropertyHasChanged.
         If ob Is Nothing Then
             _auditno = Nothing
-        ElseIf _auditno IsNot Nothing AndAlso _auditno = CType(ob, Global.melredor.Common.C_Audit_Trail).__primarykey Then
+        ElseIf _auditno IsNot Nothing AndAlso _auditno = ob.__primarykey Then
             nv = False
         Else
             ' Convert.ToInt32 turns the Object primary key into the Integer key.
-            _auditno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Audit_Trail).__primarykey)
+            _auditno = Convert.ToInt32(ob.__primarykey)
             nv = True
         End If
 
@@ -559,10 +559,10 @@ Public Class Dbdetail
         _Branch = ob
         If ob Is Nothing Then
             _branchno = Nothing
-        ElseIf _branchno IsNot Nothing AndAlso _branchno = CType(ob, Global.melredor.Common.C_Branches).__primarykey Then
+        ElseIf _branchno IsNot Nothing AndAlso _branchno = ob.__primarykey Then
             nv = False
         Else
-            _branchno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Branches).__primarykey)
+            _branchno = Convert.ToInt32(ob.__primarykey)
             nv = True
         End If
 
@@ -708,10 +708,10 @@ Public Class Dbdetail
         _Clerk = ob
         If ob Is Nothing Then
             _clerkno = Nothing
-        ElseIf _clerkno IsNot Nothing AndAlso _clerkno = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
+        ElseIf _clerkno IsNot Nothing AndAlso _clerkno = ob.__primarykey Then
             nv = False
         Else
-            _clerkno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
+            _clerkno = Convert.ToInt32(ob.__primarykey)
             nv = True
         End If
 
@@ -892,10 +892,10 @@ Public Class Dbdetail
         _Cust = ob
         If ob Is Nothing Then
             _custno = Nothing
-        ElseIf _custno IsNot Nothing AndAlso _custno = CType(ob, Global.melredor.Customer.Dbmaster).__primarykey Then
+        ElseIf _custno IsNot Nothing AndAlso _custno = ob.__primarykey Then
             nv = False
         Else
-            _custno = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbmaster).__primarykey)
+            _custno = Convert.ToInt32(ob.__primarykey)
             nv = True
         End If
 
@@ -1200,10 +1200,10 @@ Public Class Dbdetail
         _Emp = ob
         If ob Is Nothing Then
             _empno = Nothing
-        ElseIf _empno IsNot Nothing AndAlso _empno = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
+        ElseIf _empno IsNot Nothing AndAlso _empno = ob.__primarykey Then
             nv = False
         Else
-            _empno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
+            _empno = Convert.ToInt32(ob.__primarykey)
             nv = True
         End If
 
@@ -1514,10 +1514,10 @@ Public Class Dbdetail
         _Useredit = ob
         If ob Is Nothing Then
             _usereditno = Nothing
-        ElseIf _usereditno IsNot Nothing AndAlso _usereditno = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
+        ElseIf _usereditno IsNot Nothing AndAlso _usereditno = ob.__primarykey Then
             nv = False
         Else
-            _usereditno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
+            _usereditno = Convert.ToInt32(ob.__primarykey)
             nv = True
         End If
 
@@ -1687,10 +1687,10 @@ Public Class Dbdetail
         _Project = ob
         If ob Is Nothing Then
             _projectno = Nothing
-        ElseIf _projectno IsNot Nothing AndAlso _projectno = CType(ob, Global.melredor.Common.C_Projects).__primarykey Then
+        ElseIf _projectno IsNot Nothing AndAlso _projectno = ob.__primarykey Then
             nv = False
         Else
-            _projectno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Projects).__primarykey)
+            _projectno = Convert.ToInt32(ob.__primarykey)
             nv = True
         End If
 

@@ -212,7 +212,7 @@ Namespace DD.Customer
             ' Loading is skipped only when a record is already held, reload is False and that
             ' record's primary key equals the stored key. Otherwise the record is fetched again.
             If Not Me._Service_Contract Is Nothing Then
-                If reload OrElse Me._Service_Contract Is Nothing OrElse CType(Me._Service_Contract, Global.melredor.Customer.Db_Service_Contract).__primarykey <> Me._service_contractno Then
+                If reload OrElse Me._Service_Contract Is Nothing OrElse Me._Service_Contract.__primarykey <> Me._service_contractno Then
                 Else
                     Return
                 End If
@@ -381,7 +381,7 @@ Namespace DD.Customer
             ' Returns early only for a held group with a matching key and reload False. Any other
             ' case fetches again.
             If Not Me._Stockgroup Is Nothing Then
-                If reload OrElse Me._Stockgroup Is Nothing OrElse CType(Me._Stockgroup, Global.melredor.Stock.Stgroups).__primarykey <> Me._stockgroupno Then
+                If reload OrElse Me._Stockgroup Is Nothing OrElse Me._Stockgroup.__primarykey <> Me._stockgroupno Then
                 Else
                     Return
                 End If
@@ -413,10 +413,10 @@ Namespace DD.Customer
             ' key never does.
             If ob Is Nothing Then
                 Me._stockgroupno = Nothing
-            ElseIf (Not Me._stockgroupno Is Nothing) AndAlso Me._stockgroupno = CType(ob, Global.melredor.Stock.Stgroups).__primarykey Then
+            ElseIf (Not Me._stockgroupno Is Nothing) AndAlso Me._stockgroupno = ob.__primarykey Then
                 changed = False
             Else
-                Me._stockgroupno = Convert.ToInt32(CType(ob, Global.melredor.Stock.Stgroups).__primarykey)
+                Me._stockgroupno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
 

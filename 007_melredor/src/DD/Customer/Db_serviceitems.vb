@@ -258,7 +258,7 @@ Public Class Db_Serviceitems
 			If _branchno IsNot Nothing AndAlso _branchno = ob.__primarykey Then
 				actionfired = False
 			Else
-				_branchno = Convert.ToInt32(DirectCast(ob, Global.melredor.Common.C_Branches).__primarykey)
+				_branchno = Convert.ToInt32(ob.__primarykey)
 				actionfired = True
 			End If							
 		End If
@@ -403,7 +403,7 @@ Public Class Db_Serviceitems
 			If _custno IsNot Nothing AndAlso _custno = ob.__primarykey Then
 				actionfired = False
 			Else
-				_custno = Convert.ToInt32(DirectCast(ob, Global.melredor.Customer.Dbmaster).__primarykey)
+				_custno = Convert.ToInt32(ob.__primarykey)
 				actionfired = True
 			End If							
 		End If
@@ -725,7 +725,7 @@ Public Class Db_Serviceitems
 			If _locationno IsNot Nothing AndAlso _locationno = ob.__primarykey Then
 				actionfired = False
 			Else
-				_locationno = Convert.ToInt32(DirectCast(ob, Global.melredor.Stock.Stbinlocations).__primarykey)
+				_locationno = Convert.ToInt32(ob.__primarykey)
 				actionfired = True
 			End If							
 		End If
@@ -1519,7 +1519,7 @@ Public Class Db_Serviceitems
 			If _internaljob_accountno IsNot Nothing AndAlso _internaljob_accountno = ob.__primarykey Then
 				actionfired = False
 			Else
-				_internaljob_accountno = Convert.ToInt32(DirectCast(ob, Global.melredor.GL.Glaccount).__primarykey)
+				_internaljob_accountno = Convert.ToInt32(ob.__primarykey)
 				actionfired = True
 			End If							
 		End If
@@ -2038,7 +2038,7 @@ Public Class Db_Serviceitems
 			If _stockno IsNot Nothing AndAlso _stockno = ob.__primarykey Then
 				actionfired = False
 			Else
-				_stockno = Convert.ToInt32(DirectCast(ob, Global.melredor.Stock.Stmaster).__primarykey)
+				_stockno = Convert.ToInt32(ob.__primarykey)
 				actionfired = True
 			End If							
 		End If

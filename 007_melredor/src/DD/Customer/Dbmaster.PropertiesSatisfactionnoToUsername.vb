@@ -150,12 +150,12 @@ Partial Public Class Dbmaster
             _satisfactionno = Nothing
         Else
             ' A matching key cancels the event decided above, whichever instance was passed.
-            If _satisfactionno IsNot Nothing AndAlso _satisfactionno = CType(ob, Global.melredor.Customer.Dbsatisfaction).__primarykey Then
+            If _satisfactionno IsNot Nothing AndAlso _satisfactionno = ob.__primarykey Then
                 dochanged = False
             Else
                 ' Convert.ToInt32 throws for a key that cannot be converted or lies outside the
                 ' Int32 range. By then the object is already stored.
-                _satisfactionno = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbsatisfaction).__primarykey)
+                _satisfactionno = Convert.ToInt32(ob.__primarykey)
                 dochanged = True
             End If
         End If
@@ -418,10 +418,10 @@ Partial Public Class Dbmaster
         If ob Is Nothing Then
             _servicecontractno = Nothing
         Else
-            If _servicecontractno IsNot Nothing AndAlso _servicecontractno = CType(ob, Global.melredor.Customer.Db_Service_Contract).__primarykey Then
+            If _servicecontractno IsNot Nothing AndAlso _servicecontractno = ob.__primarykey Then
                 dochanged = False
             Else
-                _servicecontractno = Convert.ToInt32(CType(ob, Global.melredor.Customer.Db_Service_Contract).__primarykey)
+                _servicecontractno = Convert.ToInt32(ob.__primarykey)
                 dochanged = True
             End If
         End If
@@ -535,10 +535,10 @@ Partial Public Class Dbmaster
         If ob Is Nothing Then
             _statusno1 = Nothing
         Else
-            If _statusno1 IsNot Nothing AndAlso _statusno1 = CType(ob, Global.melredor.Customer.Dbstatus1).__primarykey Then
+            If _statusno1 IsNot Nothing AndAlso _statusno1 = ob.__primarykey Then
                 dochanged = False
             Else
-                _statusno1 = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbstatus1).__primarykey)
+                _statusno1 = Convert.ToInt32(ob.__primarykey)
                 dochanged = True
             End If
         End If
@@ -649,10 +649,10 @@ Partial Public Class Dbmaster
         If ob Is Nothing Then
             _statusno2 = Nothing
         Else
-            If _statusno2 IsNot Nothing AndAlso _statusno2 = CType(ob, Global.melredor.Customer.Dbstatus2).__primarykey Then
+            If _statusno2 IsNot Nothing AndAlso _statusno2 = ob.__primarykey Then
                 dochanged = False
             Else
-                _statusno2 = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbstatus2).__primarykey)
+                _statusno2 = Convert.ToInt32(ob.__primarykey)
                 dochanged = True
             End If
         End If

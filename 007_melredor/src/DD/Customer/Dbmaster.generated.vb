@@ -201,7 +201,7 @@ Public Sub loadCust(Optional reload As Boolean = False, Optional cached As Boole
         If reload = False Then
             ' This exits only when the held object's __primarykey equals _custno. A mismatch falls
             ' through and loads the record for the current key.
-            If _Cust Is Nothing OrElse Not (CType(_Cust, Global.melredor.Customer.Dbmaster).__primarykey <> _custno) Then
+            If _Cust Is Nothing OrElse Not (_Cust.__primarykey <> _custno) Then
                 Exit Sub
             End If
         End If
@@ -235,11 +235,11 @@ Public Sub setCust(ob As melredor.Customer.Dbmaster)
         _custno = Nothing
     Else
         'if the assigned object already matches the established fkey, nothing has changed
-        If Not _custno Is Nothing AndAlso _custno = CType(ob, Global.melredor.Customer.Dbmaster).__primarykey Then
+        If Not _custno Is Nothing AndAlso _custno = ob.__primarykey Then
             changed = False
         Else
             ' Convert.ToInt32 throws if the key of ob cannot convert to Integer.
-            _custno = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbmaster).__primarykey)
+            _custno = Convert.ToInt32(ob.__primarykey)
             changed = True
         End If
     End If
@@ -436,7 +436,7 @@ Public Sub loadAddresstype(Optional reload As Boolean = False, Optional cached A
     'Only reload data if the foreign key value has been changed
     If _Addresstype IsNot Nothing Then
         If reload = False Then
-            If _Addresstype Is Nothing OrElse Not (CType(_Addresstype, Global.melredor.Common.C_Addresstype).__primarykey <> _addresstypeno) Then
+            If _Addresstype Is Nothing OrElse Not (_Addresstype.__primarykey <> _addresstypeno) Then
                 Exit Sub
             End If
         End If
@@ -467,10 +467,10 @@ Public Sub setAddresstype(ob As melredor.Common.C_Addresstype)
         _addresstypeno = Nothing
     Else
         'if the assigned object already matches the established fkey, nothing has changed
-        If Not _addresstypeno Is Nothing AndAlso _addresstypeno = CType(ob, Global.melredor.Common.C_Addresstype).__primarykey Then
+        If Not _addresstypeno Is Nothing AndAlso _addresstypeno = ob.__primarykey Then
             changed = False
         Else
-            _addresstypeno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Addresstype).__primarykey)
+            _addresstypeno = Convert.ToInt32(ob.__primarykey)
             changed = True
         End If
     End If
@@ -693,7 +693,7 @@ Public Sub loadCity(Optional reload As Boolean = False, Optional cached As Boole
     'Only reload data if the foreign key value has been changed
     If _City IsNot Nothing Then
         If reload = False Then
-            If _City Is Nothing OrElse Not (CType(_City, Global.melredor.Common.C_Town).__primarykey <> _cityno) Then
+            If _City Is Nothing OrElse Not (_City.__primarykey <> _cityno) Then
                 Exit Sub
             End If
         End If
@@ -724,10 +724,10 @@ Public Sub setCity(ob As melredor.Common.C_Town)
         _cityno = Nothing
     Else
         'if the assigned object already matches the established fkey, nothing has changed
-        If Not _cityno Is Nothing AndAlso _cityno = CType(ob, Global.melredor.Common.C_Town).__primarykey Then
+        If Not _cityno Is Nothing AndAlso _cityno = ob.__primarykey Then
             changed = False
         Else
-            _cityno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Town).__primarykey)
+            _cityno = Convert.ToInt32(ob.__primarykey)
             changed = True
         End If
     End If
@@ -824,7 +824,7 @@ Public Sub loadCountry(Optional reload As Boolean = False, Optional cached As Bo
     'Only reload data if the foreign key value has been changed
     If _Country IsNot Nothing Then
         If reload = False Then
-            If _Country Is Nothing OrElse Not (CType(_Country, Global.melredor.Common.C_Country).__primarykey <> _countryno) Then
+            If _Country Is Nothing OrElse Not (_Country.__primarykey <> _countryno) Then
                 Exit Sub
             End If
         End If
@@ -855,10 +855,10 @@ Public Sub setCountry(ob As melredor.Common.C_Country)
         _countryno = Nothing
     Else
         'if the assigned object already matches the established fkey, nothing has changed
-        If Not _countryno Is Nothing AndAlso _countryno = CType(ob, Global.melredor.Common.C_Country).__primarykey Then
+        If Not _countryno Is Nothing AndAlso _countryno = ob.__primarykey Then
             changed = False
         Else
-            _countryno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Country).__primarykey)
+            _countryno = Convert.ToInt32(ob.__primarykey)
             changed = True
         End If
     End If
@@ -1080,7 +1080,7 @@ Public Sub loadProvince(Optional reload As Boolean = False, Optional cached As B
     'Only reload data if the foreign key value has been changed
     If _Province IsNot Nothing Then
         If reload = False Then
-            If _Province Is Nothing OrElse Not (CType(_Province, Global.melredor.Common.C_Province).__primarykey <> _provinceno) Then
+            If _Province Is Nothing OrElse Not (_Province.__primarykey <> _provinceno) Then
                 Exit Sub
             End If
         End If
@@ -1111,10 +1111,10 @@ Public Sub setProvince(ob As melredor.Common.C_Province)
         _provinceno = Nothing
     Else
         'if the assigned object already matches the established fkey, nothing has changed
-        If Not _provinceno Is Nothing AndAlso _provinceno = CType(ob, Global.melredor.Common.C_Province).__primarykey Then
+        If Not _provinceno Is Nothing AndAlso _provinceno = ob.__primarykey Then
             changed = False
         Else
-            _provinceno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Province).__primarykey)
+            _provinceno = Convert.ToInt32(ob.__primarykey)
             changed = True
         End If
     End If
@@ -1235,7 +1235,7 @@ Public Sub loadSubburb(Optional reload As Boolean = False, Optional cached As Bo
     'Only reload data if the foreign key value has been changed
     If _Subburb IsNot Nothing Then
         If reload = False Then
-            If _Subburb Is Nothing OrElse Not (CType(_Subburb, Global.melredor.Common.C_Suburb).__primarykey <> _subburbno) Then
+            If _Subburb Is Nothing OrElse Not (_Subburb.__primarykey <> _subburbno) Then
                 Exit Sub
             End If
         End If
@@ -1266,10 +1266,10 @@ Public Sub setSubburb(ob As melredor.Common.C_Suburb)
         _subburbno = Nothing
     Else
         'if the assigned object already matches the established fkey, nothing has changed
-        If Not _subburbno Is Nothing AndAlso _subburbno = CType(ob, Global.melredor.Common.C_Suburb).__primarykey Then
+        If Not _subburbno Is Nothing AndAlso _subburbno = ob.__primarykey Then
             changed = False
         Else
-            _subburbno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Suburb).__primarykey)
+            _subburbno = Convert.ToInt32(ob.__primarykey)
             changed = True
         End If
     End If

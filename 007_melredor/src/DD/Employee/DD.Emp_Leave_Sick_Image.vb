@@ -145,7 +145,7 @@ Namespace DD.Employee
         End If
         ' Returns early when a record is already loaded, no reload was asked for, and its key
         ' equals the current key. A changed key always loads again.
-        If Not _Sickleave Is Nothing AndAlso Not reload AndAlso (Not _Sickleave Is Nothing AndAlso Not ((CType(_Sickleave, Global.melredor.Employee.Emp_Leave_Sick)).__primarykey <> _sickleaveno)) Then : Exit Sub : End If
+        If Not _Sickleave Is Nothing AndAlso Not reload AndAlso (Not _Sickleave Is Nothing AndAlso Not (_Sickleave.__primarykey <> _sickleaveno)) Then : Exit Sub : End If
         If cached Then
             _Sickleave = __ddx.LoadCached(Of Global.melredor.Employee.Emp_Leave_Sick)(_sickleaveno)
         Else
@@ -249,7 +249,7 @@ Namespace DD.Employee
             Exit Sub
         End If
         ' Skips loading when the loaded image's key still matches docimgno, unless reload is set.
-        If Not _Docimg Is Nothing AndAlso Not reload AndAlso (Not _Docimg Is Nothing AndAlso Not ((CType(_Docimg, C_Document_Image)).__primarykey <> _docimgno)) Then : Exit Sub : End If
+        If Not _Docimg Is Nothing AndAlso Not reload AndAlso (Not _Docimg Is Nothing AndAlso Not (_Docimg.__primarykey <> _docimgno)) Then : Exit Sub : End If
         If cached Then
             _Docimg = __ddx.LoadCached(Of C_Document_Image)(_docimgno)
         Else

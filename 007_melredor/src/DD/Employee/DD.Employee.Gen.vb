@@ -148,7 +148,7 @@ Namespace DD.Employee
                 If _Unpaidleave IsNot Nothing Then
                     ' The reload is skipped only when reload is False and the cached object still
                     ' carries the current key. Any other case goes back to the context.
-                    If reload = False AndAlso _Unpaidleave IsNot Nothing AndAlso CType(_Unpaidleave, Global.melredor.Employee.Emp_Leave_Unpaid).__primarykey = _unpaidleaveno Then
+                    If reload = False AndAlso _Unpaidleave IsNot Nothing AndAlso _Unpaidleave.__primarykey = _unpaidleaveno Then
                         Return
                     End If
                 End If

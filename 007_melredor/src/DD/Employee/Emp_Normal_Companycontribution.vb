@@ -177,7 +177,7 @@ Public Class Emp_Normal_Companycontribution
             If Not _Employee Is Nothing Then
                 If reload = False Then
                     If Not _Employee Is Nothing Then
-                        If CType(_Employee, Global.melredor.Employee.Employees).__primarykey = _employeeno Then
+                        If _Employee.__primarykey = _employeeno Then
                             Exit Sub
                         End If
                     End If
@@ -211,14 +211,14 @@ Public Class Emp_Normal_Companycontribution
             _employeeno = Nothing
         Else
             If _employeeno.HasValue Then
-                If _employeeno = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
+                If _employeeno = ob.__primarykey Then
                     changed = False
                 Else
-                    _employeeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
+                    _employeeno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             Else
-                _employeeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
+                _employeeno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If
@@ -320,7 +320,7 @@ Public Class Emp_Normal_Companycontribution
             If Not _Taxcode Is Nothing Then
                 If reload = False Then
                     If Not _Taxcode Is Nothing Then
-                        If CType(_Taxcode, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey = _taxcodeno Then
+                        If _Taxcode.__primarykey = _taxcodeno Then
                             Exit Sub
                         End If
                     End If
@@ -349,14 +349,14 @@ Public Class Emp_Normal_Companycontribution
             _taxcodeno = Nothing
         Else
             If _taxcodeno.HasValue Then
-                If _taxcodeno = CType(ob, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey Then
+                If _taxcodeno = ob.__primarykey Then
                     changed = False
                 Else
-                    _taxcodeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey)
+                    _taxcodeno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             Else
-                _taxcodeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey)
+                _taxcodeno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If
@@ -458,7 +458,7 @@ Public Class Emp_Normal_Companycontribution
             If Not _Glacc Is Nothing Then
                 If reload = False Then
                     If Not _Glacc Is Nothing Then
-                        If CType(_Glacc, Global.melredor.GL.Glaccount).__primarykey = _glaccno Then
+                        If _Glacc.__primarykey = _glaccno Then
                             Exit Sub
                         End If
                     End If
@@ -487,14 +487,14 @@ Public Class Emp_Normal_Companycontribution
             _glaccno = Nothing
         Else
             If _glaccno.HasValue Then
-                If _glaccno = CType(ob, Global.melredor.GL.Glaccount).__primarykey Then
+                If _glaccno = ob.__primarykey Then
                     changed = False
                 Else
-                    _glaccno = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
+                    _glaccno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             Else
-                _glaccno = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
+                _glaccno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If
@@ -596,7 +596,7 @@ Public Class Emp_Normal_Companycontribution
             If Not _Payment_Glacc Is Nothing Then
                 If reload = False Then
                     If Not _Payment_Glacc Is Nothing Then
-                        If CType(_Payment_Glacc, Global.melredor.GL.Glaccount).__primarykey = _payment_glaccno Then
+                        If _Payment_Glacc.__primarykey = _payment_glaccno Then
                             Exit Sub
                         End If
                     End If
@@ -625,14 +625,14 @@ Public Class Emp_Normal_Companycontribution
             _payment_glaccno = Nothing
         Else
             If _payment_glaccno.HasValue Then
-                If _payment_glaccno = CType(ob, Global.melredor.GL.Glaccount).__primarykey Then
+                If _payment_glaccno = ob.__primarykey Then
                     changed = False
                 Else
-                    _payment_glaccno = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
+                    _payment_glaccno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             Else
-                _payment_glaccno = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
+                _payment_glaccno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If

@@ -130,7 +130,7 @@ Namespace DD.Employee
             If Not reload Then
                 ' Keeps the loaded object when its key still matches. Pass reload to force a fresh
                 ' read.
-                If Not Me._Payslip Is Nothing AndAlso DirectCast(Me._Payslip, Global.melredor.Employee.Emp_Payslip).__primarykey = Me._payslipno Then
+                If Not Me._Payslip Is Nothing AndAlso Me._Payslip.__primarykey = Me._payslipno Then
                     Exit Sub
                 End If
             End If
@@ -162,12 +162,12 @@ Namespace DD.Employee
         Else
             ' If the new object has the same key as the one already stored, no change is reported,
             ' even when the object instance differs.
-            If Not Me._payslipno Is Nothing AndAlso Me._payslipno = DirectCast(ob, Global.melredor.Employee.Emp_Payslip).__primarykey Then
+            If Not Me._payslipno Is Nothing AndAlso Me._payslipno = ob.__primarykey Then
                 changed_ = False
             Else
                 ' Convert.ToInt32 throws if the object's primary key cannot be converted to an
                 ' integer.
-                Me._payslipno = Convert.ToInt32(DirectCast(ob, Global.melredor.Employee.Emp_Payslip).__primarykey)
+                Me._payslipno = Convert.ToInt32(ob.__primarykey)
                 changed_ = True
             End If
         End If
@@ -235,7 +235,7 @@ Namespace DD.Employee
 
         If Not (Me._Taxcode Is Nothing) Then
             If Not reload Then
-                If Not Me._Taxcode Is Nothing AndAlso DirectCast(Me._Taxcode, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey = Me._taxcodeno Then
+                If Not Me._Taxcode Is Nothing AndAlso Me._Taxcode.__primarykey = Me._taxcodeno Then
                     Exit Sub
                 End If
             End If
@@ -262,10 +262,10 @@ Namespace DD.Employee
         If ob Is Nothing Then
             Me._taxcodeno = Nothing
         Else
-            If Not Me._taxcodeno Is Nothing AndAlso Me._taxcodeno = DirectCast(ob, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey Then
+            If Not Me._taxcodeno Is Nothing AndAlso Me._taxcodeno = ob.__primarykey Then
                 changed_ = False
             Else
-                Me._taxcodeno = Convert.ToInt32(DirectCast(ob, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey)
+                Me._taxcodeno = Convert.ToInt32(ob.__primarykey)
                 changed_ = True
             End If
         End If
@@ -333,7 +333,7 @@ Namespace DD.Employee
 
         If Not (Me._Glacc Is Nothing) Then
             If Not reload Then
-                If Not Me._Glacc Is Nothing AndAlso DirectCast(Me._Glacc, Global.melredor.GL.Glaccount).__primarykey = Me._glaccno Then
+                If Not Me._Glacc Is Nothing AndAlso Me._Glacc.__primarykey = Me._glaccno Then
                     Exit Sub
                 End If
             End If
@@ -359,10 +359,10 @@ Namespace DD.Employee
         If ob Is Nothing Then
             Me._glaccno = Nothing
         Else
-            If Not Me._glaccno Is Nothing AndAlso Me._glaccno = DirectCast(ob, Global.melredor.GL.Glaccount).__primarykey Then
+            If Not Me._glaccno Is Nothing AndAlso Me._glaccno = ob.__primarykey Then
                 changed_ = False
             Else
-                Me._glaccno = Convert.ToInt32(DirectCast(ob, Global.melredor.GL.Glaccount).__primarykey)
+                Me._glaccno = Convert.ToInt32(ob.__primarykey)
                 changed_ = True
             End If
         End If
@@ -430,7 +430,7 @@ Namespace DD.Employee
 
         If Not (Me._Payment_Glacc Is Nothing) Then
             If Not reload Then
-                If Not Me._Payment_Glacc Is Nothing AndAlso DirectCast(Me._Payment_Glacc, Global.melredor.GL.Glaccount).__primarykey = Me._payment_glaccno Then
+                If Not Me._Payment_Glacc Is Nothing AndAlso Me._Payment_Glacc.__primarykey = Me._payment_glaccno Then
                     Exit Sub
                 End If
             End If
@@ -456,10 +456,10 @@ Namespace DD.Employee
         If ob Is Nothing Then
             Me._payment_glaccno = Nothing
         Else
-            If Not Me._payment_glaccno Is Nothing AndAlso Me._payment_glaccno = DirectCast(ob, Global.melredor.GL.Glaccount).__primarykey Then
+            If Not Me._payment_glaccno Is Nothing AndAlso Me._payment_glaccno = ob.__primarykey Then
                 changed_ = False
             Else
-                Me._payment_glaccno = Convert.ToInt32(DirectCast(ob, Global.melredor.GL.Glaccount).__primarykey)
+                Me._payment_glaccno = Convert.ToInt32(ob.__primarykey)
                 changed_ = True
             End If
         End If

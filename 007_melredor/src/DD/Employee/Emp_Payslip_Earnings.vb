@@ -169,7 +169,7 @@ Public Class Emp_Payslip_Earnings
             If Not _Payslip Is Nothing Then
                 If reload = False Then
                     If Not _Payslip Is Nothing Then
-                        If CType(_Payslip, Global.melredor.Employee.Emp_Payslip).__primarykey = _payslipno Then
+                        If _Payslip.__primarykey = _payslipno Then
                             Return
                         End If
                     End If
@@ -203,14 +203,14 @@ Public Class Emp_Payslip_Earnings
             _payslipno = Nothing
         Else
             If Not _payslipno Is Nothing Then
-                If _payslipno = CType(ob, Global.melredor.Employee.Emp_Payslip).__primarykey Then
+                If _payslipno = ob.__primarykey Then
                     changed = False
                 Else
-                    _payslipno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Payslip).__primarykey)
+                    _payslipno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             Else
-                _payslipno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Payslip).__primarykey)
+                _payslipno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If
@@ -299,7 +299,7 @@ Public Class Emp_Payslip_Earnings
             If Not _Taxcode Is Nothing Then
                 If reload = False Then
                     If Not _Taxcode Is Nothing Then
-                        If CType(_Taxcode, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey = _taxcodeno Then
+                        If _Taxcode.__primarykey = _taxcodeno Then
                             Return
                         End If
                     End If
@@ -331,14 +331,14 @@ Public Class Emp_Payslip_Earnings
             _taxcodeno = Nothing
         Else
             If Not _taxcodeno Is Nothing Then
-                If _taxcodeno = CType(ob, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey Then
+                If _taxcodeno = ob.__primarykey Then
                     changed = False
                 Else
-                    _taxcodeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey)
+                    _taxcodeno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             Else
-                _taxcodeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Taxincomecodes).__primarykey)
+                _taxcodeno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If
@@ -426,7 +426,7 @@ Public Class Emp_Payslip_Earnings
             If Not _Glacc Is Nothing Then
                 If reload = False Then
                     If Not _Glacc Is Nothing Then
-                        If CType(_Glacc, Global.melredor.GL.Glaccount).__primarykey = _glaccno Then
+                        If _Glacc.__primarykey = _glaccno Then
                             Return
                         End If
                     End If
@@ -458,14 +458,14 @@ Public Class Emp_Payslip_Earnings
             _glaccno = Nothing
         Else
             If Not _glaccno Is Nothing Then
-                If _glaccno = CType(ob, Global.melredor.GL.Glaccount).__primarykey Then
+                If _glaccno = ob.__primarykey Then
                     changed = False
                 Else
-                    _glaccno = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
+                    _glaccno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             Else
-                _glaccno = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
+                _glaccno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If

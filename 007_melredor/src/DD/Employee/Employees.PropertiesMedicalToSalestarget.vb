@@ -500,10 +500,10 @@ Namespace DD.Employee
 			_Payfrequenco = ob
 			If ob Is Nothing Then
 				_payfrequencono = Nothing
-			ElseIf _payfrequencono IsNot Nothing AndAlso _payfrequencono = CType(ob, Global.melredor.Employee.Emp_Pay_Frequency).__primarykey Then
+			ElseIf _payfrequencono IsNot Nothing AndAlso _payfrequencono = ob.__primarykey Then
 				_changed = False
 			Else
-				_payfrequencono = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Pay_Frequency).__primarykey)
+				_payfrequencono = Convert.ToInt32(ob.__primarykey)
 				_changed = True
 			End If
 
@@ -631,10 +631,10 @@ Namespace DD.Employee
 			_Paymethod = ob
 			If ob Is Nothing Then
 				_paymethodno = Nothing
-			ElseIf _paymethodno IsNot Nothing AndAlso _paymethodno = CType(ob, Global.melredor.Employee.Emp_Paymethod).__primarykey Then
+			ElseIf _paymethodno IsNot Nothing AndAlso _paymethodno = ob.__primarykey Then
 				_changed = False
 			Else
-				_paymethodno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Emp_Paymethod).__primarykey)
+				_paymethodno = Convert.ToInt32(ob.__primarykey)
 				_changed = True
 			End If
 
@@ -891,10 +891,10 @@ Namespace DD.Employee
 			_Province = ob
 			If ob Is Nothing Then
 				_provinceno = Nothing
-			ElseIf _provinceno IsNot Nothing AndAlso _provinceno = CType(ob, Global.melredor.Common.C_Province).__primarykey Then
+			ElseIf _provinceno IsNot Nothing AndAlso _provinceno = ob.__primarykey Then
 				_changed = False
 			Else
-				_provinceno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Province).__primarykey)
+				_provinceno = Convert.ToInt32(ob.__primarykey)
 				_changed = True
 			End If
 

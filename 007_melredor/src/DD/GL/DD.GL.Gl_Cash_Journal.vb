@@ -439,7 +439,7 @@ Public ReadOnly Property glaccountno_NiceID() As string
       ' An empty id also clears any loaded account.
       If _glaccountno Is nothing then _Glaccount = Nothing : Exit Sub
       If _Glaccount Is Nothing OrElse (reload OrElse _Glaccount IsNot Nothing AndAlso _
-      (CType(_Glaccount, Global.melredor.GL.Glaccount).__primarykey <> _glaccountno)) Then
+      (_Glaccount.__primarykey <> _glaccountno)) Then
         If cached Then
             _Glaccount = ddx.LoadCached(Of melredor.GL.Glaccount)(_glaccountno)
         Else
@@ -467,10 +467,10 @@ Public ReadOnly Property glaccountno_NiceID() As string
       _Glaccount = ob
       If ob Is Nothing Then
             _glaccountno = Nothing
-      ElseIf _glaccountno IsNot Nothing AndAlso _glaccountno = CType(ob, Global.melredor.GL.Glaccount).__primarykey Then
+      ElseIf _glaccountno IsNot Nothing AndAlso _glaccountno = ob.__primarykey Then
             haschanged = False
       Else
-            _glaccountno = Convert.ToInt32(CType(ob, Global.melredor.GL.Glaccount).__primarykey)
+            _glaccountno = Convert.ToInt32(ob.__primarykey)
             haschanged = True
       End If
         If haschanged Then PropertyHasChanged("glaccountno")

@@ -173,7 +173,7 @@ Namespace DD.GL
             End If
             If _Banktrans Is Nothing OrElse _
                 reload = True OrElse _
-                (((CType(_Banktrans, Global.melredor.GL.Gl_Bank_Transaction)).__primarykey <> Me.banktransno)) Then
+                ((_Banktrans.__primarykey <> Me.banktransno)) Then
 
                 If cached Then
                     _Banktrans = _ddx.LoadCached(Of melredor.GL.Gl_Bank_Transaction)(Me.banktransno)
@@ -308,7 +308,7 @@ Namespace DD.GL
             End If
             If _Existing_Audit Is Nothing OrElse _
                 reload = True OrElse _
-                (((CType(_Existing_Audit, Global.melredor.Common.C_Audit_Trail)).__primarykey <> Me.existing_auditno)) Then
+                ((_Existing_Audit.__primarykey <> Me.existing_auditno)) Then
 
                 If cached Then
                     _Existing_Audit = _ddx.LoadCached(Of melredor.Common.C_Audit_Trail)(Me.existing_auditno)
@@ -436,7 +436,7 @@ Namespace DD.GL
             End If
             If _Existing_Gldetail Is Nothing OrElse _
                 reload = True OrElse _
-                (((CType(_Existing_Gldetail, Global.melredor.GL.Gldetail)).__primarykey <> Me.existing_gldetailno)) Then
+                ((_Existing_Gldetail.__primarykey <> Me.existing_gldetailno)) Then
 
                 If cached Then
                     _Existing_Gldetail = _ddx.LoadCached(Of melredor.GL.Gldetail)(Me.existing_gldetailno)
@@ -562,7 +562,7 @@ Namespace DD.GL
             End If
             If _Customer Is Nothing OrElse _
                 reload = True OrElse _
-                (((CType(_Customer, Global.melredor.Customer.Dbmaster)).__primarykey <> Me.customerno)) Then
+                ((_Customer.__primarykey <> Me.customerno)) Then
 
                 If cached Then
                     _Customer = _ddx.LoadCached(Of melredor.Customer.Dbmaster)(Me.customerno)
@@ -688,7 +688,7 @@ Namespace DD.GL
             End If
             If _Supplier Is Nothing OrElse _
                 reload = True OrElse _
-                (((CType(_Supplier, Global.melredor.Supplier.Crmaster)).__primarykey <> Me.supplierno)) Then
+                ((_Supplier.__primarykey <> Me.supplierno)) Then
 
                 If cached Then
                     _Supplier = _ddx.LoadCached(Of melredor.Supplier.Crmaster)(Me.supplierno)
@@ -814,7 +814,7 @@ Namespace DD.GL
             End If
             If _Glaccount Is Nothing OrElse _
                 reload = True OrElse _
-                (((CType(_Glaccount, Global.melredor.GL.Glaccount)).__primarykey <> Me.glaccountno)) Then
+                ((_Glaccount.__primarykey <> Me.glaccountno)) Then
 
                 If cached Then
                     _Glaccount = _ddx.LoadCached(Of melredor.GL.Glaccount)(Me.glaccountno)
@@ -1095,7 +1095,7 @@ Namespace DD.GL
             End If
             If _Match_Audit Is Nothing OrElse _
                 reload = True OrElse _
-                (((CType(_Match_Audit, Global.melredor.Common.C_Audit_Trail)).__primarykey <> Me.match_auditno)) Then
+                ((_Match_Audit.__primarykey <> Me.match_auditno)) Then
 
                 If cached Then
                     _Match_Audit = _ddx.LoadCached(Of melredor.Common.C_Audit_Trail)(Me.match_auditno)
@@ -1221,7 +1221,7 @@ Namespace DD.GL
             End If
             If _Branch Is Nothing OrElse _
                 reload = True OrElse _
-                (((CType(_Branch, Global.melredor.Common.C_Branches)).__primarykey <> Me.branchno)) Then
+                ((_Branch.__primarykey <> Me.branchno)) Then
 
                 If cached Then
                     _Branch = _ddx.LoadCached(Of melredor.Common.C_Branches)(Me.branchno)
@@ -1347,7 +1347,7 @@ Namespace DD.GL
             End If
             If _Project Is Nothing OrElse _
                 reload = True OrElse _
-                (((CType(_Project, Global.melredor.Common.C_Projects)).__primarykey <> Me.projectno)) Then
+                ((_Project.__primarykey <> Me.projectno)) Then
 
                 If cached Then
                     _Project = _ddx.LoadCached(Of melredor.Common.C_Projects)(Me.projectno)
@@ -1505,7 +1505,7 @@ Namespace DD.GL
             End If
             If _Vattype Is Nothing OrElse _
                 reload = True OrElse _
-                (((CType(_Vattype, Global.melredor.Common.C_Vattable)).__primarykey <> Me.vattypeno)) Then
+                ((_Vattype.__primarykey <> Me.vattypeno)) Then
 
                 If cached Then
                     _Vattype = _ddx.LoadCached(Of melredor.Common.C_Vattable)(Me.vattypeno)

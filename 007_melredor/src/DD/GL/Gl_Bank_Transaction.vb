@@ -230,7 +230,7 @@ Namespace DD.GL
                 haschanged = False
             Else
                 ' The object's primary key must convert to Int32, or this throws.
-                _bankno = Convert.ToInt32(CType(ob, Global.melredor.GL.Gl_Bank).__primarykey)
+                _bankno = Convert.ToInt32(ob.__primarykey)
                 haschanged = True
             End If
 

@@ -236,12 +236,12 @@ Namespace DD.GL
                 ' When the new object's key equals the current ajno, no event is raised even if
                 ' the instance differs. Example: ajno 7 with a fresh copy of record 7 loaded
                 ' elsewhere raises nothing.
-                If _ajno IsNot Nothing AndAlso _ajno = CType(ob, Global.melredor.GL.Gl_Adjustmentjournal).__primarykey Then
+                If _ajno IsNot Nothing AndAlso _ajno = ob.__primarykey Then
                     changed = False
                 Else
                     ' Convert.ToInt32 throws if the object's key cannot convert to an integer. By
                     ' then _Aj has already been replaced.
-                    _ajno = Convert.ToInt32(CType(ob, Global.melredor.GL.Gl_Adjustmentjournal).__primarykey)
+                    _ajno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             End If
@@ -482,10 +482,10 @@ Namespace DD.GL
             If ob Is Nothing Then
                 _bankdetailno = Nothing
             Else
-                If _bankdetailno IsNot Nothing AndAlso _bankdetailno = CType(ob, Global.melredor.GL.Gl_Bank_Detail).__primarykey Then
+                If _bankdetailno IsNot Nothing AndAlso _bankdetailno = ob.__primarykey Then
                     changed = False
                 Else
-                    _bankdetailno = Convert.ToInt32(CType(ob, Global.melredor.GL.Gl_Bank_Detail).__primarykey)
+                    _bankdetailno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             End If
@@ -603,10 +603,10 @@ Namespace DD.GL
             If ob Is Nothing Then
                 _banktransno = Nothing
             Else
-                If _banktransno IsNot Nothing AndAlso _banktransno = CType(ob, Global.melredor.GL.Gl_Bank_Transaction).__primarykey Then
+                If _banktransno IsNot Nothing AndAlso _banktransno = ob.__primarykey Then
                     changed = False
                 Else
-                    _banktransno = Convert.ToInt32(CType(ob, Global.melredor.GL.Gl_Bank_Transaction).__primarykey)
+                    _banktransno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             End If
@@ -746,10 +746,10 @@ Namespace DD.GL
             If ob Is Nothing Then
                 _gldetailno = Nothing
             Else
-                If _gldetailno IsNot Nothing AndAlso _gldetailno = CType(ob, Global.melredor.GL.Gldetail).__primarykey Then
+                If _gldetailno IsNot Nothing AndAlso _gldetailno = ob.__primarykey Then
                     changed = False
                 Else
-                    _gldetailno = Convert.ToInt32(CType(ob, Global.melredor.GL.Gldetail).__primarykey)
+                    _gldetailno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             End If

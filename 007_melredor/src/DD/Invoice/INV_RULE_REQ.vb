@@ -145,7 +145,7 @@ Public Sub loadRule(Optional reload As Boolean = False, Optional cached as Boole
         If _ruleno Is Nothing Then _Rule = Nothing : Exit Sub
         ' Skips the load when the object already matches the key. A stale object left by setRule
         ' or the loaders is replaced here.
-        If _Rule IsNot Nothing AndAlso Not reload AndAlso _Rule IsNot Nothing AndAlso CType(_Rule, Global.melredor.Invoice.Inv_Rule).__primarykey = _ruleno Then Exit Sub
+        If _Rule IsNot Nothing AndAlso Not reload AndAlso _Rule IsNot Nothing AndAlso _Rule.__primarykey = _ruleno Then Exit Sub
         If cached Then
             ' Use cached when a shared, possibly older copy is acceptable. Load fetches from the
             ' database.
@@ -172,11 +172,11 @@ End Sub
             _ruleno = Nothing 
         Else
             ' A different instance with the same key counts as no change, and no event is raised.
-            If _ruleno IsNot Nothing AndAlso _ruleno = CType(ob, Global.melredor.Invoice.Inv_Rule).__primarykey Then
+            If _ruleno IsNot Nothing AndAlso _ruleno = ob.__primarykey Then
                 changed = False
             Else
                 ' The key comes from the object's __primarykey and must convert to Int32.
-                _ruleno = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_Rule).__primarykey)
+                _ruleno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If
@@ -267,7 +267,7 @@ Public Sub loadGroup(Optional reload As Boolean = False, Optional cached as Bool
             Throw New Exception("_ddx DataContext not set - loadGroup")
         End If
         If _groupno Is Nothing Then _Group = Nothing : Exit Sub
-        If _Group IsNot Nothing AndAlso Not reload AndAlso _Group IsNot Nothing AndAlso CType(_Group, Global.melredor.Stock.Stgroups).__primarykey = _groupno Then Exit Sub
+        If _Group IsNot Nothing AndAlso Not reload AndAlso _Group IsNot Nothing AndAlso _Group.__primarykey = _groupno Then Exit Sub
         If cached Then
             _Group =_ddx.LoadCached(Of melredor.Stock.Stgroups)(_groupno)
         Else
@@ -290,10 +290,10 @@ End Sub
         If ob Is Nothing Then
             _groupno = Nothing 
         Else
-            If _groupno IsNot Nothing AndAlso _groupno = CType(ob, Global.melredor.Stock.Stgroups).__primarykey Then
+            If _groupno IsNot Nothing AndAlso _groupno = ob.__primarykey Then
                 changed = False
             Else
-                _groupno = Convert.ToInt32(CType(ob, Global.melredor.Stock.Stgroups).__primarykey)
+                _groupno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If
@@ -412,7 +412,7 @@ Public Sub loadStock(Optional reload As Boolean = False, Optional cached as Bool
             Throw New Exception("_ddx DataContext not set - loadStock")
         End If
         If _stockno Is Nothing Then _Stock = Nothing : Exit Sub
-        If _Stock IsNot Nothing AndAlso Not reload AndAlso _Stock IsNot Nothing AndAlso CType(_Stock, Global.melredor.Stock.Stmaster).__primarykey = _stockno Then Exit Sub
+        If _Stock IsNot Nothing AndAlso Not reload AndAlso _Stock IsNot Nothing AndAlso _Stock.__primarykey = _stockno Then Exit Sub
         If cached Then
             _Stock =_ddx.LoadCached(Of melredor.Stock.Stmaster)(_stockno)
         Else
@@ -434,10 +434,10 @@ End Sub
         If ob Is Nothing Then
             _stockno = Nothing 
         Else
-            If _stockno IsNot Nothing AndAlso _stockno = CType(ob, Global.melredor.Stock.Stmaster).__primarykey Then
+            If _stockno IsNot Nothing AndAlso _stockno = ob.__primarykey Then
                 changed = False
             Else
-                _stockno = Convert.ToInt32(CType(ob, Global.melredor.Stock.Stmaster).__primarykey)
+                _stockno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If

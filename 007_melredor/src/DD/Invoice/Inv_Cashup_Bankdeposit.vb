@@ -391,7 +391,7 @@ Public Class Inv_Cashup_Bankdeposit
 		Else
 			' Reloads when forced, when nothing is loaded, or when the loaded object's key no
 			' longer matches _employeeno.
-			If _Employee Is Nothing OrElse reload OrElse (_Employee IsNot Nothing AndAlso CType(_Employee, Global.melredor.Employee.Employees).__primarykey <> _employeeno) Then
+			If _Employee Is Nothing OrElse reload OrElse (_Employee IsNot Nothing AndAlso _Employee.__primarykey <> _employeeno) Then
 				If cached Then
 					' LoadCached may return an object shared with other callers; Load fetches it
 					' again.
@@ -425,11 +425,11 @@ Public Class Inv_Cashup_Bankdeposit
 		Else
 			' With a non-null object, only a difference in employee number raises
 			' PropertyHasChanged; the earlier loaded/identity result matters only when clearing.
-			If _employeeno IsNot Nothing AndAlso _employeeno = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
+			If _employeeno IsNot Nothing AndAlso _employeeno = ob.__primarykey Then
 				changed = False
 			Else
 				' Convert.ToInt32 throws if the object's key cannot be converted to an integer.
-				_employeeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
+				_employeeno = Convert.ToInt32(ob.__primarykey)
 				changed = True
 			End If
 		End If

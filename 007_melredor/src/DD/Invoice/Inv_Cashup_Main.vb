@@ -408,7 +408,7 @@ Public Class Inv_Cashup_Main
                 If reload = False Then
                     ' Skip the fetch when the loaded Branch already matches branchno and reload is
                     ' False.
-                    If _Branch Is Nothing OrElse Not (DirectCast(_Branch, Global.melredor.Common.C_Branches).__primarykey <> _branchno) Then
+                    If _Branch Is Nothing OrElse Not (_Branch.__primarykey <> _branchno) Then
                         Exit Sub
                     End If
                 End If
@@ -439,10 +439,10 @@ Public Class Inv_Cashup_Main
         If ob Is Nothing Then
             _branchno = Nothing
         Else
-            If _branchno IsNot Nothing AndAlso _branchno = DirectCast(ob, Global.melredor.Common.C_Branches).__primarykey Then
+            If _branchno IsNot Nothing AndAlso _branchno = ob.__primarykey Then
                 changed = False
             Else
-                _branchno = Convert.ToInt32(DirectCast(ob, Global.melredor.Common.C_Branches).__primarykey)
+                _branchno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If
@@ -551,7 +551,7 @@ Public Class Inv_Cashup_Main
                 If reload = False Then
                     ' Skip the fetch when the loaded Edit_User already matches edit_userno and
                     ' reload is False.
-                    If _Edit_User Is Nothing OrElse Not (DirectCast(_Edit_User, Global.melredor.Employee.Employees).__primarykey <> _edit_userno) Then
+                    If _Edit_User Is Nothing OrElse Not (_Edit_User.__primarykey <> _edit_userno) Then
                         Exit Sub
                     End If
                 End If
@@ -581,10 +581,10 @@ Public Class Inv_Cashup_Main
         If ob Is Nothing Then
             _edit_userno = Nothing
         Else
-            If _edit_userno IsNot Nothing AndAlso _edit_userno = DirectCast(ob, Global.melredor.Employee.Employees).__primarykey Then
+            If _edit_userno IsNot Nothing AndAlso _edit_userno = ob.__primarykey Then
                 changed = False
             Else
-                _edit_userno = Convert.ToInt32(DirectCast(ob, Global.melredor.Employee.Employees).__primarykey)
+                _edit_userno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If

@@ -55,10 +55,10 @@ Partial Public Class Inv_Invoice
 		If ob Is Nothing
 			_customer_delivery_addressno = Nothing
 		Else
-			If _customer_delivery_addressno.HasValue AndAlso _customer_delivery_addressno = DirectCast(ob, Global.melredor.Customer.Dbmasteraddress).__primarykey Then 
+			If _customer_delivery_addressno.HasValue AndAlso _customer_delivery_addressno = ob.__primarykey Then 
 				hasChanged = False
 			Else
-				_customer_delivery_addressno = Convert.ToInt32(DirectCast(ob, Global.melredor.Customer.Dbmasteraddress).__primarykey)
+				_customer_delivery_addressno = Convert.ToInt32(ob.__primarykey)
 				hasChanged = True
 			End If
 		End If

@@ -54,12 +54,12 @@ Namespace DD.Invoice
             Else
                 ' Both sides are compared as Object, so the equality is resolved at run time
                 ' against the key's actual type.
-                If _projectno IsNot Nothing AndAlso CType(_projectno, Object) = CType(ob, Global.melredor.Common.C_Projects).__primarykey Then
+                If _projectno IsNot Nothing AndAlso CType(_projectno, Object) = ob.__primarykey Then
                     _ischanged = False
                 Else
                     ' Convert.ToInt32 throws when the project's key is not numeric or exceeds the
                     ' Integer range.
-                    _projectno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Projects).__primarykey)
+                    _projectno = Convert.ToInt32(ob.__primarykey)
                     _ischanged = True
                 End If
             End If
@@ -256,12 +256,12 @@ Namespace DD.Invoice
                 ' A matching id clears the change flag even when ob is a different instance.
                 ' Swapping in another object for the same record therefore raises no notification.
                 ' Passing Nothing always notifies, even when no id was set.
-                If _currencyno IsNot Nothing AndAlso CType(_currencyno, Object) = CType(ob, Global.melredor.Common.C_Currency).__primarykey Then
+                If _currencyno IsNot Nothing AndAlso CType(_currencyno, Object) = ob.__primarykey Then
                     _ischanged = False
                 Else
                     ' Convert.ToInt32 throws when the primary key is not numeric or does not fit
                     ' in an Integer.
-                    _currencyno = Convert.ToInt32(CType(ob, Global.melredor.Common.C_Currency).__primarykey)
+                    _currencyno = Convert.ToInt32(ob.__primarykey)
                     _ischanged = True
                 End If
             End If
@@ -405,10 +405,10 @@ Namespace DD.Invoice
             Else
                 ' An equal id cancels the notification even for a different instance. Clearing
                 ' with Nothing always notifies.
-                If _inv_3rdparty_financeno IsNot Nothing AndAlso CType(_inv_3rdparty_financeno, Object) = CType(ob, Global.melredor.Invoice.Inv_3Rdparty_Finance).__primarykey Then
+                If _inv_3rdparty_financeno IsNot Nothing AndAlso CType(_inv_3rdparty_financeno, Object) = ob.__primarykey Then
                     _ischanged = False
                 Else
-                    _inv_3rdparty_financeno = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_3Rdparty_Finance).__primarykey)
+                    _inv_3rdparty_financeno = Convert.ToInt32(ob.__primarykey)
                     _ischanged = True
                 End If
             End If
@@ -543,10 +543,10 @@ Namespace DD.Invoice
             Else
                 ' An equal id cancels the notification even for a different instance. Clearing
                 ' with Nothing always notifies.
-                If _paidbyno IsNot Nothing AndAlso CType(_paidbyno, Object) = CType(ob, Global.melredor.Customer.Dbmaster).__primarykey Then
+                If _paidbyno IsNot Nothing AndAlso CType(_paidbyno, Object) = ob.__primarykey Then
                     _ischanged = False
                 Else
-                    _paidbyno = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbmaster).__primarykey)
+                    _paidbyno = Convert.ToInt32(ob.__primarykey)
                     _ischanged = True
                 End If
             End If
@@ -752,10 +752,10 @@ Namespace DD.Invoice
             Else
                 ' An equal id cancels the notification even for another instance. Clearing with
                 ' Nothing always notifies.
-                If _customer_billing_addressno IsNot Nothing AndAlso CType(_customer_billing_addressno, Object) = CType(ob, Global.melredor.Customer.Dbmasteraddress).__primarykey Then
+                If _customer_billing_addressno IsNot Nothing AndAlso CType(_customer_billing_addressno, Object) = ob.__primarykey Then
                     _ischanged = False
                 Else
-                    _customer_billing_addressno = Convert.ToInt32(CType(ob, Global.melredor.Customer.Dbmasteraddress).__primarykey)
+                    _customer_billing_addressno = Convert.ToInt32(ob.__primarykey)
                     _ischanged = True
                 End If
             End If

@@ -187,12 +187,12 @@ Partial Public Class Inv_Invoice
             ' For a non-null object the key comparison alone decides the flag and overrides the
             ' identity test. Swapping in another instance with the same key replaces _Till but
             ' raises nothing.
-            If _tillno IsNot Nothing AndAlso _tillno = CType(ob, Inv_Tillno).__primarykey Then
+            If _tillno IsNot Nothing AndAlso _tillno = ob.__primarykey Then
                 changed = False
             Else
                 ' Convert.ToInt32 is applied to the object's __primarykey, so that key must fit in
                 ' an Int32.
-                _tillno = Convert.ToInt32(CType(ob, Inv_Tillno).__primarykey)
+                _tillno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If
@@ -393,10 +393,10 @@ Partial Public Class Inv_Invoice
         If ob Is Nothing Then
             _usereditno = Nothing
         Else
-            If _usereditno IsNot Nothing AndAlso _usereditno = CType(ob, Employees).__primarykey Then
+            If _usereditno IsNot Nothing AndAlso _usereditno = ob.__primarykey Then
                 changed = False
             Else
-                _usereditno = Convert.ToInt32(CType(ob, Employees).__primarykey)
+                _usereditno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If
@@ -618,10 +618,10 @@ Partial Public Class Inv_Invoice
         If ob Is Nothing Then
             _recurinvoiceno = Nothing
         Else
-            If _recurinvoiceno IsNot Nothing AndAlso _recurinvoiceno = CType(ob, Global.melredor.Invoice.Inv_Recur_Invoice).__primarykey Then
+            If _recurinvoiceno IsNot Nothing AndAlso _recurinvoiceno = ob.__primarykey Then
                 changed = False
             Else
-                _recurinvoiceno = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_Recur_Invoice).__primarykey)
+                _recurinvoiceno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If
@@ -791,10 +791,10 @@ Partial Public Class Inv_Invoice
         If ob Is Nothing Then
             _quoteno = Nothing
         Else
-            If _quoteno IsNot Nothing AndAlso _quoteno = CType(ob, melredor.Quote.Quote).__primarykey Then
+            If _quoteno IsNot Nothing AndAlso _quoteno = ob.__primarykey Then
                 changed = False
             Else
-                _quoteno = Convert.ToInt32(CType(ob, melredor.Quote.Quote).__primarykey)
+                _quoteno = Convert.ToInt32(ob.__primarykey)
                 changed = True
             End If
         End If

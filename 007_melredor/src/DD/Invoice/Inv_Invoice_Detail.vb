@@ -359,7 +359,7 @@ Public Class Inv_Invoice_Detail
 				If _Invoice IsNot Nothing Then
 					If ReLoad = False _
 					AndAlso Not (_Invoice IsNot Nothing _
-					AndAlso CType(_Invoice,Global.melredor.Invoice.Inv_Invoice).__primarykey <> _invoiceno) Then Exit Sub
+					AndAlso _Invoice.__primarykey <> _invoiceno) Then Exit Sub
 				End If
 			
 				' cached only selects which data-context method fetches the record. Both results
@@ -394,12 +394,12 @@ Public Class Inv_Invoice_Detail
 		' reported even when invoiceno was already Nothing.
 		If ob Is Nothing Then
 			_invoiceno = Nothing
-		ElseIf not _invoiceno Is Nothing AndAlso _invoiceno = CType(ob,Global.melredor.Invoice.Inv_Invoice).__primarykey Then
+		ElseIf not _invoiceno Is Nothing AndAlso _invoiceno = ob.__primarykey Then
 			modified = False
 		Else
 			' The primary key goes through Convert.ToInt32, so an object whose key is 0 stores 0
 			' here rather than Nothing.
-			_invoiceno = Convert.ToInt32(CType(ob,Global.melredor.Invoice.Inv_Invoice).__primarykey)
+			_invoiceno = Convert.ToInt32(ob.__primarykey)
 			modified = True
 		End If
 		If modified Then
@@ -648,7 +648,7 @@ Public Class Inv_Invoice_Detail
 				If _Stock_Unit IsNot Nothing Then
 					If ReLoad = False _
 					AndAlso Not (_Stock_Unit IsNot Nothing _
-					AndAlso CType(_Stock_Unit,Global.melredor.Stock.Stock_Unit_Price).__primarykey <> _stock_unitno) Then Exit Sub
+					AndAlso _Stock_Unit.__primarykey <> _stock_unitno) Then Exit Sub
 				End If
 			
 				If cached = True Then
@@ -672,10 +672,10 @@ Public Class Inv_Invoice_Detail
 		_Stock_Unit = ob 
 		If ob Is Nothing Then
 			_stock_unitno = Nothing
-		ElseIf not _stock_unitno Is Nothing AndAlso _stock_unitno = CType(ob,Global.melredor.Stock.Stock_Unit_Price).__primarykey Then
+		ElseIf not _stock_unitno Is Nothing AndAlso _stock_unitno = ob.__primarykey Then
 			modified = False
 		Else
-			_stock_unitno = Convert.ToInt32(CType(ob,Global.melredor.Stock.Stock_Unit_Price).__primarykey)
+			_stock_unitno = Convert.ToInt32(ob.__primarykey)
 			modified = True
 		End If
 		If modified Then
@@ -759,7 +759,7 @@ Public Class Inv_Invoice_Detail
 				If _Stock IsNot Nothing Then
 					If ReLoad = False _
 					AndAlso Not (_Stock IsNot Nothing _
-					AndAlso CType(_Stock,Global.melredor.Stock.Stmaster).__primarykey <> _stockno) Then Exit Sub
+					AndAlso _Stock.__primarykey <> _stockno) Then Exit Sub
 				End If
 			
 				If cached = True Then
@@ -783,10 +783,10 @@ Public Class Inv_Invoice_Detail
 		_Stock = ob 
 		If ob Is Nothing Then
 			_stockno = Nothing
-		ElseIf not _stockno Is Nothing AndAlso _stockno = CType(ob,Global.melredor.Stock.Stmaster).__primarykey Then
+		ElseIf not _stockno Is Nothing AndAlso _stockno = ob.__primarykey Then
 			modified = False
 		Else
-			_stockno = Convert.ToInt32(CType(ob,Global.melredor.Stock.Stmaster).__primarykey)
+			_stockno = Convert.ToInt32(ob.__primarykey)
 			modified = True
 		End If
 		If modified Then
@@ -961,7 +961,7 @@ Public Class Inv_Invoice_Detail
 				If _Vattype IsNot Nothing Then
 					If ReLoad = False _
 					AndAlso Not (_Vattype IsNot Nothing _
-					AndAlso CType(_Vattype,Global.melredor.Common.C_Vattable).__primarykey <> _vattypeno) Then Exit Sub
+					AndAlso _Vattype.__primarykey <> _vattypeno) Then Exit Sub
 				End If
 			
 				If cached = True Then
@@ -985,10 +985,10 @@ Public Class Inv_Invoice_Detail
 		_Vattype = ob 
 		If ob Is Nothing Then
 			_vattypeno = Nothing
-		ElseIf not _vattypeno Is Nothing AndAlso _vattypeno = CType(ob,Global.melredor.Common.C_Vattable).__primarykey Then
+		ElseIf not _vattypeno Is Nothing AndAlso _vattypeno = ob.__primarykey Then
 			modified = False
 		Else
-			_vattypeno = Convert.ToInt32(CType(ob,Global.melredor.Common.C_Vattable).__primarykey)
+			_vattypeno = Convert.ToInt32(ob.__primarykey)
 			modified = True
 		End If
 		If modified Then
@@ -1216,7 +1216,7 @@ Public Class Inv_Invoice_Detail
 				If _Jobcard IsNot Nothing Then
 					If ReLoad = False _
 					AndAlso Not (_Jobcard IsNot Nothing _
-					AndAlso CType(_Jobcard,Global.melredor.Jobcard_.Jobcard).__primarykey <> _jobcardno) Then Exit Sub
+					AndAlso _Jobcard.__primarykey <> _jobcardno) Then Exit Sub
 				End If
 			
 				If cached = True Then
@@ -1240,10 +1240,10 @@ Public Class Inv_Invoice_Detail
 		_Jobcard = ob 
 		If ob Is Nothing Then
 			_jobcardno = Nothing
-		ElseIf not _jobcardno Is Nothing AndAlso _jobcardno = CType(ob,Global.melredor.Jobcard_.Jobcard).__primarykey Then
+		ElseIf not _jobcardno Is Nothing AndAlso _jobcardno = ob.__primarykey Then
 			modified = False
 		Else
-			_jobcardno = Convert.ToInt32(CType(ob,Global.melredor.Jobcard_.Jobcard).__primarykey)
+			_jobcardno = Convert.ToInt32(ob.__primarykey)
 			modified = True
 		End If
 		If modified Then
@@ -1442,7 +1442,7 @@ Public Class Inv_Invoice_Detail
 				If _Salesorder IsNot Nothing Then
 					If ReLoad = False _
 					AndAlso Not (_Salesorder IsNot Nothing _
-					AndAlso CType(_Salesorder,Global.melredor.Quote.Qu_Sales_Order).__primarykey <> _salesorderno) Then Exit Sub
+					AndAlso _Salesorder.__primarykey <> _salesorderno) Then Exit Sub
 				End If
 			
 				If cached = True Then
@@ -1466,10 +1466,10 @@ Public Class Inv_Invoice_Detail
 		_Salesorder = ob 
 		If ob Is Nothing Then
 			_salesorderno = Nothing
-		ElseIf not _salesorderno Is Nothing AndAlso _salesorderno = CType(ob,Global.melredor.Quote.Qu_Sales_Order).__primarykey Then
+		ElseIf not _salesorderno Is Nothing AndAlso _salesorderno = ob.__primarykey Then
 			modified = False
 		Else
-			_salesorderno = Convert.ToInt32(CType(ob,Global.melredor.Quote.Qu_Sales_Order).__primarykey)
+			_salesorderno = Convert.ToInt32(ob.__primarykey)
 			modified = True
 		End If
 		If modified Then
@@ -1553,7 +1553,7 @@ Public Class Inv_Invoice_Detail
 				If _Salesorderdetail IsNot Nothing Then
 					If ReLoad = False _
 					AndAlso Not (_Salesorderdetail IsNot Nothing _
-					AndAlso CType(_Salesorderdetail,Global.melredor.Quote.Qu_Sales_Order_Detail).__primarykey <> _salesorderdetailno) Then Exit Sub
+					AndAlso _Salesorderdetail.__primarykey <> _salesorderdetailno) Then Exit Sub
 				End If
 			
 				If cached = True Then
@@ -1577,10 +1577,10 @@ Public Class Inv_Invoice_Detail
 		_Salesorderdetail = ob 
 		If ob Is Nothing Then
 			_salesorderdetailno = Nothing
-		ElseIf not _salesorderdetailno Is Nothing AndAlso _salesorderdetailno = CType(ob,Global.melredor.Quote.Qu_Sales_Order_Detail).__primarykey Then
+		ElseIf not _salesorderdetailno Is Nothing AndAlso _salesorderdetailno = ob.__primarykey Then
 			modified = False
 		Else
-			_salesorderdetailno = Convert.ToInt32(CType(ob,Global.melredor.Quote.Qu_Sales_Order_Detail).__primarykey)
+			_salesorderdetailno = Convert.ToInt32(ob.__primarykey)
 			modified = True
 		End If
 		If modified Then
@@ -1778,7 +1778,7 @@ Public Class Inv_Invoice_Detail
 				If _Quotedetail IsNot Nothing Then
 					If ReLoad = False _
 					AndAlso Not (_Quotedetail IsNot Nothing _
-					AndAlso CType(_Quotedetail,Global.melredor.Quote.Quotedetail).__primarykey <> _quotedetailno) Then Exit Sub
+					AndAlso _Quotedetail.__primarykey <> _quotedetailno) Then Exit Sub
 				End If
 			
 				If cached = True Then
@@ -1802,10 +1802,10 @@ Public Class Inv_Invoice_Detail
 		_Quotedetail = ob 
 		If ob Is Nothing Then
 			_quotedetailno = Nothing
-		ElseIf not _quotedetailno Is Nothing AndAlso _quotedetailno = CType(ob,Global.melredor.Quote.Quotedetail).__primarykey Then
+		ElseIf not _quotedetailno Is Nothing AndAlso _quotedetailno = ob.__primarykey Then
 			modified = False
 		Else
-			_quotedetailno = Convert.ToInt32(CType(ob,Global.melredor.Quote.Quotedetail).__primarykey)
+			_quotedetailno = Convert.ToInt32(ob.__primarykey)
 			modified = True
 		End If
 		If modified Then
@@ -1956,7 +1956,7 @@ Public Class Inv_Invoice_Detail
 				If _Sending_Warehouse IsNot Nothing Then
 					If ReLoad = False _
 					AndAlso Not (_Sending_Warehouse IsNot Nothing _
-					AndAlso CType(_Sending_Warehouse,Global.melredor.Stock.Stock_Warehouse).__primarykey <> _sending_warehouseno) Then Exit Sub
+					AndAlso _Sending_Warehouse.__primarykey <> _sending_warehouseno) Then Exit Sub
 				End If
 			
 				' Same load rules as loadInvoice: the cached warehouse is kept unless reload is
@@ -1982,10 +1982,10 @@ Public Class Inv_Invoice_Detail
 		_Sending_Warehouse = ob 
 		If ob Is Nothing Then
 			_sending_warehouseno = Nothing
-		ElseIf not _sending_warehouseno Is Nothing AndAlso _sending_warehouseno = CType(ob,Global.melredor.Stock.Stock_Warehouse).__primarykey Then
+		ElseIf not _sending_warehouseno Is Nothing AndAlso _sending_warehouseno = ob.__primarykey Then
 			modified = False
 		Else
-			_sending_warehouseno = Convert.ToInt32(CType(ob,Global.melredor.Stock.Stock_Warehouse).__primarykey)
+			_sending_warehouseno = Convert.ToInt32(ob.__primarykey)
 			modified = True
 		End If
 		If modified Then
@@ -2226,7 +2226,7 @@ Public Class Inv_Invoice_Detail
 				If _External_Entity IsNot Nothing Then
 					If ReLoad = False _
 					AndAlso Not (_External_Entity IsNot Nothing _
-					AndAlso CType(_External_Entity,Global.melredor.App.Core_Brisavex_Entitytype).__primarykey <> _external_entityno) Then Exit Sub
+					AndAlso _External_Entity.__primarykey <> _external_entityno) Then Exit Sub
 				End If
 			
 				If cached = True Then
@@ -2250,12 +2250,12 @@ Public Class Inv_Invoice_Detail
 		_External_Entity = ob 
 		If ob Is Nothing Then
 			_external_entityno = Nothing
-		ElseIf not _external_entityno Is Nothing AndAlso _external_entityno = CType(ob,Global.melredor.App.Core_Brisavex_Entitytype).__primarykey Then
+		ElseIf not _external_entityno Is Nothing AndAlso _external_entityno = ob.__primarykey Then
 			modified = False
 		Else
 			' As in setInvoice, the key is written directly and bypasses the external_entityno
 			' setter's existence check.
-			_external_entityno = Convert.ToInt32(CType(ob,Global.melredor.App.Core_Brisavex_Entitytype).__primarykey)
+			_external_entityno = Convert.ToInt32(ob.__primarykey)
 			modified = True
 		End If
 		If modified Then

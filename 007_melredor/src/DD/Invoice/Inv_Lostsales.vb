@@ -276,7 +276,7 @@ Namespace DD.Invoice
 					' _FromDictionary and _FromSQLReader write _employeeno without clearing
 					' _Employee. A cached object whose key no longer matches is therefore reloaded
 					' rather than returned.
-					If Not _Employee Is Nothing AndAlso CType(_Employee, Global.melredor.Employee.Employees).__primarykey <> _employeeno Then
+					If Not _Employee Is Nothing AndAlso _Employee.__primarykey <> _employeeno Then
 						reload = True
 					Else
 						Return
@@ -313,12 +313,12 @@ Namespace DD.Invoice
 			' Passing Nothing clears the link.
 			If ob Is Nothing Then
 				_employeeno = Nothing
-			ElseIf Not _employeeno Is Nothing AndAlso _employeeno = CType(ob, Global.melredor.Employee.Employees).__primarykey Then
+			ElseIf Not _employeeno Is Nothing AndAlso _employeeno = ob.__primarykey Then
 				changed = False
 			Else
 				' The employee's primary key must convert to Int32, or Convert.ToInt32 throws here
 				' after _Employee has already been replaced.
-				_employeeno = Convert.ToInt32(CType(ob, Global.melredor.Employee.Employees).__primarykey)
+				_employeeno = Convert.ToInt32(ob.__primarykey)
 				changed = True
 			End If
 			If changed Then

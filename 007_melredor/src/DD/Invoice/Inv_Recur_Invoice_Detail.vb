@@ -211,10 +211,10 @@ Partial Public Class Inv_Recur_Invoice_Detail
       ' If the object's key already matches the stored key, no change is raised, even when a
       ' different instance is passed. Unlike the recurinvoiceno setter, this path skips
       ' PropertyModify and the existence check.
-      If _recurinvoiceno.HasValue AndAlso _recurinvoiceno = CType(ob,Global.melredor.Invoice.Inv_Recur_Invoice).__primarykey Then
+      If _recurinvoiceno.HasValue AndAlso _recurinvoiceno = ob.__primarykey Then
         changed = False 
       Else
-        _recurinvoiceno = Convert.ToInt32(CType(ob,Global.melredor.Invoice.Inv_Recur_Invoice).__primarykey)
+        _recurinvoiceno = Convert.ToInt32(ob.__primarykey)
         changed = True
       End If
     End If

@@ -173,7 +173,7 @@ Namespace DD.Invoice
                 If Not reload Then
                     ' Skips the fetch only when the cached object's key still matches _ruleno. A
                     ' stale object is refetched even without reload.
-                    If Not Me._Rule Is Nothing AndAlso CType(Me._Rule, Global.melredor.Invoice.Inv_Rule).__primarykey = Me._ruleno Then
+                    If Not Me._Rule Is Nothing AndAlso Me._Rule.__primarykey = Me._ruleno Then
                         Return
                     End If
                 End If
@@ -204,10 +204,10 @@ Namespace DD.Invoice
             Else
                 ' If the new object's key equals the stored key, no notification is raised even
                 ' when a different instance was passed.
-                If Me._ruleno.HasValue AndAlso (Me._ruleno = CType(ob, Global.melredor.Invoice.Inv_Rule).__primarykey) Then
+                If Me._ruleno.HasValue AndAlso (Me._ruleno = ob.__primarykey) Then
                     changed = False
                 Else
-                    Me._ruleno = Convert.ToInt32(CType(ob, Global.melredor.Invoice.Inv_Rule).__primarykey)
+                    Me._ruleno = Convert.ToInt32(ob.__primarykey)
                     changed = True
                 End If
             End If

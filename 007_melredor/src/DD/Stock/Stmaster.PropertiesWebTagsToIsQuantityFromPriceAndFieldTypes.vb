@@ -247,11 +247,11 @@ Namespace DD.Stock
             Else
                 ' When the key already matches ob's primary key, no notice is raised, even if ob
                 ' is a different instance.
-                If _measureno.HasValue AndAlso _measureno = (CType(ob, melredor.Stock.Stock_Measure)).__primarykey Then
+                If _measureno.HasValue AndAlso _measureno = ob.__primarykey Then
                     haschanged = False
                 Else
                     ' The key is taken from ob and converted with CInt.
-                    _measureno = CInt((CType(ob, melredor.Stock.Stock_Measure)).__primarykey)
+                    _measureno = CInt(ob.__primarykey)
                     haschanged = True
                 End If
             End If
