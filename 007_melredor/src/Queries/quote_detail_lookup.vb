@@ -18,8 +18,7 @@ Public Class quote_detail_lookup
             Dim tmp_cost = AppCore.Utils.SmartRound(costprice * quantity, 2)
             ' The result is negative when the line total is below cost. When quantity is 0, the
             ' whole line total counts as profit.
-            Dim result = linetotal_exc - tmp_cost
-            Return result
+            Return linetotal_exc - tmp_cost
         End Get
     End Property
 
