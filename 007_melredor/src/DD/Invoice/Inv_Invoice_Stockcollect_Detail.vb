@@ -81,7 +81,6 @@ Private _quantity_collected As Decimal
       Set(ByVal value As Integer)
          Dim _changed As Boolean = False
          Dim x = Me.PropertyModify("collectiondetailno", value)
-         value = CType(value, Integer)
          value = CType(x, Integer)
          If Me._collectiondetailno <> value Then
             _changed = True
@@ -393,7 +392,6 @@ Private _quantity_collected As Decimal
          End If
          ' Clamping happens first, so PropertyModify sees the clamped value.
          Dim x = Me.PropertyModify("quantity_collected", value)
-         value = CType(value, Decimal)
          value = CType(x, Decimal)
          If Me._quantity_collected <> value Then
             _changed = True
