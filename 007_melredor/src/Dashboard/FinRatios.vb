@@ -501,7 +501,7 @@ Public Class FinRatios
         Return res
     End Function
 
-    Private Class ExcelReportRow1
+    Private Class ExcelReportRow
         Public Property name As String
         Public Property current As Decimal
         Public Property prev As Decimal
@@ -514,13 +514,13 @@ Public Class FinRatios
         End If
 
 
-        Dim xls1 As New AppCore.XLSSheetWriter(fn)
-        xls1.SetActiveSheet("Data")
+        Dim xls As New AppCore.XLSSheetWriter(fn)
+        xls.SetActiveSheet("Data")
         ' The first cell is left empty so the column titles sit over the value columns, beside the
         ' name column.
-        xls1.WriteRow(Nothing, "Current", "Previous", "Average")
+        xls.WriteRow(Nothing, "Current", "Previous", "Average")
         ' The second header row gives the period each column covers; Average has no period.
-        xls1.WriteRow(Nothing, String.Format("{0:MMM yyyy} to {1:MMM yyyy}", AccountingMeasureCurrent.inc.DateStart, AccountingMeasureCurrent.inc.DateEnd), String.Format("{0:MMM yyyy} to {1:MMM yyyy}", AccountingMeasurePrev.inc.DateStart, AccountingMeasurePrev.inc.DateEnd))
+        xls.WriteRow(Nothing, String.Format("{0:MMM yyyy} to {1:MMM yyyy}", AccountingMeasureCurrent.inc.DateStart, AccountingMeasureCurrent.inc.DateEnd), String.Format("{0:MMM yyyy} to {1:MMM yyyy}", AccountingMeasurePrev.inc.DateStart, AccountingMeasurePrev.inc.DateEnd))
 
         Dim WriteBalanceSheet = Sub()
                                     Dim acmCurrent = AccountingMeasureCurrent
@@ -530,7 +530,7 @@ Public Class FinRatios
                                     Dim lst As New List(Of Dictionary(Of String, Object))
 
 
-                                    Dim WriteRow1 = Sub(row As ExcelReportRow1)
+                                    Dim WriteRow = Sub(row As ExcelReportRow)
                                                         ' Average is filled with the mean of current and
                                                         ' previous only when no average was supplied and a
                                                         ' previous value exists. The receivables, inventory
@@ -541,56 +541,56 @@ Public Class FinRatios
                                                         If row.avg = 0 And row.prev <> 0 Then
                                                             row.avg = (row.current + row.prev) / 2
                                                         End If
-                                                        xls1.WriteRow(row.name, row.current, row.prev, row.avg)
+                                                        xls.WriteRow(row.name, row.current, row.prev, row.avg)
                                                     End Sub
 
-                                    xls1.WriteHeadingRow("Balance sheet")
+                                    xls.WriteHeadingRow("Balance sheet")
 
                                     'Owners equity
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Capital", .current = acmCurrent.bs.typeOwnersCapitalTotal, .prev = acm.bs.typeOwnersCapitalTotal})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Retained Income", .current = acmCurrent.bs.RetainedEarningsTotal, .prev = acm.bs.RetainedEarningsTotal})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Profit/Loss This Period", .current = acmCurrent.bs.ComputedProfitLoss, .prev = acm.bs.ComputedProfitLoss})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Total Equity", .current = acmCurrent.bs.OwnersEquityTotal, .prev = acm.bs.OwnersEquityTotal})
+                                    WriteRow(New ExcelReportRow With {.name = "Capital", .current = acmCurrent.bs.typeOwnersCapitalTotal, .prev = acm.bs.typeOwnersCapitalTotal})
+                                    WriteRow(New ExcelReportRow With {.name = "Retained Income", .current = acmCurrent.bs.RetainedEarningsTotal, .prev = acm.bs.RetainedEarningsTotal})
+                                    WriteRow(New ExcelReportRow With {.name = "Profit/Loss This Period", .current = acmCurrent.bs.ComputedProfitLoss, .prev = acm.bs.ComputedProfitLoss})
+                                    WriteRow(New ExcelReportRow With {.name = "Total Equity", .current = acmCurrent.bs.OwnersEquityTotal, .prev = acm.bs.OwnersEquityTotal})
 
                                     'Assets / Current Assets 
-                                    xls1.WriteBlankRow()
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Cash & Equivalents", .current = acmCurrent.bs.CashAndEquivTotal, .prev = acm.bs.CashAndEquivTotal})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Acccounts Receivable", .current = acmCurrent.bs.AccountsReceivableTotal, .prev = acm.bs.AccountsReceivableTotal, .avg = acm.AvgAccountsReceivable})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Liquid Assets", .current = acmCurrent.bs.LiquidAssetsTotal, .prev = acm.bs.LiquidAssetsTotal})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Inventory", .current = acmCurrent.bs.InventoryTotal, .prev = acm.bs.InventoryTotal, .avg = acm.AvgInventory})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Assets Current", .current = acmCurrent.bs.typeCurrentAssetsTotal, .prev = acm.bs.typeCurrentAssetsTotal})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Current Assets Total", .current = acmCurrent.bs.CurrentAssetsTotal, .prev = acm.bs.CurrentAssetsTotal})
+                                    xls.WriteBlankRow()
+                                    WriteRow(New ExcelReportRow With {.name = "Cash & Equivalents", .current = acmCurrent.bs.CashAndEquivTotal, .prev = acm.bs.CashAndEquivTotal})
+                                    WriteRow(New ExcelReportRow With {.name = "Acccounts Receivable", .current = acmCurrent.bs.AccountsReceivableTotal, .prev = acm.bs.AccountsReceivableTotal, .avg = acm.AvgAccountsReceivable})
+                                    WriteRow(New ExcelReportRow With {.name = "Liquid Assets", .current = acmCurrent.bs.LiquidAssetsTotal, .prev = acm.bs.LiquidAssetsTotal})
+                                    WriteRow(New ExcelReportRow With {.name = "Inventory", .current = acmCurrent.bs.InventoryTotal, .prev = acm.bs.InventoryTotal, .avg = acm.AvgInventory})
+                                    WriteRow(New ExcelReportRow With {.name = "Assets Current", .current = acmCurrent.bs.typeCurrentAssetsTotal, .prev = acm.bs.typeCurrentAssetsTotal})
+                                    WriteRow(New ExcelReportRow With {.name = "Current Assets Total", .current = acmCurrent.bs.CurrentAssetsTotal, .prev = acm.bs.CurrentAssetsTotal})
 
                                     'Assets / Non Current Assets 
-                                    xls1.WriteBlankRow()
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Assets Non Current", .current = acmCurrent.bs.AssetFixedNonCurrentTotal, .prev = acm.bs.AssetFixedNonCurrentTotal})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Assets Intangible", .current = acmCurrent.bs.typeAssetIntangibleTotal, .prev = acm.bs.typeAssetIntangibleTotal})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Assets Non Current / Fixed Total", .current = acmCurrent.bs.FixedAssetsTotal, .prev = acm.bs.FixedAssetsTotal})
+                                    xls.WriteBlankRow()
+                                    WriteRow(New ExcelReportRow With {.name = "Assets Non Current", .current = acmCurrent.bs.AssetFixedNonCurrentTotal, .prev = acm.bs.AssetFixedNonCurrentTotal})
+                                    WriteRow(New ExcelReportRow With {.name = "Assets Intangible", .current = acmCurrent.bs.typeAssetIntangibleTotal, .prev = acm.bs.typeAssetIntangibleTotal})
+                                    WriteRow(New ExcelReportRow With {.name = "Assets Non Current / Fixed Total", .current = acmCurrent.bs.FixedAssetsTotal, .prev = acm.bs.FixedAssetsTotal})
 
                                     'Assets total header
-                                    xls1.WriteBlankRow()
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Total Assets", .current = acmCurrent.bs.AssetTotal, .prev = acm.bs.AssetTotal})
+                                    xls.WriteBlankRow()
+                                    WriteRow(New ExcelReportRow With {.name = "Total Assets", .current = acmCurrent.bs.AssetTotal, .prev = acm.bs.AssetTotal})
 
                                     'Liabilities
-                                    xls1.WriteBlankRow()
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Current Liabilities", .current = acmCurrent.bs.typeCurrentLiabilityTotal, .prev = acm.bs.typeCurrentLiabilityTotal})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Leases Liabilities", .current = acmCurrent.bs.typeLiabilityLeases, .prev = acm.bs.typeLiabilityLeases})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Dividends Payable Liabilities", .current = acmCurrent.bs.typeLiabilityDividends, .prev = acm.bs.typeLiabilityDividends})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Accounts Payable", .current = acmCurrent.bs.AccountsPayableTotal, .prev = acm.bs.AccountsPayableTotal, .avg = acm.AvgAccountsPayable})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Notes Payable Liabilities", .current = acmCurrent.bs.typeLiabilityNotes, .prev = acm.bs.typeLiabilityNotes})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Tax Liabilities", .current = acmCurrent.bs.typeLiabilityTax, .prev = acm.bs.typeLiabilityTax})
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Current Liabilities Total", .current = acmCurrent.bs.CurrentLiabilitiesTotal, .prev = acm.bs.CurrentLiabilitiesTotal})
+                                    xls.WriteBlankRow()
+                                    WriteRow(New ExcelReportRow With {.name = "Current Liabilities", .current = acmCurrent.bs.typeCurrentLiabilityTotal, .prev = acm.bs.typeCurrentLiabilityTotal})
+                                    WriteRow(New ExcelReportRow With {.name = "Leases Liabilities", .current = acmCurrent.bs.typeLiabilityLeases, .prev = acm.bs.typeLiabilityLeases})
+                                    WriteRow(New ExcelReportRow With {.name = "Dividends Payable Liabilities", .current = acmCurrent.bs.typeLiabilityDividends, .prev = acm.bs.typeLiabilityDividends})
+                                    WriteRow(New ExcelReportRow With {.name = "Accounts Payable", .current = acmCurrent.bs.AccountsPayableTotal, .prev = acm.bs.AccountsPayableTotal, .avg = acm.AvgAccountsPayable})
+                                    WriteRow(New ExcelReportRow With {.name = "Notes Payable Liabilities", .current = acmCurrent.bs.typeLiabilityNotes, .prev = acm.bs.typeLiabilityNotes})
+                                    WriteRow(New ExcelReportRow With {.name = "Tax Liabilities", .current = acmCurrent.bs.typeLiabilityTax, .prev = acm.bs.typeLiabilityTax})
+                                    WriteRow(New ExcelReportRow With {.name = "Current Liabilities Total", .current = acmCurrent.bs.CurrentLiabilitiesTotal, .prev = acm.bs.CurrentLiabilitiesTotal})
 
 
                                     'Long term liabilities
-                                    xls1.WriteBlankRow()
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Long Term Liabilities Total", .current = acmCurrent.bs.LongTermLiabilitiesTotal, .prev = acm.bs.LongTermLiabilitiesTotal})
+                                    xls.WriteBlankRow()
+                                    WriteRow(New ExcelReportRow With {.name = "Long Term Liabilities Total", .current = acmCurrent.bs.LongTermLiabilitiesTotal, .prev = acm.bs.LongTermLiabilitiesTotal})
 
 
-                                    xls1.WriteBlankRow()
-                                    WriteRow1(New ExcelReportRow1 With {.name = "Total Liabilities", .current = acmCurrent.bs.AllLiabilitiesTotal, .prev = acm.bs.AllLiabilitiesTotal})
+                                    xls.WriteBlankRow()
+                                    WriteRow(New ExcelReportRow With {.name = "Total Liabilities", .current = acmCurrent.bs.AllLiabilitiesTotal, .prev = acm.bs.AllLiabilitiesTotal})
 
-                                    xls1.WriteBlankRow()
+                                    xls.WriteBlankRow()
 
                                 End Sub
 
@@ -600,49 +600,49 @@ Public Class FinRatios
                                        Dim acm = AccountingMeasurePrev
 
                                        ' Income statement rows have no average column.
-                                       Dim WriteRow1 = Sub(row As ExcelReportRow1)
-                                                           xls1.WriteRow(row.name, row.current, row.prev)
+                                       Dim WriteRow = Sub(row As ExcelReportRow)
+                                                           xls.WriteRow(row.name, row.current, row.prev)
                                                        End Sub
 
-                                       xls1.WriteHeadingRow("Income Statement")
+                                       xls.WriteHeadingRow("Income Statement")
 
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Sales", .current = acmCurrent.inc.AllSalesTotal, .prev = acm.inc.AllSalesTotal})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Cost of Sales", .current = acmCurrent.inc.AllCostOfSalesTotal, .prev = acm.inc.AllCostOfSalesTotal})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Gross Profit", .current = acmCurrent.inc.GrossProfit, .prev = acm.inc.GrossProfit})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Other Operating Income", .current = acmCurrent.inc.OperatingIncomeTotal, .prev = acm.inc.OperatingIncomeTotal})
+                                       WriteRow(New ExcelReportRow With {.name = "Sales", .current = acmCurrent.inc.AllSalesTotal, .prev = acm.inc.AllSalesTotal})
+                                       WriteRow(New ExcelReportRow With {.name = "Cost of Sales", .current = acmCurrent.inc.AllCostOfSalesTotal, .prev = acm.inc.AllCostOfSalesTotal})
+                                       WriteRow(New ExcelReportRow With {.name = "Gross Profit", .current = acmCurrent.inc.GrossProfit, .prev = acm.inc.GrossProfit})
+                                       WriteRow(New ExcelReportRow With {.name = "Other Operating Income", .current = acmCurrent.inc.OperatingIncomeTotal, .prev = acm.inc.OperatingIncomeTotal})
 
 
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Non Operating Income - Not Taxable", .current = acmCurrent.inc.typeIncomeNotTaxable, .prev = acm.inc.typeIncomeNotTaxable})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Non Operating Income - Dividends", .current = acmCurrent.inc.typeIncomeDividends, .prev = acm.inc.typeIncomeDividends})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Non Operating Income - Dividends Foreign", .current = acmCurrent.inc.typeIncomeDividendsForeign, .prev = acm.inc.typeIncomeDividendsForeign})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Non Operating Income - Asset Disposal", .current = acmCurrent.inc.typeIncomeAssetDisposal, .prev = acm.inc.typeIncomeAssetDisposal})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Non Operating Income - Foreign", .current = acmCurrent.inc.typeIncomeForeign, .prev = acm.inc.typeIncomeForeign})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Total Non Operating Income", .current = acmCurrent.inc.NonOperatingIncomeTotal, .prev = acm.inc.NonOperatingIncomeTotal})
+                                       WriteRow(New ExcelReportRow With {.name = "Non Operating Income - Not Taxable", .current = acmCurrent.inc.typeIncomeNotTaxable, .prev = acm.inc.typeIncomeNotTaxable})
+                                       WriteRow(New ExcelReportRow With {.name = "Non Operating Income - Dividends", .current = acmCurrent.inc.typeIncomeDividends, .prev = acm.inc.typeIncomeDividends})
+                                       WriteRow(New ExcelReportRow With {.name = "Non Operating Income - Dividends Foreign", .current = acmCurrent.inc.typeIncomeDividendsForeign, .prev = acm.inc.typeIncomeDividendsForeign})
+                                       WriteRow(New ExcelReportRow With {.name = "Non Operating Income - Asset Disposal", .current = acmCurrent.inc.typeIncomeAssetDisposal, .prev = acm.inc.typeIncomeAssetDisposal})
+                                       WriteRow(New ExcelReportRow With {.name = "Non Operating Income - Foreign", .current = acmCurrent.inc.typeIncomeForeign, .prev = acm.inc.typeIncomeForeign})
+                                       WriteRow(New ExcelReportRow With {.name = "Total Non Operating Income", .current = acmCurrent.inc.NonOperatingIncomeTotal, .prev = acm.inc.NonOperatingIncomeTotal})
 
-                                       xls1.WriteHeadingRow("Operating Expenses")
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Variable Operating Expenses", .current = acmCurrent.inc.typeExpenseOperating, .prev = acm.inc.typeExpenseOperating})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Fixed Operating Expenses", .current = acmCurrent.inc.typeExpenseOperatingFixed, .prev = acm.inc.typeExpenseOperatingFixed})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Depreciation Expenses", .current = acmCurrent.inc.typeDepreciationTotal, .prev = acm.inc.typeDepreciationTotal})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Total Operating Expenses", .current = acmCurrent.inc.OperatingExpenseTotal, .prev = acm.inc.OperatingExpenseTotal})
+                                       xls.WriteHeadingRow("Operating Expenses")
+                                       WriteRow(New ExcelReportRow With {.name = "Variable Operating Expenses", .current = acmCurrent.inc.typeExpenseOperating, .prev = acm.inc.typeExpenseOperating})
+                                       WriteRow(New ExcelReportRow With {.name = "Fixed Operating Expenses", .current = acmCurrent.inc.typeExpenseOperatingFixed, .prev = acm.inc.typeExpenseOperatingFixed})
+                                       WriteRow(New ExcelReportRow With {.name = "Depreciation Expenses", .current = acmCurrent.inc.typeDepreciationTotal, .prev = acm.inc.typeDepreciationTotal})
+                                       WriteRow(New ExcelReportRow With {.name = "Total Operating Expenses", .current = acmCurrent.inc.OperatingExpenseTotal, .prev = acm.inc.OperatingExpenseTotal})
 
-                                       xls1.WriteHeadingRow("Non Operating Expenses")
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Non Operating Expenses", .current = acmCurrent.inc.typeExpenseNonOperating, .prev = acm.inc.typeExpenseNonOperating})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Interest Expenses", .current = acmCurrent.inc.typeExpenseInterestTotal, .prev = acm.inc.typeExpenseInterestTotal})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Other Expenses", .current = acmCurrent.inc.typeExpenseOther, .prev = acm.inc.typeExpenseOther})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Tax Expenses", .current = acmCurrent.inc.IncomeTaxExpenseTotal, .prev = acm.inc.IncomeTaxExpenseTotal})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Total Non Operating Expenses", .current = acmCurrent.inc.NonOperatingExpenseTotal, .prev = acm.inc.NonOperatingExpenseTotal})
+                                       xls.WriteHeadingRow("Non Operating Expenses")
+                                       WriteRow(New ExcelReportRow With {.name = "Non Operating Expenses", .current = acmCurrent.inc.typeExpenseNonOperating, .prev = acm.inc.typeExpenseNonOperating})
+                                       WriteRow(New ExcelReportRow With {.name = "Interest Expenses", .current = acmCurrent.inc.typeExpenseInterestTotal, .prev = acm.inc.typeExpenseInterestTotal})
+                                       WriteRow(New ExcelReportRow With {.name = "Other Expenses", .current = acmCurrent.inc.typeExpenseOther, .prev = acm.inc.typeExpenseOther})
+                                       WriteRow(New ExcelReportRow With {.name = "Tax Expenses", .current = acmCurrent.inc.IncomeTaxExpenseTotal, .prev = acm.inc.IncomeTaxExpenseTotal})
+                                       WriteRow(New ExcelReportRow With {.name = "Total Non Operating Expenses", .current = acmCurrent.inc.NonOperatingExpenseTotal, .prev = acm.inc.NonOperatingExpenseTotal})
 
-                                       xls1.WriteHeadingRow("Profit")
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Net Operating Profit (before interest)", .current = acmCurrent.inc.NettOperatingProfit, .prev = acm.inc.NettOperatingProfit})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Net Profit before tax = NPBT (uitgesluit tax)", .current = acmCurrent.inc.NBPT_NettProfitBeforeTax, .prev = acm.inc.NBPT_NettProfitBeforeTax})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Net Profit before Tax & Interest (EBIT)", .current = acmCurrent.inc.EBIT_NettProfitBeforeTaxAndInterest, .prev = acm.inc.EBIT_NettProfitBeforeTaxAndInterest})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "EBITDA (Earnings before int., taxes, depreciation and amortization)", .current = acmCurrent.inc.EBITDA_EarningsBeforeInterestTaxDepreciationAmortization, .prev = acm.inc.EBITDA_EarningsBeforeInterestTaxDepreciationAmortization})
+                                       xls.WriteHeadingRow("Profit")
+                                       WriteRow(New ExcelReportRow With {.name = "Net Operating Profit (before interest)", .current = acmCurrent.inc.NettOperatingProfit, .prev = acm.inc.NettOperatingProfit})
+                                       WriteRow(New ExcelReportRow With {.name = "Net Profit before tax = NPBT (uitgesluit tax)", .current = acmCurrent.inc.NBPT_NettProfitBeforeTax, .prev = acm.inc.NBPT_NettProfitBeforeTax})
+                                       WriteRow(New ExcelReportRow With {.name = "Net Profit before Tax & Interest (EBIT)", .current = acmCurrent.inc.EBIT_NettProfitBeforeTaxAndInterest, .prev = acm.inc.EBIT_NettProfitBeforeTaxAndInterest})
+                                       WriteRow(New ExcelReportRow With {.name = "EBITDA (Earnings before int., taxes, depreciation and amortization)", .current = acmCurrent.inc.EBITDA_EarningsBeforeInterestTaxDepreciationAmortization, .prev = acm.inc.EBITDA_EarningsBeforeInterestTaxDepreciationAmortization})
 
-                                       xls1.WriteHeadingRow("Calculation Data")
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Working Capital", .current = acmCurrent.WorkingCapital, .prev = acm.WorkingCapital})
-                                       WriteRow1(New ExcelReportRow1 With {.name = "Sales Plus Operating Income", .current = acmCurrent.SalesPlusOperatingIncome, .prev = acm.SalesPlusOperatingIncome})
+                                       xls.WriteHeadingRow("Calculation Data")
+                                       WriteRow(New ExcelReportRow With {.name = "Working Capital", .current = acmCurrent.WorkingCapital, .prev = acm.WorkingCapital})
+                                       WriteRow(New ExcelReportRow With {.name = "Sales Plus Operating Income", .current = acmCurrent.SalesPlusOperatingIncome, .prev = acm.SalesPlusOperatingIncome})
 
-                                       xls1.AutoFitAll()
+                                       xls.AutoFitAll()
                                    End Sub
 
 
@@ -650,35 +650,35 @@ Public Class FinRatios
         WriteIncomeStatement()
 
         ' One heading row per section, then the name and current value for each measure.
-        xls1.SetActiveSheet("Ratios")
-        xls1.WriteRow(Nothing, "Current", "Previous", "Average")
+        xls.SetActiveSheet("Ratios")
+        xls.WriteRow(Nothing, "Current", "Previous", "Average")
 
 
         For Each h1m In MeasuresCurrentRoot.Children
-            xls1.WriteHeadingRow(h1m.MeasureName)
+            xls.WriteHeadingRow(h1m.MeasureName)
             For Each itemmm In h1m.Children
-                xls1.WriteRow(itemmm.MeasureName, itemmm.DecValue)
+                xls.WriteRow(itemmm.MeasureName, itemmm.DecValue)
             Next
         Next
 
 
-        xls1.SetActiveSheet("Ratios")
-        xls1.WriteBlankRow()
+        xls.SetActiveSheet("Ratios")
+        xls.WriteBlankRow()
 
         For Each h1b In MeasuresBeforeRoot.Children
-            xls1.WriteBlankRow()
+            xls.WriteBlankRow()
             For Each itembb In h1b.Children
                 ' Writes the prior value and a formula averaging columns B and C of the same row.
                 ' This pass writes one blank row per heading and one row per measure, the same
                 ' shape as the pass above, since both trees come from _make.
-                xls1.WriteRow(Nothing, Nothing, itembb.DecValue, "@=(B{row}+C{row})/2")
+                xls.WriteRow(Nothing, Nothing, itembb.DecValue, "@=(B{row}+C{row})/2")
             Next
         Next
 
 
-        xls1.AutoFitAll()
+        xls.AutoFitAll()
 
-        xls1.SaveAndClose()
+        xls.SaveAndClose()
     End Sub
 
 End Class
