@@ -73,8 +73,7 @@ Public Class ArchiveData
         RaiseEvent ProgressFeedback($"{ProgressStage}: {msg}")
     End Sub
     Public Sub Prg(format As String, ParamArray args() As Object)
-        Dim msg As String = String.Format(format, args)
-        Prg(msg)
+        Prg(String.Format(format, args))
     End Sub
     Private _PrgSpin As Integer = 0
     Public Sub PrgSpin()
@@ -611,8 +610,7 @@ into :n do
     execute statement 'alter trigger "' || trim(n) || '" inactive';
 end
                             </sql>
-        Dim pysql As String = py.Value
-        ExecuteSQL(fn, pysql)
+        ExecuteSQL(fn, py.Value)
     End Sub
     Private Sub ToolEnableTriggers(fn As String)
         ' Firebird 3 refuses updates of system tables: each trigger is switched by ALTER TRIGGER.
@@ -630,8 +628,7 @@ into :n do
     execute statement 'alter trigger "' || trim(n) || '" active';
 end
                             </sql>
-        Dim pysql As String = py.Value
-        ExecuteSQL(fn, pysql)
+        ExecuteSQL(fn, py.Value)
     End Sub
     Private Sub ExecuteSQL(fn As String, sql As String)
         Dim cs = ConstringForDB(fn)

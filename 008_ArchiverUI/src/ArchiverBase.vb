@@ -15,7 +15,6 @@ Public Class ArchiverBase
     End Function
 
     Sub Prg(ByVal format As String, ByVal ParamArray args() As Object)
-        Dim s = String.Format(format, args)
-        Master.Prg(s)
+        Master.Prg(String.Format(format, args))
     End Sub
 End Class

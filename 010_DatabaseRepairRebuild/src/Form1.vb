@@ -468,7 +468,7 @@ Public Class Form1
     Private Function GetConnectionStringBuilder() As FbConnectionStringBuilder
         ' Pooling is off so a closed connection does not stay attached to the database. The server
         ' is always the local one.
-        Dim connectionStringBuilder As FbConnectionStringBuilder = New FbConnectionStringBuilder With {
+        Return New FbConnectionStringBuilder With {
             .DataSource = "127.0.0.1",
             .Port = GetFirebirdPort,
             .Database = GetDatabasePath,
@@ -477,8 +477,6 @@ Public Class Form1
             .Charset = "UTF8",
             .Pooling = False
         }
-
-        Return connectionStringBuilder
     End Function
 
 #End Region
