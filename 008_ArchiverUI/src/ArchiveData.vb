@@ -130,7 +130,7 @@ Public Class ArchiveData
 
     Private Sub Prep(dbfn As String)
         'do some backend stuff
-        Dim py = <sql><![CDATA[ SELECT
+        Dim fkQuery = <sql><![CDATA[ SELECT
   I.RDB$CONSTRAINT_NAME AS fk,
   I.RDB$CONST_NAME_UQ AS fk_pk,
   RS.RDB$RELATION_NAME AS tbl_s,
@@ -156,9 +156,9 @@ WHERE
   --AND 
   RS2.RDB$RELATION_NAME <> T.RDB$RELATION_NAME ]]></sql>
 
-        Dim pysql As String = py.Value
+        Dim fkSql As String = fkQuery.Value
         Dim ddx = GetDDX(dbfn)
-        Dim fk = ddx.getSQLvalues(pysql)
+        Dim fk = ddx.getSQLvalues(fkSql)
         ' Indexes are rebuilt and cleaned up only when the foreign key query returns at least one
         ' row.
         If fk.Count > 0 Then
@@ -596,7 +596,7 @@ WHERE
     End Sub
     Private Sub ToolDisableTriggers(fn As String)
         ' Firebird 3 refuses updates of system tables: each trigger is switched by ALTER TRIGGER.
-        Dim py = <sql>
+        Dim triggerSwitch = <sql>
 execute block as
 declare n varchar(63);
 begin
@@ -610,11 +610,11 @@ into :n do
     execute statement 'alter trigger "' || trim(n) || '" inactive';
 end
                             </sql>
-        ExecuteSQL(fn, py.Value)
+        ExecuteSQL(fn, triggerSwitch.Value)
     End Sub
     Private Sub ToolEnableTriggers(fn As String)
         ' Firebird 3 refuses updates of system tables: each trigger is switched by ALTER TRIGGER.
-        Dim py = <sql>
+        Dim triggerSwitch = <sql>
 execute block as
 declare n varchar(63);
 begin
@@ -628,7 +628,7 @@ into :n do
     execute statement 'alter trigger "' || trim(n) || '" active';
 end
                             </sql>
-        ExecuteSQL(fn, py.Value)
+        ExecuteSQL(fn, triggerSwitch.Value)
     End Sub
     Private Sub ExecuteSQL(fn As String, sql As String)
         Dim cs = ConstringForDB(fn)
@@ -659,22 +659,22 @@ end
 
     End Sub
     Public Sub ResetRecalcSummaries(ddx As MelreDorContext)
-        Dim x As New GLSummary(True)
-        Dim x2 As New Invoice.InvoiceSummary(True, False)
-        Dim x3 As New Stock.StDetailSummary(True)
+        Dim glRecalc As New GLSummary(True)
+        Dim invoiceRecalc As New Invoice.InvoiceSummary(True, False)
+        Dim stDetailRecalc As New Stock.StDetailSummary(True)
 
-        AddHandler x.Progress, Sub(taskperc As Integer, taskmsg As String)
+        AddHandler glRecalc.Progress, Sub(taskperc As Integer, taskmsg As String)
                                    Prg($"GL Summary {taskperc}%:{taskmsg}")
                                End Sub
-        AddHandler x2.Progress, Sub(taskperc As Integer, taskmsg As String)
+        AddHandler invoiceRecalc.Progress, Sub(taskperc As Integer, taskmsg As String)
                                     Prg($"Invoice Summary {taskperc}%:{taskmsg}")
                                 End Sub
-        AddHandler x3.Progress, Sub(taskperc As Integer, taskmsg As String)
+        AddHandler stDetailRecalc.Progress, Sub(taskperc As Integer, taskmsg As String)
                                     Prg($"StDetail Summary {taskperc}%:{taskmsg}")
                                 End Sub
-        x.Run(ddx)
-        x2.Run(ddx)
-        x3.Run(ddx)
+        glRecalc.Run(ddx)
+        invoiceRecalc.Run(ddx)
+        stDetailRecalc.Run(ddx)
 
     End Sub
 End Class
