@@ -403,7 +403,7 @@ namespace ValvaNix
                 string message = $"Uploading - {HumanizeBytes(bytesTransferred)} of {HumanizeBytes(bytesTotal)}";
                 CurrentStatus.ProgressMax = bytesTotal;
                 CurrentStatus.ProgressValue = bytesTransferred;
-                CurrentStatus.BytesTransferred = (decimal)bytesTotal;
+                CurrentStatus.BytesTransferred = bytesTotal;
                 Update(message);
                 if (cts.IsCancellationRequested)
                     client.Cancel();
@@ -844,7 +844,7 @@ namespace ValvaNix
                             return null;
                         // Only one length byte is read here, so an exponent longer than 255 bytes
                         // is not handled.
-                        int expbytes = (int)bin.ReadByte();    // should only need one byte for actual exponent data (for all useful values)
+                        int expbytes = bin.ReadByte();    // should only need one byte for actual exponent data (for all useful values)
                         byte[] exponent = bin.ReadBytes(expbytes);
                         rsa = new System.Security.Cryptography.RSACryptoServiceProvider();
                         System.Security.Cryptography.RSAParameters RSAKeyInfo = new System.Security.Cryptography.RSAParameters
