@@ -146,11 +146,11 @@ namespace ValvaNix
                 set { _Aborted = value; }
             }
 
-            string _Status;
+            string _Message;
             public string Message
             {
-                get { return _Status; }
-                set { _Status = value; }
+                get { return _Message; }
+                set { _Message = value; }
             }
             long _ProgressMax;
             public long ProgressMax
