@@ -1,5 +1,5 @@
-// ValvaNix.My.MyProject: the VB My objects (My.Computer, My.Application) this file used before it was
-// converted to C#, taken from the VB runtime as a VB library project (MyType Windows) makes them.
+// ValvaNix.My.MyProject: the VB My objects (My.Computer, My.Application) that ValvaNixBackupClient calls,
+// taken from the VB runtime as a VB library project (MyType Windows) makes them.
 namespace ValvaNix.My
 {
     internal static class MyProject
