@@ -108,7 +108,7 @@ Namespace Quote
                 If Me.Quotedetail.Stock.sales_wholeqty_only Then
                     rqty = Math.Ceiling(roundedamount / Me.Quotedetail.Stock_Unit.unit_quantity)
                 Else
-                    rqty = CDec(Math.Round(roundedamount / Me.Quotedetail.Stock_Unit.unit_quantity, 4))
+                    rqty = Math.Round(roundedamount / Me.Quotedetail.Stock_Unit.unit_quantity, 4)
                 End If
                 Me.Quotedetail.quantity = rqty
                 Me.Quotedetail.ResumePropertyChangeEvent()
@@ -116,7 +116,7 @@ Namespace Quote
 
                 Me.SuspendPropertyChangeEvent()
                 ' Converts the rounded amount back into this measure's unit.
-                Me.rounded_qty = CDec(Math.Round(roundedamount / Me.Measureconversion.conversion_factor, 4))
+                Me.rounded_qty = Math.Round(roundedamount / Me.Measureconversion.conversion_factor, 4)
                 Me.ResumePropertyChangeEvent()
             End If
         End Sub
@@ -137,8 +137,8 @@ Namespace Quote
         Public Sub UpdateFromOther(rawqty As Decimal, roundedqty As Decimal)
             If Me.Measureconversion.conversion_factor = 0 Then Exit Sub
             Me.SuspendPropertyChangeEvent()
-            Me.raw_qty = CDec(Math.Round(rawqty / Me.Measureconversion.conversion_factor, 4))
-            Me.rounded_qty = CDec(Math.Round(roundedqty / Me.Measureconversion.conversion_factor, 4))
+            Me.raw_qty = Math.Round(rawqty / Me.Measureconversion.conversion_factor, 4)
+            Me.rounded_qty = Math.Round(roundedqty / Me.Measureconversion.conversion_factor, 4)
             Me.ResumePropertyChangeEvent()
             Me.PropertyHasChanged("NotSet")
         End Sub

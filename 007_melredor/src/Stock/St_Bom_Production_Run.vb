@@ -551,9 +551,9 @@ Partial Public Class St_Bom_Production_Run
             ' For example, 30.00 for a BoM of 2, at qty 5, gives 75.00. A BoM quantity of 0 is
             ' treated as 1.
             If Bom.quantity * qty = 0 Then
-                line = CType(comp.CostPriceExt / 1, Decimal) * qty
+                line = comp.CostPriceExt / 1 * qty
             Else
-                line = CType(comp.CostPriceExt / Bom.quantity, Decimal) * qty
+                line = comp.CostPriceExt / Bom.quantity * qty
             End If
             total += line
         Next

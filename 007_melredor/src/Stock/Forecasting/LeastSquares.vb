@@ -75,10 +75,10 @@ Namespace Stock.Forecasting
             If (count >= 2) Then
 
                 Dim xsum As Decimal = CDec(points.Sum(Function(point) point.X))
-                Dim ysum As Decimal = CDec(points.Sum(Function(point) point.Y))
+                Dim ysum As Decimal = points.Sum(Function(point) point.Y)
 
-                Dim x2sum As Decimal = CDec(points.Sum(Function(point) CDec(point.X) * CDec(point.X)))
-                Dim xysum As Decimal = CDec(points.Sum(Function(point) point.X * point.Y))
+                Dim x2sum As Decimal = points.Sum(Function(point) CDec(point.X) * CDec(point.X))
+                Dim xysum As Decimal = points.Sum(Function(point) point.X * point.Y)
                 Me.C = (-xsum * xysum + x2sum * ysum) / (count * x2sum - xsum * xsum)
                 Me.M = (-xsum * ysum + count * xysum) / (count * x2sum - xsum * xsum)
             Else
@@ -94,9 +94,9 @@ Namespace Stock.Forecasting
 
             ' R2 is 1 minus the squared Err (as set by CalcStats) over the sum of squared deviations
             ' of Y from its mean. When every Y is equal, R2 is set to -1 instead of dividing by zero.
-            Dim ymean As Decimal = If(count > 0, CDec(points.Sum(Function(point) point.Y)) / count, 0D)
-            Dim ssrsum As Decimal = CDec(points.Sum(Function(point) (point.Y - ymean) * (point.Y - ymean)))
-            Dim sstsum As Decimal = CDec(points.Sum(Function(point) point.Err * point.Err))
+            Dim ymean As Decimal = If(count > 0, points.Sum(Function(point) point.Y) / count, 0D)
+            Dim ssrsum As Decimal = points.Sum(Function(point) (point.Y - ymean) * (point.Y - ymean))
+            Dim sstsum As Decimal = points.Sum(Function(point) point.Err * point.Err)
 
             If ssrsum = 0 Then
                 Me.R2 = (-1)
