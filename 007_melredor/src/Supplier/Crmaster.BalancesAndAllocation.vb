@@ -413,8 +413,7 @@ Public Class Crmaster
             If ddq.List.Count = 0 Then
                 Return Nothing
             End If
-            Dim result = ddq.List(0)
-            Return result
+            Return ddq.List(0)
         End Get
 
     End Property
@@ -430,8 +429,7 @@ Public Class Crmaster
             If ddq.List.Count = 0 Then
                 Return Nothing
             End If
-            Dim result = ddq.List(0)
-            Return result
+            Return ddq.List(0)
         End Get
     End Property
 

@@ -57,8 +57,7 @@ Namespace Stock.Forecasting
 
             ' Signed errors are averaged, so they cancel: +10% and -10% give 0. AvgErrorAbs takes
             ' the absolute value of this mean, not the mean of absolute errors.
-            Dim avgErr = pointsWithoutFirstAndEmptyCategories.Average(Function(point) point.ErrPerc)
-            Return avgErr
+            Return pointsWithoutFirstAndEmptyCategories.Average(Function(point) point.ErrPerc)
         End Function
 
         Public Shared Sub ShowStats(points As List(Of Datapoint))
@@ -143,8 +142,7 @@ Namespace Stock.Forecasting
         End Function
         Public Function Average() As Decimal
             If Me.Count = 0 Then Return 0
-            Dim avg = points.Average(Function(point) point.Y)
-            Return avg
+            Return points.Average(Function(point) point.Y)
         End Function
         Public Function AverageRounded() As Decimal
             Dim val = AppCore.Utils.SmartRound(Average, 2)
