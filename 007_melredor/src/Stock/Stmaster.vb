@@ -2907,9 +2907,9 @@ group by ST_BILL_OF_MATERIAL.stockno
 
         Dim toBeDeleted As List(Of Stock_Attribute_Link) = New List(Of Stock_Attribute_Link)(AttributeLinks)
         Dim unusedAttributes As New List(Of Stock_Attribute)
-        Dim checkboxthing As Boolean = False
+        Dim anyValueLinked As Boolean = False
         For Each atr In Attributes
-            checkboxthing = False
+            anyValueLinked = False
             If String.IsNullOrEmpty(atr.ValuesCSL) Then Continue For
             For Each val As String In atr.ValuesCSL.Split("|"c)
 
@@ -2933,9 +2933,9 @@ group by ST_BILL_OF_MATERIAL.stockno
                 If toBeDeleted.Contains(atl) Then
                     toBeDeleted.Remove(atl)
                 End If
-                checkboxthing = True
+                anyValueLinked = True
             Next
-            If checkboxthing = False Then
+            If anyValueLinked = False Then
                 'list not present in the flag, add to deletion
                 unusedAttributes.Add(atr)
             End If
