@@ -251,23 +251,23 @@ Public Class Stock_Measure
     Public Function GetDimensionValuesStorable() As String
         ' Only the dimension id and calculation value are stored, so dimension names and stored
         ' dimension_value are not part of the string.
-        Dim l As New List(Of Stock_Measure_Dimension.Seriala)
+        Dim l As New List(Of Stock_Measure_Dimension.StorableValue)
         For Each ob As Stock_Measure_Dimension In Me.Dimensions
-            Dim a As New Stock_Measure_Dimension.Seriala
+            Dim a As New Stock_Measure_Dimension.StorableValue
             a.measuredimensionno = ob.measuredimensionno
             a.calculation_value = ob.CalculationValue
             l.Add(a)
         Next
-        Return AppCore.DataTransfer.JsonStorableObject(Of List(Of Stock_Measure_Dimension.Seriala))(l)
+        Return AppCore.DataTransfer.JsonStorableObject(Of List(Of Stock_Measure_Dimension.StorableValue))(l)
     End Function
     Public Sub SetDimensionValuesStorable(storable As String)
-        Dim l As List(Of Stock_Measure_Dimension.Seriala) = AppCore.DataTransfer.DecodeStorableObject(Of List(Of Stock_Measure_Dimension.Seriala))(storable)
+        Dim l As List(Of Stock_Measure_Dimension.StorableValue) = AppCore.DataTransfer.DecodeStorableObject(Of List(Of Stock_Measure_Dimension.StorableValue))(storable)
         ' When decoding gives Nothing, the current values are left unchanged.
         If l Is Nothing Then Exit Sub
         ' Matching is by measuredimensionno. Dimensions without a stored entry keep their value,
         ' and stored entries for unknown ids are ignored.
         For Each ob As Stock_Measure_Dimension In Me.Dimensions
-            For Each a As Stock_Measure_Dimension.Seriala In l
+            For Each a As Stock_Measure_Dimension.StorableValue In l
                 If a.measuredimensionno = ob.measuredimensionno Then
                     ob.CalculationValue = a.calculation_value
                     Exit For
@@ -366,7 +366,7 @@ Public Class Stock_Measure_Dimension
         End Set
     End Property
 
-    Public Class Seriala
+    Public Class StorableValue
         Public Property measuredimensionno As Integer
         Public Property calculation_value As Decimal
     End Class
