@@ -74,7 +74,6 @@ Namespace Quote
 
 		Public Shared Function CalcLeftToAllocateStock(ddx As MelreDorContext, stockno As Integer, warehouseno As Integer?, ByRef dta As MelreDorBindingList(Of Queries.sales_order_detail_lookup)) As Decimal
 			Dim toallocate As Decimal = 0
-			Dim res As Decimal
 			Dim packed_total As Decimal = 0
 			Dim totalqty As Decimal
 			Dim instock As Decimal = GetStockForAllocate(ddx, stockno, warehouseno)
@@ -92,13 +91,11 @@ Namespace Quote
 			' Stock below zero counts as none, and the result never exceeds the outstanding
 			' demand. For example, in stock 10, outstanding 15, allocated 4 and packed 2 gives 10
 			' - 4 + 2 = 8.
-			res = Math.Min(Math.Max(instock, 0), totalqty) - toallocate + packed_total
-			Return res
+			Return Math.Min(Math.Max(instock, 0), totalqty) - toallocate + packed_total
 		End Function
 
 		Public Shared Function CalcLeftToAllocateOnOrder(onorder As Decimal, ByRef dta As MelreDorBindingList(Of Queries.sales_order_detail_lookup)) As Decimal
 			Dim toallocate As Decimal = 0
-			Dim res As Decimal
 			Dim totalqty As Decimal
 			Dim stockallocated_total As Decimal = 0
 			totalqty = dta.Sum(Function(row As Queries.sales_order_detail_lookup) row.quantity - row.quantity_invoiced - row.quantity_cancelled)
@@ -110,8 +107,7 @@ Namespace Quote
 			' On-order stock only covers demand not already met from stock. For example, on order
 			' 20, outstanding 15, stock allocated 5 and on order already allocated 3 gives min(20,
 			' 10) - 3 = 7.
-			res = (Math.Min(Math.Max(onorder, 0), totalqty - stockallocated_total)) - onorderallocated_total
-			Return res
+			Return (Math.Min(Math.Max(onorder, 0), totalqty - stockallocated_total)) - onorderallocated_total
 		End Function
 
 		Private Shared Function StockAllocFunction(row As Queries.sales_order_detail_lookup, allocationLeft As Decimal, instock As Decimal) As Decimal

@@ -928,20 +928,16 @@ Public Class Stock_Unit_Price
     End Function 'convertFromQtyTo(
 
     Function ConvertAmountFrom(ByVal qty As Decimal, ByVal targetunit As Stock_Unit_Price) As Decimal
-        Dim ret As Decimal
-        ret = Stock_Unit_Price.convertFromQtyTo(Me, qty, targetunit)
-        Return ret
+        Return Stock_Unit_Price.convertFromQtyTo(Me, qty, targetunit)
     End Function
 
 
     Function InMainUnitTerms(ByVal qty As Decimal) As Decimal
-        Dim ret As Decimal
         Call Me.loadStock()
         Call Me.Stock.loadMain_Unit()
         ' Converts into the main unit of the same stock item. This needs the stock and its main
         ' unit to load.
-        ret = Stock_Unit_Price.convertFromQtyTo(Me, qty, Me.Stock.Main_Unit)
-        Return ret
+        Return Stock_Unit_Price.convertFromQtyTo(Me, qty, Me.Stock.Main_Unit)
     End Function
 
     Overloads Sub setParent(ByVal ob As Stmaster) Implements IDetailObject(Of Stmaster).setParent
