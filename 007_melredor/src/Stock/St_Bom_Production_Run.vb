@@ -711,7 +711,7 @@ Partial Public Class St_Bom_Production_Run
             ddx.Save(stLine)
 
             'moving serial numbers to whatever warehouse we choose
-            'Fix for #2887 - Manufacture/Breakdown does not update serial no. location
+            'so that Manufacture/Breakdown updates the serial no. location
             For Each ser In row.SerialNumbers
                 serNo = St_Serial_Number.ForSerialAndStockNo(ddx, ser.serial_number,
                                                                  row.stockno)
