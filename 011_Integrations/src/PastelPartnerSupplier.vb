@@ -188,7 +188,7 @@ Public Class PastelPartnerSupplier
 
             ref = String.Format("Country:{0}", "South Africa")
             If map.ContainsKey(ref) Then
-                obj.countryno = CInt(map(ref))
+                obj.countryno = map(ref)
             Else
                 ' The country is always South Africa, whatever the row's Country field holds.
                 obj.countryno = Common.C_Country.forName(ddx, "South Africa").countryno
@@ -215,7 +215,7 @@ Public Class PastelPartnerSupplier
                 ' be set before this point.
                 ref = String.Format("City:{0}:{1}", item.City, obj.zipcode)
                 If map.ContainsKey(ref) Then
-                    obj.cityno = CInt(map(ref))
+                    obj.cityno = map(ref)
                 Else
                     obj.cityno = Common.C_Town.CityFromNameZip(item.City, obj.zipcode, ddx).townno
                     map(ref) = obj.cityno

@@ -297,7 +297,7 @@ WHERE @stmasterwhere
                     Dim applyImg As Boolean = False
                     ' An upload happens only when the shop has no image or its hash differs from
                     ' the local ImageSHA1.
-                    If imgmap.ContainsKey(CStr(wes_attrXML)) Then
+                    If imgmap.ContainsKey(wes_attrXML) Then
                         If Not imgmap(wes_attrXML) = it.ImageSHA1 Then
                             applyImg = True
                         End If
@@ -336,7 +336,7 @@ WHERE @stmasterwhere
                 ' When there is no local image but the shop still has one, the shop image is
                 ' removed.
                 If doimgs AndAlso it.imagebits Is Nothing Then
-                    If imgmap.ContainsKey(CStr(wes_attrXML)) Then
+                    If imgmap.ContainsKey(wes_attrXML) Then
                         RaiseItemProgress(lX.Count, coId, String.Format("Value:{0} Image Delete", coAttrName))
                         ImporterMain.WebDelete(ImporterMain.buildAPIUrl("si/attributeimage/{0}", wes_attrXML))
                     End If
