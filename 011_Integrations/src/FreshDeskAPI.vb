@@ -69,16 +69,14 @@ Public Class FreshdeskAPI
         _rclient.setAuth(Me.APIKEY, "")
         Dim url As String = buildAPIUrl("/api/v2/groups")
         Dim jsonresult As String = _rclient.WebGetJson(url)
-        Dim objresult As List(Of FreskdeskGroup) = AppCore.DataTransfer.DeSerializeJson(Of List(Of FreskdeskGroup))(jsonresult)
-        Return objresult
+        Return AppCore.DataTransfer.DeSerializeJson(Of List(Of FreskdeskGroup))(jsonresult)
     End Function
 
     Public Function GetTicket(id As Long) As FreshdeskTicket
         _rclient.setAuth(Me.APIKEY, "")
         Dim url As String = buildAPIUrl(String.Format("/api/v2/tickets/{0}", id))
         Dim jsonresult As String = _rclient.WebGetJson(url)
-        Dim objresult As FreshdeskTicket = AppCore.DataTransfer.DeSerializeJson(Of FreshdeskTicket)(jsonresult)
-        Return objresult
+        Return AppCore.DataTransfer.DeSerializeJson(Of FreshdeskTicket)(jsonresult)
     End Function
 
     Public Function CreateTicket(t As FreshdeskTicketCreate) As FreshdeskTicket
@@ -87,8 +85,7 @@ Public Class FreshdeskAPI
         Dim postjson As String = AppCore.DataTransfer.SerializeJson(t, False, False, True)
         Try
             Dim jsonresult As String = _rclient.WebPostJson(url, postjson)
-            Dim objresult As FreshdeskTicket = AppCore.DataTransfer.DeSerializeJson(Of FreshdeskTicket)(jsonresult)
-            Return objresult
+            Return AppCore.DataTransfer.DeSerializeJson(Of FreshdeskTicket)(jsonresult)
         Catch ex As RestWebException
             Throw CreateException(ex)
         End Try
@@ -118,8 +115,7 @@ Public Class FreshdeskAPI
         _rclient.setAuth(Me.APIKEY, "")
         Dim url As String = buildAPIUrl("/api/v2/agents/me")
         Dim jsonresult As String = _rclient.WebGetJson(url)
-        Dim objresult As FreshdeskAgent = AppCore.DataTransfer.DeSerializeJson(Of FreshdeskAgent)(jsonresult)
-        Return objresult
+        Return AppCore.DataTransfer.DeSerializeJson(Of FreshdeskAgent)(jsonresult)
     End Function
 
     Public Function AddReply(ticketid As Long, replybodyhtml As String) As FreshdeskReply
@@ -129,8 +125,7 @@ Public Class FreshdeskAPI
         rply.body = replybodyhtml
         Dim postjson As String = AppCore.DataTransfer.SerializeJson(rply, False, False, True)
         Dim jsonresult As String = _rclient.WebPostJson(url, postjson)
-        Dim objresult As FreshdeskReply = AppCore.DataTransfer.DeSerializeJson(Of FreshdeskReply)(jsonresult)
-        Return objresult
+        Return AppCore.DataTransfer.DeSerializeJson(Of FreshdeskReply)(jsonresult)
     End Function
 
     Public Function GetFreshdeskTicketID(ddx As MelreDorContext, salesorderno As Integer) As Long
@@ -369,8 +364,7 @@ Public Class FreshdeskAPI
 
             ' Only the first matching contact is used. Nothing is returned when none match.
             If objresultlist.Count > 0 Then
-                Dim objresult As FreskdeskContact = objresultlist(0)
-                Return objresult
+                Return objresultlist(0)
             Else
                 Return Nothing
             End If
@@ -393,8 +387,7 @@ Public Class FreshdeskAPI
             contactupdate.address = contact.address
             Dim postjson As String = AppCore.DataTransfer.SerializeJson(contactupdate, False, False, True)
             Dim jsonresult As String = _rclient.WebPUTJson(url, postjson)
-            Dim objresult As FreskdeskContact = AppCore.DataTransfer.DeSerializeJson(Of FreskdeskContact)(jsonresult)
-            Return objresult
+            Return AppCore.DataTransfer.DeSerializeJson(Of FreskdeskContact)(jsonresult)
         Catch ex As RestWebException
             If ex.statuscode = Net.HttpStatusCode.NotFound Then
                 'If contact is not found, Ignore

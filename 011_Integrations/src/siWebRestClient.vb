@@ -441,8 +441,7 @@ Public Class siWebRestClient
             client.Encoding = encoding
 
             Try
-                Dim result As String = client.UploadString(New Uri(url), "POST", content)
-                Return result
+                Return client.UploadString(New Uri(url), "POST", content)
             Catch ex As WebException
                 Dim he = New RestWebException(ex, "")
                 ' Retries the same JSON request once, on a new client, when the status is
@@ -474,8 +473,7 @@ Public Class siWebRestClient
             client.Encoding = encoding
 
             Try
-                Dim result As String = client.UploadString(New Uri(url), "PUT", content)
-                Return result
+                Return client.UploadString(New Uri(url), "PUT", content)
             Catch ex As WebException
                 Dim he = New RestWebException(ex, "")
                 If he.Status = WebExceptionStatus.ConnectionClosed AndAlso Not retried Then
@@ -594,8 +592,7 @@ Public Class siWebRestClient
                 Dim encoding As New Text.UTF8Encoding(True)
                 client.Encoding = encoding
 
-                Dim result As String = client.UploadString(New Uri(url), "DELETE", "")
-                Return result
+                Return client.UploadString(New Uri(url), "DELETE", "")
 
             End Using
 
@@ -621,8 +618,7 @@ Public Class siWebRestClient
             client.Encoding = encoding
 
             Try
-                Dim result As String = client.UploadString(New Uri(url), "PUT", content)
-                Return result
+                Return client.UploadString(New Uri(url), "PUT", content)
             Catch ex As WebException
                 Dim he = New RestWebException(ex, "")
                 If he.Status = WebExceptionStatus.ConnectionClosed Then
@@ -666,8 +662,7 @@ Public Class siWebRestClient
             client.Encoding = encoding
 
             Try
-                Dim result As String = client.UploadString(New Uri(url), "MKCOL", "")
-                Return result
+                Return client.UploadString(New Uri(url), "MKCOL", "")
             Catch ex As WebException
                 Dim he As New RestWebException(ex, "")
                 ' A WebDAV server answers MKCOL on an existing collection with 405. An existing
@@ -697,8 +692,7 @@ Public Class siWebRestClient
             client.Encoding = encoding
 
             Try
-                Dim result As String = client.UploadString(New Uri(url), "POST", content)
-                Return result
+                Return client.UploadString(New Uri(url), "POST", content)
             Catch ex As WebException
                 Dim he = New RestWebException(ex, "")
                 If he.Status = WebExceptionStatus.ConnectionClosed AndAlso Not retried Then
@@ -726,8 +720,7 @@ Public Class siWebRestClient
 
             Try
                 Dim val As Byte() = client.UploadValues(New Uri(url), "POST", content)
-                Dim result As String = encoding.GetString(val)
-                Return result
+                Return encoding.GetString(val)
             Catch ex As WebException
                 Dim he = New RestWebException(ex, "")
                 Throw he
@@ -755,8 +748,7 @@ Public Class siWebRestClient
 
             Try
                 Dim val As Byte() = client.UploadFile(New Uri(url), "POST", fn)
-                Dim result As String = encoding.GetString(val)
-                Return result
+                Return encoding.GetString(val)
             Catch ex As WebException
                 Dim he = New RestWebException(ex, "")
                 Throw he
@@ -789,8 +781,7 @@ Public Class siWebRestClient
 
         Dim otherVars As New Specialized.NameValueCollection()
 
-        Dim result As String = HttpUploadFile(url, fn, "image", mimetype, otherVars)
-        Return result
+        Return HttpUploadFile(url, fn, "image", mimetype, otherVars)
     End Function
 
     Private Function HttpUploadFile(uri As String, filePath As String, fileParameterName As String, contentType As String, otherParameters As Specialized.NameValueCollection) As String
@@ -852,8 +843,7 @@ Public Class siWebRestClient
             resp = request.GetResponse
             Using stream2 As System.IO.Stream = resp.GetResponseStream
                 Using reader2 As New System.IO.StreamReader(stream2)
-                    Dim result As String = reader2.ReadToEnd
-                    Return result
+                    Return reader2.ReadToEnd
                 End Using
             End Using
         Catch ex As WebException

@@ -272,8 +272,7 @@ Public Class LightspeedRetailAPIClient
         For Each k In resp.Keys
             If Not k.StartsWith("@") Then
                 Dim n = CType(resp(k), Newtonsoft.Json.Linq.JObject)
-                Dim m = DeSerializeJson(Of T)(SerializeJson(Of Newtonsoft.Json.Linq.JObject)(n, False, False, True))
-                Return m
+                Return DeSerializeJson(Of T)(SerializeJson(Of Newtonsoft.Json.Linq.JObject)(n, False, False, True))
             End If
         Next
         Return Nothing

@@ -116,8 +116,7 @@ Public Class Prestashop
             End If
         End Try
         Try
-            Dim d As XElement = XElement.Parse(result)
-            Return d
+            Return XElement.Parse(result)
         Catch x As XmlException
             Utils.PreserveStackTrace(x)
             ' The raw response and the URL are carried in the exception so unparsable replies can
@@ -150,8 +149,7 @@ Public Class Prestashop
             End If
         End Try
         Try
-            Dim d As XElement = XElement.Parse(result)
-            Return d
+            Return XElement.Parse(result)
         Catch x As XmlException
             Utils.PreserveStackTrace(x)
             Throw New RestXMLResultException(x, result, url)
@@ -198,8 +196,7 @@ Public Class Prestashop
         Dim result As String
         ' There is no retry and no XML error wrapping for file uploads.
         result = _rclient.WebPostFile(url, fn)
-        Dim d As XElement = XElement.Parse(result)
-        Return d
+        Return XElement.Parse(result)
     End Function
     Public Sub WebDelete(url As String)
         url = URLFilter(url)

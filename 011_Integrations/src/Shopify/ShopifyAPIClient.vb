@@ -136,8 +136,7 @@ Public Class ShopifyAPIClient
 
     Private Function Retrieve(Of T)(ByVal urlpart As String) As T
         Dim res = WebGet(BuildURL(String.Format("{0}.json", urlpart)))
-        Dim obj = DeSerializeJson(Of T)(res.Content)
-        Return obj
+        Return DeSerializeJson(Of T)(res.Content)
     End Function
 
 

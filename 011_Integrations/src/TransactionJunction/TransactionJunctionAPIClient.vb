@@ -86,8 +86,7 @@ Public Class TransactionJunctionAPIClient
         Return resp
     End Function
     Public Function Reverse(req As ReverseRequest) As ReverseResponse
-        Dim resp = Post(Of ReverseRequest, ReverseResponse)("/reverse", req)
-        Return resp
+        Return Post(Of ReverseRequest, ReverseResponse)("/reverse", req)
     End Function
 
 End Class

@@ -230,8 +230,7 @@ Public Class WoocommerceAPIClient
     Private Function Retrieve(Of T)(url As String) As T
         Dim response As WebResponse = WebGet(url)
         Try
-            Dim result As T = DataTransfer.DeSerializeJson(Of T)(response.Content)
-            Return result
+            Return DataTransfer.DeSerializeJson(Of T)(response.Content)
         Catch ex As Exception
             Throw New Exception(String.Format("Could not DeSerialize into {0} from {1} - {2}", GetType(T).ToString, url, ex.Message), ex)
         End Try
@@ -315,8 +314,7 @@ Public Class WoocommerceAPIClient
         End If
     End Function
     Public Function GetProductByID(product_id As String) As Product
-        Dim prod As Product = Retrieve(Of Product)(BuildURL("products", product_id))
-        Return prod
+        Return Retrieve(Of Product)(BuildURL("products", product_id))
     End Function
     Public Function GetOrderList(Optional OrderImportStartDate As DateTime? = Nothing, Optional callback As Action(Of String) = Nothing) As List(Of Order)
         Dim params As New Dictionary(Of String, String)
@@ -330,8 +328,7 @@ Public Class WoocommerceAPIClient
         Return Me.RetrieveList(Of Order)("orders", params, callback:=callback)
     End Function
     Public Function GetTaxSetting(id As String) As GenericSettings
-        Dim result As GenericSettings = Retrieve(Of GenericSettings)(BuildURL("settings", "tax", id))
-        Return result
+        Return Retrieve(Of GenericSettings)(BuildURL("settings", "tax", id))
     End Function
     Public Function GetCategoryList(Optional callback As Action(Of String) = Nothing) As List(Of Category)
         Dim params As New Dictionary(Of String, String)
@@ -358,8 +355,7 @@ Public Class WoocommerceAPIClient
         Return webDELETE(BuildURL("products", id) & "?force=true")
     End Function
     Public Function CreateImage(img As ProductImage) As WebResponse
-        Dim result As WebResponse = WebPOST(Of ProductImage)(BuildURL("media"), img)
-        Return result
+        Return WebPOST(Of ProductImage)(BuildURL("media"), img)
     End Function
     ''' <summary>
     ''' A 404 on HEAD of the media endpoint means it is absent. A 400 surfaces as an

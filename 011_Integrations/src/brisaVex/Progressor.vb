@@ -25,8 +25,7 @@ Public Class Progressor
         Get
             If _stack.Count = 0 Then Return Nothing
 
-            Dim w = _stack.Peek
-            Return w
+            Return _stack.Peek
         End Get
     End Property
 
