@@ -32,9 +32,9 @@ Public Class EsquirePricelistImportWS
     End Sub
 
     Private Sub EsquirePricelistImportWS2_ParseFile(ByVal fn As String) Handles MyBase.ParseFile
-        Dim ncu_doc As XElement
-        ncu_doc = XElement.Load(fn)
-        Dim clientitems = ncu_doc.Descendants("product")
+        Dim doc As XElement
+        doc = XElement.Load(fn)
+        Dim clientitems = doc.Descendants("product")
         For Each prx As XElement In clientitems
             Dim pli As New PricelistItem
             pli.ProductCode = CType(prx.Element("code"), String)

@@ -29,11 +29,11 @@ Public Class BrainwarePricelistImportWS
     End Sub
 
     Private Sub doParseFile(ByVal xmlfn As String) Handles MyBase.ParseFile
-        Dim ncu_doc As XElement
+        Dim doc As XElement
         Using xmlf As New StreamReader(xmlfn, System.Text.Encoding.UTF8)
-            ncu_doc = XElement.Load(xmlf)
+            doc = XElement.Load(xmlf)
         End Using
-        Dim products = ncu_doc.Descendants("product")
+        Dim products = doc.Descendants("product")
         Dim prx As XElement
         For Each prx In products
             Dim pli As New PricelistItem
