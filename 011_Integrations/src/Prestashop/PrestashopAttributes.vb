@@ -88,10 +88,10 @@ WHERE </s>.Value & ImporterMain.SQLItemsWhere & ")")
 
                 Dim xx As XDocument = xAtr
 
-                Dim wes_attrXML As String = Nothing
-                If Mapping.ContainsKey(coAttr_no) Then wes_attrXML = Mapping(coAttr_no)
+                Dim psID As String = Nothing
+                If Mapping.ContainsKey(coAttr_no) Then psID = Mapping(coAttr_no)
 
-                AddUpdateXML(Mapping, ddx, wes_attrXML, coAttr_no, xx, "product_option", "product_options", False)
+                AddUpdateXML(Mapping, ddx, psID, coAttr_no, xx, "product_option", "product_options", False)
 
                 ' Cancellation is checked only after the current item has been sent.
                 If ImporterMain.cts.IsCancellationRequested Then Exit Sub
@@ -182,8 +182,8 @@ WHERE @stmasterwhere
 
                 RaiseItemProgress(0, 0, "Get Colour Swatch Image List...")
                 Try
-                    Dim wes_attrXML = ImporterMain.WebGet(ImporterMain.buildAPIUrl("si/attributeimage"), 0, 5)
-                    For Each xa In wes_attrXML.Descendants("attribute")
+                    Dim imageList = ImporterMain.WebGet(ImporterMain.buildAPIUrl("si/attributeimage"), 0, 5)
+                    For Each xa In imageList.Descendants("attribute")
                         Dim aId = xa.Element("id_attribute").Value
                         Dim aSha1 = xa.Element("imgsha1").Value
                         ' An empty hash means the shop has no image, so that id stays out of
@@ -282,23 +282,23 @@ WHERE @stmasterwhere
                 Dim xx As XDocument = xAtr
 
 
-                Dim wes_attrXML As String = Nothing
-                If Mapping.ContainsKey(coAttrValu_no) Then wes_attrXML = Mapping(coAttrValu_no)
+                Dim psID As String = Nothing
+                If Mapping.ContainsKey(coAttrValu_no) Then psID = Mapping(coAttrValu_no)
 
-                Dim wes As XElement = AddUpdateXML(Mapping, ddx, wes_attrXML, coAttrValu_no, xx, apath2, apath, False)
+                Dim wes As XElement = AddUpdateXML(Mapping, ddx, psID, coAttrValu_no, xx, apath2, apath, False)
                 ' If there is no shop record, there is no id to attach an image to.
                 If wes Is Nothing Then Continue For
 
                 ' The shop id returned here is the key for imgmap and for the image URL.
-                wes_attrXML = wes.Element(apath2).Element("id")
+                psID = wes.Element(apath2).Element("id")
 
                 If doimgs AndAlso Not it.imagebits Is Nothing Then
 
                     Dim applyImg As Boolean = False
                     ' An upload happens only when the shop has no image or its hash differs from
                     ' the local ImageSHA1.
-                    If imgmap.ContainsKey(wes_attrXML) Then
-                        If Not imgmap(wes_attrXML) = it.ImageSHA1 Then
+                    If imgmap.ContainsKey(psID) Then
+                        If Not imgmap(psID) = it.ImageSHA1 Then
                             applyImg = True
                         End If
                     Else
@@ -307,12 +307,12 @@ WHERE @stmasterwhere
 
 
                     If applyImg Then
-                        Dim wbox As String = Path.Combine(TempDir, String.Format("attribute_{0}.jpg", wes_attrXML))
+                        Dim wbox As String = Path.Combine(TempDir, String.Format("attribute_{0}.jpg", psID))
                         it.DocImage.Save(wbox)
                         RaiseItemProgress(lX.Count, coId, String.Format("Value:{0} Image Upload", coAttrName))
 
                         Try
-                            wes = ImporterMain.WebPostFile(ImporterMain.buildAPIUrl("si/attributeimage/{0}", wes_attrXML), wbox)
+                            wes = ImporterMain.WebPostFile(ImporterMain.buildAPIUrl("si/attributeimage/{0}", psID), wbox)
 
                             ' A failed delete is ignored because the temp directory is cleared at
                             ' the start of each run.
@@ -336,9 +336,9 @@ WHERE @stmasterwhere
                 ' When there is no local image but the shop still has one, the shop image is
                 ' removed.
                 If doimgs AndAlso it.imagebits Is Nothing Then
-                    If imgmap.ContainsKey(wes_attrXML) Then
+                    If imgmap.ContainsKey(psID) Then
                         RaiseItemProgress(lX.Count, coId, String.Format("Value:{0} Image Delete", coAttrName))
-                        ImporterMain.WebDelete(ImporterMain.buildAPIUrl("si/attributeimage/{0}", wes_attrXML))
+                        ImporterMain.WebDelete(ImporterMain.buildAPIUrl("si/attributeimage/{0}", psID))
                     End If
                 End If
 

@@ -113,11 +113,11 @@ Public Class PrestashopProductFeature
                                                         New XElement(defaultCustomElmn, ""),
                                                         New XElement(defaultNameValueElmn, New XElement(defaultNameLanguageElmn, New XAttribute(defaultNameLanguageIDAttrib, "1"), string2name(iv.feature_value, maxlen))),
                                                         New XElement(defaultPositionElmn, iv.orderer))))
-                Dim pSFL As String = Nothing
+                Dim psID As String = Nothing
                 If MappingFeatureValue.ContainsKey(iv.valueno) Then
-                    pSFL = MappingFeatureValue.item(iv.valueno)
+                    psID = MappingFeatureValue.item(iv.valueno)
                 End If
-                AddUpdateXML(MappingFeatureValue, ddx, pSFL, iv.valueno, featureXML, "product_feature_value", "product_feature_values", False)
+                AddUpdateXML(MappingFeatureValue, ddx, psID, iv.valueno, featureXML, "product_feature_value", "product_feature_values", False)
                 ' GoTo rather than Exit Sub so the EndSave below still closes the batch opened by
                 ' BeginSave.
                 If ImporterMain.cts.IsCancellationRequested Then GoTo ender
