@@ -406,7 +406,7 @@ Namespace Prestashop
                     ' 500 and 400 responses are only logged as notices, and the function then
                     ' returns Nothing. Any other status is rethrown. The response body is added to
                     ' the notice only when it contains an error element.
-                    If ex.statuscode = 500 Then
+                    If ex.statuscode = Net.HttpStatusCode.InternalServerError Then
                         Dim nfo As String
                         nfo = String.Format("{0} #{1} prestashop internal error", xmlname, localID)
                         If Not ex.ResponseContent.Contains("<error>") Then
@@ -417,7 +417,7 @@ Namespace Prestashop
                         nfo = nfo & vbCrLf & "Request:" & vbCrLf & xmlstr
 
                         ImporterMain.Notices.Enqueue(nfo)
-                    ElseIf ex.statuscode = 400 Then
+                    ElseIf ex.statuscode = Net.HttpStatusCode.BadRequest Then
                         Dim nfoBR As String
                         nfoBR = String.Format("{0} #{1} Bad Request", xmlname, localID)
                         If Not ex.ResponseContent.Contains("<error>") Then
@@ -467,7 +467,7 @@ Namespace Prestashop
                         ' A 404 means the remote record is gone. The link is dropped and the item
                         ' is posted again as new. The recursive call passes a null psID, so it
                         ' goes to the add branch and cannot recurse a second time.
-                        If ex.statuscode = 404 Then
+                        If ex.statuscode = Net.HttpStatusCode.NotFound Then
 
                             mapper.Delete(ddx, localID)
 
@@ -499,13 +499,13 @@ Namespace Prestashop
                     Catch ex As RestWebException
 
 
-                        If ex.statuscode = 404 Then
+                        If ex.statuscode = Net.HttpStatusCode.NotFound Then
 
                             mapper.Delete(ddx, localID)
 
                             itemxml.Root.Element(xmlname).Element("id").Remove()
                             Return Me.AddUpdateXML(mapper, ddx, Nothing, localID, itemxml, xmlname, urlname)
-                        ElseIf ex.statuscode = 400 Then
+                        ElseIf ex.statuscode = Net.HttpStatusCode.BadRequest Then
                             Dim nfoBR As String
                             nfoBR = String.Format("{0} #{1} Bad Request", xmlname, localID)
                             If Not ex.ResponseContent.Contains("<error>") Then
@@ -515,7 +515,7 @@ Namespace Prestashop
 
                             nfoBR = nfoBR & vbCrLf & "Request:" & vbCrLf & strxml
                             ImporterMain.Notices.Enqueue(nfoBR)
-                        ElseIf ex.statuscode = 500 Then
+                        ElseIf ex.statuscode = Net.HttpStatusCode.InternalServerError Then
                             Dim nfo As String
                             nfo = String.Format("{0} #{1} prestashop internal error", xmlname, localID)
                             If Not ex.ResponseContent.Contains("<error>") Then
