@@ -81,7 +81,7 @@ Public Class PastelPartnerBranch : Inherits PastelPartnerBase
     ''' Applies the general-ledger parameter record. It overwrites the default branch's names
     ''' with the company name, then stores 13 periods for this year and 13 for last year.
     ''' </summary>
-    Private Sub Import2(ddx As MelreDorContext, bits As String())
+    Private Sub ImportGLParameters(ddx As MelreDorContext, bits As String())
         Dim ACCPRMGL As New ACCPRMGL
         FillStruct(bits, ACCPRMGL)
 
@@ -162,7 +162,7 @@ Public Class PastelPartnerBranch : Inherits PastelPartnerBase
                                 count += 1
                             End Sub, True, True)
 
-        Deliver("ACCPRMGL", Sub(ByRef bits() As String) Import2(ddx, bits), True, True)
+        Deliver("ACCPRMGL", Sub(ByRef bits() As String) ImportGLParameters(ddx, bits), True, True)
 
     End Sub
 
@@ -194,7 +194,7 @@ Public Class PastelPartnerBranch : Inherits PastelPartnerBase
 
     ''' <summary>
     ''' Fields of the general-ledger parameter record, filled by FillStruct from the delivered
-    ''' bits. Import2 reads only PeriodStart1_1 and PeriodEnd1_1 from it.
+    ''' bits. ImportGLParameters reads only PeriodStart1_1 and PeriodEnd1_1 from it.
     ''' </summary>
     Public NotInheritable Class ACCPRMGL
         Public ID As String
@@ -884,7 +884,7 @@ Public Class PastelPartnerBranch : Inherits PastelPartnerBase
 End Class
 
 ''' <summary>
-''' Accounting periods keyed by period number. Import2 fills numbers 1 to 13. Nothing checks
+''' Accounting periods keyed by period number. ImportGLParameters fills numbers 1 to 13. Nothing checks
 ''' that periods are contiguous, ordered or non-overlapping.
 ''' </summary>
 Public Class AccountingPeriods
@@ -904,7 +904,7 @@ Public Class AccountingPeriods
 
     ''' <summary>
     ''' Throws for a period number that was never set rather than returning Nothing. With
-    ''' Import2's data, any number outside 1 to 13 throws.
+    ''' ImportGLParameters's data, any number outside 1 to 13 throws.
     ''' </summary>
     Public Function GetPeriod(periodno As Integer) As AccountingPeriod
         If Not data.ContainsKey(periodno) Then
@@ -915,7 +915,7 @@ Public Class AccountingPeriods
     End Function
 
     ''' <summary>
-    ''' One period's start and end as given to SetPeriodRange. Import2 sets End to the value of
+    ''' One period's start and end as given to SetPeriodRange. ImportGLParameters sets End to the value of
     ''' DateLastDayOfMonth, except for last year's period 1, which uses the stored PeriodEnd1_1
     ''' shifted back one year.
     ''' </summary>
