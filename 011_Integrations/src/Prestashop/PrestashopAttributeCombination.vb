@@ -252,17 +252,17 @@ Public Class PrestashopAttributeCombination
 
     RaiseItemProgress(0, 0, "Calculate Default Combo A...")
     Dim allproductno = ddx.getSQLScalarValuesInteger("select stockno from stmaster where webshop_virtualitem=1 and " & ImporterMain.SQLItemsWhere, Nothing)
-    Dim dryrun2 = New DetermineDefaultCombinations
-    dryrun2.cts = ImporterMain.cts
-    dryrun2.AddRange(allproductno, True)
+    Dim dryrun = New DetermineDefaultCombinations
+    dryrun.cts = ImporterMain.cts
+    dryrun.AddRange(allproductno, True)
 
-    AddHandler dryrun2.Progress, Sub(taskperc, taskmsg)
+    AddHandler dryrun.Progress, Sub(taskperc, taskmsg)
                                    RaiseItemProgress(0, 0, "Calculate Default Combo Part A " & taskmsg)
                                  End Sub
-    dryrun2.Run(ddx)
+    dryrun.Run(ddx)
     ' Only the first exception is rethrown; the loop ends with it.
-    If dryrun2.Exceptions.Count > 0 Then
-      For Each ex In dryrun2.Exceptions
+    If dryrun.Exceptions.Count > 0 Then
+      For Each ex In dryrun.Exceptions
         Throw ex
       Next
     End If
@@ -272,7 +272,7 @@ Public Class PrestashopAttributeCombination
     ' Keyed by master stock number, holding that product's default combination number.
     Dim dicimpliedDefault As New Dictionary(Of Integer, Integer)
 
-    For Each r In dryrun2.ResultValues
+    For Each r In dryrun.ResultValues
       dicdefaultIDUsed.Add(r.defaultstockcombinationno)
       dicimpliedDefault(r.masterstockno) = r.defaultstockcombinationno
     Next
