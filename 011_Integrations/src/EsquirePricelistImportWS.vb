@@ -31,7 +31,7 @@ Public Class EsquirePricelistImportWS
         stgroupno = ddx.Config.getConfigInt("integrate.esquire.stgroupno")
     End Sub
 
-    Private Sub EsquirePricelistImportWS2_ParseFile(ByVal fn As String) Handles MyBase.ParseFile
+    Private Sub EsquirePricelistImportWS_ParseFile(ByVal fn As String) Handles MyBase.ParseFile
         Dim doc As XElement
         doc = XElement.Load(fn)
         Dim clientitems = doc.Descendants("product")

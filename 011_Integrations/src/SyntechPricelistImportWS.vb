@@ -21,7 +21,7 @@ Public Class SyntechPricelistImportWS
     ''' There is no per-product catch. A product with no rrp_incl element throws and ends the whole
     ''' parse; a missing weight, width, height, length, cptstock or jhbstock element counts as 0.
     ''' </summary>
-    Private Sub SyntechPricelistImportWS2_ParseFile(fn As String) Handles Me.ParseFile
+    Private Sub SyntechPricelistImportWS_ParseFile(fn As String) Handles Me.ParseFile
         'parse the pricelist
         Dim xdoc As XElement = XElement.Load(fn)
 
