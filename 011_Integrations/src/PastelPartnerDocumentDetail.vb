@@ -454,7 +454,7 @@ Public Class PastelPartnerDocumentDetail
         End If
 
         Select Case row.DocumentType
-            Case 3
+            Case PastelPartnerDocument.DocumentType.Invoice
                 If Importer.option_Invoice Then
                     ' A 203 line lands here and becomes a recurring invoice detail; a plain 3 or a
                     ' shifted 103 goes to the ordinary invoice.
@@ -464,24 +464,24 @@ Public Class PastelPartnerDocumentDetail
                         ImportInvoiceDetail(ddx, row)
                     End If
                 End If
-            Case 4
+            Case PastelPartnerDocument.DocumentType.CreditNote
                 If Importer.option_CreditNote Then ImportCreditNoteDetail(ddx, row)
             ' Types 7 and 8 both write to the goods receiving detail table; they share one option
             ' flag.
-            Case 7, 8
+            Case PastelPartnerDocument.DocumentType.GRN, PastelPartnerDocument.DocumentType.SupplierInvoice
                 If Importer.option_GRV Then
-                    If row.DocumentType = 7 Then
+                    If row.DocumentType = PastelPartnerDocument.DocumentType.GRN Then
                         ImportGRVDetail(ddx, row)
                     Else
                         ImportGRVSuppInvDetail(ddx, row)
                     End If
 
                 End If
-            Case 1
+            Case PastelPartnerDocument.DocumentType.Quotation
                 If Importer.option_Quotes Then ImportQuoteDetail(ddx, row)
-            Case 2
+            Case PastelPartnerDocument.DocumentType.SalesOrder
                 If Importer.option_SalesOrder Then ImportSalesOrderDetail(ddx, row)
-            Case 9
+            Case PastelPartnerDocument.DocumentType.RTS
                 If Importer.option_RTS Then ImportRTSDetail(ddx, row)
         End Select
 
