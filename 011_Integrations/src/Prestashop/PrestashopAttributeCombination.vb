@@ -107,7 +107,7 @@ Public Class PrestashopAttributeCombination
       End If
     End If
 
-    ' FA-3334; price should be price for unit/unit = inc price/exc price 
+    ' price should be price for unit/unit = inc price/exc price 
     Dim pu_ex = default_pu.ExFromInc(default_pu.GetPriceInclByLevel(ImporterMain.PriceLevel), 6)
 
     ' The shop expects a difference from the default, not an absolute price. Both prices are
