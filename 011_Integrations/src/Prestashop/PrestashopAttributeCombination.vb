@@ -218,7 +218,7 @@ Public Class PrestashopAttributeCombination
 
   Public Overrides Sub Run(ddx As MelreDorContext)
 
-    Dim sU As String = "combinations"
+    Dim units As String = "combinations"
     Dim unit As String = "combination"
 
     RaiseItemProgress(0, 0, "Retrieving Prestashop Mapping...")
@@ -240,7 +240,7 @@ Public Class PrestashopAttributeCombination
     ' sent.
     Mapping.Cleanup(ddx, dicIDUsed)
 
-    RemoveNotExistOnWeb(Mapping, ddx, unit, sU)
+    RemoveNotExistOnWeb(Mapping, ddx, unit, units)
 
     '3) create/update for all remaining id
     RaiseItemProgress(0, 0, "Preparing...")
