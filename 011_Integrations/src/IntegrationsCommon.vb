@@ -22,10 +22,10 @@ Public Class IntegrationsCommon
         ddx.runSQL("UPDATE OR INSERT INTO C_CONFIG (CKEY,CVALUE) VALUES ('integrate.freshdesk.salesorder.update','False')")
 
         ' Matches only the exact text with one space after the colon.
-        Dim dsn = <sql>
+        Dim sql = <sql>
 update core_link_main SET settings_json = REPLACE(settings_json,'"BackgroundSyncEnabled": true','"BackgroundSyncEnabled": false') where settings_json is not null
                   </sql>.Value
-        ddx.runSQL(dsn)
+        ddx.runSQL(sql)
 
         Shopify.ShopifySyncAll.DisableAllBackgroundSync(ddx)
         Woocommerce.SyncAll.DisableAllBackgroundSync(ddx)
