@@ -746,8 +746,7 @@ Public Class Dbmaster
     inner join INV_INVOICE on DBDETAIL.DOCREFNO = inv_invoice.invoiceno
     where DBDETAIL.MODULE = 'INV' AND inv_invoice.CUSTNO = @custno</sql>.Value
         Dim balance = AppCore.Utils.coalesceDecimal(Me._ddx.getSQLvalueDecimal(sqlx, New With {.custno = Me.custno}), 0)
-        Dim avail = Me.creditlimit - balance
-        Return avail
+        Return Me.creditlimit - balance
 
     End Function
 

@@ -444,8 +444,7 @@ Public Class Budget12Entry
         Dim ls As New LeastSquares(l)
         ' Whatever Solve returns is rounded to 2 decimals with banker's rounding, e.g. 10.125
         ' becomes 10.12 and 10.135 becomes 10.14.
-        Dim slope As Decimal = Math.Round(ls.Solve(PredictX), 2)
-        Return slope
+        Return Math.Round(ls.Solve(PredictX), 2)
     End Function
 
 

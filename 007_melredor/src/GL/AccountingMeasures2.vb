@@ -637,14 +637,12 @@ Public Class AccountingMeasures2
         'Refer to following sites for more info:
         'https://en.wikipedia.org/wiki/EBITDA
         'http://www.investopedia.com/terms/e/ebitda.asp
-        Dim ebitdaValue As Decimal = inc.EBITDA_EarningsBeforeInterestTaxDepreciationAmortization
-        Return ebitdaValue
+        Return inc.EBITDA_EarningsBeforeInterestTaxDepreciationAmortization
     End Function
 
     Public Function EBIT() As Decimal
         'EBIT = NET PROFIT BEFORE TAX AND INTEREST
-        Dim xEBIT As Decimal = inc.EBIT_NettProfitBeforeTaxAndInterest
-        Return xEBIT
+        Return inc.EBIT_NettProfitBeforeTaxAndInterest
     End Function
 
     Public Function EBITDA_margin() As Decimal

@@ -219,8 +219,7 @@ select coalesce(sum(debit-credit),0)     as total from GLDETAIL where accountno 
 select coalesce(sum(total),0) from sums
                               ]]></sql>
         Dim s = qsql.Value.Trim
-        Dim diff = coalesceDecimal(ddx.getSQLvalueDecimal(s, New With {.bankno = Me.bankno, .accountno = Me.glaccountno, .[to] = row.datum}), 0)
-        Return diff
+        Return coalesceDecimal(ddx.getSQLvalueDecimal(s, New With {.bankno = Me.bankno, .accountno = Me.glaccountno, .[to] = row.datum}), 0)
     End Function
 
     ''' <summary>

@@ -42,8 +42,7 @@ Public Class Gl_Budget
 
     Public ReadOnly Property Datum As Date
         Get
-            Dim trans As Date = DateSerial(Me.year_, Me.month_, 1)
-            Return trans
+            Return DateSerial(Me.year_, Me.month_, 1)
         End Get
     End Property
 

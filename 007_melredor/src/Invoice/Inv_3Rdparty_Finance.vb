@@ -25,13 +25,11 @@ Public Class Inv_3Rdparty_Finance
     Public Function DepositRequired(invtotal As Decimal) As Decimal
         ' The percentage is a whole number and the result is not rounded: 10 percent of 2000 gives
         ' 200.
-        Dim amount As Decimal = invtotal * deposit_perc / 100
-        Return amount
+        Return invtotal * deposit_perc / 100
     End Function
 
     Public Function FeeAmount(amt As Decimal) As Decimal
-        Dim amount As Decimal = amt * fee_perc / 100
-        Return amount
+        Return amt * fee_perc / 100
     End Function
 
     ''' <summary>

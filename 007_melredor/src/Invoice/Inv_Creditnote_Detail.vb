@@ -262,8 +262,7 @@ Public Class Inv_Creditnote_Detail
       ' Zero cost reports 100 instead of dividing by zero.
       If cost = 0 Then Return 100
 
-      Dim markupValue As Decimal = SmartRound(((profit / cost) * 100), 2)
-      Return markupValue
+      Return SmartRound(((profit / cost) * 100), 2)
     End Get
   End Property
 
@@ -281,8 +280,7 @@ Public Class Inv_Creditnote_Detail
 
       If cost = 0 Then Return 100
 
-      Dim markup As Decimal = SmartRound(((profit / cost) * 100), 2)
-      Return markup
+      Return SmartRound(((profit / cost) * 100), 2)
 
     End Get
     Set(ByVal Value As Decimal)

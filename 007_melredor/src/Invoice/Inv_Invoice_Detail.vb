@@ -1675,8 +1675,7 @@ Namespace Invoice
                     Return 100
                 End If
 
-                Dim mup As Decimal = AppCore.Utils.SmartRound((profitAmt / cost_up) * 100, 2)
-                Return mup
+                Return AppCore.Utils.SmartRound((profitAmt / cost_up) * 100, 2)
 
             End Get
             Set(ByVal value As Decimal)
