@@ -97,7 +97,7 @@ Namespace Invoice
             Me.discount_perc = jd.discount_perc
             Me.description = jd.description
 
-            ' Load serial numbers SA-760
+            ' Load serial numbers
             jd.Serials.Load(Nothing, False)
             ' Receipt serials replace any serials already on the line rather than being merged.
             Serials.Clear()
@@ -132,7 +132,6 @@ Namespace Invoice
             _temp_rule_actionno = jd.inv_rule_actionno
 
             If jd.is_grouper Then
-                ' SA-1099
                 description = jd.description
                 group_heading = jd.group_heading
                 is_grouper = jd.is_grouper
@@ -190,7 +189,7 @@ Namespace Invoice
 
                 If Not String.IsNullOrEmpty(jd.lot_reference) Then
 
-                    ' SA-960 Allow Dues to adjust lot qty
+                    ' Allow Dues to adjust lot qty
                     Lots.AddLotByRef(jd.lot_reference)
                 End If
             End If
@@ -212,7 +211,6 @@ Namespace Invoice
 
 
             If sod.is_grouper Then
-                ' SA-1099
                 description = sod.description
                 group_heading = sod.group_heading
                 is_grouper = sod.is_grouper
@@ -246,7 +244,7 @@ Namespace Invoice
                 Me.vatamount = sod.vatamount
                 Me.lookupcode = sod.lookupcode
 
-                Me.sending_warehouseno = sod.sending_warehouseno ' SA-1182
+                Me.sending_warehouseno = sod.sending_warehouseno
                 ' Once anything is packed, the line ships from the order's packing warehouse. When
                 ' the order has none, the configured packing warehouse is used. Either way this
                 ' overrides the warehouse copied above.
@@ -263,13 +261,13 @@ Namespace Invoice
 
                 ' JOBCARD Serial Number Advanced
                 If Me.Stock.serialno Then
-                    ' SA-1031 Remove serials not on invoice
+                    ' Remove serials not on invoice
                     Serials.Clear()
                     Dim r As Quote.Qu_Sales_Order_Serial
                     ' Serials already tied to an invoice stay off this line, so each serial is
                     ' invoiced once.
                     For Each r In sod.Serials
-                        ' SA-2849 only add serials not invoiced on another invoice
+                        ' only add serials not invoiced on another invoice
                         If r.invoiceno.HasValue Then
                             'Skip
                         Else
@@ -282,7 +280,7 @@ Namespace Invoice
 
                 End If
 
-                ' 20121103 SA-1362 Copy so allocations to invoice sale
+                ' Copy so allocations to invoice sale
                 If Me.Stock.is_lot_tracking Then
                     Lots.Clear()
                     Dim r As Quote.Qu_Sales_Order_Lot
@@ -366,7 +364,6 @@ Namespace Invoice
             _temp_rule_actionno = jd._temp_rule_actionno
 
             If jd.is_grouper Then
-                ' SA-1099
                 description = jd.description
                 group_heading = jd.group_heading
                 is_grouper = jd.is_grouper
@@ -396,7 +393,6 @@ Namespace Invoice
                 Me.lookupcode = jd.lookupcode
 
 
-                ' SA-1099
                 is_return = jd.is_return
 
                 Me.loadStock(False, False)
@@ -416,7 +412,6 @@ Namespace Invoice
             Init(ddx)
 
             If jd.is_grouper Then
-                ' SA-1099
                 description = jd.description
                 group_heading = jd.group_heading
                 is_grouper = jd.is_grouper
@@ -458,7 +453,6 @@ Namespace Invoice
             Dim stk As Stock.Stmaster = Me.Stock
 
 
-            ' SA-794 
             ' Service charges must have no cost
             If Stock.is_trade_in Then
                 costprice = unitprice_exc
@@ -467,7 +461,7 @@ Namespace Invoice
                 costprice = 0
                 last_purchase_cost = 0
             Else
-                costprice = Stock.CostForValue(Stock_Unit, Nothing) 'INV-3841
+                costprice = Stock.CostForValue(Stock_Unit, Nothing)
                 last_purchase_cost = Stock.CostForValueByValuationMethod(Stock_Unit, Nothing, "LPUR")
             End If
 
@@ -537,7 +531,6 @@ Namespace Invoice
 
             ResetPrice()
 
-            ' SA-1182
             Me.sending_warehouseno = Me.Invoice.sending_warehouseno
             ' The stock item's default warehouse takes precedence over the invoice warehouse.
             If stk.default_warehouseno.HasValue Then
@@ -562,9 +555,8 @@ Namespace Invoice
             End If
 
 
-            ' SA-1283
             If Stock.is_trade_in And quantity < 0 Then
-                costprice = Stock.CostForValue(Stock_Unit, Nothing)   '  INV-3841
+                costprice = Stock.CostForValue(Stock_Unit, Nothing)
             End If
 
 
@@ -572,7 +564,6 @@ Namespace Invoice
                 costprice = 0
             End If
 
-            ' SA-283
             If Stock.nsiitem Then
                 last_purchase_cost = costprice
 
@@ -618,7 +609,7 @@ Namespace Invoice
             Me.Serials.Load(Nothing, False)
             Me.Lots.Load(Nothing, False)
 
-            ' SA-2322 Sage handheld terminal does not set linetotal_exc_notrounded, work around
+            ' Sage handheld terminal does not set linetotal_exc_notrounded, work around
             If linetotal_exc_notrounded = 0 And linetotal_exc <> 0 Then
                 ' Without this copy the total consistency check in isValid would compare against 0
                 ' for such lines.
@@ -682,7 +673,6 @@ Namespace Invoice
                 End If
             End If
             If Me.vattypeno.HasValue Then
-                ' SA-84
                 If e.PropertyName = "unitprice_inc" Then
                     Me.loadVattype(False, False)
                     ' Events are suspended so setting the derived price does not raise
@@ -696,7 +686,6 @@ Namespace Invoice
 
                 ElseIf e.PropertyName = "unitprice_exc" Or e.PropertyName = "vattypeno" Then
 
-                    'SA-262
                     Me.loadVattype(False, False)
                     ' Same guard in the other direction. In both directions trade-in cost follows
                     ' the exclusive price.
@@ -711,7 +700,7 @@ Namespace Invoice
             End If
 
 
-            ' SA-1015 moved to service_invoice from screeninvoice.js
+            ' moved to service_invoice from screeninvoice.js
             If e.PropertyName = "quantity" And Me.Stock.serialno Then
                 Serials.Load(Nothing, False)
                 _ddx.BeginSave(False, False, Nothing, Nothing)
@@ -732,14 +721,12 @@ Namespace Invoice
             End If
 
 
-            ' SA-1848
             If e.PropertyName = "quantity" Then
-                ' SA-1833
                 If Me.stock_unitno.HasValue Then
                     If Me.invoiceno.HasValue Then
                         ' The line discount is re-read at the new quantity only when the stock
                         ' item has a volume break.
-                        If Me.Stock.voldiscountno.HasValue Then 'SA-2659 only try reload price if volume break is applied 
+                        If Me.Stock.voldiscountno.HasValue Then ' only try reload price if volume break is applied
                             Me.loadStock_Unit(False, False)
                             Me.discount_perc = Me.Stock.getLineDiscount(Me.Stock_Unit, Me.quantity, Me.Invoice.Cust, Me.Invoice.Branch)
                         End If
@@ -747,7 +734,6 @@ Namespace Invoice
                 End If
             End If
 
-            ' SA-2817
             If e.PropertyName = "costprice" Then
 
                 ' For an NSI item with no price, entering a cost prices the line at the group's
@@ -755,7 +741,6 @@ Namespace Invoice
                 If Me.Stock.nsiitem And Me.unitprice_exc = 0 Then
 
 
-                    ' SA-856
                     If Me.Stock.groupno.HasValue Then
                         Me.Stock.loadGroup(False, False)
                         Me.Markup = Me.Stock.Group.maksimum_markup
@@ -794,7 +779,6 @@ Namespace Invoice
         ''' </summary>
         Public ReadOnly Property RecipeQuantityToManufacture As Decimal
             Get
-                ' SA-2897
                 If Me.isloadedInvoice = True Then Me.Invoice.AssignQuantityToManufacture()
                 Return AssignedQuantityToManufacture
             End Get
@@ -819,10 +803,9 @@ Namespace Invoice
 
                     Me._run.quantity = Me.RecipeQuantityToManufacture
 
-                    'SA-974 Send to where the items are in salesorder which will be on invoice default is yes
+                    ' Send to where the items are in salesorder which will be on invoice default is yes
 
 
-                    ' SA-976
                     ' Send ingredients to main item warehouse
                     If _ddx.Config.getConfigBool("stock.bom.recipe.use_invoice_warehouse", True) Then
 
@@ -842,19 +825,18 @@ Namespace Invoice
                 Me.loadStock(False, False)
                 If Me.Stock.groupno.HasValue Then Me.Stock.loadGroup(False, False)
                 If Me.Stock.recipeitem = False Then Return Nothing
-                If Me.Stock.bom = False Then Return Nothing ' INV-1278
+                If Me.Stock.bom = False Then Return Nothing
 
 
                 ' Building the run from the bill of material is wrapped in BeginSave and EndSave.
                 _ddx.BeginSave(False, False, Nothing, Nothing)
-                Dim bom As melredor.Stock.St_Bill_Of_Material = melredor.Stock.St_Bill_Of_Material.forStockItem(_ddx, Me.stockno) ' SA-857 ' SA-1000 ' SA-1093
+                Dim bom As melredor.Stock.St_Bill_Of_Material = melredor.Stock.St_Bill_Of_Material.forStockItem(_ddx, Me.stockno)
                 Dim run As New melredor.Stock.St_Bom_Production_Run
                 run.Init(_ddx, bom)
                 _ddx.EndSave(False)
 
                 run.quantity = Me.RecipeQuantityToManufacture
 
-                ' SA-976
                 ' Send ingredients to main item warehouse
                 If _ddx.Config.getConfigBool("stock.bom.recipe.use_invoice_warehouse", True) Then
 
@@ -882,7 +864,7 @@ Namespace Invoice
         ''' </summary>
         Public ReadOnly Property InvoiceStockQuantitySOReserved As Decimal
             Get
-                If Me.Invoice Is Nothing Then Return Nothing ' SA-1866 Quick fix
+                If Me.Invoice Is Nothing Then Return Nothing ' Quick fix
 
                 If _ddx.Config.SalesOrderStockAllocationMode = "E" Then
                     Return 0
@@ -910,7 +892,7 @@ Namespace Invoice
         ''' </summary>
         Public ReadOnly Property InvoiceStockQuantity As Nullable(Of Decimal)
             Get
-                If Me.Invoice Is Nothing Then Return Nothing ' SA-1866 Quick fix
+                If Me.Invoice Is Nothing Then Return Nothing ' Quick fix
 
                 Dim r As Decimal
                 Dim detl As Inv_Invoice_Detail
@@ -934,7 +916,6 @@ Namespace Invoice
             If __LoadingMode = True Then Return value
             If _ddx IsNot Nothing AndAlso _ddx._loading Then Return value
             If propName = "unitprice_exc" Or propName = "unitprice_inc" Then
-                ' SA-2805
                 If Not Me.stockno.HasValue Then Return value
 
 
@@ -947,7 +928,7 @@ Namespace Invoice
             End If
 
 
-            ' SA-1040 Disallow qty <> 1 on Gift Voucher Item sell
+            ' Disallow qty <> 1 on Gift Voucher Item sell
             If propName = "quantity" Then
                 Me.loadStock(False, False)
 
@@ -1031,10 +1012,9 @@ Namespace Invoice
         ''' rules are not checked. Grouper lines always pass.
         ''' </summary>
         Public Function isValid() As Boolean
-            'SA-929
             ClearErrors()
 
-            If is_grouper Then Return True ' SA-1099
+            If is_grouper Then Return True
 
             Me.loadStock(False, False)
             Me.Stock.loadGroup(False, False)
@@ -1046,9 +1026,9 @@ Namespace Invoice
             ' Other items need a positive quantity unless traded in.
             If Stock.serviceitem Or Stock.is_labour Then
                 If quantity < 0 Then
-                    ' SA-546 allow trade in service items negative qty
+                    ' allow trade in service items negative qty
 
-                    ' SA-2577 Allow labout 0 qty 
+                    ' Allow labout 0 qty
                     If Stock.is_trade_in = True Or is_tradein = True Then
                         ' Ok
                     Else
@@ -1058,7 +1038,7 @@ Namespace Invoice
                     End If
                 End If
             ElseIf quantity <= 0 Then
-                ' SA-546 allow trade in stock items negative qty
+                ' allow trade in stock items negative qty
                 If Stock.is_trade_in = True Or is_tradein = True Then
                     ' Ok
                 Else
@@ -1071,12 +1051,12 @@ Namespace Invoice
             If Stock.is_lot_tracking Then
 
 
-                ' SA-930 2013-10-29 - Includes SA-25 Make sure total lot qty equals qty
+                ' Make sure total lot qty equals qty
 
                 Dim lotcheck As HashSet(Of String) = New HashSet(Of String)
                 ' Lot references must be unique, and lot quantities must sum to the line quantity.
                 ' A quantity of 10 could be covered by lots of 4 and 6.
-                Dim totallot As Decimal = 0 'SA-25
+                Dim totallot As Decimal = 0
                 Dim l As Inv_Invoice_Detaillot
                 For Each l In Lots
                     If Not l.IsValid Then
@@ -1089,12 +1069,11 @@ Namespace Invoice
                         Return False
                     Else
                         lotcheck.Add(l.lot_reference)
-                        totallot = totallot + l.quantity 'SA-25
+                        totallot = totallot + l.quantity
 
                     End If
                 Next
 
-                'SA-25
                 If quantity <> totallot Then
                     _error = String.Format("Lot Qty not equal Inv Qty", totallot, quantity)
                     Return False
@@ -1122,14 +1101,12 @@ Namespace Invoice
             If Stock.ShouldCheckStockLevels And Me.Invoice.__Check_StockAvail And is_return = False Then
 
 
-                'SA-1834
                 If Me.salesorderdetailno.HasValue AndAlso _ddx.Config.SalesOrderStockAllocationMode = "A" Then
                     Me.loadSalesorderdetail(False, False)
                     ' With packing required (the default) or already started, the limit is the
                     ' packed quantity; otherwise it is the allocated quantity.
                     If _ddx.Config.getConfigBool("salesorder.packing.required", True) Or Me.Salesorderdetail.quantity_packed > 0 Then
                         If quantity > Salesorderdetail.quantity_packed Then
-                            ' SA-1875
                             _error = String.Format(Main.TR("More than stock packed({0})", Nothing), Me.Salesorderdetail.quantity_packed)
                             SetColumnError("quantity", _error)
                             Return False
@@ -1137,7 +1114,6 @@ Namespace Invoice
                         End If
                     Else
                         If quantity > Me.Salesorderdetail.quantity_allocated Then
-                            ' SA-1875
                             _error = String.Format(Main.TR("More than stock allocated({0})", Nothing), Me.Salesorderdetail.quantity_allocated)
                             SetColumnError("quantity", _error)
                             Return False
@@ -1146,7 +1122,6 @@ Namespace Invoice
                     End If
 
                 ElseIf Stock.recipeitem Then
-                    ' SA-1370
                     ' Ensure have stock to assemble
                     If RecipeQuantityToManufacture > 0 Then
                         ' SA - 2567
@@ -1169,7 +1144,6 @@ Namespace Invoice
                         End If
                     End If
 
-                    'SA-1371
                     'Make sure the final stock on hand will meet all demand
                     If StockAvailable > 0 Then
                         ' Stock needs to cover only the part that is not manufactured. Available
@@ -1196,7 +1170,7 @@ Namespace Invoice
 
             ElseIf Stock.recipeitem = True Then
                 ' Builds and caches the run even when stock levels are not checked.
-                Dim roq = Me.RecipeProdRun 'SA-1219
+                Dim roq = Me.RecipeProdRun
             End If
 
             ' Both NSI settings default to on. With default config, NSI lines fail either on zero
@@ -1204,7 +1178,6 @@ Namespace Invoice
             If Stock.nsiitem Then
                 ' Check for costprice
 
-                ' SA-2693
                 If _ddx.Config.getConfigBool("stock.nsi.require.cost", True) Then
 
 
@@ -1216,10 +1189,8 @@ Namespace Invoice
                     End If
                 End If
 
-                ' SA-2693
                 If _ddx.Config.getConfigBool("stock.nsi.restrict_to_quote", True) Then
 
-                    ' SA-2589
                     Me.SetColumnError("lookupcode", "NSI items not allowed")
                     Return False
 
@@ -1228,7 +1199,6 @@ Namespace Invoice
             End If
 
             If Stock.is_discount Then
-                ' SA-803
                 If discount_perc <> 0 Then
 
                     SetColumnError("discount_perc", "Discount invalid on Discount Item")
@@ -1245,21 +1215,21 @@ Namespace Invoice
 
                 End If
             End If
-            If is_tradein Then ' SA-9
+            If is_tradein Then
                 If Stock.is_discount = True Then
-                    SetColumnError("", Main.TR("Can not trade in Discount item", Nothing)) ' SA-861 SA-1646
+                    SetColumnError("", Main.TR("Can not trade in Discount item", Nothing))
                     Return False
                 End If
                 If Stock.serviceitem = True Then
-                    SetColumnError("", Main.TR("Can not trade in Service item", Nothing)) ' SA-861 SA-1646
+                    SetColumnError("", Main.TR("Can not trade in Service item", Nothing))
                     Return False
                 End If
                 If Stock.nsiitem = True Then
-                    SetColumnError("", Main.TR("Can not trade in Non-Stock item", Nothing)) ' SA-861 SA-1646
+                    SetColumnError("", Main.TR("Can not trade in Non-Stock item", Nothing))
                     Return False
                 End If
                 If Stock.bom = True Then
-                    SetColumnError("", Main.TR("Can not trade in Bill-of-Material item", Nothing)) ' SA-861 SA-1646
+                    SetColumnError("", Main.TR("Can not trade in Bill-of-Material item", Nothing))
                     Return False
                 End If
 
@@ -1279,7 +1249,7 @@ Namespace Invoice
 
             Dim lotcheck2 As HashSet(Of String) = New HashSet(Of String)
             Dim i As Inv_Invoice_Detail_Serial
-            For Each i In Serials ' SA-912
+            For Each i In Serials
                 If String.IsNullOrEmpty(i.serialno) Then
                     _error = Main.TR("Serial Number not filled in", Nothing)
                     Return False
@@ -1289,7 +1259,7 @@ Namespace Invoice
                     Return False
                 End If
                 If lotcheck2.Contains(i.serialno) Then
-                    ' SA-912 Duplicate serial check
+                    ' Duplicate serial check
                     SetColumnError("Serials", "Duplicate Serial Number")
                     Return False
                 Else
@@ -1298,7 +1268,6 @@ Namespace Invoice
                 End If
             Next
 
-            ' SA-1099
             If Me.Stock.is_giftvoucher Then
                 If String.IsNullOrEmpty(Me.giftvoucherno) Then
                     _error = Main.TR("Gift Voucher No not filled in", Nothing)
@@ -1307,8 +1276,7 @@ Namespace Invoice
                 End If
 
 
-                ' SA-1040
-                If Me.quantity > 1 Then ' SA-1099
+                If Me.quantity > 1 Then
                     _error = Main.TR("qty>1 - Gift Voucher can only be sold 1 at a time", Nothing)
                     Me.SetColumnError("quantity", _error)
                     Return False
@@ -1320,11 +1288,10 @@ Namespace Invoice
             ' The group discount limit and special-price rules apply only to lines not taken from
             ' a quote or sales order.
             If Not (Me.quoteno.HasValue Or Me.salesorderno.HasValue) Then
-                '20120625 SA-1163 Discount cannot exceed maximum allowed for stock group
+                ' Discount cannot exceed maximum allowed for stock group
                 If Me.discount_perc > Me.Stock.Group.maximum_line_discount Then
 
 
-                    ' SA-1425
                     If IsSpecialActive AndAlso _ddx.Config.getConfigBool("stock.pricing.special.asdiscountperc", True) Then
 
                     ElseIf Me.Invoice.__AllowAboveMaxGroupDiscount Then
@@ -1338,11 +1305,11 @@ Namespace Invoice
                     End If
                 End If
 
-                '20120604 SA-986 No discount applied to special items
+                ' No discount applied to special items
 
-                If Me.discount_perc <> 0 Then ' SA-576
+                If Me.discount_perc <> 0 Then
 
-                    If IsSpecialActive AndAlso (_ddx.Config.getConfigBool("invoice.discount.allow_on_special", True) = False And _ddx.Config.getConfigBool("stock.pricing.special.asdiscountperc", True) = False) Then 'SA-896 negation
+                    If IsSpecialActive AndAlso (_ddx.Config.getConfigBool("invoice.discount.allow_on_special", True) = False And _ddx.Config.getConfigBool("stock.pricing.special.asdiscountperc", True) = False) Then
 
                         SetColumnError("discount_perc", "Discount not allowed on item on special")
                         Return False
@@ -1353,11 +1320,11 @@ Namespace Invoice
                 End If
 
             End If
-            ' SA-394, 20130128 SA-936 should not get error due to trade in item
+            ' should not get error due to trade in item
             If Me.is_return Or Me.Stock.is_discount Or Me.Stock.is_trade_in Or is_tradein Or Me.Stock.serviceitem Then
                 ' If is_return then allow below costprice
             Else
-                '20120104 SA-346 error invoicing items bought at a loss
+                ' error invoicing items bought at a loss
                 If Not Me.Invoice.__AllowBelowCost Then
                     ' Cost is compared in invoice currency: cost 150 at rate 15 is 10 per unit, so
                     ' a price of 9.50 fails. The rounded line cost is also checked against the
@@ -1368,17 +1335,15 @@ Namespace Invoice
                     End If
 
                     If Not Me.IsSpecialActive And (costpriceEach > unitprice_exc Or AppCore.Utils.SmartRound(costpriceEach * quantity, 2) > linetotal_exc) Then
-                        ' SA-2805
                         _error = String.Format(Main.TR("Not allowed to sell below costprice {0:n2}", Nothing), costpriceEach)
                         SetColumnError("linetotal_exc", _error)
 
                         Return False
                     End If
-                    ' SA-893
-                    If costprice = 0 AndAlso Not _ddx.Config.AllowZeroCostPrice Then 'SA-1000
+                    If costprice = 0 AndAlso Not _ddx.Config.AllowZeroCostPrice Then
                         ' Zero cost blocks the sale unless config allows it. Returns, discount,
                         ' trade-in and service lines never reach this.
-                        _error = String.Format(Main.TR("Not allowed to sell item with zero costprice", Nothing), costprice) ' SA-2805
+                        _error = String.Format(Main.TR("Not allowed to sell item with zero costprice", Nothing), costprice)
 
                         SetColumnError("costprice", _error)
 
@@ -1386,17 +1351,15 @@ Namespace Invoice
                     End If
                 End If
 
-                ' SA-563 Below MinMarkup
+                ' Below MinMarkup
                 If Not Me.Invoice.__AllowBelowStockGroupMinMarkup Then
 
-                    ' SA-1425
-                    If (IsSpecialActive) Then 'SA-896
+                    If (IsSpecialActive) Then
                         ' Allow to go below Min Markup
                     Else
                         ' Uses the Markup getter below, which works in invoice currency.
                         If Me.Markup < Me.Stock.Group.minimum_markup Then
-                            ' SA-1477
-                            SetColumnError("unitprice_exc", String.Format("Markup {0}% less than group minimum {1}%", Me.Markup, Me.Stock.Group.minimum_markup)) ' SA-1501
+                            SetColumnError("unitprice_exc", String.Format("Markup {0}% less than group minimum {1}%", Me.Markup, Me.Stock.Group.minimum_markup))
 
                             Return False
 
@@ -1425,7 +1388,7 @@ Namespace Invoice
             End If
 
             If Not Me.sending_warehouseno.HasValue Then
-                _error = Main.TR("Warehouse Required", Nothing) ' SA-1122 Allow manual warehouse selection SO department based selection if empty
+                _error = Main.TR("Warehouse Required", Nothing) ' Allow manual warehouse selection SO department based selection if empty
 
 
                 SetColumnError("sending_warehouseno", _error)
@@ -1436,7 +1399,6 @@ Namespace Invoice
                 Return False
             End If
 
-            ' SA-1965
             If Me.Stock.sales_multiple <> 1 AndAlso Me.Stock.sales_multiple <> 0 Then
 
                 ' Multiples of 0 and 1 mean no restriction. A quantity of 7 with a multiple of 3
@@ -1450,7 +1412,6 @@ Namespace Invoice
 
             End If
 
-            ' SA-2141
             If Stock.sales_wholeqty_only = True Then
                 ' 2.5 Mod 1 is 0.5, so fractional quantities fail.
                 If (Me.quantity Mod 1) <> 0 Then
@@ -1461,14 +1422,13 @@ Namespace Invoice
                 End If
             End If
 
-            ' SA-2430
             If Me.linetotal_inc >= 999999999 Then
                 SetColumnError("linetotal_inc", String.Format("{0} - Line Total exceeds limit of 999 999 999", description))
                 Return False
             End If
 
 
-            ' SA-2008 check if line total_exc correct
+            ' check if line total_exc correct
             Dim t As Decimal
             ' The unrounded exclusive total plus VAT, rounded to 2 places, must equal the
             ' inclusive total. VAT is subtracted when the unrounded total is 0 or less. So 100.004
@@ -1562,7 +1522,7 @@ Namespace Invoice
             Get
                 Dim cost As Decimal = AppCore.Utils.SmartRound(costprice * quantity, 2)
 
-                ' SA-995 Incase < 0
+                ' Incase < 0
                 Dim p As Decimal
                 If linetotal_exc >= 0 Then
                     p = linetotal_exc - cost
@@ -1589,7 +1549,7 @@ Namespace Invoice
         End Property
 
 
-        ' SA-894 Markup on Cost in Currency
+        ' Markup on Cost in Currency
         Public ReadOnly Property CostpriceCurrency As Decimal
             Get
                 ' Cost divided by the invoice's default rate, so cost 300 at rate 20 gives 15. A
@@ -1615,12 +1575,11 @@ Namespace Invoice
                 Dim cost As Decimal = AppCore.Utils.SmartRound(CostpriceCurrency * quantity, 2)
 
                 ' ABS is required even though alll items are -ve
-                ' SA-545 Use linetotal incase item in 0 and discount
+                ' Use linetotal incase item in 0 and discount
                 Dim profitAmt As Decimal = Math.Abs(linetotal_exc) - cost
 
                 If cost = 0 Then
 
-                    ' SA_715
                     Return 100
                 End If
 
@@ -1643,7 +1602,7 @@ Namespace Invoice
             End Set
         End Property
 
-        ' SA-283 Add Cost Price History for Markup
+        ' Add Cost Price History for Markup
         Public ReadOnly Property LastPurchaseCost As Decimal
             Get
                 If Not stockno.HasValue Then Return 0
@@ -1666,12 +1625,11 @@ Namespace Invoice
 
                 Dim cost As Decimal = LastPurchaseCost
 
-                Dim cost_up As Decimal = AppCore.Utils.SmartRound(cost * quantity, 2) 'SA-2205
+                Dim cost_up As Decimal = AppCore.Utils.SmartRound(cost * quantity, 2)
                 Dim profitAmt As Decimal = linetotal_exc - cost_up
 
                 If cost_up = 0 Then
 
-                    ' SA_715
                     Return 100
                 End If
 
@@ -1701,7 +1659,6 @@ Namespace Invoice
         ''' </summary>
         Public Property DiscountAmtIncl As Decimal
             Get
-                ' SA-580
                 Return CDec((unitprice_inc * discount_perc) / 100.0)
             End Get
             Set(ByVal value As Decimal)
@@ -1711,7 +1668,6 @@ Namespace Invoice
 
         Public Property DiscountAmtExcl As Decimal
             Get
-                ' SA-580
                 Return CDec((unitprice_exc * discount_perc) / 100.0)
             End Get
             Set(ByVal value As Decimal)
@@ -1719,11 +1675,11 @@ Namespace Invoice
             End Set
         End Property
 
-        Private Sub Serials_ListChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ListChangedEventArgs) Handles Serials.ListChanged ' SA-1109
+        Private Sub Serials_ListChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ListChangedEventArgs) Handles Serials.ListChanged
             ' Reset notifications from loading or clearing do not mark the line changed; adds,
             ' edits and removals do.
             If e.ListChangedType = System.ComponentModel.ListChangedType.Reset Then Exit Sub
-            Me.PropertyHasChanged("serials") ' SA-912
+            Me.PropertyHasChanged("serials")
         End Sub
 
 
@@ -1809,13 +1765,12 @@ Namespace Invoice
 
 
         Public ReadOnly Property __rpt_VatAmtRoundedUp As Decimal
-            ' SA-1831
 
             Get
                 ' Positive VAT on the absolute unrounded total. Math.Round here rounds halves to
                 ' even.
                 If Me.vattypeno.HasValue Then
-                    Return System.Math.Round(Vattype.amountFromExclusive(System.Math.Abs(linetotal_exc_notrounded), False), 2) ' REM SA-1862
+                    Return System.Math.Round(Vattype.amountFromExclusive(System.Math.Abs(linetotal_exc_notrounded), False), 2)
 
                 End If
                 Return 0
