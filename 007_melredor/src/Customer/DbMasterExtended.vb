@@ -414,7 +414,7 @@ Public Class DbMasterExtended
         Public Matches As List(Of Dbmaster) = Nothing
         Public Property MatchesString As String
 
-        Private Function ff(cap As String, valu As String) As String
+        Private Function FormatField(cap As String, valu As String) As String
             If String.IsNullOrEmpty(valu) Then
                 Return String.Empty
             Else
@@ -423,11 +423,11 @@ Public Class DbMasterExtended
         End Function
 
         Private Function GetMatchString(c As Dbcontactdetail) As String
-            Return ff("Contact", c.name) & ff("Cell", c.cellno) & ff("Email", c.emailaddress)
+            Return FormatField("Contact", c.name) & FormatField("Cell", c.cellno) & FormatField("Email", c.emailaddress)
         End Function
 
         Private Function GetMatchString(m As Dbmaster) As String
-            Return ff("CustCode", m.dbcode) & ff("Name", m.name) & ff("Tel", m.tel) & ff("VatReg", m.vatregistration)
+            Return FormatField("CustCode", m.dbcode) & FormatField("Name", m.name) & FormatField("Tel", m.tel) & FormatField("VatReg", m.vatregistration)
         End Function
 
         Public Function GetMatchesString(ddx As MelreDorContext) As String
@@ -478,7 +478,7 @@ Public Class DbMasterExtended
                 NewMatchContact = contact
             End Sub
 
-            Private Function nf(valu As String) As String
+            Private Function NormalizeForMatch(valu As String) As String
                 If String.IsNullOrEmpty(valu) Then
                     Return String.Empty
                 Else
@@ -489,18 +489,18 @@ Public Class DbMasterExtended
             End Function
             Private Function GetMatchScore(a As Dbmaster) As Double
                 Dim score As Double
-                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.dbcode), nf(NewMatchCustomer.dbcode))
-                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.name), nf(NewMatchCustomer.name))
-                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.tel), nf(NewMatchCustomer.tel))
-                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.vatregistration), nf(NewMatchCustomer.vatregistration))
+                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(NormalizeForMatch(a.dbcode), NormalizeForMatch(NewMatchCustomer.dbcode))
+                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(NormalizeForMatch(a.name), NormalizeForMatch(NewMatchCustomer.name))
+                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(NormalizeForMatch(a.tel), NormalizeForMatch(NewMatchCustomer.tel))
+                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(NormalizeForMatch(a.vatregistration), NormalizeForMatch(NewMatchCustomer.vatregistration))
                 Return score
             End Function
 
             Private Function GetMatchScore(a As Dbcontactdetail) As Double
                 Dim score As Double
-                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.name), nf(NewMatchContact.name))
-                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.cellno), nf(NewMatchContact.cellno))
-                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(nf(a.emailaddress), nf(NewMatchContact.emailaddress))
+                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(NormalizeForMatch(a.name), NormalizeForMatch(NewMatchContact.name))
+                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(NormalizeForMatch(a.cellno), NormalizeForMatch(NewMatchContact.cellno))
+                score += FuzzyStrings.SimilarityPercentageExtension.MatchPercentage(NormalizeForMatch(a.emailaddress), NormalizeForMatch(NewMatchContact.emailaddress))
                 Return score
             End Function
 
