@@ -5,9 +5,8 @@ Imports melredor.GL
 Imports Xunit
 
 ''' <summary>
-''' One test per customer, invoice, GL and employee job that the other files leave
-''' untested, chiefly those the server, the archiver and the integrations call and those that
-''' post to the ledger.
+''' One test per customer, invoice, GL and employee job, chiefly those the server, the
+''' archiver and the integrations call and those that post to the ledger.
 ''' </summary>
 Public Class CustomerAreaJobsTests
     Implements IClassFixture(Of SalesWorld)

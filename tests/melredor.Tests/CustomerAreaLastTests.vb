@@ -4,7 +4,7 @@ Imports melredor.Invoice
 Imports Xunit
 
 ''' <summary>
-''' The last customer, invoice and GL jobs left untested: sales pipeline and leads,
+''' Customer, invoice and GL jobs: sales pipeline and leads,
 ''' discount per stock group, service items, goods collected later, invoice file export, the
 ''' maintenance sweeps, the budget and the quarter and year views of the 12-period reports.
 ''' </summary>

@@ -6,8 +6,7 @@ Imports melredor.GL
 Imports Xunit
 
 ''' <summary>
-''' One test per customer, invoice, GL and employee job that the other files leave
-''' untested: sales order deposits, invoices built from other documents, the 12-period and
+''' One test per customer, invoice, GL and employee job: sales order deposits, invoices built from other documents, the 12-period and
 ''' cash-flow reports, the account tree the archiver flattens, log-in and rights, payment-run
 ''' reversal and the automatic clock-out.
 ''' </summary>

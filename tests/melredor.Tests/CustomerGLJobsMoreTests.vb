@@ -5,7 +5,7 @@ Imports melredor.GL
 Imports Xunit
 
 ''' <summary>
-''' One test per customer, invoice, GL and payroll job that had none, then rules with
+''' One test per customer, invoice, GL and payroll job, then rules with
 ''' the worked numbers of the code's comments.
 ''' </summary>
 Public Class CustomerGLJobsMoreTests

@@ -3,7 +3,7 @@ Imports melredor.Supplier
 Imports Xunit
 
 ''' <summary>
-''' The stock, supplier, quote and job card jobs that the other tests leave out: the
+''' The stock, supplier, quote and job card jobs: the
 ''' backend server's stock tasks, the archiver's summaries, the integrations' lookups and the
 ''' purchase order, supplier and transfer paths that move stock or post to the ledgers.
 ''' </summary>

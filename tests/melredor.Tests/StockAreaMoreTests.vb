@@ -2,7 +2,7 @@ Imports melredor.Stock
 Imports Xunit
 
 ''' <summary>
-''' The stock-area jobs the other stock tests leave out: the stock changed handler,
+''' Stock-area jobs: the stock changed handler,
 ''' the .sie/.xlsx document exchange, lots, variants and attributes, job card labour wages and
 ''' the management dashboard.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports melredor.Supplier
 Imports Xunit
 
 ''' <summary>
-''' Further stock and supplier jobs (purchase order approval, currency revaluation,
+''' Stock and supplier jobs (purchase order approval, currency revaluation,
 ''' bills of materials, serials, valuation, supplier ledger, pricing, forecasting) and the
 ''' rules behind them, on the StockDatabase fixture.
 ''' </summary>
