@@ -47,11 +47,9 @@ Public Class AgeAnalysisAllRunner
     ''' </summary>
     Private Sub AgeAnalysisAllRunner_PreRun(ddx As MelreDorContext) Handles Me.PreRun
         If CustomersWithTransactionsOnly = True Then
-            Dim li = ddx.getSQLScalarValuesInteger("select distinct custno from dbdetail", Nothing)
-            AddRange(li, True)
+            AddRange(ddx.getSQLScalarValuesInteger("select distinct custno from dbdetail", Nothing), True)
         Else
-            Dim li = ddx.getSQLScalarValuesInteger("select custno from dbmaster", Nothing)
-            AddRange(li, True)
+            AddRange(ddx.getSQLScalarValuesInteger("select custno from dbmaster", Nothing), True)
         End If
 
     End Sub

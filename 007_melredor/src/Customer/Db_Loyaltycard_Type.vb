@@ -20,8 +20,7 @@ Public Class Db_Loyaltycard_Type : Inherits DD.Customer.Db_Loyaltycard_Type
 
     End Property
     Public Sub Front_Watermark_ImagefromFile(fn As String)
-        Dim b = Utils.getByteArrayFromFile(fn)
-        front_image_watermark = b
+        front_image_watermark = Utils.getByteArrayFromFile(fn)
         _Front_Watermark_Image = Nothing
         PropertyHasChanged("Front_Watermark_Image")
     End Sub

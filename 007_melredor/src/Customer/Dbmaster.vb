@@ -1006,8 +1006,7 @@ Public Class Dbmaster
         Set(value As Int32?)
             ' The day is kept, so setting month 2 on a date on the 30th throws. custom_date_1 must
             ' already have a value.
-            Dim newd = New DateTime(Me.custom_date_1.Value.Year, value, Me.custom_date_1.Value.Day)
-            Me.custom_date_1 = newd
+            Me.custom_date_1 = New DateTime(Me.custom_date_1.Value.Year, value, Me.custom_date_1.Value.Day)
         End Set
     End Property
 
@@ -1020,8 +1019,7 @@ Public Class Dbmaster
         End Get
         Set(value As Int32?)
             ' Setting a non-leap year on a 29 February date throws for the same reason.
-            Dim newd = New DateTime(value, Me.custom_date_1.Value.Month, Me.custom_date_1.Value.Day)
-            Me.custom_date_1 = newd
+            Me.custom_date_1 = New DateTime(value, Me.custom_date_1.Value.Month, Me.custom_date_1.Value.Day)
         End Set
     End Property
 

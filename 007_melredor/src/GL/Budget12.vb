@@ -415,8 +415,7 @@ Public Class Budget12
 
             'and create worksheet
             Dim sheet As ExcelWorksheet = package.Workbook.Worksheets.Add("Budget")
-            Dim cell = sheet.Cells(1, 1)
-            cell.LoadFromText("Budget")
+            sheet.Cells(1, 1).LoadFromText("Budget")
 
             'put items in spreadsheet
 

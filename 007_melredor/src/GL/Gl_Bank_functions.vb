@@ -253,8 +253,7 @@ select coalesce(sum(total),0) from sums
         If todate.HasValue Then
             qclose.AddWhereDate("gldate", "<=", todate.Value)
         End If
-        Dim closing = CDec(qclose.CustomSelectScalar("coalesce(sum(debit-credit),0)"))
-        ClosingBalanceSystem = closing
+        ClosingBalanceSystem = CDec(qclose.CustomSelectScalar("coalesce(sum(debit-credit),0)"))
 
         Dim qunrec As New MelreDorQuery(Of Gldetail)(ddx)
         qunrec.AddWhere("accountno", glaccountno)

@@ -257,8 +257,7 @@ Public Class Gl_Eft_Batch
                 f.WriteLine(csv_linegen(linebuf))
                 linebuf.Clear()
                 linebuf.Add(Left(batch_descr, 50))
-                Dim actiondate = action_date.Value.ToString("yyyy/MM/dd")
-                linebuf.Add(Left(actiondate, 10))
+                linebuf.Add(Left(action_date.Value.ToString("yyyy/MM/dd"), 10))
                 f.WriteLine(csv_linegen(linebuf))
                 For Each d In Detail
                     linebuf.Clear()
@@ -314,8 +313,7 @@ Public Class Gl_Eft_Batch
                 linebuf.Add(Left("##END##", 7))
                 ' The trailer total comes from Total over all detail lines. The trailer is reached
                 ' only if every customer passed the bank-detail check above.
-                Dim totalcents = CInt(Total * 100)
-                linebuf.Add(totalcents.ToString)
+                linebuf.Add(CInt(Total * 100).ToString)
                 f.WriteLine(csv_linegen(linebuf))
                 f.Close()
             End Using
@@ -538,8 +536,7 @@ Public Class Gl_Eft_Batch
             ' This must run after all transactions and the contra entry are added, and before
             ' Generate.
             f.UpdateHeadersTrailers()
-            Dim data = f.Generate()
-            File.WriteAllText(filename, data)
+            File.WriteAllText(filename, f.Generate())
             _ddx.BeginSave(False, False, Nothing, Nothing)
             Me.is_completed = True
             _ddx.Save(Me)

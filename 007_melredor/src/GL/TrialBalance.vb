@@ -225,8 +225,7 @@ Namespace GL
 			nrow.Amount_2 = row.Credit
 
 			For Each c In row.Children
-				Dim c1 = FromsGLaccount(c)
-				nrow.Children.Add(c1)
+				nrow.Children.Add(FromsGLaccount(c))
 			Next
 
 			Return nrow
@@ -235,8 +234,7 @@ Namespace GL
 		Private Sub GenEntries(source As List(Of sGLaccount))
 
 			For Each row In source
-				Dim nrow = FromsGLaccount(row)
-				Me.Entries.Add(nrow)
+				Me.Entries.Add(FromsGLaccount(row))
 			Next
 
 			Dim nn As New StatementEntry

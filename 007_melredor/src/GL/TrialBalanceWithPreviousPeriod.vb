@@ -102,8 +102,7 @@ Public Class TrialBalanceWithPreviousPeriod
         End If
 
         For Each Item In DataCurrent
-            Dim Ent = FromsGLaccount(Item)
-            Entries.Add(Ent)
+            Entries.Add(FromsGLaccount(Item))
         Next
 
         ' The totals come from the inner reports, so hidden accounts still count in them.
@@ -175,8 +174,7 @@ Public Class TrialBalanceWithPreviousPeriod
         End If
 
         For Each child In current.Children
-            Dim tmp = FromsGLaccount(child)
-            ret.Children.Add(tmp)
+            ret.Children.Add(FromsGLaccount(child))
         Next
 
         Return ret

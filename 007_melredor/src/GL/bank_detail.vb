@@ -365,8 +365,7 @@ Namespace GL
                 'remove existing gldetail rec and delete audit trail 
                 Dim ct As C_Audit_Trail.CanDeleteResult = C_Audit_Trail.CanDeleteBMan(ddx, match_auditno)
                 If Not ct.CanDelete Then Throw New InvalidBizException(ct.Reason)
-                Dim ca = ddx.Load(Of C_Audit_Trail)(match_auditno)
-                ddx.Delete(ca)
+                ddx.Delete(ddx.Load(Of C_Audit_Trail)(match_auditno))
             End If
 
             'update any gl & data images NOT to newly created gldetail but orig

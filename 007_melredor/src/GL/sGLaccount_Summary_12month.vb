@@ -10,8 +10,7 @@ Public Class sGLaccount_Summary_12month
             ' DateSerial rolls months at or below zero back into earlier years: end_month 3 with i
             ' = 5 gives month -2, which is October of end_year - 1.
             Dim date_from = DateSerial(end_year, end_month - i, 1)
-            Dim date_to = AppCore.Utils.DateLastDayOfMonth(date_from)
-            ss.Run(date_from, date_to, 1000, Nothing, Nothing)
+            ss.Run(date_from, AppCore.Utils.DateLastDayOfMonth(date_from), 1000, Nothing, Nothing)
             Dim accounts = sGLaccount_Summary.Flatten(ss.Accounts, Nothing)
 
 

@@ -62,8 +62,7 @@ Public Class Inv_Creditnote_Detail_Lot
 
                 If lookup Then
                     ' The parent detail's stockno must have a value here, or .Value throws.
-                    Dim lot = Stock.Stock_Lot.FindOrCreate(_ddx, Creditnotedetail.stockno.Value, lot_reference, CInt(Creditnotedetail.Stock.supplierno))
-                    setLot(lot)
+                    setLot(Stock.Stock_Lot.FindOrCreate(_ddx, Creditnotedetail.stockno.Value, lot_reference, CInt(Creditnotedetail.Stock.supplierno)))
                 End If
             End If
 
