@@ -561,8 +561,7 @@ Public Class gl_eft_batch_format_acb
         Public Sub New()
 
             RecordIdentifier = RecordPreamble.Ident_CollectionTransactionRecord
-            ' 1 is AccountTypes.CurrentCheque.
-            TypeofAccount = 1
+            TypeofAccount = AccountTypes.CurrentCheque
 
             HomingInstitution = 21
 
@@ -609,7 +608,7 @@ Public Class gl_eft_batch_format_acb
 
             RecordIdentifier = RecordPreamble.Ident_CollectionContraRecord
             EntryClass = 10
-            TypeofAccount = 1
+            TypeofAccount = AccountTypes.CurrentCheque
 
         End Sub
 
