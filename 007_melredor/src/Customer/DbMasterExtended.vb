@@ -43,11 +43,11 @@ Public Class DbMasterExtended
         Dim glacc_vat = ddx.Config.getConfigInt("gl.acc.vat.input")
         Dim glacc_ctrl = ddx.Config.getConfigInt("gl.acc.dbcontrol")
 
-        Dim jx1 As New Db_Journal
-        jx1.Init(ddx)
+        Dim journal As New Db_Journal
+        journal.Init(ddx)
 
-        jx1.description = "Auto Removal " & datum.ToString("dd/MM/yyyy")
-        jx1.jtype = "A"
+        journal.description = "Auto Removal " & datum.ToString("dd/MM/yyyy")
+        journal.jtype = "A"
 
 
         Dim d As New Db_Journal_Detail
@@ -62,25 +62,25 @@ Public Class DbMasterExtended
         Else
             d.debit = Math.Abs(amt)
         End If
-        d.reference = jx1.description
-        jx1.Details.Add(d)
+        d.reference = journal.description
+        journal.Details.Add(d)
 
         ' The header is saved before its details, inside one save bracket. Process runs only after
         ' both are saved.
         ddx.BeginSave()
-        ddx.Save(jx1)
-        jx1.Details.Save(ddx)
+        ddx.Save(journal)
+        journal.Details.Save(ddx)
         ddx.EndSave()
 
-        jx1.Process(ddx)
+        journal.Process(ddx)
 
         ' Each detail's customer is re-allocated after processing so the written-off amount is
         ' matched against open items.
-        For Each j In jx1.Details
+        For Each j In journal.Details
             j.loadCustomer()
             j.Customer.AutoAllocateIfShould(ddx)
         Next
-        Return jx1
+        Return journal
 
     End Function
 

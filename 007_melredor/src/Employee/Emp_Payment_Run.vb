@@ -381,10 +381,10 @@ WHERE
 group by EMP_PAYMENT_RUN.PAYMENTRUNNO]]></sql>.Value, Nothing)
         For Each p In ll
             ddx.BeginSave(False, False, Nothing, Nothing)
-            Dim aa = ddx.Load(Of Emp_Payment_Run)(p)
+            Dim paymentRun = ddx.Load(Of Emp_Payment_Run)(p)
 
             ' Overwrites both dates on every payslip of the run, each run in its own save.
-            ddx.runSQL("UPDATE EMP_PAYSLIP SET todate = @todate,fromdate = @fromdate WHERE PAYMENTRUNNO=@PAYMENTRUNNO", New With {.PAYMENTRUNNO = p, .todate = aa.todate, .fromdate = aa.fromdate})
+            ddx.runSQL("UPDATE EMP_PAYSLIP SET todate = @todate,fromdate = @fromdate WHERE PAYMENTRUNNO=@PAYMENTRUNNO", New With {.PAYMENTRUNNO = p, .todate = paymentRun.todate, .fromdate = paymentRun.fromdate})
             ddx.EndSave(False)
         Next
 

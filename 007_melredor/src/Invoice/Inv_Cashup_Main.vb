@@ -383,9 +383,9 @@ Public Class Inv_Cashup_Main
                     If ctl.LinkedTills.Count > 0 Then
                         ' The float is split evenly and rounded, so the parts can miss float_end
                         ' by a cent, e.g. 100.00 over 3 tills sets 33.33 each.
-                        Dim f1 = Math.Round(ctl.float_end / ctl.LinkedTills.Count, 2)
+                        Dim floatPerTill = Math.Round(ctl.float_end / ctl.LinkedTills.Count, 2)
                         For Each row In ctl.LinkedTills
-                            ddx.runSQL("UPDATE INV_TILLNO SET FLOAT_AMOUNT=@float WHERE tillno=@tillno", New With {.float = f1, .tillno = row.tillno})
+                            ddx.runSQL("UPDATE INV_TILLNO SET FLOAT_AMOUNT=@float WHERE tillno=@tillno", New With {.float = floatPerTill, .tillno = row.tillno})
                         Next
                     End If
                 End If

@@ -3472,45 +3472,45 @@ Public Class Inv_Invoice
     ''' </summary>
     Public Function ExportSIE(ByVal foldername As String) As String
         If Me.auditno Is Nothing Then Throw New InvalidBizException("Can only export processed invoices")
-        Dim x0 As Dictionary(Of String, Object) = Me._ToDictionary()
+        Dim dict As Dictionary(Of String, Object) = Me._ToDictionary()
         Dim dignore As New List(Of String)
         dignore.AddRange(New String() {"invoiceno", "discount_amount", "discount_percent", "due", "due_vat", "editdate", "invoicedate", "invoicetype"})
         dignore.AddRange(New String() {"memo", "note", "orderno", "total_discount_amt", "total_discount_line", "total_discount_perc"})
         dignore.AddRange(New String() {"transactiondate", "currencyno", "sending_warehouseno"})
-        Dim i_ignore As List(Of String) = x0.Keys.Where(Function(b) Not dignore.Contains(b)).Select(Function(b) b).ToList
+        Dim i_ignore As List(Of String) = dict.Keys.Where(Function(b) Not dignore.Contains(b)).Select(Function(b) b).ToList
         For Each k As String In i_ignore
-            x0.Remove(k)
+            dict.Remove(k)
         Next
         If Me.custno IsNot Nothing Then
             Me.loadCust()
-            x0("custcode") = Me.Cust.dbcode
+            dict("custcode") = Me.Cust.dbcode
         End If
-        x0("__type") = "invoice"
+        dict("__type") = "invoice"
         Me.Details.Load()
         dignore.Clear()
         dignore.AddRange(New String() {"description", "discount_perc", "lookupcode", "note", "orderer", "quantity", "unitprice_exc", "unitprice_inc", "vatamount", "vattype"})
         dignore.AddRange(New String() {"stcode", "barcode", "unit_name", "sending_warehouseno"})
-        x0("details") = New List(Of Dictionary(Of String, Object))
+        dict("details") = New List(Of Dictionary(Of String, Object))
         For Each det As Inv_Invoice_Detail In Me.Details
-            Dim x0_d As Dictionary(Of String, Object) = det._ToDictionary
+            Dim rdict As Dictionary(Of String, Object) = det._ToDictionary
             If det.stockno IsNot Nothing Then
                 det.loadStock()
-                x0_d("stcode") = det.Stock.stcode
-                x0_d("barcode") = det.Stock.barcode
+                rdict("stcode") = det.Stock.stcode
+                rdict("barcode") = det.Stock.barcode
                 det.loadStock_Unit()
-                x0_d("unit_name") = det.Stock_Unit.unit_name
+                rdict("unit_name") = det.Stock_Unit.unit_name
             Else
-                x0_d("stcode") = Nothing
-                x0_d("barcode") = Nothing
-                x0_d("unit_name") = Nothing
+                rdict("stcode") = Nothing
+                rdict("barcode") = Nothing
+                rdict("unit_name") = Nothing
             End If
-            i_ignore = x0_d.Keys.Where(Function(b) Not dignore.Contains(b)).Select(Function(b) b).ToList
+            i_ignore = rdict.Keys.Where(Function(b) Not dignore.Contains(b)).Select(Function(b) b).ToList
             For Each k As String In i_ignore
-                x0_d.Remove(k)
+                rdict.Remove(k)
             Next
-            x0("details").add(x0_d)
+            dict("details").add(rdict)
         Next
-        Dim sX As String = Newtonsoft.Json.JsonConvert.SerializeObject(x0, Newtonsoft.Json.Formatting.Indented)
+        Dim sX As String = Newtonsoft.Json.JsonConvert.SerializeObject(dict, Newtonsoft.Json.Formatting.Indented)
         Dim fn As String = IO.Path.Combine(foldername, String.Format("INV_{0}.sie", Me.invoiceno))
         Dim fs As IO.StreamWriter = IO.File.CreateText(fn)
         fs.Write(sX)
@@ -3525,11 +3525,11 @@ Public Class Inv_Invoice
     Public Shared Function FromSIE(ByVal ddx As MelreDorContext, ByVal fn As String) As Inv_Invoice
         Dim inv As New Inv_Invoice
         inv.Init(ddx)
-        Dim x0 As String
+        Dim json As String
         Dim fs As IO.StreamReader = IO.File.OpenText(fn)
-        x0 = fs.ReadToEnd()
+        json = fs.ReadToEnd()
         fs.Close()
-        Dim d As Dictionary(Of String, Object) = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(x0)
+        Dim d As Dictionary(Of String, Object) = Newtonsoft.Json.JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(json)
         d.Remove("invoiceno")
         d = Inv_Invoice._SanitizeDictionary(d)
         d = inv._PrepareExternalDictionary(d)
