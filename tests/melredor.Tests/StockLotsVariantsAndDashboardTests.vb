@@ -6,7 +6,7 @@ Imports Xunit
 ''' the .sie/.xlsx document exchange, lots, variants and attributes, job card labour wages and
 ''' the management dashboard.
 ''' </summary>
-Public Class StockAreaMoreTests
+Public Class StockLotsVariantsAndDashboardTests
     Implements IClassFixture(Of StockDatabase)
 
     Private ReadOnly _f As StockDatabase

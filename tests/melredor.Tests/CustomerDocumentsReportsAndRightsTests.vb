@@ -10,7 +10,7 @@ Imports Xunit
 ''' cash-flow reports, the account tree the archiver flattens, log-in and rights, payment-run
 ''' reversal and the automatic clock-out.
 ''' </summary>
-Public Class CustomerAreaMoreTests
+Public Class CustomerDocumentsReportsAndRightsTests
     Implements IClassFixture(Of SalesWorld)
 
     Private ReadOnly W As SalesWorld

@@ -7,7 +7,7 @@ Imports Xunit
 ''' bills of materials, serials, valuation, supplier ledger, pricing, forecasting) and the
 ''' rules behind them, on the StockDatabase fixture.
 ''' </summary>
-Public Class StockJobsMoreTests
+Public Class StockSupplierAndPricingRulesTests
     Implements IClassFixture(Of StockDatabase)
 
     Private ReadOnly _f As StockDatabase

@@ -8,7 +8,7 @@ Imports Xunit
 ''' One test per customer, invoice, GL and payroll job, then rules with
 ''' the worked numbers of the code's comments.
 ''' </summary>
-Public Class CustomerGLJobsMoreTests
+Public Class CustomerGLAndPayrollRulesTests
     Implements IClassFixture(Of SalesWorld)
 
     Private ReadOnly W As SalesWorld

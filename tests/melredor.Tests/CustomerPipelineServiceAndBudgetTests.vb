@@ -8,7 +8,7 @@ Imports Xunit
 ''' discount per stock group, service items, goods collected later, invoice file export, the
 ''' maintenance sweeps, the budget and the quarter and year views of the 12-period reports.
 ''' </summary>
-Public Class CustomerAreaLastTests
+Public Class CustomerPipelineServiceAndBudgetTests
     Implements IClassFixture(Of SalesWorld)
 
     Private ReadOnly W As SalesWorld

@@ -5,7 +5,7 @@ Imports Xunit
 ''' Jobs that the backend server, the archiver and the integrations call: sales summary, quote
 ''' conversion and transport, GL summary from the console, record locks.
 ''' </summary>
-Public Class FollowUpSalesTests
+Public Class SalesSummaryAndQuoteTests
     Implements IClassFixture(Of SalesWorld)
 
     Private ReadOnly W As SalesWorld
@@ -155,7 +155,7 @@ End Class
 ''' Quote to sales order, allocation and packing, on the stock test database (two warehouses and
 ''' goods receiving).
 ''' </summary>
-Public Class FollowUpSalesOrderTests
+Public Class SalesOrderPackingTests
     Implements IClassFixture(Of StockDatabase)
 
     Private ReadOnly _f As StockDatabase
