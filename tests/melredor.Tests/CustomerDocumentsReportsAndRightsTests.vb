@@ -111,12 +111,15 @@ Public Class CustomerDocumentsReportsAndRightsTests
     <Fact>
     Public Sub TwelveMonthAndPreviousPeriodReports_PutEachMonthInItsColumn()
         Dim ddx = W.NewContext
-        W.PostAJ(ddx, New Date(2017, 4, 10), (W.AccBank, 500D, 0D), (W.AccSales, 0D, 500D))
-        W.PostAJ(ddx, New Date(2017, 5, 10), (W.AccBank, 300D, 0D), (W.AccSales, 0D, 300D))
+        ' An account of its own: the other tests of this class post to the shared sales account
+        ' in earlier years, which the balances to each period's end would take in.
+        Dim acc = Glaccount.forName(ddx, "Period Sales", Nothing, "IncOPSales").accountno
+        W.PostAJ(ddx, New Date(2017, 4, 10), (W.AccBank, 500D, 0D), (acc, 0D, 500D))
+        W.PostAJ(ddx, New Date(2017, 5, 10), (W.AccBank, 300D, 0D), (acc, 0D, 300D))
         Call New GLSummary(True).Run(ddx)
 
         Dim inc As New IncomeStatement12(ddx, 2017, 5, Nothing, N:=2)
-        Dim sales = inc.FlatUnifiedList.First(Function(e) e.AccountNo = W.AccSales)
+        Dim sales = inc.FlatUnifiedList.First(Function(e) e.AccountNo = acc)
         Assert.Equal(300D, sales.Amounts(0))
         Assert.Equal(500D, sales.Amounts(1))
 
@@ -124,8 +127,8 @@ Public Class CustomerDocumentsReportsAndRightsTests
         tb.Run(ddx)
         Assert.Equal(New Date(2017, 4, 30), tb.PrevDateTo)
         ' Not a date range: balances to each period's end.
-        Assert.Equal(800D, tb.DataCurrent.First(Function(a) a.AccountNo = W.AccSales).SumCredit)
-        Assert.Equal(500D, tb.DataPrevious.First(Function(a) a.AccountNo = W.AccSales).SumCredit)
+        Assert.Equal(800D, tb.DataCurrent.First(Function(a) a.AccountNo = acc).SumCredit)
+        Assert.Equal(500D, tb.DataPrevious.First(Function(a) a.AccountNo = acc).SumCredit)
     End Sub
 
     <Fact>
