@@ -253,13 +253,18 @@ namespace ReplicationCore
                                 }
 
 
-                            // Double and single values are converted to decimal before writing,
-                            // and ReadRowMsgpack always reads decimal for these three types.
+                            // Currency goes as decimal; double and single go as double, so NaN,
+                            // infinities and values beyond decimal's range or precision survive.
                             case ddTypes.dtcurrency:
+                                {
+                                    MessagePackSerializer.Serialize(ms0, Conversions.ToDecimal(val), options);
+                                    break;
+                                }
+
                             case ddTypes.dtdouble:
                             case ddTypes.dtsingle:
                                 {
-                                    MessagePackSerializer.Serialize(ms0, Conversions.ToDecimal(val), options);
+                                    MessagePackSerializer.Serialize(ms0, Conversions.ToDouble(val), options);
                                     break;
                                 }
 
@@ -448,12 +453,17 @@ namespace ReplicationCore
 
 
                             case ddTypes.dtcurrency:
+                                {
+                                    v = MessagePackSerializer.Deserialize<decimal>(ms0, options);
+                                    break;
+                                }
+
                             case ddTypes.dtdouble:
                             case ddTypes.dtsingle:
                                 {
-                                    // Currency, double and single all travel as decimal, so the
-                                    // value comes back as a decimal whatever the column type.
-                                    v = MessagePackSerializer.Deserialize<decimal>(ms0, options);
+                                    // Double and single both travel as double, so the value comes
+                                    // back as a double for either column type.
+                                    v = MessagePackSerializer.Deserialize<double>(ms0, options);
                                     break;
                                 }
 
