@@ -141,8 +141,10 @@ namespace ReplicationCore
 			MergeTableObs.Add(new LevelsLB("core_brisavex_subscribe", "1", "subno").Add(GetMTO("core_brisavex_entitytype"))
 				.Add(GetMTO("STMASTER"), "local_id"));
 
-			// CRMASTER is not registered above, so GetMTO returns null here; the Add overload that
-			// takes a column name reads lb.Table from that result.
+			// Suppliers and customers match on their account codes. stock_supplier's supplier level
+			// and the credit application's key parts in ValueResolve look these up.
+			MergeTableObs.Add(new MergeTableLB("CRMASTER", "crcode", "creditorno"));
+			MergeTableObs.Add(new MergeTableLB("DBMASTER", "dbcode", "custno"));
 			MergeTableObs.Add(new LevelsLB("stock_supplier", "supplier_stcode", "stsupplierno").Add(GetMTO("STMASTER"))
 				.Add(GetMTO("CRMASTER"), "supplierno"));
 
@@ -214,7 +216,6 @@ namespace ReplicationCore
 				{
 					long customerno = Convert.ToInt64(item.rowarray[Source.ValueIndex("custno")]);
 					long serverno_idno;
-					// DBMASTER is not registered in the list above, so GetMTO returns null here.
 					if (GetMTO("DBMASTER").KeyLookup.TryGetValue(customerno, out serverno_idno))
 					{
 						// The mapped value packs a server number and a table key together; this
