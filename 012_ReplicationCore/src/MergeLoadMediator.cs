@@ -241,7 +241,7 @@ namespace ReplicationCore
 					// through to the generic foreign key handling below.
 					Dictionary<string, string> d1 = new Dictionary<string, string>(new KeyValuePair<string, string>[] 
 					{
-						new KeyValuePair<string,string>("brisavex.pricelist.item","STMASTER")
+						new KeyValuePair<string,string>("BRISAVEX.PRICELIST.ITEM","STMASTER")
 					});
 					if (d1.TryGetValue(LocalEntityName, out string ltablename))
 					{
