@@ -410,6 +410,14 @@ Public Class StockAreaJobsTests
     End Sub
 
     <Fact>
+    Public Sub DemandForecast_FlatSales_KeepEveryPointWhenDroppingOutliers()
+        ' Sales of 5 every month have no spread, so no month lies outside it.
+        Dim flat As New Forecasting.DatapointList({5D, 5D, 5D}.Select(Function(y, x) New Forecasting.Datapoint(x, y)))
+        Assert.Equal(3, flat.WithOutOutliers2xStdDev().Count)
+        Assert.Equal(3, flat.WithOutOutliers1xStdDev().Count)
+    End Sub
+
+    <Fact>
     Public Sub JobcardMaintenance_CompletesInvoicedCards_AndKeepsTheLastFeedback()
         Dim ddx = _f.NewContext
         Dim jc As New melredor.Jobcard_.Jobcard

@@ -158,13 +158,15 @@ Namespace Stock.Forecasting
         Public Function WithOutOutliers2xStdDev() As List(Of Datapoint)
             Dim stdDev = StandardDeviation()
             Dim avg = Average()
-            ' The bounds are strict. When all Y are equal the deviation is 0 and every point is
-            ' excluded.
+            ' The bounds are strict. When all Y are equal the deviation is 0 and no point is an
+            ' outlier, so all are kept.
+            If stdDev = 0 Then Return points.ToList
             Return (From p In points Where p.Y < avg + stdDev * 2 And p.Y > avg - stdDev * 2).ToList
         End Function
         Public Function WithOutOutliers1xStdDev() As List(Of Datapoint)
             Dim stdDev = StandardDeviation()
             Dim avg = Average()
+            If stdDev = 0 Then Return points.ToList
             Return (From p In points Where p.Y < avg + stdDev And p.Y > avg - stdDev).ToList
         End Function
         ''' <summary>
