@@ -418,6 +418,16 @@ Public Class StockAreaJobsTests
     End Sub
 
     <Fact>
+    Public Sub DemandForecast_AbsoluteAverageError_DoesNotLetErrorsCancel()
+        ' After the first point, one month is 10% over its forecast and one 10% under.
+        Dim pts = {100D, 100D, 100D}.Select(Function(y, x) New Forecasting.Datapoint(x, y)).ToList
+        pts(1).Forecast = 90D
+        pts(2).Forecast = 110D
+        Assert.Equal(0D, Forecasting.Datapoint.AvgError(pts))
+        Assert.Equal(10D, Forecasting.Datapoint.AvgErrorAbs(pts))
+    End Sub
+
+    <Fact>
     Public Sub JobcardMaintenance_CompletesInvoicedCards_AndKeepsTheLastFeedback()
         Dim ddx = _f.NewContext
         Dim jc As New melredor.Jobcard_.Jobcard

@@ -27,7 +27,8 @@ Namespace Stock.Forecasting
         Public Property Purchase_Value As Decimal
 
         Public Shared Function AvgErrorAbs(points As List(Of Datapoint)) As Decimal
-            Return Math.Abs(AvgError(points))
+            AvgError(points) ' recalculates the stats of every point
+            Return points.Skip(1).Average(Function(point) point.ErrPercAbs)
         End Function
 
         Public Shared Sub Show(points As List(Of Datapoint))
@@ -56,7 +57,7 @@ Namespace Stock.Forecasting
             Next
 
             ' Signed errors are averaged, so they cancel: +10% and -10% give 0. AvgErrorAbs takes
-            ' the absolute value of this mean, not the mean of absolute errors.
+            ' the mean of the absolute errors over the same points instead.
             Return pointsWithoutFirstAndEmptyCategories.Average(Function(point) point.ErrPerc)
         End Function
 
