@@ -428,6 +428,20 @@ Public Class StockAreaJobsTests
     End Sub
 
     <Fact>
+    Public Sub DemandForecast_MergingWarehouses_LeavesEachWarehousesSalesAsTheyWere()
+        Dim month = New Date(2024, 1, 1)
+        Dim a As New Forecasting.DatapointList From {New Forecasting.Datapoint(0, 4D) With {.Datum = month, .Sales_Units = 4D}}
+        Dim b As New Forecasting.DatapointList From {New Forecasting.Datapoint(0, 6D) With {.Datum = month, .Sales_Units = 6D}}
+        Dim total As New Forecasting.DatapointList
+        total.AddMerge(a)
+        total.AddMerge(b)
+        Assert.Equal(10D, total(0).Y)
+        Assert.Equal(10D, total(0).Sales_Units)
+        Assert.Equal(4D, a(0).Y)
+        Assert.Equal(4D, a(0).Sales_Units)
+    End Sub
+
+    <Fact>
     Public Sub JobcardMaintenance_CompletesInvoicedCards_AndKeepsTheLastFeedback()
         Dim ddx = _f.NewContext
         Dim jc As New melredor.Jobcard_.Jobcard

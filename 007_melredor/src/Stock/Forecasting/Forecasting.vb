@@ -267,9 +267,11 @@ Namespace Stock.Forecasting
             For Each p As Datapoint In other
                 Dim existing = FindX(p)
                 If existing Is Nothing Then
-                    ' The point from other is added as the same instance, not a copy, so later Add
-                    ' calls on it change other as well.
-                    Me.Add(p)
+                    ' A copy of the point from other is added, so later Add calls on it leave other
+                    ' unchanged.
+                    Dim copy As New Datapoint(p.X, 0) With {.Datum = p.Datum, .X_Label = p.X_Label, .Forecast = p.Forecast, .IsOutlier = p.IsOutlier}
+                    copy.Add(p)
+                    Me.Add(copy)
                 Else
                     existing.Add(p)
                 End If
