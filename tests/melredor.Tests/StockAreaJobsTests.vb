@@ -442,6 +442,29 @@ Public Class StockAreaJobsTests
     End Sub
 
     <Fact>
+    Public Sub StockLabels_TransferOrderLine_PrintsTheItemsOwnLabelCount()
+        Dim ddx = _f.NewContext
+        Dim item = _f.NewItem(ddx)
+        _f.Receive(ddx, item, 3, 1D)
+        ddx.runSQL("update stmaster set labels_to_print = 3 where stockno = @s", New With {.s = item.stockno})
+        Dim wto As New Stock_Wh_Transfer_Order
+        wto.Init(ddx)
+        wto.sending_warehouseno = _f.Warehouse1
+        wto.receiving_warehouseno = _f.Warehouse2
+        wto.OmitTransitOK = True
+        wto.transit_warehouseno = Nothing
+        wto.findOrAddLine(item.stockno).quantity_sent = 2
+        ddx.BeginSave()
+        ddx.Save(wto)
+        wto.Details.Save(ddx)
+        ddx.EndSave()
+        Dim rows = melredor.Queries.stock_label_ext.from(_f.NewContext, ddx.Load(Of Stock_Wh_Transfer_Order)(wto.orderno))
+        Assert.Single(rows)
+        Assert.Equal(3, rows(0).labels_to_print.Value)
+        Assert.Equal(2D, rows(0).ArrivedQty)
+    End Sub
+
+    <Fact>
     Public Sub JobcardMaintenance_CompletesInvoicedCards_AndKeepsTheLastFeedback()
         Dim ddx = _f.NewContext
         Dim jc As New melredor.Jobcard_.Jobcard

@@ -188,9 +188,9 @@ Public Class stock_label_ext
                         i.LotExpiry = Utils.coalesce(wtoi.Lot.expiry_date, DateTime.Today)
                     End If
 
-                    ' The row count is only overwritten when the stock item's own count is zero.
-                    ' Otherwise it keeps the value set by getlabelrows.
-                    If wtoi.Stock.labels_to_print = 0 Then
+                    ' The stock item's own count replaces the row's when it has one. A zero count
+                    ' keeps the value set by getlabelrows.
+                    If wtoi.Stock.labels_to_print <> 0 Then
                         i.labels_to_print = wtoi.Stock.labels_to_print
                     End If
 
