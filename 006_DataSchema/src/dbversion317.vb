@@ -8,14 +8,15 @@ Public Class dbversion317
     Public Overrides Sub UpBeforeSync()
         Dim SQL As String
         Dim X As XElement
-        ' Copies suppinvno into empty references, cut to 254 characters.
-        X = <sql>UPDATE crdetail SET reference = left(suppinvno,254) WHERE REFERENCE is null and suppinvno is not null</sql>
+        ' Appends suppinvno directly, with no separator, capped at 254. This runs first, so a
+        ' reference that the copy below fills is not appended to again.
+        X = <sql>UPDATE crdetail SET reference = left(reference || suppinvno,254) WHERE REFERENCE is not null and suppinvno is not null</sql>
         SQL = X.Value
         _sync.ExecuteSQL(SQL)
 
 
-        ' Appends suppinvno directly, with no separator, still capped at 254.
-        X = <sql>UPDATE crdetail SET reference = left(reference || suppinvno,254) WHERE REFERENCE is not null and suppinvno is not null</sql>
+        ' Copies suppinvno into empty references, cut to 254 characters.
+        X = <sql>UPDATE crdetail SET reference = left(suppinvno,254) WHERE REFERENCE is null and suppinvno is not null</sql>
         SQL = X.Value
         _sync.ExecuteSQL(SQL)
     End Sub

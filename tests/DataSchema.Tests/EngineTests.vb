@@ -92,6 +92,16 @@ Public Class EngineTests
         Assert.Equal(4, CInt(s.getSQLvalue("SELECT COUNT(DISTINCT crcode) FROM crmaster WHERE lower(crcode) STARTING WITH 'ab'")))
     End Sub
 
+    <Fact>
+    Public Sub Step317_PutsTheInvoiceNumberInTheReferenceOnce()
+        Dim s = _db.Sync
+        Dim empty = CInt(s.getSQLvalue("INSERT INTO crdetail (detailno, suppinvno) VALUES (0, 'INV1') RETURNING detailno"))
+        Dim given = CInt(s.getSQLvalue("INSERT INTO crdetail (detailno, reference, suppinvno) VALUES (0, 'PO7-', 'INV2') RETURNING detailno"))
+        Call New dbversion317(s).UpBeforeSync()
+        Assert.Equal("INV1", s.getSQLvalue("SELECT reference FROM crdetail WHERE detailno = " & empty))
+        Assert.Equal("PO7-INV2", s.getSQLvalue("SELECT reference FROM crdetail WHERE detailno = " & given))
+    End Sub
+
     Private Class TestSync
         Implements IDisposable
         Public ReadOnly Sync As ddSync
