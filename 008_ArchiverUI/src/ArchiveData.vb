@@ -457,7 +457,7 @@ WHERE
             'JOBCARD, RECONDITION_PARTS, RECONDITION_SALES
             Prg("{ REMOVING OLD Documents } - Jobcard")
             ' Completed jobcards are kept while another jobcard names them in COMEBACK_OF.
-            ddx.runSQL("DELETE from JOBCARD where COMPLETED=1 and DATEIN<=@datum and jobno not in (select COMEBACK_OF from JOBCARD)", New With {datum})
+            ddx.runSQL("DELETE from JOBCARD where COMPLETED=1 and DATEIN<=@datum and jobno not in (select COMEBACK_OF from JOBCARD where COMEBACK_OF is not null)", New With {datum})
 
             ' Invoices are deleted with user triggers off. Triggers whose source starts with
             ' CHECK, and system triggers, stay active, so constraint checks still run.

@@ -40,6 +40,8 @@ Public Class ArchiveFormTests
         Assert.Equal("1/1/3 1/2/4 2/1/5 2/2/-1 2/2/-1 2/2/1", W.Scalar("SELECT LIST(x, ' ') FROM (SELECT stockno || '/' || warehouseno || '/' || cast(qty AS INTEGER) x FROM stdetail WHERE stdate <= '2024-03-31' AND module = 'ARC' ORDER BY 1)"))
         Assert.Equal(0D, W.Value("SELECT COUNT(*) FROM stdetail WHERE stdate <= '2024-03-31' AND module <> 'ARC'"))
         Assert.Equal(2D, W.Value("SELECT COUNT(*) FROM stdetail WHERE stdate > '2024-03-31' AND module <> 'ARC'"))
+        ' The old completed jobcard is removed.
+        Assert.Equal(0D, W.Value("SELECT COUNT(*) FROM jobcard"))
         ' The archive holds the rows as they were, read-only; the original is kept as the backup.
         Dim archive = W.Path.Replace(".fdb4", "_archive_31Mar24.fdb4")
         Assert.Equal(3D, W.Value("SELECT COUNT(*) FROM dbdetail WHERE dbdate <= '2024-03-31'", archive))

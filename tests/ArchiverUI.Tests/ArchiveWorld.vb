@@ -4,8 +4,8 @@ Imports melredor
 
 ''' <summary>
 ''' A company database made by the DataSchema engine, with a VAT "not applicable" tax, a branch,
-''' two GL accounts, a customer, a supplier, two stock items in two warehouses, and made-up rows
-''' dated before the cut-off (31 Mar 2024) and after it.
+''' two GL accounts, a customer, a supplier, two stock items in two warehouses, a completed
+''' jobcard, and made-up rows dated before the cut-off (31 Mar 2024) and after it.
 ''' </summary>
 Public Class ArchiveWorld
     Implements IDisposable
@@ -82,6 +82,8 @@ Public Class ArchiveWorld
         move(2, 1, #1/10/2024#, 5, 2)
         move(2, wh2.warehouseno, #3/5/2024#, -1, 2)
         move(2, 1, #5/15/2024#, -2, 2)
+        ' A completed jobcard from before the cut-off that no later jobcard comes back to.
+        ddx.runSQL("INSERT INTO JOBCARD (jobno, completed, datein) VALUES (0, 1, '2024-02-01')")
     End Sub
 
     Private Function NewAccount(ddx As MelreDorContext, name As String, acctype As String, vatno As Integer) As Integer
