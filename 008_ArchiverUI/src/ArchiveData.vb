@@ -94,8 +94,13 @@ Public Class ArchiveData
         Prg(pr)
     End Sub
 
-    Private Function DoCancel() As Boolean
+    Private Function DoCancel(Optional offlineDb As String = Nothing) As Boolean
         If CancellationRequested Then
+            ' A live file that the run took offline is brought back online and out of backup state.
+            If offlineDb IsNot Nothing Then
+                BringOnline(offlineDb)
+                StopCopyState(offlineDb)
+            End If
             ' The stage is cleared, so the message goes out with an empty stage prefix.
             ProgressStage = ""
             Prg("Cancelled")
@@ -211,7 +216,7 @@ WHERE
         StartCopyState(db.DatabasePath)
 
         ProgressStage = "Copying"
-        If DoCancel() Then Exit Sub
+        If DoCancel(db.DatabasePath) Then Exit Sub
         Prg("working copy")
         Try
             progtype = "New Db"
@@ -224,7 +229,7 @@ WHERE
             Throw
         End Try
 
-        If DoCancel() Then Exit Sub
+        If DoCancel(db.DatabasePath) Then Exit Sub
         Prg("archive copy")
         Try
             progtype = "Archive Db"
@@ -236,25 +241,25 @@ WHERE
         End Try
         StopCopyState(db.DatabasePath)
 
-        If DoCancel() Then Exit Sub
+        If DoCancel(db.DatabasePath) Then Exit Sub
         Prg("Starting database - Working Copy")
         BringOnline(workingCopy)
-        If DoCancel() Then Exit Sub
+        If DoCancel(db.DatabasePath) Then Exit Sub
         Prg("Starting database - Archive")
         BringOnline(archiveCopy)
         ProgressStage = "Preparing Archive"
         Prg("")
-        If DoCancel() Then Exit Sub
+        If DoCancel(db.DatabasePath) Then Exit Sub
         MakeArchive(archiveCopy, archivedate)
 
         ProgressStage = "Summarizing"
         Prg("")
-        If DoCancel() Then Exit Sub
+        If DoCancel(db.DatabasePath) Then Exit Sub
         MakeNewWorkingDb(workingCopy, archivedate)
 
         ProgressStage = "Finalizing"
         Prg("")
-        If DoCancel() Then Exit Sub
+        If DoCancel(db.DatabasePath) Then Exit Sub
         Prg("Make Archive Read Only")
         Dim CScfg = New FirebirdSql.Data.Services.FbConfiguration()
         ' The archive is set read-only only after the working copy has been summarised.

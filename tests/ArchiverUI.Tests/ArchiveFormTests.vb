@@ -70,6 +70,17 @@ Public Class ArchiveFormTests
     End Sub
 
     <Fact>
+    Public Sub Cancel_AfterTheShutdownBringsTheLiveDatabaseBackOnline()
+        Dim archiver As New ArchiveData
+        AddHandler archiver.ProgressFeedback, Sub(msg)
+                                                  If msg.EndsWith("Shutting down database") Then archiver.Cancel()
+                                              End Sub
+        archiver.Run(New ServerDatabase("test", "Test", W.Path), New Date(2024, 2, 10))
+        ' Online (shutdown mode 0) and out of backup state (0).
+        Assert.Equal(0D, W.Value("SELECT mon$shutdown_mode + mon$backup_state FROM mon$database"))
+    End Sub
+
+    <Fact>
     Public Sub Close_IsRefusedWhileARunIsActive()
         Using win As New ArchiverWindow
             GetType(ArchiveForm).GetField("Archiver", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(win.Form, New ArchiveData)
