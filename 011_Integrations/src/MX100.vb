@@ -221,7 +221,6 @@ Public Class MX100
         ' Each header becomes exactly one invoice or credit note. Its item rows come from
         ' key2Records.
         For Each r As Dictionary(Of String, Object) In key1Records.Values
-            Dim item As melredor.Stock.Stmaster
             ' A total above zero is booked as a cash invoice. Zero or negative totals go down the
             ' credit note path.
             If r("total") > 0 Then
@@ -242,15 +241,12 @@ Public Class MX100
                     ' Only transaction type 0 rows become invoice lines, and only type 2 rows
                     ' become refund lines below. All other types are skipped.
                     If item2("trans_type") = 0 Then
-                        ' Every sale line is booked against the one stock item found by this
-                        ' barcode. The item row's plu is read but not used here.
-                        Dim Plu As String = "BATDAA"
-
-
-                        item = melredor.Stock.Stmaster.findByBarcode(dd, Plu)
+                        ' The PLU is the unit price number that CommandFileProducts exported, so
+                        ' it gives both the stock item and the unit the line is booked in.
+                        Dim unit = dd.Load(Of melredor.Stock.Stock_Unit_Price)(CInt(item2("plu").Replace("""", "")))
                         Dim invLine As melredor.Invoice.Inv_Invoice_Detail
 
-                        invLine = invoice.addLine(item.stockno, Nothing, Nothing)
+                        invLine = invoice.addLine(unit.stockno, unit.priceno, Nothing)
                         ' As on the refund path, a zero quantity is booked as one unit at the full
                         ' line total.
                         If item2("qty") = 0 Then
@@ -304,8 +300,8 @@ Public Class MX100
                 For Each item2 As Dictionary(Of String, Object) In items
                     If item2("trans_type") = 2 Then
                         ' Refund
-                        item = melredor.Stock.Stmaster.findByBarcode(dd, "BATDAA")
-                        Dim crLine As melredor.Invoice.Inv_Creditnote_Detail = creditnote.addLine(item.stockno, Nothing, Decimal.One)
+                        Dim unit = dd.Load(Of melredor.Stock.Stock_Unit_Price)(CInt(item2("plu").Replace("""", "")))
+                        Dim crLine As melredor.Invoice.Inv_Creditnote_Detail = creditnote.addLine(unit.stockno, unit.priceno, Decimal.One)
                         ' A refund row with zero quantity is booked as one unit at the full line
                         ' total, which avoids dividing by zero.
                         If item2("qty") = 0 Then

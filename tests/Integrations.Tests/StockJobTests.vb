@@ -24,6 +24,79 @@ Public Class StockJobTests
         Return s
     End Function
 
+    ' An item a cash invoice can sell: its group carries the sales, cost and stock accounts.
+    Private Function SellableItem(ddx As MelreDorContext, code As String) As Stock.Stmaster
+        Dim grp = Stock.Stgroups.forName(ddx, "Till")
+        grp.accountno_sales = GL.Glaccount.forName(ddx, "Sales").accountno
+        grp.accountno_cos = GL.Glaccount.forName(ddx, "Cost of Sales").accountno
+        grp.accountno_stock = GL.Glaccount.forName(ddx, "Inventory").accountno
+        ddx.Save(grp)
+        ddx.Config.setConfig("gl.acc.vat.output", GL.Glaccount.forName(ddx, "VAT Output").accountno)
+        ddx.Config.setConfig("gl.acc.cashcontrol", GL.Glaccount.forName(ddx, "Bank").accountno)
+        ddx.Config.setConfig("gl.acc.sales", grp.accountno_sales)
+        Dim st As New Stock.Stmaster
+        st.Init(ddx)
+        st.stcode = code : st.barcode = code : st.description1 = code : st.supplierstno = code : st.serviceitem = True
+        st.setSupplier(NewSupplier(ddx, code & "-SUP"))
+        st.setGroup(grp)
+        ddx.Save(st)
+        st.Maintenance()
+        Return _db.NewContext.Load(Of Stock.Stmaster)(st.stockno)
+    End Function
+
+    <Fact>
+    Public Sub BrisaVexSalesPublish_SendsYesterdaysSalesToEachSupplier()
+        Dim ddx = _db.NewContext
+        ddx.Config.setConfig("brisavex.share.salesdata", "True")
+        brisaVex.brisaVexClient.SILINKURL = _db.ServerUrl
+        Dim st = SellableItem(ddx, "BVS-1")
+        Dim ety = App.Core_Brisavex_Entitytype.BrisaVexPricelistItem(ddx)
+        For Each code In {"SALESA", "SALESB"}
+            Dim sup = NewSupplier(ddx, code)
+            sup.brisavex_enable = True : sup.brisavex_apikey = code.ToLower
+            ddx.Save(sup)
+            _db.Server.HubApiKeys.Add(code.ToLower)
+            ddx.runSQL("INSERT INTO CORE_BRISAVEX_SUBSCRIBE (ENTITYNO, LOCAL_ID, REMOTE_ID, SUPPLIERNO) VALUES (@e, @l, @r, @s)", New With {.e = ety.entityno, .l = st.stockno, .r = If(code = "SALESA", "101", "102"), .s = sup.creditorno})
+        Next
+        Dim inv As New Invoice.Inv_Invoice
+        inv.Init(ddx)
+        inv.addLine(st.stockno, Nothing).unitprice_inc = 100
+        inv.Calc()
+        inv.amount_cash = inv.due
+        inv.Calc()
+        inv.Process(ddx)
+        Dim day = Date.Today.AddDays(-1)
+        ddx.runSQL("UPDATE INV_INVOICE SET INVOICEDATE = @d WHERE INVOICENO = @i", New With {.d = day, .i = inv.invoiceno})
+
+        Dim t As New brisaVex.Sales_Publish
+        t.Run(ddx)
+
+        Dim url = String.Format("POST /api/v1/salesdata/{0}/{1}/{2}", day.Year, day.Month, day.Day)
+        Assert.Equal(2, _db.Server.Requests.Where(Function(r) r = url).Count)
+    End Sub
+
+    <Fact>
+    Public Sub MX100_BooksEachSaleLineAgainstTheItemOfItsPLU()
+        Dim ddx = _db.NewContext
+        Dim st = SellableItem(ddx, "MX-1")
+        Dim folder = IO.Directory.CreateDirectory(IO.Path.Combine(_db.Folder, "mx100")).FullName
+        Dim d = Date.Today.AddDays(-1)
+        ' One sale (header "59", lsn 5) of two units of the item's PLU at 115.00 each, paid 230.00 in cash.
+        IO.File.WriteAllLines(IO.Path.Combine(folder, "I_ascii.dat"), {
+            String.Format("""59"",""5"",{0},{1},{2},10,30,1,0,1,1,0,0,0,23000,23000,23000,0,0,0,1,R,0", d.Day, d.Month, d.Year),
+            String.Format("""61"",{0},200,N,23000,23000,1,1,0,T,""5""", st.main_unitno)})
+        Dim mx As New MX100
+        GetType(MX100).GetField("_path", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(mx, folder)
+        ' The import books through the application the client started.
+        melredor.Main.StartUp(_db.App)
+
+        mx.GetTransactions()
+
+        Dim line = _db.NewContext.getSQLvalues("select quantity, stock_unit from inv_invoice_detail where stockno = @s", New With {.s = st.stockno}).Single()
+        Assert.Equal(2D, CDec(line("quantity")))
+        Assert.Equal(st.main_unitno, CInt(line("stock_unit")))
+    End Sub
+
     <Fact>
     Public Sub BrisaVexStockLevelsPublish_PostsTheLevelsToTheHub()
         Dim ddx = _db.NewContext
