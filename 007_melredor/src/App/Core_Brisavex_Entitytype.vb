@@ -1,7 +1,8 @@
 Namespace App
     ''' <summary>
-    ''' Each shared function returns the entity type row for one fixed name. The row is looked up
-    ''' once through the context cache and created if it does not exist yet.
+    ''' Each shared function returns the entity type row for one fixed name, or for a supplier's
+    ''' own name. The row is looked up once through the context cache and created if it does not
+    ''' exist yet.
     ''' </summary>
     Public Class Core_Brisavex_Entitytype
         Inherits DD.App.Core_Brisavex_Entitytype
@@ -31,6 +32,14 @@ Namespace App
         Public Shared Function BrisaVexSalesDataDateExportedFor(ddx As MelreDorContext) As App.Core_Brisavex_Entitytype
 
             Return ddx.Cacher(Function() Core_Brisavex_Entitytype.byName(ddx, "brisavex.sales.sent.date"), {"Core_Brisavex_Entitytype:brisavex.sales.sent.date"})
+        End Function
+        ''' <summary>
+        ''' The days of sales data sent to one supplier, kept apart from those of other suppliers
+        ''' and of head office.
+        ''' </summary>
+        Public Shared Function BrisaVexSalesDataDateExportedFor(ddx As MelreDorContext, creditorno As Integer) As App.Core_Brisavex_Entitytype
+
+            Return ddx.Cacher(Function() Core_Brisavex_Entitytype.byName(ddx, "brisavex.sales.sent.date." & creditorno), {"Core_Brisavex_Entitytype:brisavex.sales.sent.date." & creditorno})
         End Function
 
 

@@ -47,7 +47,9 @@ Public Class Sales_Publish
             Dim slsub = App.Core_Brisavex_Subscribe.forEntity(ddx, ety, supp.creditorno)
 
 
-            Dim salesETY = App.Core_Brisavex_Entitytype.BrisaVexSalesDataDateExportedFor(ddx)
+            ' Each supplier has its own record of days sent, so one supplier's day does not
+            ' stop the others from getting it.
+            Dim salesETY = App.Core_Brisavex_Entitytype.BrisaVexSalesDataDateExportedFor(ddx, supp.creditorno)
 
 
             ' The window is yesterday back to the same day two months earlier, inclusive; today is
@@ -60,8 +62,8 @@ Public Class Sales_Publish
 
                 Dim local_id = AppCore.Utils.Date2Int(day)
 
-                ' Days already recorded as published are skipped, so each day is sent once unless
-                ' its record is removed.
+                ' Days already recorded as published are skipped, so each day is sent once to each
+                ' supplier unless its record is removed.
                 If sld.LocalExists(local_id) Then
                     ReportProgress(0, $"Already exported for {day:d}")
                     day = day.AddDays(1)
