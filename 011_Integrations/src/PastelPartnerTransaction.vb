@@ -47,10 +47,10 @@ Public Class PastelPartnerTransaction
         Dim m As New ACCTRN
         PastelPartner.FillStruct(bits, m)
 
-        ' The key joins TransactionID, Autonumber and BatchID with no separator (12, 3, 45 gives
-        ' "12345"). A row whose key is already mapped is skipped, so a rerun does not post it
-        ' again.
-        Dim localid As String = $"{m.TransactionID}{m.Autonumber}{m.BatchID}"
+        ' The key joins TransactionID, Autonumber and BatchID with a separator (12, 3, 45 gives
+        ' "12-3-45"), so rows whose numbers run together alike keep apart. A row whose key is
+        ' already mapped is skipped, so a rerun does not post it again.
+        Dim localid As String = $"{m.TransactionID}-{m.Autonumber}-{m.BatchID}"
         If hasLocalID(Of Gldetail)(localid) Then Exit Sub
 
         Dim importGLdetail As Boolean = Importer.option_GLDetail
