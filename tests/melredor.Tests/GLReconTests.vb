@@ -63,6 +63,25 @@ Public Class GLReconTests
     End Sub
 
     <Fact>
+    Public Sub VatReturn_ForOneBranch_SubtractsOnlyThatBranchsDeferredEntries()
+        Dim ddx = W.NewContext
+        Dim other As New C_Branches With {.branch_name = "VAT other", .warehouseno = 1}
+        ddx.Save(other)
+        Dim d = New Date(2030, 5, 10)
+        W.PostAJ(ddx, d, (W.AccBank, 1150D, 0D, W.VatNone), (W.AccSales, 0D, 1150D, W.VatOut))
+        ' A deferred sale of the other branch has no part in this branch's return.
+        Dim elsewhere = W.PostAJ(ddx, d, (W.AccBank, 575D, 0D, W.VatNone), (W.AccSales, 0D, 575D, W.VatOut))
+        ddx.runSQL("update gldetail set branchno = @b where module = 'AJ' and docrefno = @j", New With {.b = other.branchno, .j = elsewhere.ajno})
+        ddx.Save(New Gl_Vat_Deferred With {.auditno = elsewhere.Detail(0).auditno})
+        Call New GLSummary(True).Run(ddx)
+
+        Dim rk As New Gl_Vatrekon
+        rk.InitCurrent(ddx, New Date(2030, 5, 1), New Date(2030, 5, 31), W.BranchNo)
+        Dim sales = ddx.getSQLvalueDecimal("select sum(credit - debit) from gldetail where vatno = @v and vatrekonno is null and branchno = @b and auditno not in (select auditno from gl_vat_deferred)", New With {.v = W.VatOut, .b = W.BranchNo}).Value
+        Assert.Equal(sales, rk.Summary.Single(Function(r) r.vatno = W.VatOut).turnover)
+    End Sub
+
+    <Fact>
     Public Sub VatChanger_MovesTheRatesAndRecalculatesPricesAndOpenQuotes()
         Dim ddx = W.NewContext
         ' A tax system of its own at 14 %, so the world's 15 % codes stay as they are.

@@ -101,9 +101,8 @@ Namespace GL
             End If
 
 
-            ' The deferred query takes no branch argument, so its totals are subtracted from the
-            ' per-branch summary as well.
-            q2 = New melredor.Queries.gl_vat_summary_deferred_qry(ddx, Me.todate)
+            ' With a branch, only that branch's deferred totals are subtracted.
+            q2 = New melredor.Queries.gl_vat_summary_deferred_qry(ddx, Me.todate, branchno)
             q2.Run()
             ' Each deferred row is subtracted from every summary row with the same vatno. A vatno
             ' with no summary row is dropped. Example: debits 1000, deferred 200, result 800.

@@ -887,12 +887,17 @@ End Class
 
 Public Class gl_vat_summary_deferred_qry
   Inherits MelreDorQuery(Of gl_vat_summary_deferred)
-  Public Sub New(ByVal ddx As MelreDorContext, ByVal asofp As System.Nullable(Of Date))
+  Public Sub New(ByVal ddx As MelreDorContext, ByVal asofp As System.Nullable(Of Date), Optional ByVal branchno As System.Nullable(Of Integer) = Nothing)
     MyBase.New(ddx)
     MyBase._readonly_fast_mode = True
 
     MyBase._query_parameters.Clear()
     MyBase._query_parameters.Add("asofp", asofp)
+    ' With a branch, only that branch's deferred entries are taken.
+    If branchno.HasValue Then
+      _ReplaceInSQLNoLower("gldetail.gldate <= @asofp", "gldetail.gldate <= @asofp AND gldetail.branchno = @branchno")
+      MyBase._query_parameters.Add("branchno", branchno.Value)
+    End If
   End Sub
 End Class
 
