@@ -94,7 +94,11 @@ Public Class CustomerAreaJobsTests
             Assert.Equal(40D, r.b_30)
             Assert.Equal(10D, r.b_60)
             Assert.Equal(10D, r.due)
-            Assert.True(DbMasterExtended.AgeAnalysisSummary(ddx, Date.Today).b_total >= 150D)
+            Dim summary = DbMasterExtended.AgeAnalysisSummary(ddx, Date.Today)
+            Assert.True(summary.b_total >= 150D)
+            ' The summary due is each customer's due on that customer's terms, added up.
+            Dim custnos = ddx.getSQLvalues("select custno from dbmaster").Select(Function(x) CInt(x("custno")))
+            Assert.Equal(custnos.Sum(Function(n) DbMasterExtended.AgeAnalysis(ddx, n, Date.Today).due), summary.due)
         Finally
             W.App.siConfig.setConfig("customer.ageanalysis.method", "month_calendar")
         End Try

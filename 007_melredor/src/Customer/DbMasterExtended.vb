@@ -264,8 +264,8 @@ Public Class DbMasterExtended
             Throw New Exception("Unknown AgeAnalysisType")
         End If
 
-        ' terms_days is not copied from the rows, so the due steps below read the value a new row
-        ' starts with.
+        ' Each customer's due follows that customer's own terms, as in AgeAnalysis, and the
+        ' summary due is their sum.
         mx = New Queries.customer_age_analysis
         mx.asof = asof
 
@@ -280,42 +280,40 @@ Public Class DbMasterExtended
             mx.b_150 += ar.b_150
             mx.b_180 += ar.b_180
             mx.to_allocate += ar.to_allocate
-        Next
 
-
-        total_due = 0
-        total_due = mx.b_total
-
-        If mx.terms_days > 0 Then
-            total_due -= mx.b_0
-        End If
-
-        If mx.terms_days >= 30 Then
-            total_due -= mx.b_30
-        End If
-
-        If mx.terms_days >= 60 Then
-            total_due -= mx.b_60
-        End If
-
-        If mx.terms_days >= 90 Then
-            total_due -= mx.b_90
-        End If
-
-        If mx.terms_days >= 120 Then
-            total_due -= mx.b_120
-        End If
-
-        If mx.terms_days >= 150 Then
-            total_due -= mx.b_150
-        End If
-
-        If total_due < 0 Then
             total_due = 0
-        End If
+            total_due = ar.b_total
 
+            If ar.terms_days > 0 Then
+                total_due -= ar.b_0
+            End If
 
-        mx.due = total_due
+            If ar.terms_days >= 30 Then
+                total_due -= ar.b_30
+            End If
+
+            If ar.terms_days >= 60 Then
+                total_due -= ar.b_60
+            End If
+
+            If ar.terms_days >= 90 Then
+                total_due -= ar.b_90
+            End If
+
+            If ar.terms_days >= 120 Then
+                total_due -= ar.b_120
+            End If
+
+            If ar.terms_days >= 150 Then
+                total_due -= ar.b_150
+            End If
+
+            If total_due < 0 Then
+                total_due = 0
+            End If
+
+            mx.due += total_due
+        Next
 
         Dim where_unallocated_credit = ddx.Config.getConfigStr("customer.ageanalysis.unallocated_credits_where", True)
 
