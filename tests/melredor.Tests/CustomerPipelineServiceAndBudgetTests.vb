@@ -175,6 +175,11 @@ Public Class CustomerPipelineServiceAndBudgetTests
             Dim so = melredor.Quote.Qu_Sales_Order.FromSIE(ddx, fn)
             Assert.Equal(inv.sending_warehouseno, so.sending_warehouseno)
             Assert.Equal(230D, Assert.Single(so.Details).linetotal_inc)
+            ' The XML form reads back as the invoice's fields with its lines under details.
+            Dim xs As New Runtime.Serialization.DataContractSerializer(GetType(Dictionary(Of String, Object)), {GetType(List(Of Dictionary(Of String, Object)))})
+            Dim back = CType(xs.ReadObject(Xml.XmlReader.Create(New IO.StringReader(inv.ToXML()))), Dictionary(Of String, Object))
+            Assert.Equal(inv.invoiceno, CInt(back("invoiceno")))
+            Assert.Equal(st.stockno, CInt(DirectCast(back("details"), List(Of Dictionary(Of String, Object))).Single()("stockno")))
             ' The hash follows due and the lines: the invoice loaded twice matches, one more item does not.
             Dim loaded = Function()
                              Dim x = ddx.Load(Of Inv_Invoice)(inv.invoiceno)

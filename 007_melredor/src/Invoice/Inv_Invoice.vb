@@ -1503,8 +1503,10 @@ Public Class Inv_Invoice
         d("details") = ds
         Dim xmlstr As New IO.StringWriter
 
-        Dim xs As New System.Xml.Serialization.XmlSerializer(GetType(Dictionary(Of String, Object)))
-        xs.Serialize(xmlstr, Me)
+        Dim xs As New System.Runtime.Serialization.DataContractSerializer(GetType(Dictionary(Of String, Object)), {GetType(List(Of Dictionary(Of String, Object)))})
+        Using xw = System.Xml.XmlWriter.Create(xmlstr)
+            xs.WriteObject(xw, d)
+        End Using
         Return xmlstr.ToString()
     End Function
 
