@@ -140,7 +140,7 @@ Public Class AppClass
 
         Dim emp = ddx.getSQLvalues("SELECT passw, aktief, securitygroupno FROM employees WHERE empno = @empno", New With {.empno = empno})(0)
 
-        If CheckPassword AndAlso CStr(emp("passw")) <> password Then
+        If CheckPassword AndAlso Not Utils.PasswordMatches(CStr(emp("passw")), password) Then
             If Threading.Thread.CurrentThread.CurrentUICulture.TwoLetterISOLanguageName.ToLowerInvariant() = "ja" Then
                 Throw New Exception("パスワードが正しくありません")
             Else

@@ -559,6 +559,42 @@ Public Module Utils
 
     End Function
 
+    ''' <summary>
+    ''' Salted PBKDF2 hash of a password, short enough for the 30-character employee password
+    ''' column: "$" and the base64 of an 8-byte random salt followed by 13 bytes of the key
+    ''' derived from the password and that salt (29 characters).
+    ''' </summary>
+    Function HashPassword(password As String) As String
+        Dim salt(7) As Byte
+        Using rng As New System.Security.Cryptography.RNGCryptoServiceProvider()
+            rng.GetBytes(salt)
+        End Using
+        Return "$" & Convert.ToBase64String(salt.Concat(DerivePasswordKey(password, salt)).ToArray)
+    End Function
+
+    Private Function DerivePasswordKey(password As String, salt As Byte()) As Byte()
+        Using kdf As New System.Security.Cryptography.Rfc2898DeriveBytes(If(password, ""), salt, 10000)
+            Return kdf.GetBytes(13)
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' True when the stored value is a hash made by HashPassword.
+    ''' </summary>
+    Function IsPasswordHash(stored As String) As Boolean
+        Return stored IsNot Nothing AndAlso Regex.IsMatch(stored, "^\$[A-Za-z0-9+/]{28}$")
+    End Function
+
+    ''' <summary>
+    ''' Checks a password against the stored value: a hash made by HashPassword, or a password
+    ''' stored as text before passwords were hashed, compared as text (Nothing equals "").
+    ''' </summary>
+    Function PasswordMatches(stored As String, password As String) As Boolean
+        If Not IsPasswordHash(stored) Then Return stored = password
+        Dim saltAndKey = Convert.FromBase64String(stored.Substring(1))
+        Return DerivePasswordKey(password, saltAndKey.Take(8).ToArray).SequenceEqual(saltAndKey.Skip(8))
+    End Function
+
     Function GetSharedRandom() As Random
         'use instead of new randon for a equence to generate rom values from smae seedself
         Return _random

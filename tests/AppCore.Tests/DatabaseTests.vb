@@ -20,9 +20,14 @@ Public Class DatabaseTests
         db.runSQL("INSERT INTO c_security_group (secgroupno, description) VALUES (7, 'all')")
         db.runSQL("INSERT INTO employees (empno, empcode, passw, aktief, securitygroupno) VALUES (41, 'ANNA', 'pw', 1, 7)")
         db.runSQL("INSERT INTO employees (empno, empcode, passw, aktief, securitygroupno) VALUES (42, 'BEN', 'pw', 0, 7)")
+        db.runSQL("INSERT INTO employees (empno, empcode, passw, aktief, securitygroupno) VALUES (43, 'CARL', @p, 1, 7)", New With {.p = Utils.HashPassword("pw")})
 
         Assert.Equal("Password incorrect", Assert.Throws(Of Exception)(Sub() _t.App.Login("anna", "nope")).Message)
         Assert.Equal("User not active", Assert.Throws(Of Exception)(Sub() _t.App.Login("42", "pw")).Message)
+        ' A password kept as its salted hash is checked against that hash.
+        Assert.Equal("Password incorrect", Assert.Throws(Of Exception)(Sub() _t.App.Login("carl", "nope")).Message)
+        _t.App.Login("carl", "pw")
+        Assert.Equal(43, _t.App.UserLoggedInNo)
         _t.App.Login("anna", "pw")
         Assert.Equal(41, _t.App.UserLoggedInNo)
         Assert.Equal(1, db.getSQLvalue(Of Integer)("SELECT is_loggedin FROM c_computerclients WHERE machineno = @m", New With {.m = _t.App.machineno}))

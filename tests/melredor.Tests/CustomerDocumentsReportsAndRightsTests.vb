@@ -188,6 +188,9 @@ Public Class CustomerDocumentsReportsAndRightsTests
         Dim ob = C_Security_Object.forName(ddx, "melredor.Invoice.Inv_Invoice")
         ddx.Save(New C_Security_Access With {.secobno = ob.secobno, .secgroupno = grp.secgroupno, .can_view = True})
 
+        ' The password is kept as a salted hash, not as the text.
+        Dim stored = CStr(ddx.getSQLvalue("select passw from employees where empno=@e", New With {.e = emp.empno}))
+        Assert.DoesNotContain("secret", stored)
         Dim ex = Assert.Throws(Of Exception)(Function() Employees.CheckCredentials("CLERK7", "wrong"))
         Assert.Equal("Password incorrect", ex.Message)
         Dim who = Employees.CheckCredentials(emp.empno.ToString, "secret")
@@ -196,9 +199,12 @@ Public Class CustomerDocumentsReportsAndRightsTests
         Assert.True(inv.can_view)
         Assert.False(inv.can_edit)
         Assert.False(who.getSecurityAccess("some.other.Form").can_view)
+        ' A password stored as text before passwords were hashed still lets its user in.
+        ddx.runSQL("update employees set passw = 'before' where empno=@e", New With {.e = emp.empno})
+        Assert.Equal(emp.empno, Employees.CheckCredentials("clerk7", "before").empno)
 
         ddx.runSQL("update employees set aktief = 0 where empno=@e", New With {.e = emp.empno})
-        Assert.Equal("User not active", Assert.Throws(Of Exception)(Function() Employees.CheckCredentials("clerk7", "secret")).Message)
+        Assert.Equal("User not active", Assert.Throws(Of Exception)(Function() Employees.CheckCredentials("clerk7", "before")).Message)
     End Sub
 
     <Fact>

@@ -402,6 +402,14 @@ QUOTE.EMPLOYEENO = @empno
         End Sub
 #End Region
 
+        ''' <summary>
+        ''' A password is stored as its salted hash; a value that already is one is kept as given.
+        ''' </summary>
+        Protected Overrides Function PropertyModify(propName As String, ByRef value As Object) As Object
+            If propName = "passw" AndAlso value IsNot Nothing AndAlso Not IsPasswordHash(CStr(value)) Then Return HashPassword(CStr(value))
+            Return MyBase.PropertyModify(propName, value)
+        End Function
+
         Public Shared Function CheckCredentials(usernoORempcode As String, password As String) As Employees
             Dim ddx = Main.newMelreDorContext()
 
@@ -415,7 +423,7 @@ QUOTE.EMPLOYEENO = @empno
 
             Dim emp = ddx.Load(Of Employees)(empno)
 
-            If emp.passw <> password Then
+            If Not PasswordMatches(emp.passw, password) Then
 
                 If Threading.Thread.CurrentThread.CurrentUICulture.TwoLetterISOLanguageName.ToLowerInvariant() = "ja" Then
                     Throw New Exception("パスワードが正しくありません")
