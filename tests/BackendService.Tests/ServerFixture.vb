@@ -93,7 +93,7 @@ Public Class ServerFixture
         Dim id = start()
         Xunit.Assert.False(String.IsNullOrEmpty(id))
         If isLast Is Nothing Then isLast = Function(stp) stp.taskid = id
-        For i = 1 To 600
+        For i = 1 To 3000 ' up to five minutes: a new company's schema alone takes more than half a minute
             Dim last = ends.FirstOrDefault(isLast)
             If last IsNot Nothing Then Return last
             Thread.Sleep(100)
