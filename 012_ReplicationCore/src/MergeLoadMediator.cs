@@ -233,10 +233,9 @@ namespace ReplicationCore
 				{
 					MergeTableLB MTO = GetMTO("core_brisavex_entitytype");
 					long entityno = Convert.ToInt64(item.rowarray[Source.ValueIndex("entityno")]);
-					// The indexer throws KeyNotFoundException if the remote entity type has no
-					// local match.
-					long entitytypeno = MTO.KeyLookup[entityno];
-					string LocalEntityName = (string) MTO.ReverseNameLookup(entitytypeno);
+					// A remote entity type with no local match gets no name, so the value is left
+					// to the generic handling below.
+					string LocalEntityName = MTO.KeyLookup.TryGetValue(entityno, out long entitytypeno) ? (string) MTO.ReverseNameLookup(entitytypeno) : "";
 					// Only the price list item entity type is resolved here; any other type falls
 					// through to the generic foreign key handling below.
 					Dictionary<string, string> d1 = new Dictionary<string, string>(new KeyValuePair<string, string>[] 
@@ -316,7 +315,9 @@ namespace ReplicationCore
 			string SQL = "SELECT (" + LK + ") as LK," + PK + " FROM " + Table;
 			foreach (Dictionary<string, object> vals in bdx.getSQLvalues(SQL))
 			{
-				long unique_id = (long)vals[PK];
+				// A row without a name can't be matched by name.
+				if (vals["lk"] == null) continue;
+				long unique_id = Convert.ToInt64(vals[PK]);
 				string name = (string)vals["lk"];
 				// Names are trimmed and upper-cased so matching ignores surrounding spaces and
 				// case. If two rows share a name, the last row read wins.
@@ -332,9 +333,8 @@ namespace ReplicationCore
 			string SQL = "SELECT (" + LK + ") as LK," + PK + " FROM " + Table;
 			foreach (Dictionary<string, object> vals in bdx.getSQLvalues(SQL))
 			{
-				// The casts here are (int), while BuildNameLookup uses (long); the cast fails if
-				// the value is boxed as any other type.
-				int unique_key = (int)vals[PK];
+				if (vals["lk"] == null) continue;
+				long unique_key = Convert.ToInt64(vals[PK]);
 				string name = (string)vals["lk"];
 				name = name.Trim().ToUpper();
 				if (NameLookup.ContainsKey(name))
@@ -411,9 +411,9 @@ namespace ReplicationCore
 					else
 					{
 						long level_pk = Convert.ToInt64(vals[lb.PrimaryKey]);
-						// The cast throws NullReferenceException if the parent key has no name in
-						// the local lookup.
-						string level_value = ((string)lb.ReverseNameLookup(level_pk)).ToString();
+						// A parent whose name another row took over in the lookup has no reverse
+						// entry; its key stands in, so the path matches no remote row.
+						string level_value = (string)lb.ReverseNameLookup(level_pk) ?? string.Format("NONAME({0})", level_pk);
 						parts.Add(level_value.Trim());
 					}
 				}
