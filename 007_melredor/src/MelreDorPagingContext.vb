@@ -35,11 +35,10 @@ Public Class MelreDorPagingContext(Of T As {DDbase, New})
     Public Event ListRetrieve(idx As Integer)
     Public Sub New(orderby As String, pagesize As Integer, ddx As MelreDorContext)
         _ddx = ddx
-        ' The handler on the shared context keeps this object reachable for as long as the context
-        ' lives.
-        AddHandler _ddx.ListRetrieve, AddressOf _ListRetrieve
         _page_size = pagesize
         _qry = _ddx.NewQuery(Of T)()
+        ' Progress comes from this object's own query, so the shared context holds no handler.
+        AddHandler _qry.RetrieveProgress, AddressOf _ListRetrieve
         _qry._readonly_fast_mode = True
         _qry.AddOrderByInside(orderby)
     End Sub

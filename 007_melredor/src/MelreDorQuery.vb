@@ -672,7 +672,8 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
 
     ''' <summary>
     ''' Rows are loaded into a separate list first, so List is cleared only after the query has
-    ''' returned. No progress events are raised on this path.
+    ''' returned, and then refilled on the thread that called RunAsync. No progress events are
+    ''' raised on this path.
     ''' </summary>
     Private Sub _RunBG()
         Dim sql As String = buildSQL()
@@ -682,16 +683,22 @@ Public Class MelreDorQuery(Of T As {DDbase, New})
         Dim retls As MelreDorBindingList(Of T) = New MelreDorBindingList(Of T)
         retls = _ddx.List(Of T)(cmd)
 
-        List.Clear()
-        For Each itm As T In retls
-            List.Add(itm)
-        Next
+        _runAsyncContext.Send(Sub(state As Object)
+                                  List.Clear()
+                                  For Each itm As T In retls
+                                      List.Add(itm)
+                                  Next
+                              End Sub, Nothing)
 
     End Sub
+    Private _runAsyncContext As Threading.SynchronizationContext
     Public Sub RunAsync(ByVal rows As Nullable(Of Integer), ByVal start As Nullable(Of Integer))
         If start.HasValue AndAlso start < 1 Then start = 1
         _rows = rows
         _start = start
+        ' Without a current context, a plain SynchronizationContext refills List on the query's
+        ' own thread.
+        _runAsyncContext = If(Threading.SynchronizationContext.Current, New Threading.SynchronizationContext)
         Dim thss As New System.Threading.ThreadStart(AddressOf _RunBG)
         Dim thr As New System.Threading.Thread(thss)
         thr.Start()

@@ -101,6 +101,56 @@ Public Class ContextTests
         Assert.Contains("title = 'b'", q.GetWhere())
     End Sub
 
+    <Fact>
+    Public Sub PagingContext_ReportsTheProgressOfItsOwnQueryOnly()
+        Dim ddx = _db.NewContext
+        NewTitle(ddx, "pg")
+        Dim pc As New MelreDorPagingContext(Of C_Title)("title", 10, ddx)
+        Dim progress = 0
+        AddHandler pc.ListRetrieve, Sub(idx) progress += 1
+        ddx.NewQuery(Of C_Title)().Run()
+        Assert.Equal(0, progress)
+        pc.MoveFirst()
+        Assert.True(progress > 0)
+    End Sub
+
+    ''' <summary>
+    ''' A caller's context that runs what is sent to it when the caller's thread takes it.
+    ''' </summary>
+    Private Class PumpedContext
+        Inherits Threading.SynchronizationContext
+        Public ReadOnly Queue As New Concurrent.BlockingCollection(Of Action)
+        Public Overrides Sub Send(d As Threading.SendOrPostCallback, state As Object)
+            Using done As New Threading.ManualResetEventSlim
+                Queue.Add(Sub()
+                              d(state)
+                              done.Set()
+                          End Sub)
+                done.Wait()
+            End Using
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub RunAsync_RefillsTheListOnTheCallersContext()
+        Dim ddx = _db.NewContext
+        NewTitle(ddx, "async")
+        Dim q As New MelreDorQuery(Of C_Title)(ddx)
+        q.AddWhere("title", "async")
+        Dim caller As New PumpedContext
+        Dim previous = Threading.SynchronizationContext.Current
+        Threading.SynchronizationContext.SetSynchronizationContext(caller)
+        Try
+            q.RunAsync(Nothing, Nothing)
+        Finally
+            Threading.SynchronizationContext.SetSynchronizationContext(previous)
+        End Try
+        Dim refill As Action = Nothing
+        Assert.True(caller.Queue.TryTake(refill, 30000))
+        refill()
+        Assert.Equal("async", q.List.Single.title)
+    End Sub
+
     Private Class FailingTitleTask
         Inherits DataTask(Of C_Title)
         Protected Overrides Sub Process(ob As C_Title, ddx As MelreDorContext)
