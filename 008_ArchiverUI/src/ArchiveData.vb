@@ -273,14 +273,16 @@ WHERE
         wkscfg.SetForcedWrites(True)
 
         Dim cnt = 0
-        ' Each attempt repeats shutdown, move and restart. Success leaves the loop; the fifth
-        ' failure rethrows.
+        ' Each attempt repeats shutdown, move and restart, but once the live file has been moved
+        ' only the restart is tried again. Success leaves the loop; the fifth failure rethrows.
         For i = 1 To 5
             Try
-                Prg($"Moving: Backup Copy(take offline) Attempt {i}")
-                TakeOffline(db.DatabasePath)
-                Prg($"Moving: Backup Copy(move) Attempt {i}")
-                System.IO.File.Move(db.DatabasePath, backupFn)
+                If File.Exists(db.DatabasePath) Then
+                    Prg($"Moving: Backup Copy(take offline) Attempt {i}")
+                    TakeOffline(db.DatabasePath)
+                    Prg($"Moving: Backup Copy(move) Attempt {i}")
+                    System.IO.File.Move(db.DatabasePath, backupFn)
+                End If
                 Prg($"Moving: Backup Copy(bring online) Attempt {i}")
                 BringOnline(backupFn)
             Catch ex As Exception
@@ -470,7 +472,7 @@ WHERE
 
             'INV_INVOICE, INV_INVOICE_DETAIL, INV_INVOICE_DETAIL_SERIAL
             Prg("{ REMOVING OLD Documents } - Invoice")
-            ddx.runSQL("DELETE from INV_INVOICE where auditno is null", New With {datum})
+            ddx.runSQL("DELETE from INV_INVOICE where auditno is null and INVOICEDATE<=@datum", New With {datum})
             ddx.runSQL("DELETE from INV_INVOICE where INVOICEDATE<=@datum", New With {datum})
 
             EnableTriggers(ddx)

@@ -42,11 +42,31 @@ Public Class ArchiveFormTests
         Assert.Equal(2D, W.Value("SELECT COUNT(*) FROM stdetail WHERE stdate > '2024-03-31' AND module <> 'ARC'"))
         ' The old completed jobcard is removed.
         Assert.Equal(0D, W.Value("SELECT COUNT(*) FROM jobcard"))
+        ' The unposted invoice from after the cut-off stays.
+        Assert.Equal(1D, W.Value("SELECT COUNT(*) FROM inv_invoice WHERE auditno IS NULL"))
         ' The archive holds the rows as they were, read-only; the original is kept as the backup.
         Dim archive = W.Path.Replace(".fdb4", "_archive_31Mar24.fdb4")
         Assert.Equal(3D, W.Value("SELECT COUNT(*) FROM dbdetail WHERE dbdate <= '2024-03-31'", archive))
         Assert.Equal(1D, W.Value("SELECT mon$read_only FROM mon$database", archive))
         Assert.True(IO.File.Exists(W.Path.Replace(".fdb4", "_before_archive_31Mar24.fdb4")))
+    End Sub
+
+    <Fact>
+    Public Sub Archive_BackupFailingToComeOnlineOnce_OnlyThatStepIsTriedAgain()
+        ' A database of its own, archived straight through ArchiveData; the window closes the
+        ' attach message.
+        Using w2 As New ArchiveWorld, win As New ArchiverWindow
+            Dim backup = w2.Path.Replace(".fdb4", "_before_archive_31Mar24.fdb4")
+            Dim archiver As New ArchiveData
+            ' The moved file is away for the first attempt to bring it online only.
+            AddHandler archiver.ProgressFeedback, Sub(msg)
+                                                      If msg.EndsWith("(bring online) Attempt 1") Then IO.File.Move(backup, backup & ".away")
+                                                      If msg.EndsWith("Attempt 2") AndAlso IO.File.Exists(backup & ".away") Then IO.File.Move(backup & ".away", backup)
+                                                  End Sub
+            archiver.RunAsyncWait(New ServerDatabase("test", "Test", w2.Path), New Date(2024, 3, 15))
+            Assert.Equal(0D, w2.Value("SELECT COUNT(*) FROM jobcard"))
+            Assert.Equal(0D, w2.Value("SELECT mon$shutdown_mode FROM mon$database", backup))
+        End Using
     End Sub
 
     <Fact>

@@ -5,7 +5,7 @@ Imports melredor
 ''' <summary>
 ''' A company database made by the DataSchema engine, with a VAT "not applicable" tax, a branch,
 ''' two GL accounts, a customer, a supplier, two stock items in two warehouses, a completed
-''' jobcard, and made-up rows dated before the cut-off (31 Mar 2024) and after it.
+''' jobcard, an unposted invoice, and made-up rows dated before the cut-off (31 Mar 2024) and after it.
 ''' </summary>
 Public Class ArchiveWorld
     Implements IDisposable
@@ -84,6 +84,8 @@ Public Class ArchiveWorld
         move(2, 1, #5/15/2024#, -2, 2)
         ' A completed jobcard from before the cut-off that no later jobcard comes back to.
         ddx.runSQL("INSERT INTO JOBCARD (jobno, completed, datein) VALUES (0, 1, '2024-02-01')")
+        ' An unposted invoice from after the cut-off.
+        ddx.runSQL("INSERT INTO INV_INVOICE (invoiceno, custno, invoicedate) VALUES (900001, @c, '2024-05-20')", New With {.c = CustNo})
     End Sub
 
     Private Function NewAccount(ddx As MelreDorContext, name As String, acctype As String, vatno As Integer) As Integer
